@@ -1,0 +1,48 @@
+Imports SellaVia
+Imports System
+
+
+Public Enum ElementSorting
+    <Description("Without")> Without = 0
+    <Description("Price")> Price = 1
+    <Description("BuildingPhysics")> BuildingPhysics = 2
+    <Description("PriceAndBuildingPhysics")> PriceAndBuildingPhysics = 3
+End Enum
+Public Enum CuttingType
+    ''' <summary>
+    ''' The Description text differs from the member name, for example "OneMeterElements" for
+    ''' I_MeterElements.
+    ''' </summary>
+    <Description("OneMeterElements")> I_MeterElements = 0
+    <Description("OneMeterElementsAndModules")> II_MeterElements_Module = 1
+    <Description("OneMeterElementsAndInfills")> III_Module_InfillBlocks = 2
+    <Description("PointSupport")> IV_PointSupport = 3
+End Enum
+
+''' <summary>
+''' There are no explicit values, so CustomFit is 0 and Endless is 1 by declaration order.
+''' </summary>
+Public Enum EElementsCuttingWasteOptimization
+    <Description("CustomFit")> CustomFit
+    <Description("Endless")> Endless
+End Enum
+
+Public Enum FireProtectionType
+    ''' <summary>
+    ''' None
+    ''' </summary>
+    <Description("None")> None = 0
+    ''' <summary>
+    ''' F90
+    ''' </summary>
+    <Description("F90")> F90 = 1
+End Enum
+''' <summary>
+''' Unlike the other enums here, these members carry no Description.
+''' </summary>
+Public Enum BearingPieceType
+    OnePiece = 0
+    Multipiece = 1
+End Enum
+
+Public Delegate Sub DataChangedHandler(ByVal sender As Object, ByVal e As EventArgs)

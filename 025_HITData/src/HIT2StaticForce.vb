@@ -1,0 +1,3 @@
+Imports System.Runtime.Serialization.Formatters.Binary
+Imports SellaVia.Measurement
+Imports HIT.Contract

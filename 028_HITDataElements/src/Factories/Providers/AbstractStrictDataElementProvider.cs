@@ -1,0 +1,42 @@
+using HIT.Contract;
+using System;
+using System.Text.RegularExpressions;
+
+namespace HIT.Data.Elements.Factories.Providers
+{
+    /// <summary>
+    /// The base for providers that parse one product code family with a single regular expression.
+    /// </summary>
+    internal abstract class AbstractStrictDataElementProvider : IHitDataElementProvider
+    {
+        /// <summary>
+        /// Each provider compiles its pattern only once, on first use.
+        /// </summary>
+        private readonly Lazy<System.Text.RegularExpressions.Regex> m_regex;
+
+        public AbstractStrictDataElementProvider()
+        {
+            m_regex = new Lazy<Regex>(createRegex);
+        }
+
+        protected abstract Regex createRegex();
+
+        protected abstract IHitDataElement createDataElement(Match match);
+
+        public bool CanProvide(string name)
+        {
+            // A null name makes Regex.IsMatch throw ArgumentNullException.
+            return m_regex.Value.IsMatch(name);
+        }
+
+        public IHitDataElement Provide(string name)
+        {
+            // Provide is valid only for codes that CanProvide accepts.
+            if (!CanProvide(name))
+            {
+                throw new ArgumentException();
+            }
+            return createDataElement(m_regex.Value.Match(name));
+        }
+    }
+}

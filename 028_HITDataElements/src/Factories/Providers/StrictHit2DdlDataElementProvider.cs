@@ -1,0 +1,32 @@
+using HIT.Contract;
+using System;
+using System.Text.RegularExpressions;
+
+namespace HIT.Data.Elements.Factories.Providers
+{
+    internal class StrictHit2DdlDataElementProvider : AbstractStrictDataElementProvider
+    {
+        public StrictHit2DdlDataElementProvider() : base() {}
+        protected override Regex createRegex()
+        {
+            // This uses the same layout as DD, but with main type DDL.
+            return new Regex(@"^(?<Prefix>HIT)-(?<JointWidth>HP|SP) (?<MainType>DDL)-(?<TB>\d\d)(?<SB>\d\d)-(?<Height>\d\d)-(?<Length>\d{2,3})-(?<ConcreteCover>\d\d)(-(?<SbD>\d\d))?(-ES)?(-SK)?\z");
+        }
+        protected override IHitDataElement createDataElement(Match match)
+        {
+            return new Hit2DataElement()
+            {
+                Prefix = match.Groups["Prefix"].Value,
+                MainType = match.Groups["MainType"].Value,
+                InsulatingWidth = (EInsulatingWidth)Enum.Parse(typeof(EInsulatingWidth), match.Groups["JointWidth"].Value, true),
+                ConcreteCover = double.Parse(match.Groups["ConcreteCover"].Value),
+                Tensionbars = int.Parse(match.Groups["TB"].Value),
+                Shearbars = int.Parse(match.Groups["SB"].Value),
+                TensionbarDiameter = 14,
+                ShearbarDiameter = double.Parse(match.Groups["SbD"].Value),
+                Length = double.Parse(match.Groups["Length"].Value) * 10,
+                Height = double.Parse(match.Groups["Height"].Value) * 10,
+            };
+        }
+    }
+}

@@ -1,0 +1,41 @@
+using System;
+using System.Text.RegularExpressions;
+using HIT.Contract;
+
+namespace HIT.Data.Elements.Factories.Providers
+{
+    internal class StrictHit2ZvxDataElementProvider : AbstractStrictDataElementProvider
+    {
+        public StrictHit2ZvxDataElementProvider() : base() { }
+
+        protected override Regex createRegex()
+        {
+            // Same layout as ZV, with main type ZVX.
+            var pattern = @"^(?<Prefix>HIT)-(?<JointWidth>HP|SP) (?<MainType>ZVX)-(?<SB>\d\d)(?<CSB>\d\d)-(?<Height>\d\d)-(?<Length>\d{2,3})-(?<ConcreteCover>\d\d)(-(?<SbD>\d\d))?(-ES)?(-SK)?\z";
+
+            return new Regex(pattern);
+        }
+
+        protected override IHitDataElement createDataElement(Match match)
+        {
+            var element = new Hit2DataElement()
+            {
+                Prefix = match.Groups["Prefix"].Value,
+                MainType = match.Groups["MainType"].Value,
+                InsulatingWidth = (EInsulatingWidth)Enum.Parse(typeof(EInsulatingWidth), match.Groups["JointWidth"].Value, true),
+                ConcreteCover = double.Parse(match.Groups["ConcreteCover"].Value),
+                Shearbars = int.Parse(match.Groups["SB"].Value),
+                CompoundShearBrackets = int.Parse(match.Groups["CSB"].Value),
+                ShearbarDiameter = double.Parse(match.Groups["SbD"].Value),
+                Length = double.Parse(match.Groups["Length"].Value) * 10,
+                Height = double.Parse(match.Groups["Height"].Value) * 10
+            };
+            // A coded length of "33" becomes 330 mm and is stored as 333 instead, as for ZDX.
+            if (element.Length == 330)
+            {
+                element.Length = 333; // convert to 333
+            }
+            return element;
+        }
+    }
+}

@@ -1,0 +1,13 @@
+using SellaVia.ViewGraphic;
+using RENVAREX.Data.Graphic.Sc;
+
+namespace RENVAREX.Graphic.Sc
+{
+    /// <summary>
+    /// This produces a picture of one graphic element inside the given viewport.
+    /// </summary>
+    public interface IPictureFactory
+    {
+        vp_PartPicture GetPicture(IScGraphicElement element, vp_Viewport viewport);
+    }
+}

@@ -1,0 +1,53 @@
+using System;
+using SellaVia.Measurement;
+using HIT.Contract;
+using HIT.Project;
+
+namespace HIT.Printing.Fem.Generators
+{
+	internal sealed class ForceGeneratorCase3Y : ForceGenerator
+	{
+		protected override IFemGraphicForce GeneratePointBearingMomentForce(IFeBearingNode node, Linear nodePosition, HitPosition position)
+		{
+			// Left-piece bearings keep total values; only the right piece is spread over its side
+			// length.
+			double bottomLength = 1;
+			HitBearingCase3 bearing = (HitBearingCase3)position.Bearing.GetComponentObject<HitBearingCase3>();
+			if(bearing.Piece == BearingPieceType.right)
+			{
+				bottomLength = bearing.get_BearingSideLength(Linear.m);
+
+				// This writes into the node's own values, so calling again on the same node
+				// divides again. E.g. 12 kNm over 3 m gives 4 kNm/m.
+				node.MomentForce.Min.ValueSI /= bottomLength;
+				node.MomentForce.Max.ValueSI /= bottomLength;
+
+				// The per-metre value is converted from kNm/m into the display line-moment unit,
+				// yet the base still reads it with PointMomentUnit.
+				node.MomentForce.Min.ValueSI = LineMoment.Convert(node.MomentForce.Min.ValueSI, LineMoment.kNm_m, Units.LineMomentUnit);
+				node.MomentForce.Max.ValueSI = LineMoment.Convert(node.MomentForce.Max.ValueSI, LineMoment.kNm_m, Units.LineMomentUnit);
+			}
+
+			return base.GeneratePointBearingMomentForce(node, nodePosition, position);
+		}
+
+		protected override IFemGraphicForce GeneratePointBearingShearForce(IFeBearingNode node, Linear nodePosition, HitPosition position)
+		{
+			double bottomLength = 1;
+			HitBearingCase3 bearing = (HitBearingCase3)position.Bearing.GetComponentObject<HitBearingCase3>();
+			if (bearing.Piece == BearingPieceType.right)
+			{
+				bottomLength = bearing.get_BearingSideLength(Linear.m);
+
+				// Same in-place spreading for shear: 30 kN over 2 m gives 15 kN/m.
+				node.ShearForce.Min.ValueSI /= bottomLength;
+				node.ShearForce.Max.ValueSI /= bottomLength;
+
+				node.ShearForce.Min.ValueSI = Lineload.Convert(node.ShearForce.Min.ValueSI, Lineload.kN_m, Units.LineloadUnit);
+				node.ShearForce.Max.ValueSI = Lineload.Convert(node.ShearForce.Max.ValueSI, Lineload.kN_m, Units.LineloadUnit);
+			}
+
+			return base.GeneratePointBearingShearForce(node, nodePosition, position);
+		}
+	}
+}

@@ -1,0 +1,37 @@
+using System;
+
+namespace HIT.TestWriter
+{
+    /// <summary>
+    /// Keeps every override from the SWE strategies it derives from and changes only the test name.
+    /// </summary>
+    internal class TestWriterHIT2_SWE_EC2Strategy : TestWriterHIT2_SWEStrategy
+    {
+        public TestWriterHIT2_SWE_EC2Strategy(IServiceProvider serviceContainer)
+            : base(serviceContainer)
+        {
+        }
+
+        /// <summary>
+        /// The closing brace ends the test class that Header opens.
+        /// </summary>
+        protected override void CreateText()
+        {
+            Header("HIT2_SWEEC2Test");
+            sb.AppendLine("#region Eingabe");
+            sb.AppendLine();
+            Material();
+            Geometry();
+            CreateCaseSpecificInput();
+            sb.AppendLine();
+            sb.AppendLine("#endregion");
+            sb.AppendLine();
+            sb.AppendLine("#region Ergebnis");
+            sb.AppendLine();
+            Calculation();
+            sb.AppendLine();
+            sb.AppendLine("#endregion");
+            sb.AppendLine("}");
+        }
+    }
+}
