@@ -31,6 +31,31 @@ Public Class NumEdit
            Varia
        End Enum ' Range
 
+       ''' <summary>The error numbers _Error holds.</summary>
+       Public Enum ErrorCode
+           Success = 0
+           NumberToSmall = 110
+           NumberToBig = 120
+           ParserError = 130
+       End Enum
+
+       ''' <summary>Character codes of the keys the numeric boxes treat specially.</summary>
+       Public Enum KeyCode
+           BackSpace = 8
+           Comma = 44
+           Point = 46
+           Key0 = 48
+           Key1 = 49
+           Key2 = 50
+           Key3 = 51
+           Key4 = 52
+           Key5 = 53
+           Key6 = 54
+           Key7 = 55
+           Key8 = 56
+           Key9 = 57
+       End Enum
+
 
        <Description("zulässiger Zahlenbereich"), Category("Wertebereich")> _
        Public Property RangeOfValue() As RangeValue

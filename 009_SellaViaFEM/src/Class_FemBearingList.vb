@@ -535,10 +535,10 @@ Public Class FemBearingList
     ''' </summary>
     Private Function AbsMaxWert(ByVal a As Double, ByVal b As Double) As Double
         Dim MaxWert As Double
-        If Math.Abs(a) > Math.Abs(b) Then
-            MaxWert = Math.Abs(a)
+        If System.Math.Abs(a) > System.Math.Abs(b) Then
+            MaxWert = System.Math.Abs(a)
         Else
-            MaxWert = Math.Abs(b)
+            MaxWert = System.Math.Abs(b)
         End If
         Return MaxWert
     End Function

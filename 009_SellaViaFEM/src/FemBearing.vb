@@ -56,6 +56,38 @@ Public Class FemBearing
         EGel                                            'BEide Auflagerarten im Grundriß sind undefiniert
         EVEinSpXRi         'D.h. es existiert nur ein Systemknoten
         EVEinSpYRi         'D.h. es existiert nur ein Systemknoten
+        ' Other spellings of the same bearing types (033, 043).
+        Einspannlager_in_x_Richtung = VEinSpXRi
+        xy_einfeld = VEinSpXRi
+        Virt4 = VEinSpXRi
+        Vertikal_Me = VEinSpXRi
+        Vertical_Me_Fx = VEinSpXRi
+        Moment = VEinSpXRi
+        StiffElement = VEinSpXRi
+        Einspannlager_in_y_Richtung = VEinSpYRi
+        xy_zwängung = VEinSpYRi
+        Virt5 = VEinSpYRi
+        Twisting = VEinSpYRi
+        Kipplager_in_x_Richtung = GelXRi
+        x_einfeld = GelXRi
+        Virt24 = GelXRi
+        Gelenkig = GelXRi
+        Length = GelXRi
+        EdgeSupports = GelXRi
+        Kipplager_in_y_Richtung = GelYRi
+        y_einfeld = GelYRi
+        Virt34 = GelYRi
+        Pressure = GelYRi
+        nur_w = EGel
+        Punkt = EGel
+        Punktlager = EGel
+        PointSupport = EGel
+        Eckpunktlager = EGel
+        Gebettet = EGel
+    End Enum
+    ''' <summary>Whether a degree of freedom of the bearing (vf, yE, xE) is held.</summary>
+    Enum Type
+        Einspannung = 1
     End Enum
     Enum eLastTyp
         e_Einzellast               'Last
@@ -729,7 +761,7 @@ Public Class FemBearing
         Get
             ' This is the straight distance between the first and last node, not the length
             ' through intermediate nodes.
-            Return Math.Sqrt((FEM.Knoten(mKnoten(1)).X - FEM.Knoten(mKnoten(Me.Count)).X) ^ 2 + (FEM.Knoten(mKnoten(1)).Y - FEM.Knoten(mKnoten(Me.Count)).Y) ^ 2)
+            Return System.Math.Sqrt((FEM.Knoten(mKnoten(1)).X - FEM.Knoten(mKnoten(Me.Count)).X) ^ 2 + (FEM.Knoten(mKnoten(1)).Y - FEM.Knoten(mKnoten(Me.Count)).Y) ^ 2)
         End Get
     End Property
 
@@ -1004,7 +1036,7 @@ Public Class FemBearing
             ' A node's tributary width is half of each adjacent segment. Example: nodes at 0, 1
             ' and 3 give widths 0.5, 1.5 and 1.0, which add up to the length 3. A middle reaction
             ' of 6 then becomes 4 per metre.
-            Breite = 0.5 * Math.Sqrt((FEM.Knoten(mKnoten(Index + 1)).X - FEM.Knoten(mKnoten(Index)).X) ^ 2 + (FEM.Knoten(mKnoten(Index + 1)).Y - FEM.Knoten(mKnoten(Index)).Y) ^ 2)
+            Breite = 0.5 * System.Math.Sqrt((FEM.Knoten(mKnoten(Index + 1)).X - FEM.Knoten(mKnoten(Index)).X) ^ 2 + (FEM.Knoten(mKnoten(Index + 1)).Y - FEM.Knoten(mKnoten(Index)).Y) ^ 2)
             ' This branch needs at least two nodes. Coincident nodes give Breite = 0, and Double
             ' division then yields Infinity or NaN rather than an exception.
             mVz_m(LF, Index) = mVz(LF, Index) / Breite
@@ -1014,8 +1046,8 @@ Public Class FemBearing
 
             'Pfosten Mitte
             For Index = 2 To Me.Count - 1
-                Breite = 0.5 * (Math.Sqrt((FEM.Knoten(mKnoten(Index)).X - FEM.Knoten(mKnoten(Index - 1)).X) ^ 2 + (FEM.Knoten(mKnoten(Index)).Y - FEM.Knoten(mKnoten(Index - 1)).Y) ^ 2) + _
-                                           Math.Sqrt((FEM.Knoten(mKnoten(Index + 1)).X - FEM.Knoten(mKnoten(Index)).X) ^ 2 + (FEM.Knoten(mKnoten(Index + 1)).Y - FEM.Knoten(mKnoten(Index)).Y) ^ 2))
+                Breite = 0.5 * (System.Math.Sqrt((FEM.Knoten(mKnoten(Index)).X - FEM.Knoten(mKnoten(Index - 1)).X) ^ 2 + (FEM.Knoten(mKnoten(Index)).Y - FEM.Knoten(mKnoten(Index - 1)).Y) ^ 2) + _
+                                           System.Math.Sqrt((FEM.Knoten(mKnoten(Index + 1)).X - FEM.Knoten(mKnoten(Index)).X) ^ 2 + (FEM.Knoten(mKnoten(Index + 1)).Y - FEM.Knoten(mKnoten(Index)).Y) ^ 2))
                 mVz_m(LF, Index) = mVz(LF, Index) / Breite
                 mMX_m(LF, Index) = mMX(LF, Index) / Breite
                 mMY_m(LF, Index) = mMY(LF, Index) / Breite
@@ -1025,7 +1057,7 @@ Public Class FemBearing
 
             'Pfosten Ende
             Index = Me.Count
-            Breite = 0.5 * Math.Sqrt((FEM.Knoten(mKnoten(Index)).X - FEM.Knoten(mKnoten(Index - 1)).X) ^ 2 + (FEM.Knoten(mKnoten(Index)).Y - FEM.Knoten(mKnoten(Index - 1)).Y) ^ 2)
+            Breite = 0.5 * System.Math.Sqrt((FEM.Knoten(mKnoten(Index)).X - FEM.Knoten(mKnoten(Index - 1)).X) ^ 2 + (FEM.Knoten(mKnoten(Index)).Y - FEM.Knoten(mKnoten(Index - 1)).Y) ^ 2)
             mVz_m(LF, Index) = mVz(LF, Index) / Breite
             mMX_m(LF, Index) = mMX(LF, Index) / Breite
             mMY_m(LF, Index) = mMY(LF, Index) / Breite
@@ -1116,7 +1148,7 @@ Public Class FemBearing
         ' A chord of up to 0.9 (after rounding to three decimals) makes this a point bearing. Its
         ' governing values come from summed node extremes. Longer bearings use the per-metre
         ' extremes instead.
-        If Math.Round(Math.Sqrt(Diff_X ^ 2 + Diff_Y ^ 2), 3) <= Length_PointBearing Then
+        If System.Math.Round(System.Math.Sqrt(Diff_X ^ 2 + Diff_Y ^ 2), 3) <= Length_PointBearing Then
             mLastTyp = eLastTyp.e_Einzellast
 
             mSignChange_q = IsSignChange(mExVz.Max, mExVz.Min)
@@ -1126,7 +1158,7 @@ Public Class FemBearing
             Call Cal_SumExVz_neg()
             ' The larger magnitude wins, and a tie goes to the negative sum. Example: sums of 12
             ' and -15 give Def_q = -15.
-            If Math.Abs(mSumVz_pos) > Math.Abs(mSumVz_neg) Then
+            If System.Math.Abs(mSumVz_pos) > System.Math.Abs(mSumVz_neg) Then
                 mDef_q = mSumVz_pos
             Else
                 mDef_q = mSumVz_neg
@@ -1134,7 +1166,7 @@ Public Class FemBearing
 
             Call Cal_SumExM_pos()
             Call Cal_SumExM_neg()
-            If Math.Abs(mSumM_pos) > Math.Abs(mSumM_neg) Then
+            If System.Math.Abs(mSumM_pos) > System.Math.Abs(mSumM_neg) Then
                 mDef_M = mSumM_pos
 
             Else
@@ -1143,13 +1175,13 @@ Public Class FemBearing
         Else
             mLastTyp = eLastTyp.e_Streckenlast
             ' If both magnitudes are equal, the minimum is taken.
-            If Math.Abs(mExVz_m.Max) > Math.Abs(mExVz_m.Min) Then
+            If System.Math.Abs(mExVz_m.Max) > System.Math.Abs(mExVz_m.Min) Then
                 mDef_q = mExVz_m.Max
             Else
                 mDef_q = mExVz_m.Min
             End If
 
-            If Math.Abs(mExM_m.Max) > Math.Abs(mExM_m.Min) Then
+            If System.Math.Abs(mExM_m.Max) > System.Math.Abs(mExM_m.Min) Then
                 mDef_M = mExM_m.Max
             Else
                 mDef_M = mExM_m.Min
@@ -1197,17 +1229,17 @@ Public Class FemBearing
             For Index = 2 To Me.Count
                 ' The distance is measured straight from node 1. It equals the position along the
                 ' bearing only while the nodes lie on the chord from the first to the last node.
-                Laenge = Math.Sqrt((FEM.Knoten(mKnoten(Index)).X - FEM.Knoten(mKnoten(1)).X) ^ 2 + (FEM.Knoten(mKnoten(Index)).Y - FEM.Knoten(mKnoten(1)).Y) ^ 2)
+                Laenge = System.Math.Sqrt((FEM.Knoten(mKnoten(Index)).X - FEM.Knoten(mKnoten(1)).X) ^ 2 + (FEM.Knoten(mKnoten(Index)).Y - FEM.Knoten(mKnoten(1)).Y) ^ 2)
                 Summe_Vz += Laenge * mVz(LF, Index)
                 Summe_M += Laenge * mM(LF, Index)
                 Summe_MX += Laenge * mMX(LF, Index)
                 Summe_MY += Laenge * mMY(LF, Index)
             Next Index
 
-            Laenge_Ges = Math.Sqrt((FEM.Knoten(mKnoten(1)).X - FEM.Knoten(mKnoten(Me.Count)).X) ^ 2 + (FEM.Knoten(mKnoten(1)).Y - FEM.Knoten(mKnoten(Me.Count)).Y) ^ 2)
+            Laenge_Ges = System.Math.Sqrt((FEM.Knoten(mKnoten(1)).X - FEM.Knoten(mKnoten(Me.Count)).X) ^ 2 + (FEM.Knoten(mKnoten(1)).Y - FEM.Knoten(mKnoten(Me.Count)).Y) ^ 2)
             ' A resultant of 0.01 or less counts as zero. lR, q1 and q2 are then not written, so
             ' nothing is divided by R, and they keep their stored values (zero after SetMemory).
-            If Math.Abs(mTVz(LF).R) > 0.01 Then
+            If System.Math.Abs(mTVz(LF).R) > 0.01 Then
                 mTVz(LF).lR = Summe_Vz / mTVz(LF).R
                 ' q1 and q2 are the end ordinates of a linear load over Laenge_Ges. It has the
                 ' same resultant R and the same centroid lR, measured from node 1. Example: R =
@@ -1217,19 +1249,19 @@ Public Class FemBearing
                 mTVz(LF).q2 = 2 * mTVz(LF).R / Laenge_Ges - mTVz(LF).q1
             End If
 
-            If Math.Abs(mTM(LF).R) > 0.01 Then
+            If System.Math.Abs(mTM(LF).R) > 0.01 Then
                 mTM(LF).lR = Summe_M / mTM(LF).R
                 mTM(LF).q1 = mTM(LF).R / Laenge_Ges * (4 - 6 * mTM(LF).lR / Laenge_Ges)
                 mTM(LF).q2 = 2 * mTM(LF).R / Laenge_Ges - mTM(LF).q1
             End If
 
-            If Math.Abs(mTMx(LF).R) > 0.01 Then
+            If System.Math.Abs(mTMx(LF).R) > 0.01 Then
                 mTMx(LF).lR = Summe_MX / mTMx(LF).R
                 mTMx(LF).q1 = mTMx(LF).R / Laenge_Ges * (4 - 6 * mTMx(LF).lR / Laenge_Ges)
                 mTMx(LF).q2 = 2 * mTMx(LF).R / Laenge_Ges - mTMx(LF).q1
             End If
 
-            If Math.Abs(mTMy(LF).R) > 0.01 Then
+            If System.Math.Abs(mTMy(LF).R) > 0.01 Then
                 mTMy(LF).lR = Summe_MY / mTMy(LF).R
                 mTMy(LF).q1 = mTMy(LF).R / Laenge_Ges * (4 - 6 * mTMy(LF).lR / Laenge_Ges)
                 mTMy(LF).q2 = 2 * mTMy(LF).R / Laenge_Ges - mTMy(LF).q1
@@ -1283,7 +1315,7 @@ Public Class FemBearing
                     mExTMy(KombiNr, minMax).R = CombinationValueList("My").Combinations(KombiNr)(valueIndex)
 
                     For Index = 2 To Me.Count
-                        Laenge = Math.Sqrt((FEM.Knoten(mKnoten(Index)).X - FEM.Knoten(mKnoten(1)).X) ^ 2 + (FEM.Knoten(mKnoten(Index)).Y - FEM.Knoten(mKnoten(1)).Y) ^ 2)
+                        Laenge = System.Math.Sqrt((FEM.Knoten(mKnoten(Index)).X - FEM.Knoten(mKnoten(1)).X) ^ 2 + (FEM.Knoten(mKnoten(Index)).Y - FEM.Knoten(mKnoten(1)).Y) ^ 2)
                         ' Combination notes are 0-based while bearing nodes are 1-based, hence
                         ' Index - 1.
                         Summe_Vz += Laenge * CombinationValueList("Vz").Combinations(KombiNr).Note(Index - 1, valueIndex)
@@ -1292,26 +1324,26 @@ Public Class FemBearing
                         Summe_MY += Laenge * CombinationValueList("My").Combinations(KombiNr).Note(Index - 1, valueIndex)
                     Next Index
 
-                    Dim Laenge_Ges As Double = Math.Sqrt((FEM.Knoten(mKnoten(1)).X - FEM.Knoten(mKnoten(Me.Count)).X) ^ 2 + (FEM.Knoten(mKnoten(1)).Y - FEM.Knoten(mKnoten(Me.Count)).Y) ^ 2)
-                    If Math.Abs(mExTVz(KombiNr, minMax).R) > 0.01 Then
+                    Dim Laenge_Ges As Double = System.Math.Sqrt((FEM.Knoten(mKnoten(1)).X - FEM.Knoten(mKnoten(Me.Count)).X) ^ 2 + (FEM.Knoten(mKnoten(1)).Y - FEM.Knoten(mKnoten(Me.Count)).Y) ^ 2)
+                    If System.Math.Abs(mExTVz(KombiNr, minMax).R) > 0.01 Then
                         mExTVz(KombiNr, minMax).lR = Summe_Vz / mExTVz(KombiNr, minMax).R
                         mExTVz(KombiNr, minMax).q1 = mExTVz(KombiNr, minMax).R / Laenge_Ges * (4 - 6 * mExTVz(KombiNr, minMax).lR / Laenge_Ges)
                         mExTVz(KombiNr, minMax).q2 = 2 * mExTVz(KombiNr, minMax).R / Laenge_Ges - mExTVz(KombiNr, minMax).q1
                     End If
 
-                    If Math.Abs(mExTM(KombiNr, minMax).R) > 0.01 Then
+                    If System.Math.Abs(mExTM(KombiNr, minMax).R) > 0.01 Then
                         mExTM(KombiNr, minMax).lR = Summe_M / mExTM(KombiNr, minMax).R
                         mExTM(KombiNr, minMax).q1 = mExTM(KombiNr, minMax).R / Laenge_Ges * (4 - 6 * mExTM(KombiNr, minMax).lR / Laenge_Ges)
                         mExTM(KombiNr, minMax).q2 = 2 * mExTM(KombiNr, minMax).R / Laenge_Ges - mExTM(KombiNr, minMax).q1
                     End If
 
-                    If Math.Abs(mExTMx(KombiNr, minMax).R) > 0.01 Then
+                    If System.Math.Abs(mExTMx(KombiNr, minMax).R) > 0.01 Then
                         mExTMx(KombiNr, minMax).lR = Summe_MX / mExTMx(KombiNr, minMax).R
                         mExTMx(KombiNr, minMax).q1 = mExTMx(KombiNr, minMax).R / Laenge_Ges * (4 - 6 * mExTMx(KombiNr, minMax).lR / Laenge_Ges)
                         mExTMx(KombiNr, minMax).q2 = 2 * mExTMx(KombiNr, minMax).R / Laenge_Ges - mExTMx(KombiNr, minMax).q1
                     End If
 
-                    If Math.Abs(mExTMy(KombiNr, minMax).R) > 0.01 Then
+                    If System.Math.Abs(mExTMy(KombiNr, minMax).R) > 0.01 Then
                         mExTMy(KombiNr, minMax).lR = Summe_MY / mExTMy(KombiNr, minMax).R
                         mExTMy(KombiNr, minMax).q1 = mExTMy(KombiNr, minMax).R / Laenge_Ges * (4 - 6 * mExTMy(KombiNr, minMax).lR / Laenge_Ges)
                         mExTMy(KombiNr, minMax).q2 = 2 * mExTMy(KombiNr, minMax).R / Laenge_Ges - mExTMy(KombiNr, minMax).q1
@@ -1527,8 +1559,8 @@ Public Class FemBearing
         Next iIndex
 
         LastIndex = UBound(mKnoten)
-        Laenge = Math.Sqrt((FEM.Knoten(mKnoten(LastIndex)).X - FEM.Knoten(mKnoten(1)).X) ^ 2 + (FEM.Knoten(mKnoten(LastIndex)).Y - FEM.Knoten(mKnoten(1)).Y) ^ 2)
-        Quererder_Neigung = Math.Atan2(FEM.Knoten(mKnoten(LastIndex)).X - FEM.Knoten(mKnoten(1)).X, FEM.Knoten(mKnoten(LastIndex)).Y - FEM.Knoten(mKnoten(1)).Y)
+        Laenge = System.Math.Sqrt((FEM.Knoten(mKnoten(LastIndex)).X - FEM.Knoten(mKnoten(1)).X) ^ 2 + (FEM.Knoten(mKnoten(LastIndex)).Y - FEM.Knoten(mKnoten(1)).Y) ^ 2)
+        Quererder_Neigung = System.Math.Atan2(FEM.Knoten(mKnoten(LastIndex)).X - FEM.Knoten(mKnoten(1)).X, FEM.Knoten(mKnoten(LastIndex)).Y - FEM.Knoten(mKnoten(1)).Y)
 
         mConerPointInfluence(0).X = 0.01
         mConerPointInfluence(0).Y = -0.75
@@ -1553,7 +1585,7 @@ Public Class FemBearing
 
         ' An angle with magnitude of 0.001 or less counts as zero, and the rectangle stays
         ' axis-aligned.
-        If Math.Abs(Quererder_Neigung) > 0.001 Then
+        If System.Math.Abs(Quererder_Neigung) > 0.001 Then
             p.X = CSng(FEM.Knoten(mKnoten(1)).X)
             p.Y = CSng(FEM.Knoten(mKnoten(1)).Y)
             For iIndex = 0 To 3
@@ -1587,12 +1619,12 @@ Public Class FemBearing
     ''' </summary>
     Sub DrivePoint(ByRef Punkt As PointF, ByRef BasisPunkt As PointF, ByVal Winkel As Double)
         Dim Kopie_X As Double
-        Winkel = Winkel * Math.PI / 180
+        Winkel = Winkel * System.Math.PI / 180
         ' Punkt.X is overwritten first, so its old value is kept for the Y formula.
         Kopie_X = Punkt.X
 
-        Punkt.X = CSng(BasisPunkt.X + (Punkt.X - BasisPunkt.X) * Math.Cos(Winkel) - (Punkt.Y - BasisPunkt.Y) * Math.Sin(Winkel))
-        Punkt.Y = CSng(BasisPunkt.Y + (Kopie_X - BasisPunkt.X) * Math.Sin(Winkel) + (Punkt.Y - BasisPunkt.Y) * Math.Cos(Winkel))
+        Punkt.X = CSng(BasisPunkt.X + (Punkt.X - BasisPunkt.X) * System.Math.Cos(Winkel) - (Punkt.Y - BasisPunkt.Y) * System.Math.Sin(Winkel))
+        Punkt.Y = CSng(BasisPunkt.Y + (Kopie_X - BasisPunkt.X) * System.Math.Sin(Winkel) + (Punkt.Y - BasisPunkt.Y) * System.Math.Cos(Winkel))
     End Sub
 
     Private Function Interpolation(ByVal x1 As Double, ByVal y1 As Double, ByVal x2 As Double, ByVal y2 As Double, ByVal x As Double) As Double
@@ -1638,7 +1670,7 @@ Public Class FemBearing
         SchnittPunkt_Y2 = -X21 * Steigung_2 + Y21
 
         If X12 - X11 <> 0 And X22 - X21 <> 0 Then
-            If Math.Abs(Steigung_2) - Math.Abs(Steigung_1) <> 0 Then
+            If System.Math.Abs(Steigung_2) - System.Math.Abs(Steigung_1) <> 0 Then
                 X_Cut = (SchnittPunkt_Y1 - SchnittPunkt_Y2) / (Steigung_2 - Steigung_1)
                 Y_Cut = (SchnittPunkt_Y1 * Steigung_2 - SchnittPunkt_Y2 * Steigung_1) / (Steigung_2 - Steigung_1)
             Else

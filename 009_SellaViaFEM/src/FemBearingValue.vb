@@ -80,6 +80,10 @@ Public Class FemBearingValue
         LoadCases = 0
         Combinations = 1
         Extreme = 2
+        ' The same selections as 010 names them.
+        LoadCase = LoadCases
+        MinMaxCombination = Combinations
+        Envelop = Extreme
     End Enum
 
     '-----------------------------------------------

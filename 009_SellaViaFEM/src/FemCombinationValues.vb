@@ -12,7 +12,7 @@ Public Class FemCombinationValues
     ''' <summary>
     ''' Read once when the instance is built; later rule changes do not reach it.
     ''' </summary>
-    Private mCombRules As List(Of LoadCombination) = FemBearingList.GetInstance.CombinationRules
+    Private mCombRules As List(Of SellaVia.Calculation.LoadCombination) = FemBearingList.GetInstance.CombinationRules
 
     Public ReadOnly Property ExList As List(Of FemNoteValues)
         Get

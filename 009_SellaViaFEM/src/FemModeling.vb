@@ -36,6 +36,17 @@ Public Class FemModeling
 		Top = 3
 		Bottom = 4
 		NetAnchoring = 5
+		' Other spellings of the same sides (033).
+		Down = Bottom
+		X12 = Bottom
+		Start = Bottom
+		Globale_Z_Richtung_g = Bottom
+		Up = Left
+		Y01 = Left
+		linker_Rand = Left
+		Y10 = Right
+		rechter_Rand = Right
+		Totale_Verteilungslänge_g = NetAnchoring
 	End Enum
 
 	''' <summary>
@@ -184,7 +195,7 @@ Public Class FemModeling
 	Public Overridable Sub SetLineLoad(LF As Byte, p As Double, mtx As Double, mty As Double, Lage As eLineLoadSide, IsOptional As Boolean, K1 As Integer, K2 As Integer, NoteStep As Integer, Text As String, ShortText As String)
 
 		' The sum is tested, so opposite values can cancel and still skip the load.
-		If IsOptional And Math.Abs(p + mtx + mty) < 0.001 Then Return
+		If IsOptional And System.Math.Abs(p + mtx + mty) < 0.001 Then Return
 
 		Dim FemLoad As New LineFemLoad
 		FemLoad.LoadCase = LF
@@ -237,7 +248,7 @@ Public Class FemModeling
 	End Sub
 
 	Public Overridable Sub SetFreeLineLoad(LF As Integer, Direction As String, X As Double, Y As Double, l As Double, q As Double, IsOptional As Boolean, Text As String, ShortText As String)
-		If IsOptional And Math.Abs(q) < 0.001 Then Return
+		If IsOptional And System.Math.Abs(q) < 0.001 Then Return
 		Dim FemLoad As New FreeLineFemLoad
 		With FemLoad
 			.LoadCase = LF

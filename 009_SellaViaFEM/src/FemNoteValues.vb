@@ -55,6 +55,12 @@ Public Class FemNoteValues
             Return 0
         End Get
     End Property
+    ''' <summary>The sum over the nodes of the minimum or maximum values.</summary>
+    Default Public ReadOnly Property Item(minMaxType As FemCombinationValues.ValueType) As Double
+        Get
+            Return Sum(minMaxType)
+        End Get
+    End Property
     Public ReadOnly Property Sum() As MinMax
         Get
             Return mSum

@@ -155,8 +155,8 @@ Public Class FemMaximumPerSupportInterval
 
         ' Values at both interval ends seed the extremes, so an interval containing no node
         ' still gets a result.
-        mResult.Min = Math.Min(GetValue(_lStart, FemCombinationValues.ValueType.Min), GetValue(lEnd, FemCombinationValues.ValueType.Min))
-        mResult.Max = Math.Max(GetValue(_lStart, FemCombinationValues.ValueType.Max), GetValue(lEnd, FemCombinationValues.ValueType.Max))
+        mResult.Min = System.Math.Min(GetValue(_lStart, FemCombinationValues.ValueType.Min), GetValue(lEnd, FemCombinationValues.ValueType.Min))
+        mResult.Max = System.Math.Max(GetValue(_lStart, FemCombinationValues.ValueType.Max), GetValue(lEnd, FemCombinationValues.ValueType.Max))
 
         Dim x1 As Double = FEM.Knoten(_Bearing.KnotenNr(1)).X
         Dim y1 As Double = FEM.Knoten(_Bearing.KnotenNr(1)).Y
@@ -164,7 +164,7 @@ Public Class FemMaximumPerSupportInterval
 
         For i As Integer = 1 To _Bearing.Count - 1
 
-            r = Math.Sqrt((FEM.Knoten(_Bearing.KnotenNr(i)).X - x1) ^ 2 + (FEM.Knoten(_Bearing.KnotenNr(i)).Y - y1) ^ 2)
+            r = System.Math.Sqrt((FEM.Knoten(_Bearing.KnotenNr(i)).X - x1) ^ 2 + (FEM.Knoten(_Bearing.KnotenNr(i)).Y - y1) ^ 2)
 
             If r >= _lStart And r <= lEnd Then
 
@@ -195,7 +195,7 @@ Public Class FemMaximumPerSupportInterval
         Dim y1 As Double = FEM.Knoten(_Bearing.KnotenNr(1)).Y
         ' Until the loop, lNeighbour holds the distance to the last node, which is the support
         ' length.
-        lNeighbour = Math.Sqrt((FEM.Knoten(_Bearing.KnotenNr(_Bearing.Count)).X - x1) ^ 2 + (FEM.Knoten(_Bearing.KnotenNr(_Bearing.Count)).Y - y1) ^ 2)
+        lNeighbour = System.Math.Sqrt((FEM.Knoten(_Bearing.KnotenNr(_Bearing.Count)).X - x1) ^ 2 + (FEM.Knoten(_Bearing.KnotenNr(_Bearing.Count)).Y - y1) ^ 2)
 
         If x > lNeighbour Then
             Value = _Values.Note(_Bearing.Count - 1, minMaxType)
@@ -210,8 +210,8 @@ Public Class FemMaximumPerSupportInterval
 
         For i As Integer = 1 To _Bearing.Count - 1
 
-            lNeighbour = Math.Sqrt((FEM.Knoten(_Bearing.KnotenNr(i)).X - x1) ^ 2 + (FEM.Knoten(_Bearing.KnotenNr(i)).Y - y1) ^ 2)
-            rNeighbour = Math.Sqrt((FEM.Knoten(_Bearing.KnotenNr(i + 1)).X - x1) ^ 2 + (FEM.Knoten(_Bearing.KnotenNr(i + 1)).Y - y1) ^ 2)
+            lNeighbour = System.Math.Sqrt((FEM.Knoten(_Bearing.KnotenNr(i)).X - x1) ^ 2 + (FEM.Knoten(_Bearing.KnotenNr(i)).Y - y1) ^ 2)
+            rNeighbour = System.Math.Sqrt((FEM.Knoten(_Bearing.KnotenNr(i + 1)).X - x1) ^ 2 + (FEM.Knoten(_Bearing.KnotenNr(i + 1)).Y - y1) ^ 2)
 
             If x >= lNeighbour And x <= rNeighbour Then
                 Value = HelpFunction.Interpolation(lNeighbour, _Values.Note(i - 1, minMaxType), rNeighbour, _Values.Note(i, minMaxType), x)
@@ -222,7 +222,7 @@ Public Class FemMaximumPerSupportInterval
 
         ' Catches an x that matches the last node within 1e-5 but falls outside every segment
         ' through rounding.
-        If Math.Abs(x - rNeighbour) < 0.00001 Then
+        If System.Math.Abs(x - rNeighbour) < 0.00001 Then
             Value = HelpFunction.Interpolation(lNeighbour, _Values.Note(_Bearing.Count - 2, minMaxType), rNeighbour, _Values.Note(_Bearing.Count - 1, minMaxType), x)
             Return Value
         End If
@@ -275,7 +275,7 @@ Public Class FemSumPositivSumNegativPerSupportInterval
         For i As Integer = 0 To _Bearing.Count - 1
 
             ' Node i + 1 belongs to Note(i); this loop covers every node, including the last.
-            r = Math.Sqrt((FEM.Knoten(_Bearing.KnotenNr(i + 1)).X - x1) ^ 2 + (FEM.Knoten(_Bearing.KnotenNr(i + 1)).Y - y1) ^ 2)
+            r = System.Math.Sqrt((FEM.Knoten(_Bearing.KnotenNr(i + 1)).X - x1) ^ 2 + (FEM.Knoten(_Bearing.KnotenNr(i + 1)).Y - y1) ^ 2)
 
             If r >= rStart And r <= rEnd Then
 

@@ -106,7 +106,7 @@ Public Class BearingGraphic
             MyBase.Add(_IntermediateValueText)
             _IntermediateValueText.Color = .LineColor
             _IntermediateValueText.VerticalAlignment = StringAlignment.Center
-            _IntermediateValueText.Angle = Math.PI / 2.0
+            _IntermediateValueText.Angle = System.Math.PI / 2.0
             ' Placeholder tag. SetIntermediateValue updates this same object in place rather than
             ' replacing it.
             .Tag = New PropertyInfo(New PointF(0.0, 0.0), New PointF(0.0, 0.0), 0.0)
@@ -132,7 +132,7 @@ Public Class BearingGraphic
 
         ' Straight-line distance from the first node, not a length measured along the nodes. A
         ' node at (3,4) from an origin at (0,0) gives 5.
-        Dim distance As Double = Math.Sqrt((X - _P0x) ^ 2 + (Y - _P0y) ^ 2)
+        Dim distance As Double = System.Math.Sqrt((X - _P0x) ^ 2 + (Y - _P0y) ^ 2)
         aLine.Tag = New PropertyInfo(New PointF(X, Y), New PointF(distance, 0.0), value)
         ' The line must already be added to the picture. The mouse flags register it with its
         ' Viewport when they change.
@@ -165,7 +165,7 @@ Public Class BearingGraphic
         MyBase.Add(aText)
 
         aText.SetValue(aLine.EndPoint.X, aLine.EndPoint.Y, aLine.EndPoint.Z, value.ToString("N2"))
-        aText.Angle = Math.PI / 2.0
+        aText.Angle = System.Math.PI / 2.0
         aText.Color = aLine.LineColor
 
         ' With an empty graphic at Init, the count is 4 only while the second value is being
@@ -209,8 +209,8 @@ Public Class BearingGraphic
                 ' Zero crossing by linear interpolation between the two bar ends. For a previous
                 ' value of 2 and a value of -6 the fraction is 2/(2+6) = 0.25 of the way. Since
                 ' both ordinates use the same scale, y0 lands on the axis.
-                Dim x0 As Double = _PreLine.EndPoint.X + Math.Abs(_PreValue) / (Math.Abs(_PreValue) + Math.Abs(value)) * (aLine.EndPoint.X - _PreLine.EndPoint.X)
-                Dim y0 As Double = _PreLine.EndPoint.Y + Math.Abs(_PreValue) / (Math.Abs(_PreValue) + Math.Abs(value)) * (aLine.EndPoint.Y - _PreLine.EndPoint.Y)
+                Dim x0 As Double = _PreLine.EndPoint.X + System.Math.Abs(_PreValue) / (System.Math.Abs(_PreValue) + System.Math.Abs(value)) * (aLine.EndPoint.X - _PreLine.EndPoint.X)
+                Dim y0 As Double = _PreLine.EndPoint.Y + System.Math.Abs(_PreValue) / (System.Math.Abs(_PreValue) + System.Math.Abs(value)) * (aLine.EndPoint.Y - _PreLine.EndPoint.Y)
 
                 aLine2.SetValue(_PreLine.EndPoint.X, _PreLine.EndPoint.Y, _PreLine.EndPoint.Z, x0, y0, 0.0)
 
@@ -270,7 +270,7 @@ Public Class BearingGraphic
         properties = _IntermediateValueLine.Tag
         ' Fraction of the straight span from the first to the last node. For example, x = 3 on a
         ' 12 long span gives 0.25, which places the absolute point a quarter of the way.
-        Dim index As Double = x / Math.Sqrt((mLastNote.X - mFirstNote.X) ^ 2 + (mLastNote.Y - mFirstNote.Y) ^ 2)
+        Dim index As Double = x / System.Math.Sqrt((mLastNote.X - mFirstNote.X) ^ 2 + (mLastNote.Y - mFirstNote.Y) ^ 2)
         properties.SetNewValues(New PointF(mFirstNote.X + index * (mLastNote.X - mFirstNote.X), mFirstNote.Y + index * (mLastNote.Y - mFirstNote.Y)), New PointF(x, 0.0), value)
 
     End Sub

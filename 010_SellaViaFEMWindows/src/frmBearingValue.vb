@@ -56,7 +56,7 @@ Public Class frmBearingValue
             _Graphic.Picture.Viewport.Font = New Font("Arial", 7)
             ' The larger magnitude of both extremes scales the drawing so both signs fit. For
             ' example, min -12 and max 8 give 12.
-            _Graphic.Bearing.MaxValue = Math.Max(Math.Abs(BearingValue.MaxValue), Math.Abs(BearingValue.MinValue))
+            _Graphic.Bearing.MaxValue = System.Math.Max(System.Math.Abs(BearingValue.MaxValue), System.Math.Abs(BearingValue.MinValue))
 
             ''graphische Elemente definieren
             _Graphic.Bearing.Init(FEBearing)
@@ -103,7 +103,7 @@ Public Class frmBearingValue
     Private Sub xTrackBar_Scroll(ByVal sender As Object, ByVal e As System.EventArgs) Handles xTrackBar.Scroll
         ' The value is clamped because NumericUpDown rejects values outside Minimum..Maximum.
         ' Setting it raises ValueChanged, which recomputes the shown value.
-        xNumericUpDown.Value = Math.Max(xNumericUpDown.Minimum, Math.Min(CDec(xTrackBar.Value / 100), xNumericUpDown.Maximum))
+        xNumericUpDown.Value = System.Math.Max(xNumericUpDown.Minimum, System.Math.Min(CDec(xTrackBar.Value / 100), xNumericUpDown.Maximum))
     End Sub
 
     Private Sub xNumericUpDown_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles xNumericUpDown.ValueChanged
@@ -203,7 +203,7 @@ Public Class frmBearingValue
             Dim dy As Double = _Graphic.Picture.MeasureDistance.EndPoint.Y - _Graphic.Picture.MeasureDistance.StartPoint.Y
             ' The angle is in degrees from the x axis, between -180 and 180. For example, dx = 1
             ' and dy = 1 give 45.
-            Dim angle As Double = Math.Atan2(dy, dx) * 180 / Math.PI
+            Dim angle As Double = System.Math.Atan2(dy, dx) * 180 / System.Math.PI
             MessageBox.Show(String.Format("The distance is {1:0.0####} m.{0}{0}dx = {2:0.0####} m; dy = {3:0.0####} m; angle = {4:0.0####}°", vbNewLine, _Graphic.Picture.MeasureDistance.Distance, dx, dy, angle), "Distance", MessageBoxButtons.OK)
         End If
     End Sub

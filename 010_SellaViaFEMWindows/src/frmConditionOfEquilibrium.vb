@@ -1,4 +1,4 @@
-Imports FiniteElemente
+Imports SellaVia.FEM.FiniteElemente
 
 Public Class frmConditionOfEquilibrium
 
