@@ -45,17 +45,14 @@ Public Interface ITVElement
 End Interface
 
 ''' <summary>
-''' IValidationKernel.ValidateCuttingVariant checks lists of these as one cutting variant.
+''' IValidationKernel.ValidateCuttingVariant checks lists of these as one cutting variant: the
+''' pieces a laying section is cut into (019 CutOptElement and its kinds).
 ''' </summary>
 Public Interface ICuttingElement
-    Inherits IHitElement
-    'kein Vererben, da das gecuttete Element nur mit Einschränkung "eine Art von" ist
 
-    'Bezug zu einem Element == im Grunde eine Art ID, da ein Cuttingelement keine Statik besitzt
-    Property TraverseID As String
-
-    'Verknüpfung eines Schnittelementes an sich - Bereitstellung des "anderen" Elementes
-    ReadOnly Property EndElement As ICuttingElement
-
+    Property Length As Double
+    Property LoadFactor As Double
+    Property Direction As String
+    ReadOnly Property ElementType As ECuttingElementType
 
 End Interface

@@ -5,11 +5,12 @@ Public Interface ITAElement
     Inherits IHitElement, IComparable(Of ITAElement) 'Diskriminator in der Listy für die Generika (Muss das überhaupt gemacht werden?!)
 
     Property StaticForces As ITAForces
+    Shadows Property IsElementOnTheHead As Boolean
 
 End Interface
 
 Public Interface ITAForces
-    Inherits IStaticForces
+    Inherits IStaticForces, ICloneable
 
     Property Name As String
 

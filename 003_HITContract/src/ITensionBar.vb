@@ -39,4 +39,8 @@ Public Interface ITensionBars
 
     ReadOnly Property BarList As ITensionBarList
 
+    <Obsolete>
+    Sub Add(ds As Double, l As Double, dx As Double, y As Double, barType As Integer)
+    Sub Add(name As String, cutOffsetX As Double, cutOffsetY As Double, cutStartX As Double, cutStartY As Double, planDeltaX As Double, planDeltaY As Double)
+
 End Interface

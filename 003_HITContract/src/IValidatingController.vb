@@ -10,11 +10,6 @@ Public Interface IValidatingController
     Event MessageListChanged(ByVal sender As Object, ByVal e As MessageListEventArgs)
     Event ManagerValidating(ByVal sender As Object, ByVal e As ManagerValidatingEventArgs)
 
-    ''' <summary>
-    ''' The list reference is read-only and cannot be replaced through this contract.
-    ''' </summary>
-    ReadOnly Property MessageList As List(Of IValidatingMessage)
-
     Property Handled As Boolean
     ReadOnly Property Status As Status
     ReadOnly Property ValidatingValues As IValidatingValues

@@ -15,7 +15,7 @@ Public Class PartsListManager
     Implements IPartsListManager
 
 
-    Public ReadOnly Property Name As String Implements IServiceInfo.Name
+    Public ReadOnly Property Name As String Implements IService.Name
         Get
             Return Me.GetType().Name
         End Get
@@ -25,7 +25,7 @@ Public Class PartsListManager
     ''' Opens the wizard modally and acts on its outcome. Cancel does nothing, an Excel export asks
     ''' for a file name, and any other OK result opens the print preview.
     ''' </summary>
-    Public Sub Show()
+    Public Sub Show() Implements IPartsListManager.Show
         Dim frmWizard As New frmPartListWizard()
         Dim wizRc As DialogResult = frmWizard.ShowDialog
         If wizRc = DialogResult.OK Then

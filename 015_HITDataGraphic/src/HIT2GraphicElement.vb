@@ -77,8 +77,8 @@ Public Class HIT2GraphicElement
         ' Both Shared fields are rewritten by every constructor, so all instances see the
         ' values of the element built last. BI120 gives 163.6 and 120. Any other width gives
         ' 123.6 and 80. The first value is always the second plus 43.6.
-        DSLLENGTH = CDbl(IIf(Me.m_dataElement.InsulatingWidth = EInsulatingWidth.BI120, 163.6, 123.6))
-        BIso = CDbl(IIf(Me.m_dataElement.InsulatingWidth = EInsulatingWidth.BI120, 120, 80))
+        DSLLENGTH = CDbl(IIf(Me.m_dataElement.InsulatingWidth = EInsulatingWidth.SP, 163.6, 123.6))
+        BIso = CDbl(IIf(Me.m_dataElement.InsulatingWidth = EInsulatingWidth.SP, 120, 80))
 
         ' Only ZV and ZD codes are rebuilt. With f = 1 the code is kept unchanged.
         If sMainType = "ZV" Or sMainType = "ZD" Then
@@ -118,8 +118,8 @@ Public Class HIT2GraphicElement
         Dim mainDatabase = m_serviceProvider.GetService(Of IHitDataBase)
         Me.m_dataElement = CType(mainDatabase.DataElementFactory.GetElement(element.Type), IHit2DataElement)
 
-        DSLLENGTH = CDbl(IIf(Me.m_dataElement.InsulatingWidth = EInsulatingWidth.BI120, 163.6, 123.6))
-        BIso = CDbl(IIf(Me.m_dataElement.InsulatingWidth = EInsulatingWidth.BI120, 120, 80))
+        DSLLENGTH = CDbl(IIf(Me.m_dataElement.InsulatingWidth = EInsulatingWidth.SP, 163.6, 123.6))
+        BIso = CDbl(IIf(Me.m_dataElement.InsulatingWidth = EInsulatingWidth.SP, 120, 80))
         Me.FillItemList()
     End Sub
 

@@ -58,7 +58,7 @@ Public Class HIT2TensionBarFactory
         ' so Length 400 gives 2.5, which becomes 2. Length 0 gives Infinity, and CInt then
         ' throws OverflowException.
         Dim faktor As Integer = CInt(1000 / dataElement.Length)
-        Dim tensionBarName As String = $"HIT TB-DD-{IIf(dataElement.InsulatingWidth.Equals(EInsulatingWidth.F_EI_80), "HP", "SP")}-12-{IIf(dataElement.InsulatingWidth.Equals(EInsulatingWidth.F_EI_80), 1510, 1550)}"
+        Dim tensionBarName As String = $"HIT TB-DD-{IIf(dataElement.InsulatingWidth.Equals(EInsulatingWidth.HP), "HP", "SP")}-12-{IIf(dataElement.InsulatingWidth.Equals(EInsulatingWidth.HP), 1510, 1550)}"
         Dim command As New System.Data.OleDb.OleDbCommand(
             "SELECT " &
                 "TBArrangement.Index, " &
@@ -116,7 +116,7 @@ Public Class HIT2TensionBarFactory
     Friend Function createTensionBarDvlDdl(position As HitPosition, dataElement As IHit2DataElement) As IGraphicItem
         Dim tensionBars As New TensionBarList
         Dim faktor As Integer = CInt(1000 / dataElement.Length)
-        Dim tensionBarName As String = $"HIT-{IIf(dataElement.InsulatingWidth.Equals(EInsulatingWidth.F_EI_80), "HP", "SP")} TB-DVL DDL"
+        Dim tensionBarName As String = $"HIT-{IIf(dataElement.InsulatingWidth.Equals(EInsulatingWidth.HP), "HP", "SP")} TB-DVL DDL"
         Dim command As New System.Data.OleDb.OleDbCommand(
             "SELECT " &
                 "TBArrangement.Index, " &
@@ -175,7 +175,7 @@ Public Class HIT2TensionBarFactory
 
         Dim tensionBars As New TensionBarList
         Dim faktor As Integer = CInt(1000 / dataElement.Length)
-        Dim tensionBarName As String = $"HIT TB-MD-{IIf(dataElement.InsulatingWidth.Equals(EInsulatingWidth.F_EI_80), "HP", "SP")}-12-{IIf(dataElement.InsulatingWidth.Equals(EInsulatingWidth.F_EI_80), 1510, 1550)}"
+        Dim tensionBarName As String = $"HIT TB-MD-{IIf(dataElement.InsulatingWidth.Equals(EInsulatingWidth.HP), "HP", "SP")}-12-{IIf(dataElement.InsulatingWidth.Equals(EInsulatingWidth.HP), 1510, 1550)}"
         Dim command As New System.Data.OleDb.OleDbCommand(
             "SELECT " &
                 "TBArrangement.Index, " &
@@ -269,11 +269,11 @@ Public Class HIT2TensionBarFactory
         Dim tensionBarName = ""
 
         If element.Type.Contains("OD") Then
-            tensionBarName = $"HIT TB-MVX-{IIf(dataElement.InsulatingWidth.Equals(EInsulatingWidth.F_EI_80), "HP", "SP")}-12-1105-OD"
+            tensionBarName = $"HIT TB-MVX-{IIf(dataElement.InsulatingWidth.Equals(EInsulatingWidth.HP), "HP", "SP")}-12-1105-OD"
         ElseIf element.Type.Contains("OU") Then
-            tensionBarName = $"HIT TB-MVX-{IIf(dataElement.InsulatingWidth.Equals(EInsulatingWidth.F_EI_80), "HP", "SP")}-12-1105-OU"
+            tensionBarName = $"HIT TB-MVX-{IIf(dataElement.InsulatingWidth.Equals(EInsulatingWidth.HP), "HP", "SP")}-12-1105-OU"
         Else
-            tensionBarName = $"HIT TB-MVX-{IIf(dataElement.InsulatingWidth.Equals(EInsulatingWidth.F_EI_80), "HP", "SP")}-12-{IIf(dataElement.InsulatingWidth.Equals(EInsulatingWidth.F_EI_80), 1510, 1550)}"
+            tensionBarName = $"HIT TB-MVX-{IIf(dataElement.InsulatingWidth.Equals(EInsulatingWidth.HP), "HP", "SP")}-12-{IIf(dataElement.InsulatingWidth.Equals(EInsulatingWidth.HP), 1510, 1550)}"
         End If
         Dim command As New System.Data.OleDb.OleDbCommand(
             "SELECT " &
@@ -368,7 +368,7 @@ Public Class HIT2TensionBarFactory
     Friend Function createTensionBarMVXL(position As HitPosition, dataElement As IHit2DataElement) As IGraphicItem
         Dim tensionBars As New TensionBarList
         Dim faktor As Integer = CInt(1000 / dataElement.Length)
-        Dim tensionBarName As String = $"HIT TB-MVX-{IIf(dataElement.InsulatingWidth.Equals(EInsulatingWidth.F_EI_80), "HP", "SP")}-12-{IIf(dataElement.InsulatingWidth.Equals(EInsulatingWidth.F_EI_80), 1510, 1550)}"
+        Dim tensionBarName As String = $"HIT TB-MVX-{IIf(dataElement.InsulatingWidth.Equals(EInsulatingWidth.HP), "HP", "SP")}-12-{IIf(dataElement.InsulatingWidth.Equals(EInsulatingWidth.HP), 1510, 1550)}"
         Dim command As New System.Data.OleDb.OleDbCommand(
             "SELECT " &
                 "TBArrangement.Index, " &
@@ -413,9 +413,9 @@ Public Class HIT2TensionBarFactory
         Dim tensionBarName As String
         ' The name is set only for HT2 to HT5, and other main types leave it Nothing.
         If dataElement.MainType = "HT2" Or dataElement.MainType = "HT3" Then
-            tensionBarName = $"HIT-{IIf(dataElement.InsulatingWidth.Equals(EInsulatingWidth.F_EI_80), "HP", "SP")}-TB {dataElement.TensionbarDiameter}x{IIf(dataElement.InsulatingWidth.Equals(EInsulatingWidth.F_EI_80), 580, 620)} B500NR"
+            tensionBarName = $"HIT-{IIf(dataElement.InsulatingWidth.Equals(EInsulatingWidth.HP), "HP", "SP")}-TB {dataElement.TensionbarDiameter}x{IIf(dataElement.InsulatingWidth.Equals(EInsulatingWidth.HP), 580, 620)} B500NR"
         ElseIf dataElement.MainType = "HT4" Or dataElement.MainType = "HT5" Then
-            tensionBarName = $"HIT CB-ABS-{IIf(dataElement.InsulatingWidth.Equals(EInsulatingWidth.F_EI_80), "HP", "SP")}-{dataElement.TensionbarDiameter}-{IIf(dataElement.InsulatingWidth.Equals(EInsulatingWidth.F_EI_80), 1140, 1180)}"
+            tensionBarName = $"HIT CB-ABS-{IIf(dataElement.InsulatingWidth.Equals(EInsulatingWidth.HP), "HP", "SP")}-{dataElement.TensionbarDiameter}-{IIf(dataElement.InsulatingWidth.Equals(EInsulatingWidth.HP), 1140, 1180)}"
         End If
 
         Dim command As New System.Data.OleDb.OleDbCommand(
@@ -450,7 +450,7 @@ Public Class HIT2TensionBarFactory
             Next
 
             ' Only the first bar of an F_EI_120 element is moved 25 along X.
-            Dim offset As Double = CDbl(IIf(i = 0 AndAlso dataElement.InsulatingWidth = EInsulatingWidth.F_EI_120, 25, 0))
+            Dim offset As Double = CDbl(IIf(i = 0 AndAlso dataElement.InsulatingWidth = EInsulatingWidth.SP, 25, 0))
             Dim newTensionBar = New TensionBar(tensionBarName,
                                                    0,
                                                    dataElement.Height / 2 + dataElement.TensionbarDiameter / 2,

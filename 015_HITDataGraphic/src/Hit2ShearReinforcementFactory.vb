@@ -277,7 +277,7 @@ Public Class HIT2ShearReinforcementFactory
             barVariant = "D"
         End If
         Dim barName As String = getShearReinforcementBarForDDElement(
-            IIf(dataElement.InsulatingWidth.Equals(EInsulatingWidth.SmallInsulatingWidth), "HP", "SP"),
+            IIf(dataElement.InsulatingWidth.Equals(EInsulatingWidth.HP), "HP", "SP"),
             CInt(dataElement.ShearbarDiameter),
             arbeitsWinkel, barVariant)
 
@@ -414,7 +414,7 @@ Public Class HIT2ShearReinforcementFactory
             Dim barVariant As String = CType(shVariantTable.Rows(0)(0), String)
 
             ' ZD has no E-to-D override like DD; the variant from the table is used as it is.
-            Dim barName As String = getShearReinforcementBarForZDElement(IIf(dataElement.InsulatingWidth.Equals(EInsulatingWidth.SmallInsulatingWidth), "HP", "SP"), CInt(dataElement.ShearbarDiameter), arbeitsWinkel, barVariant)
+            Dim barName As String = getShearReinforcementBarForZDElement(IIf(dataElement.InsulatingWidth.Equals(EInsulatingWidth.HP), "HP", "SP"), CInt(dataElement.ShearbarDiameter), arbeitsWinkel, barVariant)
 
             ' ZD arrangements need the doubled bar count and the bracket count, both per metre, to
             ' match. For example, 3 bars and 1 bracket at Length 500 query BarCount 12 and
@@ -496,7 +496,7 @@ Public Class HIT2ShearReinforcementFactory
             Dim barVariant As String = CType(shVariantTable.Rows(0)(0), String)
 
             Dim barName As String = getShearReinforcementBarForZVXElement(
-                IIf(dataElement.InsulatingWidth.Equals(EInsulatingWidth.SmallInsulatingWidth), "HP", "SP"),
+                IIf(dataElement.InsulatingWidth.Equals(EInsulatingWidth.HP), "HP", "SP"),
                 CInt(dataElement.ShearbarDiameter),
                 arbeitsWinkel, barVariant)
 
@@ -600,7 +600,7 @@ Public Class HIT2ShearReinforcementFactory
             Dim barVariant As String = CType(shVariantTable.Rows(0)(0), String)
 
             Dim barNames As String() = getShearReinforcementBarsForZDXElement(
-                IIf(dataElement.InsulatingWidth.Equals(EInsulatingWidth.SmallInsulatingWidth), "HP", "SP"),
+                IIf(dataElement.InsulatingWidth.Equals(EInsulatingWidth.HP), "HP", "SP"),
                 CInt(dataElement.ShearbarDiameter),
                 arbeitsWinkel,
                 barVariant)
@@ -773,10 +773,10 @@ Public Class HIT2ShearReinforcementFactory
         ' width test is repeated, so the first branch always yields HP and the second always
         ' yields SP. The angle is always 45. MainType HT4 or HT5 is kept as the suffix, and every
         ' other type becomes "HT".
-        If dataElement.InsulatingWidth.Equals(EInsulatingWidth.SmallInsulatingWidth) Then
-            barName = String.Format("HIT-QS-{0:00}-{1}-45-{2}", dataElement.ShearbarDiameter, IIf(dataElement.InsulatingWidth.Equals(EInsulatingWidth.SmallInsulatingWidth), "HP", "SP"), IIf(dataElement.MainType.Equals("HT4") Or dataElement.MainType.Equals("HT5"), dataElement.MainType, "HT"))
+        If dataElement.InsulatingWidth.Equals(EInsulatingWidth.HP) Then
+            barName = String.Format("HIT-QS-{0:00}-{1}-45-{2}", dataElement.ShearbarDiameter, IIf(dataElement.InsulatingWidth.Equals(EInsulatingWidth.HP), "HP", "SP"), IIf(dataElement.MainType.Equals("HT4") Or dataElement.MainType.Equals("HT5"), dataElement.MainType, "HT"))
         Else
-            barName = String.Format("HIT-QS-{0}-{1}-45-{2}", dataElement.ShearbarDiameter, IIf(dataElement.InsulatingWidth.Equals(EInsulatingWidth.SmallInsulatingWidth), "HP", "SP"), IIf(dataElement.MainType.Equals("HT4") Or dataElement.MainType.Equals("HT5"), dataElement.MainType, "HT"))
+            barName = String.Format("HIT-QS-{0}-{1}-45-{2}", dataElement.ShearbarDiameter, IIf(dataElement.InsulatingWidth.Equals(EInsulatingWidth.HP), "HP", "SP"), IIf(dataElement.MainType.Equals("HT4") Or dataElement.MainType.Equals("HT5"), dataElement.MainType, "HT"))
         End If
 
         'Position der Shearbars laut Tabelle aufnehmen

@@ -109,7 +109,7 @@ Public Class HTGraphicElement
         _conn.Open()
 
         ' Only W120 gives a 120 insulation thickness. Every other width gives 80.
-        Dim tl As Double = If(m_dataElement.InsulatingWidth = EInsulatingWidth.W120, 120, 80)
+        Dim tl As Double = If(m_dataElement.InsulatingWidth = EInsulatingWidth.SP, 120, 80)
         _ItemList.Add(New PolystyrolFoam(m_dataElement.Length, tl, m_dataElement.Height))
 
         FillItemsByMaintype()

@@ -171,7 +171,7 @@ Public Class TensionBar
 	''' Only straight parts count here. The result is 0.0 when Part is Nothing or holds no
 	''' straight part.
 	''' </summary>
-	Public Function GetGreatestLengthDiameter() As Double
+	Public Function GetGreatestLengthDiameter() As Double Implements ITensionBar.GetGreatestLengthDiameter
 		Dim result As Double = 0.0
 		If Part IsNot Nothing Then
 			For Each barPart As ITensionBarPart In Me.Part

@@ -155,7 +155,7 @@ Public Class Case3HIT2Selection
         Lb = CType(Pos.Bearing.GetComponent(Of HIT.Project.HitBearingCase3), HIT.Project.HitBearingCase3).BearingSideLength(mm)
         ' Corner and offset distance in mm for this method, chosen by insulating width.
         Dim NoCsbLength As Double = 80
-        If (Pos.GeneralStatements.InsulatingWidth = EInsulatingWidth.Width120) Then
+        If (Pos.GeneralStatements.InsulatingWidth = EInsulatingWidth.SP) Then
             NoCsbLength = 120
         End If
         Dim NoHP2CSB As New List(Of String)
@@ -764,9 +764,9 @@ Public Class Case3HIT2Selection
     Private Function getNoCsbLength() As Double
         Dim NoCSBBearingXLength As Double = Double.NaN
         Select Case Pos.GeneralStatements.InsulatingWidth
-            Case EInsulatingWidth.Width80
+            Case EInsulatingWidth.HP
                 NoCSBBearingXLength = 13.5
-            Case EInsulatingWidth.Width120
+            Case EInsulatingWidth.SP
                 NoCSBBearingXLength = 23
         End Select
         Return NoCSBBearingXLength / 2

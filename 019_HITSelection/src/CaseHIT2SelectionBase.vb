@@ -164,7 +164,7 @@ Public Class CaseHIT2SelectionBase
             ' This is the half width of the reserved span in mm. A value of 5 gives a 10 mm wide
             ' section, and the 120 insulating width widens it to 15 mm.
             Dim partwidth = 5.0
-            If filp.GeneralStatements.InsulatingWidth = EInsulatingWidth._120 Then
+            If filp.GeneralStatements.InsulatingWidth = EInsulatingWidth.SP Then
                 partwidth = 7.5
             End If
             Dim margin = 0.0
@@ -235,7 +235,7 @@ Public Class CaseHIT2SelectionBase
 
             Dim partCounts = filp.SpecialElements.HTElements.YHTElementsParts.Count '0, ggf. 1
             Dim partwidth = 5.0
-            If filp.GeneralStatements.InsulatingWidth = EInsulatingWidth._120 Then
+            If filp.GeneralStatements.InsulatingWidth = EInsulatingWidth.SP Then
                 partwidth = 7.5
             End If
             Dim margin = 0.0

@@ -74,7 +74,7 @@ Public Class TASumElements
 
     Public Property LoadFactor() As Double Implements ITASumElements.LoadFactor
 
-    Public Property IsElementOnTheHead As Boolean Implements ITASumElements.IsElementOnTheHead
+    Public Property IsElementOnTheHead As Boolean Implements ITASumElements.IsElementOnTheHead, IHitElement.IsElementOnTheHead
 
     Public Property Data As IHit2DataElement Implements ITASumElements.Data
 

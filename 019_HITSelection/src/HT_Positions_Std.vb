@@ -532,7 +532,7 @@ Public MustInherit Class HTLayingSectionStrategy_Base
         m_serviceContainer = serviceContainer
     End Sub
 
-    Public ReadOnly Property IsSuccessful As Boolean Implements ILayingSectionStrategy.IsSuccessful
+    Public ReadOnly Property IsSuccessful As Boolean
         Get
             Return m_IsSuccessful
         End Get

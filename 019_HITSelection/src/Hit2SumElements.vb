@@ -230,7 +230,7 @@ Public Class Hit2SumElements
         End Get
     End Property
     Public Property Is1_3VRdStatisfied As Boolean
-    Public Property IsElementOnTheHead As Boolean
+    Public Property IsElementOnTheHead As Boolean Implements IHit2Element.IsElementOnTheHead
     Private ReadOnly Property IHitElement_IsElementOnTheHead As Boolean Implements IHitElement.IsElementOnTheHead
         Get
             Return Me.IsElementOnTheHead
@@ -399,7 +399,7 @@ Public Class Hit2SumElements
     Private m_fallback As IHitResistance
 
 
-    Public ReadOnly Property IsMedVedRatioSuccess As Boolean Implements IHitElement.IsMedVedRatioSuccess
+    Public ReadOnly Property IsMedVedRatioSuccess As Boolean Implements IHit2Element.IsMedVedRatioSuccess
         Get
             Return Me._MainType = "FK" _
             OrElse Me._Ved_Ratio = 0 _

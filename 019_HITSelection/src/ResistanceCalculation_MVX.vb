@@ -60,14 +60,14 @@ Public Class ResistanceCalculation_MVX
         End If
 
         Dim t_Hsp As Double
-        If hpsp = EInsulatingWidth.eA80 Then
+        If hpsp = EInsulatingWidth.HP Then
             t_Hsp = 110
         Else
             t_Hsp = 150
         End If
 
         Dim h_Hsp As Double
-        If hpsp = EInsulatingWidth.eA80 Then
+        If hpsp = EInsulatingWidth.HP Then
             h_Hsp = 140
         Else
             h_Hsp = 122

@@ -89,13 +89,13 @@ Public Class ResistanceCalculation_ZVX
         Dim KL_Coeff As Double
         'Load/ shear capacity coefficient KL  
         If fck > 20.001 Then
-            KL_Coeff = If(hpsp = EInsulatingWidth.Elem_80, 17.2, 12.6)
+            KL_Coeff = If(hpsp = EInsulatingWidth.HP, 17.2, 12.6)
         Else
-            KL_Coeff = If(hpsp = EInsulatingWidth.Elem_80, 14.5, 10.7)
+            KL_Coeff = If(hpsp = EInsulatingWidth.HP, 14.5, 10.7)
         End If
 
-        Dim wSB As Double = If(hpsp = EInsulatingWidth.Elem_80, 110, 150)
-        Dim dsSB_erf As Double = If(hpsp = EInsulatingWidth.Elem_80, 140, 122)
+        Dim wSB As Double = If(hpsp = EInsulatingWidth.HP, 110, 150)
+        Dim dsSB_erf As Double = If(hpsp = EInsulatingWidth.HP, 140, 122)
         'Austrittungslänge der Schrägstäbe in der Platte
 
         Dim wLowerSB As Double = Math.Min(CDbl(nCSB * 137), b)
@@ -170,14 +170,14 @@ Public Class ResistanceCalculation_ZVX
         Dim KL_Coeff As Double
         'Load/ shear capacity coefficient KL  
         If fck > 20.001 Then
-            KL_Coeff = If(hpsp = EInsulatingWidth.Elem_80, 17.2, 12.6)
+            KL_Coeff = If(hpsp = EInsulatingWidth.HP, 17.2, 12.6)
         Else
-            KL_Coeff = If(hpsp = EInsulatingWidth.Elem_80, 14.5, 10.7)
+            KL_Coeff = If(hpsp = EInsulatingWidth.HP, 14.5, 10.7)
         End If
 
         ' These are the same values as wSB in CalculationZVX.
-        Dim z_CSB As Double = If(hpsp = EInsulatingWidth.Elem_80, 110, 150)
-        Dim dsSB_erf As Double = If(hpsp = EInsulatingWidth.Elem_80, 140, 122)
+        Dim z_CSB As Double = If(hpsp = EInsulatingWidth.HP, 110, 150)
+        Dim dsSB_erf As Double = If(hpsp = EInsulatingWidth.HP, 140, 122)
         Dim wLowerCSB As Double = Math.Min(CDbl(nCSB * 137), b)
         Dim vrds As Double = 18200
         'ANALAYSIS 

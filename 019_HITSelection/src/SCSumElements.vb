@@ -92,7 +92,7 @@ Public Class SCSumElements
 
     Public Property LoadFactor As Double Implements IHitElement.LoadFactor
 
-    Public Property IsElementOnTheHead As Boolean Implements IHitElement.IsElementOnTheHead
+    Public Property IsElementOnTheHead As Boolean Implements IHitElement.IsElementOnTheHead, IScElement.IsElementOnTheHead
 
     Public Property allow_Mminus As PointMoment Implements IScElement.allow_Mminus
 

@@ -68,7 +68,7 @@ Public MustInherit Class TALayingSectionStrategy_Base
         End Get
     End Property
 
-    Public Sub Start() Implements ILayingSectionStrategy.Start
+    Public Sub Start()
         Dim controller = m_serviceContainer.GetService(Of SellaVia.Common.IViewController)()
         ' CType throws if the model is not a HitPosition.
         Dim locPosition = CType(controller.Model, HitPosition)

@@ -50,7 +50,7 @@ Public NotInheritable Class CustomElementAdapter
 
     End Function
 
-    Public Function GetMvElements(l As Double, h As Double, insulatingWidth As Contract.EInsulatingWidth, m As Double, q As Double, staticForces As Contract.IStaticForces, loadFactor As Double, concreteCover As Double) As IEnumerable(Of IHit2Element) Implements Contract.IHitDataElementFactory.GetMvElements
+    Public Function GetMvElements(l As Double, h As Double, insulatingWidth As Contract.EInsulatingWidth, m As Double, q As Double, staticForces As Contract.IStaticForces, loadFactor As Double, concreteCover As Double) As IEnumerable(Of IHit2Element)
         ' Length, height and cover are compared for exact Double equality, so the inputs must
         ' match the stored values exactly. Either capacity of a pair is enough to pass the filter.
         Dim list As List(Of Hit2Element) = (From data In Repository
@@ -78,7 +78,7 @@ Public NotInheritable Class CustomElementAdapter
         Return list.Where(Function(e) e.utiliz_M < 1.01 AndAlso e.utiliz_V < 1.01)
     End Function
 
-    Public Function GetZvElements(l As Double, h As Double, insulatingWidth As Contract.EInsulatingWidth, m As Double, q As Double, staticForces As Contract.IStaticForces, loadFactor As Double, concreteCover As Double) As IEnumerable(Of IHit2Element) Implements Contract.IHitDataElementFactory.GetZvElements
+    Public Function GetZvElements(l As Double, h As Double, insulatingWidth As Contract.EInsulatingWidth, m As Double, q As Double, staticForces As Contract.IStaticForces, loadFactor As Double, concreteCover As Double) As IEnumerable(Of IHit2Element)
 
         Dim list As List(Of Hit2Element) = (From data In Repository
                                             Where String.Equals(data.MainType, "ZV", StringComparison.InvariantCultureIgnoreCase)
@@ -99,7 +99,7 @@ Public NotInheritable Class CustomElementAdapter
         Return list.Where(Function(e) e.utiliz_M < 1.01 AndAlso e.utiliz_V < 1.01)
     End Function
 
-    Public Function GetDdElements(l As Double, h As Double, insulatingWidth As Contract.EInsulatingWidth, m1 As Double, m2 As Double, v1 As Double, v2 As Double, staticForces As Contract.IStaticForces, loadFactor As Double, concreteCover As Double) As IEnumerable(Of IHit2Element) Implements Contract.IHitDataElementFactory.GetDdElements
+    Public Function GetDdElements(l As Double, h As Double, insulatingWidth As Contract.EInsulatingWidth, m1 As Double, m2 As Double, v1 As Double, v2 As Double, staticForces As Contract.IStaticForces, loadFactor As Double, concreteCover As Double) As IEnumerable(Of IHit2Element)
         Dim list As List(Of Hit2Element) = (From data In Repository
                                             Where String.Equals(data.MainType, "DD", StringComparison.InvariantCultureIgnoreCase)
                                             Where data.Length = l
@@ -118,7 +118,7 @@ Public NotInheritable Class CustomElementAdapter
         Return list.Where(Function(e) e.utiliz_M < 1.01 AndAlso e.utiliz_V < 1.01)
     End Function
 
-    Public Function GetZdElements(l As Double, h As Double, insulatingWidth As Contract.EInsulatingWidth, m1 As Double, m2 As Double, v1 As Double, v2 As Double, staticForces As Contract.IStaticForces, loadFactor As Double, concreteCover As Double) As IEnumerable(Of IHit2Element) Implements Contract.IHitDataElementFactory.GetZdElements
+    Public Function GetZdElements(l As Double, h As Double, insulatingWidth As Contract.EInsulatingWidth, m1 As Double, m2 As Double, v1 As Double, v2 As Double, staticForces As Contract.IStaticForces, loadFactor As Double, concreteCover As Double) As IEnumerable(Of IHit2Element)
         Dim list As List(Of Hit2Element) = (From data In Repository
                                             Where String.Equals(data.MainType, "ZD", StringComparison.InvariantCultureIgnoreCase)
                                             Where data.Length = l
@@ -138,7 +138,7 @@ Public NotInheritable Class CustomElementAdapter
 
     End Function
 
-    Public Function GetMdElements(l As Double, h As Double, insulatingWidth As Contract.EInsulatingWidth, m1 As Double, m2 As Double, v1 As Double, v2 As Double, staticForces As Contract.IStaticForces, loadFactor As Double, concreteCover As Double) As IEnumerable(Of IHit2Element) Implements Contract.IHitDataElementFactory.GetMdElements
+    Public Function GetMdElements(l As Double, h As Double, insulatingWidth As Contract.EInsulatingWidth, m1 As Double, m2 As Double, v1 As Double, v2 As Double, staticForces As Contract.IStaticForces, loadFactor As Double, concreteCover As Double) As IEnumerable(Of IHit2Element)
         ' For MD, both demands must lie within the range that M1/M2 span and V1/V2 span. Min and
         ' Max make the stored order of each pair irrelevant.
         Dim list As List(Of Hit2Element) = (From data In Repository

@@ -338,7 +338,7 @@ Friend Class DBDesignCode
     ''' <param name="incTopCover">the increased fire cover</param>
     ''' <param name="incTopCoverConstructive">the increased fire cover for constructive reinforcement</param>
     ''' <returns></returns>
-    Public Function GetSelectableElement(h As Double, m As Double, q As Double, fireRes As String, incTopCover As Integer, incTopCoverConstructive As Integer) As HIT.Contract.ISelectableHitElement
+    Public Function GetSelectableElement(h As Double, m As Double, q As Double, fireRes As String, incTopCover As Integer, incTopCoverConstructive As Integer) As HIT.Contract.ISelectableHitElement Implements Contract.IHitDataBase.GetSelectableElement
         Dim hitType As String = Me.GetHitType(m, q)
         ' The type group is derived from m and q through GetHitType. The call goes to the
         ' Overridable overload, so the derived class does the lookup.
@@ -376,7 +376,7 @@ Friend Class DBDesignCode
     ''' <param name="incTopCoverConstructive">the increased fire cover for constructive reinforcement</param>
     ''' <returns></returns>
     <Obsolete("Wurde für HIT1-Elemente verwendet!")>
-    Public Function GetSelectableElement(typeGroup As String, h As Double, length As Double, m As Double, q As Double, fireRes As String, incTopCover As Integer, incTopCoverConstructive As Integer) As HIT.Contract.ISelectableHitElement
+    Public Function GetSelectableElement(typeGroup As String, h As Double, length As Double, m As Double, q As Double, fireRes As String, incTopCover As Integer, incTopCoverConstructive As Integer) As HIT.Contract.ISelectableHitElement Implements Contract.IHitDataBase.GetSelectableElement
         Return Nothing
 
     End Function
@@ -472,7 +472,7 @@ Friend Class DBDesignCode
     ''' The constructor sets this property through Refresh, and later calls to Refresh replace
     ''' it with the model of the current view.
     ''' </summary>
-    Public Overridable Property Position As HIT.Project.HitPosition Implements Contract.IHitDataBase.Position
+    Public Overridable Property Position As HIT.Project.HitPosition
         Get
             Return Me.m_position
         End Get

@@ -563,7 +563,7 @@ Friend Class DBDesignCode_HIT2X_DIN1045_1
         For Each resistance In resistances
             Dim element = New HTElement()
             element.h = args.h
-            element.Length = CInt(IIf(args.InsulatingWidth = EInsulatingWidth.SingleSlimline, 100, 150))
+            element.Length = CInt(IIf(args.InsulatingWidth = EInsulatingWidth.HP, 100, 150))
             element.MainType = "HT"
 
             element.HRdParallel.Value(Measurement.Pointload.kN) = resistance.HRdParallel
@@ -1127,9 +1127,9 @@ Friend Class DBDesignCode_HIT2X_DIN1045_1
         If TypeOf args Is IHITTypeDataArguments AndAlso IsMatchHIT2(CType(args, IHITTypeDataArguments).Type) Then
             Dim hitType = CType(args, IHITTypeDataArguments).Type
             Dim arr = hitType.Split("-"c)
-            Dim insulatingWidth = EInsulatingWidth.SingleSlimline
+            Dim insulatingWidth = EInsulatingWidth.HP
             If hitType.Contains("SP") Then
-                insulatingWidth = EInsulatingWidth.DoubleSlim
+                insulatingWidth = EInsulatingWidth.SP
             End If
             Dim h As Double = Convert.ToDouble(arr(3)) * 10
             Dim l As Double = Convert.ToDouble(arr(4)) * 10
@@ -1196,7 +1196,7 @@ Friend Class DBDesignCode_HIT2X_DIN1045_1
         ' The query's @InsulatingWidth parameter takes the number 80, or 120 for DoubleSlim, not
         ' the enum value.
         Dim height As Double = 80
-        If dataElement.InsulatingWidth = EInsulatingWidth.DoubleSlim Then
+        If dataElement.InsulatingWidth = EInsulatingWidth.SP Then
             height = 120
         End If
 

@@ -155,9 +155,9 @@ Public Class ResistanceCalculationHeightOffsetOD
         ' values and C25 upwards to the higher ones.
         Dim fctm As Double = If(concreteStrength > 20.001, 797, 680)
         ' tauRdc, deltaD and kFaktor distinguish only _80mm from every other insulation width.
-        Dim tauRdc As Double = If(concreteStrength > 20.001, If(hpsp = EInsulatingWidth._80mm, 14.488636363636363, 17 / 1.6), If(hpsp = EInsulatingWidth._80mm, 12.363636363636363, 9.066666666666666))
-        Dim deltaD As Double = If(hpsp = EInsulatingWidth._80mm, 110, 150)
-        Dim kFaktor As Double = If(hpsp = EInsulatingWidth._80mm, 132, 120)
+        Dim tauRdc As Double = If(concreteStrength > 20.001, If(hpsp = EInsulatingWidth.HP, 14.488636363636363, 17 / 1.6), If(hpsp = EInsulatingWidth.HP, 12.363636363636363, 9.066666666666666))
+        Dim deltaD As Double = If(hpsp = EInsulatingWidth.HP, 110, 150)
+        Dim kFaktor As Double = If(hpsp = EInsulatingWidth.HP, 132, 120)
         ' e.g. 3 stirrups give 411, capped at a width b of 400.
         Dim s As Double = Math.Min(nCSB * 137, b)
         Dim phi As Double = Math.PI / 4 * dsTB ^ 2
@@ -284,9 +284,9 @@ Public Class ResistanceCalculationHeightOffsetOD
         'paramters zur Berechnung
         Dim concreteStrength As Double = Convert.ToDouble(decodedConcrete.Groups("fck").Value)
         Dim fctm As Double = If(concreteStrength > 20.001, 797, 680)
-        Dim tauRdc As Double = If(concreteStrength > 20.001, If(hpsp = EInsulatingWidth._80mm, 14.488636363636363, 17 / 1.6), If(hpsp = EInsulatingWidth._80mm, 12.363636363636363, 9.066666666666666))
-        Dim deltaD As Double = If(hpsp = EInsulatingWidth._80mm, 110, 150)
-        Dim kFaktor As Double = If(hpsp = EInsulatingWidth._80mm, 132, 120)
+        Dim tauRdc As Double = If(concreteStrength > 20.001, If(hpsp = EInsulatingWidth.HP, 14.488636363636363, 17 / 1.6), If(hpsp = EInsulatingWidth.HP, 12.363636363636363, 9.066666666666666))
+        Dim deltaD As Double = If(hpsp = EInsulatingWidth.HP, 110, 150)
+        Dim kFaktor As Double = If(hpsp = EInsulatingWidth.HP, 132, 120)
         ' Unlike MV and ZV, s uses the per-metre counts of both arms, e.g. 4 + 4 over b = 1000
         ' gives 8 * 137 = 1096, capped at b.
         Dim s As Double = Math.Min((ascsp + ascsn) * 137, b)
@@ -403,9 +403,9 @@ Public Class ResistanceCalculationHeightOffsetOD
         'paramters zur Berechnung
         Dim concreteStrength As Double = Convert.ToDouble(decodedConcrete.Groups("fck").Value)
         Dim fctm As Double = If(concreteStrength > 20.001, 797, 680)
-        Dim tauRdc As Double = If(concreteStrength > 20.001, If(hpsp = EInsulatingWidth._80mm, 14.488636363636363, 17 / 1.6), If(hpsp = EInsulatingWidth._80mm, 12.363636363636363, 9.066666666666666))
-        Dim deltaD As Double = If(hpsp = EInsulatingWidth._80mm, 110, 150)
-        Dim kFaktor As Double = If(hpsp = EInsulatingWidth._80mm, 132, 120)
+        Dim tauRdc As Double = If(concreteStrength > 20.001, If(hpsp = EInsulatingWidth.HP, 14.488636363636363, 17 / 1.6), If(hpsp = EInsulatingWidth.HP, 12.363636363636363, 9.066666666666666))
+        Dim deltaD As Double = If(hpsp = EInsulatingWidth.HP, 110, 150)
+        Dim kFaktor As Double = If(hpsp = EInsulatingWidth.HP, 132, 120)
         Dim s As Double = Math.Min(nCSB * 137, b)
         Dim phi As Double = Math.PI / 4 * dsSB ^ 2
         Dim vEd As Double = MeasurementBase(Of Pointload, MeasurementUnit(Of Pointload)).Convert(vEd_kN_m, Pointload.kN, Pointload.N)
@@ -526,9 +526,9 @@ Public Class ResistanceCalculationHeightOffsetOD
         'paramters zur Berechnung
         Dim concreteStrength As Double = Convert.ToDouble(decodedConcrete.Groups("fck").Value)
         Dim fctm As Double = If(concreteStrength > 20.001, 797, 680)
-        Dim tauRdc As Double = If(concreteStrength > 20.001, If(hpsp = EInsulatingWidth._80mm, 14.488636363636363, 17 / 1.6), If(hpsp = EInsulatingWidth._80mm, 12.363636363636363, 9.066666666666666))
-        Dim deltaD As Double = If(hpsp = EInsulatingWidth._80mm, 110, 150)
-        Dim kFaktor As Double = If(hpsp = EInsulatingWidth._80mm, 132, 120)
+        Dim tauRdc As Double = If(concreteStrength > 20.001, If(hpsp = EInsulatingWidth.HP, 14.488636363636363, 17 / 1.6), If(hpsp = EInsulatingWidth.HP, 12.363636363636363, 9.066666666666666))
+        Dim deltaD As Double = If(hpsp = EInsulatingWidth.HP, 110, 150)
+        Dim kFaktor As Double = If(hpsp = EInsulatingWidth.HP, 132, 120)
         Dim s As Double = Math.Min(nCSB * 137, b)
         Dim phi As Double = Math.PI / 4 * dsSB ^ 2
 

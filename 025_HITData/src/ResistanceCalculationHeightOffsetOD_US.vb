@@ -37,8 +37,8 @@ Public Class ResistanceCalculationHeightOffsetOD_US
         Dim betaC1_M = GetBetaC1_M(concrete)
         Dim betaC2_V = GetBetaC2_V(concrete, hpsp)
         ' Only HPS_P_80 gets its own values, and every other width uses the second value.
-        Dim TicknessInsulation As Double = If(hpsp = Contract.EInsulatingWidth.HPS_P_80, 110, 150)
-        Dim TicknessMaterial As Double = If(hpsp = Contract.EInsulatingWidth.HPS_P_80, 128, 112)
+        Dim TicknessInsulation As Double = If(hpsp = Contract.EInsulatingWidth.HP, 110, 150)
+        Dim TicknessMaterial As Double = If(hpsp = Contract.EInsulatingWidth.HP, 128, 112)
         Dim bs = Math.Min(nCSB * 137, b)
 
         ' Cross-section of one bar, π/4·d². A diameter of 8 gives about 50.3.
@@ -104,8 +104,8 @@ Public Class ResistanceCalculationHeightOffsetOD_US
         Dim fc As Double = Convert.ToDouble(concrete) * 0.00689476
         Dim betaC1_M = GetBetaC1_M(concrete)
         Dim betaC2_V = GetBetaC2_V(concrete, hpsp)
-        Dim TicknessInsulation As Double = If(hpsp = Contract.EInsulatingWidth.HPS_P_80, 110, 150)
-        Dim TicknessMaterial As Double = If(hpsp = Contract.EInsulatingWidth.HPS_P_80, 128, 112)
+        Dim TicknessInsulation As Double = If(hpsp = Contract.EInsulatingWidth.HP, 110, 150)
+        Dim TicknessMaterial As Double = If(hpsp = Contract.EInsulatingWidth.HP, 128, 112)
 
         Dim bs = Math.Min(nCSB * 137, b)
 
@@ -180,8 +180,8 @@ Public Class ResistanceCalculationHeightOffsetOD_US
         Dim betaC1_M = GetBetaC1_M(concrete)
         Dim betaC2_V = GetBetaC2_V(concrete, hpsp)
 
-        Dim TicknessInsulation As Double = If(hpsp = Contract.EInsulatingWidth.HPS_P_80, 110, 150)
-        Dim TicknessMaterial As Double = If(hpsp = Contract.EInsulatingWidth.HPS_P_80, 128, 112)
+        Dim TicknessInsulation As Double = If(hpsp = Contract.EInsulatingWidth.HP, 110, 150)
+        Dim TicknessMaterial As Double = If(hpsp = Contract.EInsulatingWidth.HP, 128, 112)
         Dim bs = Math.Min(nCSB * 137, b)
 
 
@@ -289,7 +289,7 @@ Public Class ResistanceCalculationHeightOffsetOD_US
     Private Function GetBetaC2_V(concrete As String, ByVal hpsp As Contract.EInsulatingWidth) As Double
         Dim betaC2_V As Double = 12.7
         Select Case hpsp
-            Case Contract.EInsulatingWidth.HPS_P_80
+            Case Contract.EInsulatingWidth.HP
                 Select Case concrete.Trim
                     Case "2900"
                         betaC2_V = 12.7
@@ -301,7 +301,7 @@ Public Class ResistanceCalculationHeightOffsetOD_US
                         betaC2_V = 17.1
                 End Select
 
-            Case Contract.EInsulatingWidth.HPS_P_120
+            Case Contract.EInsulatingWidth.SP
                 Select Case concrete.Trim
                     Case "2900"
                         betaC2_V = 9.3

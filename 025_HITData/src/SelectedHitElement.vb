@@ -54,7 +54,7 @@ Public Class SelectedHitElement(Of T As IHitElement)
     ''' <summary>
     ''' Rückgabewert für die Nutzung innerhalb des Codes
     ''' </summary>
-    Public Property Element As T
+    Public Property Element As T Implements ISelectableHitElement(Of T).Element
         Get
             Return _Element
         End Get
@@ -69,7 +69,7 @@ Public Class SelectedHitElement(Of T As IHitElement)
     ''' <summary>
     ''' Rückgabewert für die Nutzung innerhalb des Codes
     ''' </summary>
-    Public ReadOnly Property ElementList As List(Of T) = New List(Of T)
+    Public ReadOnly Property ElementList As List(Of T) = New List(Of T) Implements ISelectableHitElement(Of T).ElementList
 
 #End Region
 
@@ -98,7 +98,7 @@ Public Class SelectedHitElement(Of T As IHitElement)
     ''' <summary>
     ''' Deep-Copy-Implementation
     ''' </summary>
-    Public Function Clone() As Object
+    Public Function Clone() As Object Implements ICloneable.Clone
         Dim bf As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
         Dim ms As New IO.MemoryStream
         bf.Serialize(ms, Me)

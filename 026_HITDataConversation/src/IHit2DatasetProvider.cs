@@ -2,7 +2,6 @@ using System.Data;
 using System.Data.Common;
 using System.Data.SQLite;
 using FentaVan.Extensions;
-using HIT.Contract.Conversation;
 using HIT.Data.Elements;
 
 namespace HIT.Data.Conversation

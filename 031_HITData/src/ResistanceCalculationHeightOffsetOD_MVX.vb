@@ -46,13 +46,13 @@ Public Class ResistanceCalculationHeightOffsetOD_MVX
 
         Dim ks As Double
         If fck_min > 20.001 Then
-            If hpsp = EInsulatingWidth.e80 Then
+            If hpsp = EInsulatingWidth.HP Then
                 ks = 17.2
             Else
                 ks = 12.6
             End If
         Else
-            If hpsp = EInsulatingWidth.e80 Then
+            If hpsp = EInsulatingWidth.HP Then
                 ks = 14.5
             Else
                 ks = 10.7
@@ -60,7 +60,7 @@ Public Class ResistanceCalculationHeightOffsetOD_MVX
         End If
 
         Dim h_SP As Double
-        If hpsp = EInsulatingWidth.e80 Then
+        If hpsp = EInsulatingWidth.HP Then
             h_SP = 140
         Else
             h_SP = 122

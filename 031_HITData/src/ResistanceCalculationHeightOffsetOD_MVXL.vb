@@ -50,13 +50,13 @@ Public Class ResistanceCalculationHeightOffsetOD_MVXL
         End If
         Dim ks As Double
         If fck_min > 20.001 Then
-            If hpsp = EInsulatingWidth.e80 Then
+            If hpsp = EInsulatingWidth.HP Then
                 ks = 17.2
             Else
                 ks = 12.6
             End If
         Else
-            If hpsp = EInsulatingWidth.e80 Then
+            If hpsp = EInsulatingWidth.HP Then
                 ks = 14.5
             Else
                 ks = 10.7
@@ -65,7 +65,7 @@ Public Class ResistanceCalculationHeightOffsetOD_MVXL
 
         Dim h_SP As Double
         Dim h_Tb As Double
-        If hpsp = EInsulatingWidth.e80 Then
+        If hpsp = EInsulatingWidth.HP Then
             h_Tb = 110
             h_SP = 140
         Else

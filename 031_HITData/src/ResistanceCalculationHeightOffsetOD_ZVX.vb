@@ -49,13 +49,13 @@ Public Class ResistanceCalculationHeightOffsetOD_ZVX
 
         Dim ks As Double
         If fck_min > 20.001 Then
-            If hpsp = EInsulatingWidth.e80 Then
+            If hpsp = EInsulatingWidth.HP Then
                 ks = 17.2
             Else
                 ks = 12.6
             End If
         Else
-            If hpsp = EInsulatingWidth.e80 Then
+            If hpsp = EInsulatingWidth.HP Then
                 ks = 14.5
             Else
                 ks = 10.7
@@ -63,7 +63,7 @@ Public Class ResistanceCalculationHeightOffsetOD_ZVX
         End If
 
         Dim h_Tb As Double
-        If hpsp = EInsulatingWidth.e80 Then
+        If hpsp = EInsulatingWidth.HP Then
             h_Tb = 110
         Else
             h_Tb = 150
@@ -72,7 +72,7 @@ Public Class ResistanceCalculationHeightOffsetOD_ZVX
         ' Both hpsp checks must stay consistent: e80 gives h_Tb 110 with h_SP 140, anything else
         ' 150 with 122.
         Dim h_SP As Double
-        If hpsp = EInsulatingWidth.e80 Then
+        If hpsp = EInsulatingWidth.HP Then
             h_SP = 140
         Else
             h_SP = 122

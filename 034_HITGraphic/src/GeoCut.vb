@@ -1262,7 +1262,7 @@ Public Class GeoCut
         pos.GeneralStatements.DesignCode = "ETA HIT2" Or
         pos.GeneralStatements.DesignCode = "US HIT2" Or
         pos.GeneralStatements.DesignCode = "BEL HIT2") And
-        pos.GeneralStatements.InsulatingWidth = EInsulatingWidth.Mlinear120 Then
+        pos.GeneralStatements.InsulatingWidth = EInsulatingWidth.SP Then
             elementWidth = 0.12
         End If
     End Sub

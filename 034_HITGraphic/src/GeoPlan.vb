@@ -683,7 +683,7 @@ Public Class GeoPlan
                 _Pos.GeneralStatements.DesignCode = "ETA HIT2" Or
                 _Pos.GeneralStatements.DesignCode = "US HIT2" Or
                 _Pos.GeneralStatements.DesignCode = "BEL HIT2") And
-                _Pos.GeneralStatements.InsulatingWidth = EInsulatingWidth.InsulatingWidth120mm Then
+                _Pos.GeneralStatements.InsulatingWidth = EInsulatingWidth.SP Then
 
                 _InsulationWidth = 0.12 'in m
             End If

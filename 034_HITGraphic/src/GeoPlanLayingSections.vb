@@ -340,7 +340,7 @@ Public Class GeoPlanLayingSections
         Dim tmpWidth As Double = 0
         ' The insulation width is 80 mm for Standard and 120 mm otherwise. It becomes 0.08 or
         ' 0.12 m below.
-        If _Pos.GeneralStatements.InsulatingWidth = EInsulatingWidth.Standard Then
+        If _Pos.GeneralStatements.InsulatingWidth = EInsulatingWidth.HP Then
             tmpWidth = 80
         Else
             tmpWidth = 120

@@ -1083,7 +1083,7 @@ Public Class GeoPlanLineSupport
             (_Pos.GeneralStatements.DesignCode = "ETA HIT2") Or
             (_Pos.GeneralStatements.DesignCode = "US HIT2") Or
             (_Pos.GeneralStatements.DesignCode = "BEL HIT2")) _
-            And (_Pos.GeneralStatements.InsulatingWidth = EInsulatingWidth.Insulating_Width120) Then _InsulationWidth = 0.12
+            And (_Pos.GeneralStatements.InsulatingWidth = EInsulatingWidth.SP) Then _InsulationWidth = 0.12
     End Sub
     ''' <summary>
     ''' Sets each dimension line's colour at once, then binds it one way to follow

@@ -189,7 +189,7 @@ Public Class HTElementsSituationPlan : Inherits vp_PartPicture
 
             ' This is divided by 100 before being added to metre values. For example, L = 5 m
             ' with the wider insulation gives a dimension row at 5 + 0.12 = 5.12.
-            lEndMargin = IIf(_Pos.GeneralStatements.InsulatingWidth = EInsulatingWidth._100_mm_, 8, 12)
+            lEndMargin = IIf(_Pos.GeneralStatements.InsulatingWidth = EInsulatingWidth.HP, 8, 12)
 
             If _isCalculated Then
                 l = _Pos.Geometry.GetComponent(Of CaseSlabGeomerie)()
@@ -238,7 +238,7 @@ Public Class HTElementsSituationPlan : Inherits vp_PartPicture
                 Me.AddDimensionLine(0, l.L(Linear.m), 0, x)
             Else
 
-                lStartYMargin = IIf(_Pos.GeneralStatements.InsulatingWidth = EInsulatingWidth._100_mm_, 10, 15)
+                lStartYMargin = IIf(_Pos.GeneralStatements.InsulatingWidth = EInsulatingWidth.HP, 10, 15)
 
                 Select Case _Pos.Geometry.GeometryCase
                     Case "Case2", "Case3", "Case6"
@@ -289,8 +289,8 @@ Public Class HTElementsSituationPlan : Inherits vp_PartPicture
         Dim s2 As Case2SlabGeometrie = _Pos.Geometry.GetComponent(Of CaseSlabGeomerie)()
         Dim lStartMargin As Double = 0
         Dim lStartYMargin As Double = 0
-        Dim startYMargin As Double = IIf(_Pos.GeneralStatements.InsulatingWidth = EInsulatingWidth._100_mm_, 10, 15)
-        Dim lEndMargin As Double = IIf(_Pos.GeneralStatements.InsulatingWidth = EInsulatingWidth._100_mm_, 8, 12)
+        Dim startYMargin As Double = IIf(_Pos.GeneralStatements.InsulatingWidth = EInsulatingWidth.HP, 10, 15)
+        Dim lEndMargin As Double = IIf(_Pos.GeneralStatements.InsulatingWidth = EInsulatingWidth.HP, 8, 12)
 
         Dim y = s2.L(Linear.m) + lEndMargin / 100.0
         ' Margin is each part's distance from the previous one, so positions are running sums.
@@ -319,8 +319,8 @@ Public Class HTElementsSituationPlan : Inherits vp_PartPicture
         Dim s4 As Case4SlabGeometrie = _Pos.Geometry.GetComponent(Of CaseSlabGeomerie)()
         Dim lStartMargin As Double = 0
         Dim lStartYMargin As Double = 0
-        Dim startYMargin As Double = IIf(_Pos.GeneralStatements.InsulatingWidth = EInsulatingWidth._100_mm_, 10, 15)
-        Dim lEndMargin As Double = IIf(_Pos.GeneralStatements.InsulatingWidth = EInsulatingWidth._100_mm_, 8, 12)
+        Dim startYMargin As Double = IIf(_Pos.GeneralStatements.InsulatingWidth = EInsulatingWidth.HP, 10, 15)
+        Dim lEndMargin As Double = IIf(_Pos.GeneralStatements.InsulatingWidth = EInsulatingWidth.HP, 8, 12)
         Dim part As HTElementPart
 
         Dim y = s4.L(Linear.m) + lEndMargin / 100.0
@@ -370,8 +370,8 @@ Public Class HTElementsSituationPlan : Inherits vp_PartPicture
 
         ' Case5 gets no closing dimension line on either edge.
         For Each part In _Pos.SpecialElements.HTElements.XHTElementsParts
-            Dim startYMargin As Double = IIf(_Pos.GeneralStatements.InsulatingWidth = EInsulatingWidth._100_mm_, 10, 15)
-            Dim lEndMargin As Double = IIf(_Pos.GeneralStatements.InsulatingWidth = EInsulatingWidth._100_mm_, 8, 12)
+            Dim startYMargin As Double = IIf(_Pos.GeneralStatements.InsulatingWidth = EInsulatingWidth.HP, 10, 15)
+            Dim lEndMargin As Double = IIf(_Pos.GeneralStatements.InsulatingWidth = EInsulatingWidth.HP, 8, 12)
             lStartMargin += part.Margin(Linear.m)
             If Not _isCalculated Then
                 Me.AddDummyHTElement(lStartMargin, s5.Lky(Linear.m), startYMargin / 100, lEndMargin / 100)
@@ -385,8 +385,8 @@ Public Class HTElementsSituationPlan : Inherits vp_PartPicture
         lStartMargin = s5.Lky(Linear.m)
         lStartYMargin = s5.Lky(Linear.m)
         For Each part In _Pos.SpecialElements.HTElements.YHTElementsParts
-            Dim startYMargin As Double = IIf(_Pos.GeneralStatements.InsulatingWidth = EInsulatingWidth._100_mm_, 10, 15)
-            Dim lEndMargin As Double = IIf(_Pos.GeneralStatements.InsulatingWidth = EInsulatingWidth._100_mm_, 8, 12)
+            Dim startYMargin As Double = IIf(_Pos.GeneralStatements.InsulatingWidth = EInsulatingWidth.HP, 10, 15)
+            Dim lEndMargin As Double = IIf(_Pos.GeneralStatements.InsulatingWidth = EInsulatingWidth.HP, 8, 12)
             lStartMargin += part.Margin(Linear.m)
             If Not _isCalculated Then
                 Me.AddDummyHTElement(s5.B(Linear.m) - s5.Lkx(Linear.m), lStartMargin, startYMargin / 100, lEndMargin / 100, 90)

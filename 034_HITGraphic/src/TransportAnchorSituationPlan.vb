@@ -147,7 +147,7 @@ Public Class TransportAnchorSituationPlan
 
         ' cor is 8 for insWd_80 and 12 otherwise. cor / 100 (0.08 or 0.12) is both the marker
         ' length and the gap between edge L and the dimension row.
-        Dim cor As Double = IIf(_Pos.GeneralStatements.InsulatingWidth = EInsulatingWidth.insWd_80, 8, 12)
+        Dim cor As Double = IIf(_Pos.GeneralStatements.InsulatingWidth = EInsulatingWidth.HP, 8, 12)
         Dim dy As Double = geom.L(Linear.m) + cor / 100
         If _Pos.SpecialElements.HTElements.HTElements Then
             ' The HT element dimension line is created only to read its height, so the anchor
@@ -181,7 +181,7 @@ Public Class TransportAnchorSituationPlan
         Dim dyParts = 0.0
         Dim lastMargin As Double = 0.0
 
-        Dim cor As Double = IIf(_Pos.GeneralStatements.InsulatingWidth = EInsulatingWidth.insWd_80, 8, 12)
+        Dim cor As Double = IIf(_Pos.GeneralStatements.InsulatingWidth = EInsulatingWidth.HP, 8, 12)
         Dim dy As Double = geom.L(Linear.m) + cor / 100
         ' Computed unconditionally because it shifts both the X row and the Y column.
         Dim hteLen As Double = (New HTElementDimensionLine(Viewport)).Height
@@ -252,7 +252,7 @@ Public Class TransportAnchorSituationPlan
         'X
         For Each item As TransportAnchorPart In _Pos.SpecialElements.TransportAnchors.XTransportAnchorParts
 
-            Dim cor As Double = IIf(_Pos.GeneralStatements.InsulatingWidth = EInsulatingWidth.insWd_80, 8, 12)
+            Dim cor As Double = IIf(_Pos.GeneralStatements.InsulatingWidth = EInsulatingWidth.HP, 8, 12)
 
             dyParts += item.Margin(Linear.m)
             If Not _isCalculated Then
@@ -268,7 +268,7 @@ Public Class TransportAnchorSituationPlan
         lastMargin = geom.Lky(Linear.m)
         For Each item As TransportAnchorPart In _Pos.SpecialElements.TransportAnchors.YTransportAnchorParts
 
-            Dim cor As Double = IIf(_Pos.GeneralStatements.InsulatingWidth = EInsulatingWidth.insWd_80, 8, 12)
+            Dim cor As Double = IIf(_Pos.GeneralStatements.InsulatingWidth = EInsulatingWidth.HP, 8, 12)
 
             dyParts += item.Margin(Linear.m)
             If Not _isCalculated Then

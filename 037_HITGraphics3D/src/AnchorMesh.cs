@@ -11,9 +11,7 @@ using SellaVia.NetGen;
 using SellaVia.Math;
 using SellaVia.Extensions;
 using HIT.Contract;
-using HIT.Contract.UI;
 using HIT.Project.Extensions;
-using HIT.Contract.Extensions;
 
 namespace HIT.Graphics3D
 {

@@ -7,6 +7,7 @@ using System.Windows.Media.Media3D;
 using HIT.Contract;
 using HIT.Data.Graphic.Sc;
 using SellaVia.Math;
+using HIT.Contract.Sc;
 
 
 namespace HIT.Graphics3D

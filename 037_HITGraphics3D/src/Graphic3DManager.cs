@@ -157,7 +157,7 @@ namespace HIT.Graphics3D
                 (_position.GeneralStatements.DesignCode == "US HIT2") ||
                 (_position.GeneralStatements.DesignCode == "BEL HIT2"))
                 {
-                    if (_position.GeneralStatements.InsulatingWidth == EInsulatingWidth.E120mm)
+                    if (_position.GeneralStatements.InsulatingWidth == EInsulatingWidth.SP)
                     { return 0.12; }
                 }
             }

@@ -8,9 +8,7 @@ using SellaVia.Measurement;
 using SellaVia.NetGen;
 using SellaVia.Math;
 using SellaVia.Extensions;
-using HIT.Contract.UI;
 using HIT.Project.Extensions;
-using HIT.Contract.Extensions;
 
 namespace HIT.Graphics3D
 {

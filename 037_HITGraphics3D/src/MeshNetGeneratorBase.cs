@@ -9,9 +9,7 @@ using System.Diagnostics;
 using SellaVia.Measurement;
 using SellaVia.Math;
 using SellaVia.NetGen;
-using HIT.Contract.UI;
 using HIT.Project.Extensions;
-using HIT.Contract.Extensions;
 
 namespace HIT.Graphics3D
 {

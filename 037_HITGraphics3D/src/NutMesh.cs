@@ -8,6 +8,7 @@ using System.Windows.Media.Media3D;
 using SellaVia.Math;
 using HIT.Data.Graphic.Sc;
 using HIT.Contract;
+using HIT.Contract.Sc;
 
 namespace HIT.Graphics3D
 {

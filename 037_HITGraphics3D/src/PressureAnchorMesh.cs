@@ -15,6 +15,7 @@ using HIT.Contract;
 using HIT.Data.Graphic;
 using HIT.Data.Graphic.Sc;
 using HIT.Data.Graphic.Contracts;
+using HIT.Contract.Sc;
 
 namespace HIT.Graphics3D
 {

@@ -9,6 +9,7 @@ using System.Collections.Generic;
 using System.Windows;
 using System.Windows.Media;
 using System.Windows.Media.Media3D;
+using HIT.Contract.Sc;
 
 namespace HIT.Graphics3D {
     /// <summary>

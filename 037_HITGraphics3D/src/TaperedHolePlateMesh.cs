@@ -7,6 +7,7 @@ using System.Linq;
 using System.Windows;
 using System.Windows.Media;
 using System.Windows.Media.Media3D;
+using HIT.Contract.Sc;
 
 namespace HIT.Graphics3D
 {

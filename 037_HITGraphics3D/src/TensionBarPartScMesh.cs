@@ -6,6 +6,7 @@ using System.Windows.Media;
 using System.Windows.Media.Media3D;
 using SellaVia.Measurement;
 using LinearUnit = SellaVia.Measurement.MeasurementUnit<SellaVia.Measurement.Linear>;
+using HIT.Contract.Sc;
 
 namespace HIT.Graphics3D
 {

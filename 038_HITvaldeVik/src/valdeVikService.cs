@@ -17,7 +17,7 @@ namespace HIT.valdeVik
     internal class valdeVikService : ImbAECService, IService
     {
         #region fields
-        private IApplicationService applicationService;
+        private HIT.Contract.IApplicationService applicationService;
         private HitPosition position;
         private IViewController viewController;
         private EProgramMode programMode;
@@ -72,7 +72,7 @@ namespace HIT.valdeVik
 
         private int uuidTotalCross;
 
-        public void OnApplicationServiceLoadFinished(IApplicationService sender)
+        public void OnApplicationServiceLoadFinished(HIT.Contract.IApplicationService sender)
         {
             this.applicationService = sender;
 
@@ -277,11 +277,11 @@ namespace HIT.valdeVik
             // including a missing one read as 0, selects 80.
             if (Math.Abs(doubleParse(GetXmlValue("DefMatQS", "HITElementdicke")) - 120.0) < 0.001)
             {
-                position.GeneralStatements.InsulatingWidth = EInsulatingWidth._120;
+                position.GeneralStatements.InsulatingWidth = EInsulatingWidth.SP;
             }
             else
             {
-                position.GeneralStatements.InsulatingWidth = EInsulatingWidth._80;
+                position.GeneralStatements.InsulatingWidth = EInsulatingWidth.HP;
             }
            
             switch (position.Geometry.GeometryCase)

@@ -126,7 +126,7 @@ Public Class PagePrintingResults
             .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2} {3}", TabStop, "l</bot/x/>", locAppMeasureUnit.ValueToStringWithFormat(geo.B(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.B), CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit.Symbol))
             ' Under a code containing "HIT2" with 120 insulation, 12 cm is added; every other
             ' combination adds 8 cm. L 150, 12 and ty 10 give 150 + 12 + 10 = 172.
-            If _Pos.GeneralStatements.DesignCode.Contains("HIT2") And _Pos.GeneralStatements.InsulatingWidth = Contract.EInsulatingWidth._120 Then
+            If _Pos.GeneralStatements.DesignCode.Contains("HIT2") And _Pos.GeneralStatements.InsulatingWidth = Contract.EInsulatingWidth.SP Then
 
                 ' In Case 2 is the length only depends on his insultating Width
                 Dim LYAdd As Double = geo.L(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit) + Meas.Linear.Convert(12, Meas.Linear.cm, CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit) + geo.ty(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit)
@@ -189,13 +189,13 @@ Public Class PagePrintingResults
             ' where w is 8 cm for 80 insulation and 12 cm otherwise. B 300, tx 10 and w 8 give
             ' 336.
             If oneYBearing = True Then
-                Dim addLineWidth As Double = CDbl(IIf(_Pos.GeneralStatements.InsulatingWidth = Contract.EInsulatingWidth._80, 8, 12))
+                Dim addLineWidth As Double = CDbl(IIf(_Pos.GeneralStatements.InsulatingWidth = Contract.EInsulatingWidth.HP, 8, 12))
                 Dim LXAdd As Double = geo.B(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit) + 2 * (geo.tx(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit) + Meas.Linear.Convert(addLineWidth, Meas.Linear.cm, CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit))
                 .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2}+{3}+{4}+{3}+{2} = {5} {6}", TabStop, "l</bot/x/>", locAppMeasureUnit.ValueToStringWithFormat(geo.tx(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.tx), Meas.Linear.Convert(addLineWidth, Meas.Linear.cm, CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit).ToString(slf), locAppMeasureUnit.ValueToStringWithFormat(geo.B(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.B), locAppMeasureUnit.ValueToStringWithFormat(LXAdd, Contract.EVarNameID.B), CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit.Symbol))
             Else
                 ' Without a bearing y side, 4 cm (80 insulation) or 6 cm (otherwise) is added
                 ' to B once.
-                Dim addLineWidth As Double = CDbl(IIf(_Pos.GeneralStatements.InsulatingWidth = Contract.EInsulatingWidth._80, 4, 6))
+                Dim addLineWidth As Double = CDbl(IIf(_Pos.GeneralStatements.InsulatingWidth = Contract.EInsulatingWidth.HP, 4, 6))
                 Dim LXAdd As Double = geo.B(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit) + Meas.Linear.Convert(addLineWidth, Meas.Linear.cm, CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit)
                 .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2}+{3}+{2} = {4} {5}", TabStop, "l</bot/x/>", Meas.Linear.Convert(addLineWidth, Meas.Linear.cm, CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit).ToString(slf), locAppMeasureUnit.ValueToStringWithFormat(geo.B(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.B), locAppMeasureUnit.ValueToStringWithFormat(LXAdd, Contract.EVarNameID.B), CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit.Symbol))
             End If
@@ -203,11 +203,11 @@ Public Class PagePrintingResults
             ' With a bearing x side l_y = L + ty + w, with w 8 or 12 cm, so L 150, ty 10 and w
             ' 12 give 172. Otherwise only 4 or 6 cm is added.
             If oneXBearing = True Then
-                Dim addLineWidthLow As Double = CDbl(IIf(_Pos.GeneralStatements.InsulatingWidth = Contract.EInsulatingWidth._80, 8, 12))
+                Dim addLineWidthLow As Double = CDbl(IIf(_Pos.GeneralStatements.InsulatingWidth = Contract.EInsulatingWidth.HP, 8, 12))
                 Dim LYAdd As Double = geo.L(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit) + geo.ty(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit) + Meas.Linear.Convert(addLineWidthLow, Meas.Linear.cm, CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit)
                 .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2}+{3}+{4}  = {5} {6}", TabStop, "l</bot/y/>", locAppMeasureUnit.ValueToStringWithFormat(geo.ty(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.ty), Meas.Linear.Convert(addLineWidthLow, Meas.Linear.cm, CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit).ToString(slf), locAppMeasureUnit.ValueToStringWithFormat(geo.L(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.L), locAppMeasureUnit.ValueToStringWithFormat(LYAdd, Contract.EVarNameID.L), CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit.Symbol))
             Else
-                Dim addLineWidthLow As Double = CDbl(IIf(_Pos.GeneralStatements.InsulatingWidth = Contract.EInsulatingWidth._80, 4, 6))
+                Dim addLineWidthLow As Double = CDbl(IIf(_Pos.GeneralStatements.InsulatingWidth = Contract.EInsulatingWidth.HP, 4, 6))
                 Dim LYAdd As Double = geo.L(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit) + Meas.Linear.Convert(addLineWidthLow, Meas.Linear.cm, CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit)
                 .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2}+{3} = {4} {5}", TabStop, "l</bot/y/>", Meas.Linear.Convert(addLineWidthLow, Meas.Linear.cm, CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit).ToString(slf), locAppMeasureUnit.ValueToStringWithFormat(geo.L(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.L), locAppMeasureUnit.ValueToStringWithFormat(LYAdd, Contract.EVarNameID.L), CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit.Symbol))
             End If
@@ -252,21 +252,21 @@ Public Class PagePrintingResults
             ' The bearing y side adds tx and w on one side only: B 300, tx 10 and w 12 give
             ' 322.
             If oneYBearing = True Then
-                Dim addLineWidth As Double = CDbl(IIf(_Pos.GeneralStatements.InsulatingWidth = Contract.EInsulatingWidth._80, 8, 12))
+                Dim addLineWidth As Double = CDbl(IIf(_Pos.GeneralStatements.InsulatingWidth = Contract.EInsulatingWidth.HP, 8, 12))
                 Dim LXAdd As Double = geo.B(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit) + geo.tx(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit) + Meas.Linear.Convert(addLineWidth, Meas.Linear.cm, CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit)
                 .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2}+{3}+{4} = {5} {6}", TabStop, "l</bot/x/>", locAppMeasureUnit.ValueToStringWithFormat(geo.tx(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.tx), Meas.Linear.Convert(addLineWidth, Meas.Linear.cm, CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit).ToString(slf), locAppMeasureUnit.ValueToStringWithFormat(geo.B(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.B), locAppMeasureUnit.ValueToStringWithFormat(LXAdd, Contract.EVarNameID.B), CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit.Symbol))
             Else
-                Dim addLineWidth As Double = CDbl(IIf(_Pos.GeneralStatements.InsulatingWidth = Contract.EInsulatingWidth._80, 4, 6))
+                Dim addLineWidth As Double = CDbl(IIf(_Pos.GeneralStatements.InsulatingWidth = Contract.EInsulatingWidth.HP, 4, 6))
                 Dim LXAdd As Double = geo.B(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit) + Meas.Linear.Convert(addLineWidth, Meas.Linear.cm, CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit)
                 .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2}+{3} = {4} {5}", TabStop, "l</bot/x/>", Meas.Linear.Convert(addLineWidth, Meas.Linear.cm, CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit).ToString(slf), locAppMeasureUnit.ValueToStringWithFormat(geo.B(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.B), locAppMeasureUnit.ValueToStringWithFormat(LXAdd, Contract.EVarNameID.B), CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit.Symbol))
             End If
 
             If oneXBearing = True Then
-                Dim addLineWidthLow As Double = CDbl(IIf(_Pos.GeneralStatements.InsulatingWidth = Contract.EInsulatingWidth._80, 8, 12))
+                Dim addLineWidthLow As Double = CDbl(IIf(_Pos.GeneralStatements.InsulatingWidth = Contract.EInsulatingWidth.HP, 8, 12))
                 Dim LYAdd As Double = geo.L(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit) + geo.ty(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit) + Meas.Linear.Convert(addLineWidthLow, Meas.Linear.cm, CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit)
                 .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2}+{3}+{4}  = {5} {6}", TabStop, "l</bot/y/>", locAppMeasureUnit.ValueToStringWithFormat(geo.ty(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.ty), Meas.Linear.Convert(addLineWidthLow, Meas.Linear.cm, CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit).ToString(slf), locAppMeasureUnit.ValueToStringWithFormat(geo.L(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.L), locAppMeasureUnit.ValueToStringWithFormat(LYAdd, Contract.EVarNameID.L), CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit.Symbol))
             Else
-                Dim addLineWidthLow As Double = CDbl(IIf(_Pos.GeneralStatements.InsulatingWidth = Contract.EInsulatingWidth._80, 4, 6))
+                Dim addLineWidthLow As Double = CDbl(IIf(_Pos.GeneralStatements.InsulatingWidth = Contract.EInsulatingWidth.HP, 4, 6))
                 Dim LYAdd As Double = geo.L(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit) + Meas.Linear.Convert(addLineWidthLow, Meas.Linear.cm, CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit)
                 .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2}+{3} = {4} {5}", TabStop, "l</bot/y/>", Meas.Linear.Convert(addLineWidthLow, Meas.Linear.cm, CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit).ToString(slf), locAppMeasureUnit.ValueToStringWithFormat(geo.L(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.L), locAppMeasureUnit.ValueToStringWithFormat(LYAdd, Contract.EVarNameID.L), CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit.Symbol))
             End If
@@ -314,21 +314,21 @@ Public Class PagePrintingResults
             .OutTextRowf(g, My.Resources.PagePrintingResultsRes.SystemDimensions, False)
             ' This is the same one-sided rule as in Case4: B + tx + w.
             If oneYBearing = True Then
-                Dim addLineWidth As Double = CDbl(IIf(_Pos.GeneralStatements.InsulatingWidth = Contract.EInsulatingWidth._80, 8, 12))
+                Dim addLineWidth As Double = CDbl(IIf(_Pos.GeneralStatements.InsulatingWidth = Contract.EInsulatingWidth.HP, 8, 12))
                 Dim LXAdd As Double = geo.B(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit) + geo.tx(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit) + Meas.Linear.Convert(addLineWidth, Meas.Linear.cm, CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit)
                 .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2}+{3}+{4} = {5} {6}", TabStop, "l</bot/x/>", locAppMeasureUnit.ValueToStringWithFormat(geo.tx(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.tx), Meas.Linear.Convert(addLineWidth, Meas.Linear.cm, CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit).ToString(slf), locAppMeasureUnit.ValueToStringWithFormat(geo.B(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.B), locAppMeasureUnit.ValueToStringWithFormat(LXAdd, Contract.EVarNameID.B), CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit.Symbol))
             Else
-                Dim addLineWidth As Double = CDbl(IIf(_Pos.GeneralStatements.InsulatingWidth = Contract.EInsulatingWidth._80, 4, 6))
+                Dim addLineWidth As Double = CDbl(IIf(_Pos.GeneralStatements.InsulatingWidth = Contract.EInsulatingWidth.HP, 4, 6))
                 Dim LXAdd As Double = geo.B(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit) + Meas.Linear.Convert(addLineWidth, Meas.Linear.cm, CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit)
                 .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2}+{3} = {4} {5}", TabStop, "l</bot/x/>", Meas.Linear.Convert(addLineWidth, Meas.Linear.cm, CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit).ToString(slf), locAppMeasureUnit.ValueToStringWithFormat(geo.B(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.B), locAppMeasureUnit.ValueToStringWithFormat(LXAdd, Contract.EVarNameID.B), CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit.Symbol))
             End If
 
             If oneXBearing = True Then
-                Dim addLineWidthLow As Double = CDbl(IIf(_Pos.GeneralStatements.InsulatingWidth = Contract.EInsulatingWidth._80, 8, 12))
+                Dim addLineWidthLow As Double = CDbl(IIf(_Pos.GeneralStatements.InsulatingWidth = Contract.EInsulatingWidth.HP, 8, 12))
                 Dim LYAdd As Double = geo.L(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit) + geo.ty(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit) + Meas.Linear.Convert(addLineWidthLow, Meas.Linear.cm, CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit)
                 .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2}+{3}+{4}  = {5} {6}", TabStop, "l</bot/y/>", locAppMeasureUnit.ValueToStringWithFormat(geo.ty(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.ty), Meas.Linear.Convert(addLineWidthLow, Meas.Linear.cm, CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit).ToString(slf), locAppMeasureUnit.ValueToStringWithFormat(geo.L(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.L), locAppMeasureUnit.ValueToStringWithFormat(LYAdd, Contract.EVarNameID.L), CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit.Symbol))
             Else
-                Dim addLineWidthLow As Double = CDbl(IIf(_Pos.GeneralStatements.InsulatingWidth = Contract.EInsulatingWidth._80, 4, 6))
+                Dim addLineWidthLow As Double = CDbl(IIf(_Pos.GeneralStatements.InsulatingWidth = Contract.EInsulatingWidth.HP, 4, 6))
                 Dim LYAdd As Double = geo.L(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit) + Meas.Linear.Convert(addLineWidthLow, Meas.Linear.cm, CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit)
                 .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2}+{3} = {4} {5}", TabStop, "l</bot/y/>", Meas.Linear.Convert(addLineWidthLow, Meas.Linear.cm, CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit).ToString(slf), locAppMeasureUnit.ValueToStringWithFormat(geo.L(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.L), locAppMeasureUnit.ValueToStringWithFormat(LYAdd, Contract.EVarNameID.L), CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit.Symbol))
             End If
@@ -370,11 +370,11 @@ Public Class PagePrintingResults
             ' l_y follows the same rule as in the other cases: L + ty + 8 or 12 cm when
             ' bearing, otherwise L + 4 or 6 cm.
             If oneXBearing = True Then
-                Dim addLineWidthLow As Double = CDbl(IIf(_Pos.GeneralStatements.InsulatingWidth = Contract.EInsulatingWidth._80, 8, 12))
+                Dim addLineWidthLow As Double = CDbl(IIf(_Pos.GeneralStatements.InsulatingWidth = Contract.EInsulatingWidth.HP, 8, 12))
                 Dim LYAdd As Double = geo.L(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit) + geo.ty(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit) + Meas.Linear.Convert(addLineWidthLow, Meas.Linear.cm, CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit)
                 .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2}+{3}+{4}  = {5} {6}", TabStop, "l</bot/y/>", locAppMeasureUnit.ValueToStringWithFormat(geo.ty(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.ty), Meas.Linear.Convert(addLineWidthLow, Meas.Linear.cm, CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit).ToString(slf), locAppMeasureUnit.ValueToStringWithFormat(geo.L(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.L), locAppMeasureUnit.ValueToStringWithFormat(LYAdd, Contract.EVarNameID.B), CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit.Symbol))
             Else
-                Dim addLineWidthLow As Double = CDbl(IIf(_Pos.GeneralStatements.InsulatingWidth = Contract.EInsulatingWidth._80, 4, 6))
+                Dim addLineWidthLow As Double = CDbl(IIf(_Pos.GeneralStatements.InsulatingWidth = Contract.EInsulatingWidth.HP, 4, 6))
                 Dim LYAdd As Double = geo.L(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit) + Meas.Linear.Convert(addLineWidthLow, Meas.Linear.cm, CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit)
                 .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2}+{3} = {4} {5}", TabStop, "l</bot/y/>", Meas.Linear.Convert(addLineWidthLow, Meas.Linear.cm, CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit).ToString(slf), locAppMeasureUnit.ValueToStringWithFormat(geo.L(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.L), locAppMeasureUnit.ValueToStringWithFormat(LYAdd, Contract.EVarNameID.L), CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit.Symbol))
             End If

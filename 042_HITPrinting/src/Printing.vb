@@ -22,7 +22,7 @@ Public Class Printing
     ''' 标识
     ''' </summary>
 #Region "IName"
-    Public ReadOnly Property Name() As String Implements IView.Name
+    Public ReadOnly Property Name() As String Implements IService.Name
         Get
             ' The type name serves as the view's identifier.
             Return Me.GetType().Name

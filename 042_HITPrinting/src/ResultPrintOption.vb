@@ -28,7 +28,7 @@ Public Class ResultPrintOption
 	''' </summary>
 	<DisplayNameAttribute("Langes drucken")>
 	<CategoryAttribute("Klassisch")>
-	Public Property LongPrinting As Boolean
+	Public Property LongPrinting As Boolean Implements IResultPrintOption.LongPrinting
 
 	''' <summary>
 	''' Eingabe drucken?

@@ -68,9 +68,9 @@ Public Class ExpansionJointValidation_Base
     ''' </summary>
     Private Function GetAllowDecisiveLength_Default() As Double
         Select Case m_position.GeneralStatements.InsulatingWidth
-            Case EInsulatingWidth.IW80
+            Case EInsulatingWidth.HP
                 Return 13500
-            Case EInsulatingWidth.IW120
+            Case EInsulatingWidth.SP
                 Return 23000
         End Select
     End Function
@@ -80,9 +80,9 @@ Public Class ExpansionJointValidation_Base
                            Function(section, element) New With {.section = section, .element = element}) _
                    .Where(Function(b) b.element.Element.MainType.Equals("MVX")).Select(Function(b) b.element.Element).Any Then
             Select Case m_position.GeneralStatements.InsulatingWidth
-                Case EInsulatingWidth.IW80
+                Case EInsulatingWidth.HP
                     Return 13500
-                Case EInsulatingWidth.IW120
+                Case EInsulatingWidth.SP
                     Return 23000
             End Select
         End If
@@ -105,16 +105,16 @@ Public Class ExpansionJointValidation_Base
                 ' makes a stored 10.5 still count as small despite floating-point rounding.
                 If Math.Max(dataElement.ShearbarDiameter, dataElement.TensionbarDiameter) <= 10.5001 Then
                     Select Case m_position.GeneralStatements.InsulatingWidth
-                        Case EInsulatingWidth.IW80
+                        Case EInsulatingWidth.HP
                             ret = Math.Min(ret, 13500)
-                        Case EInsulatingWidth.IW120
+                        Case EInsulatingWidth.SP
                             ret = Math.Min(ret, 23000)
                     End Select
                 Else
                     Select Case m_position.GeneralStatements.InsulatingWidth
-                        Case EInsulatingWidth.IW80
+                        Case EInsulatingWidth.HP
                             ret = Math.Min(ret, 11700)
-                        Case EInsulatingWidth.IW120
+                        Case EInsulatingWidth.SP
                             ret = Math.Min(ret, 19800)
                     End Select
                 End If
@@ -134,16 +134,16 @@ Public Class ExpansionJointValidation_Base
                 ' database lookup used by the US variant. Tension bars are not considered.
                 If CType(element, IHit2Element).Data.ShearbarDiameter <= 10.5001 Then
                     Select Case m_position.GeneralStatements.InsulatingWidth
-                        Case EInsulatingWidth.IW80
+                        Case EInsulatingWidth.HP
                             ret = Math.Min(ret, 13500)
-                        Case EInsulatingWidth.IW120
+                        Case EInsulatingWidth.SP
                             ret = Math.Min(ret, 23000)
                     End Select
                 Else
                     Select Case m_position.GeneralStatements.InsulatingWidth
-                        Case EInsulatingWidth.IW80
+                        Case EInsulatingWidth.HP
                             ret = Math.Min(ret, 11700)
-                        Case EInsulatingWidth.IW120
+                        Case EInsulatingWidth.SP
                             ret = Math.Min(ret, 19800)
                     End Select
                 End If
@@ -161,9 +161,9 @@ Public Class ExpansionJointValidation_Base
         ' branch reuses this same method.
         If lst.Any Then
             Select Case m_position.GeneralStatements.InsulatingWidth
-                Case EInsulatingWidth.IW80
+                Case EInsulatingWidth.HP
                     Return 10100
-                Case EInsulatingWidth.IW120
+                Case EInsulatingWidth.SP
                     Return 17000
             End Select
         End If
@@ -179,9 +179,9 @@ Public Class ExpansionJointValidation_Base
                                Function(section, element) New With {.section = section, .element = element}) _
                        .Where(Function(b) b.element.Element.MainType.Equals("MVX")).Select(Function(b) b.element.Element).Any Then
             Select Case m_position.GeneralStatements.InsulatingWidth
-                Case EInsulatingWidth.IW80
+                Case EInsulatingWidth.HP
                     Return 12600
-                Case EInsulatingWidth.IW120
+                Case EInsulatingWidth.SP
                     Return 21200
             End Select
         End If
@@ -199,16 +199,16 @@ Public Class ExpansionJointValidation_Base
                 ' rather than 10.5.
                 If dataElement.ShearbarDiameter <= 10.0001 Then
                     Select Case m_position.GeneralStatements.InsulatingWidth
-                        Case EInsulatingWidth.IW80
+                        Case EInsulatingWidth.HP
                             ret = Math.Min(ret, 12600)
-                        Case EInsulatingWidth.IW120
+                        Case EInsulatingWidth.SP
                             ret = Math.Min(ret, 21200)
                     End Select
                 Else
                     Select Case m_position.GeneralStatements.InsulatingWidth
-                        Case EInsulatingWidth.IW80
+                        Case EInsulatingWidth.HP
                             ret = Math.Min(ret, 11700)
-                        Case EInsulatingWidth.IW120
+                        Case EInsulatingWidth.SP
                             ret = Math.Min(ret, 19800)
                     End Select
                 End If
@@ -231,23 +231,23 @@ Public Class ExpansionJointValidation_Base
                 ' example, a 10 shear bar with IW120 gives 21700.
                 If shearDiameter <= 8.0001 Then
                     Select Case m_position.GeneralStatements.InsulatingWidth
-                        Case EInsulatingWidth.IW80
+                        Case EInsulatingWidth.HP
                             ret = Math.Min(ret, 13500)
-                        Case EInsulatingWidth.IW120
+                        Case EInsulatingWidth.SP
                             ret = Math.Min(ret, 23000)
                     End Select
                 ElseIf shearDiameter <= 10.0001 Then
                     Select Case m_position.GeneralStatements.InsulatingWidth
-                        Case EInsulatingWidth.IW80
+                        Case EInsulatingWidth.HP
                             ret = Math.Min(ret, 13000)
-                        Case EInsulatingWidth.IW120
+                        Case EInsulatingWidth.SP
                             ret = Math.Min(ret, 21700)
                     End Select
                 Else
                     Select Case m_position.GeneralStatements.InsulatingWidth
-                        Case EInsulatingWidth.IW80
+                        Case EInsulatingWidth.HP
                             ret = Math.Min(ret, 11700)
-                        Case EInsulatingWidth.IW120
+                        Case EInsulatingWidth.SP
                             ret = Math.Min(ret, 19800)
                     End Select
                 End If

@@ -143,7 +143,7 @@ Public Class ExpansionJointValidation_X
 
             ' The 80 or 120 comes from the insulating width, and only S120 selects 120.
             Dim Exw As Double = 80.0
-            If m_position.GeneralStatements.InsulatingWidth = EInsulatingWidth.S120 Then
+            If m_position.GeneralStatements.InsulatingWidth = EInsulatingWidth.SP Then
                 Exw = 120.0
             End If
             ' Worked example: B 6000, Lkx 1000, min 200 and insulating width S120 give 6000 -

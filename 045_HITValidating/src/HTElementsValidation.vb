@@ -71,7 +71,7 @@ Public Class HTElementsValidation
         For i As Integer = 0 To specialElements.HTElements.XHTElementsParts.Count - 1
             ' The tape is 100 mm wide for Insulating_80 and 150 mm otherwise. IIf returns Object,
             ' which is converted to Double.
-            Dim tapeWidthX As Double = IIf(m_position.GeneralStatements.InsulatingWidth.Equals(EInsulatingWidth.Insulating_80), 100, 150)
+            Dim tapeWidthX As Double = IIf(m_position.GeneralStatements.InsulatingWidth.Equals(EInsulatingWidth.HP), 100, 150)
 
             ' Margin is measured from the previous tape's centre, or from 0 for the first tape.
             ' For example, margins 300 and 500 with width 100 give [250,350] and [750,850].
@@ -123,7 +123,7 @@ Public Class HTElementsValidation
         OffsetYBearing = 0
         Dim TapeListY As New List(Of Area)
         For i As Integer = 0 To specialElements.HTElements.YHTElementsParts.Count - 1
-            Dim tapeWidthY As Double = IIf(m_position.GeneralStatements.InsulatingWidth.Equals(EInsulatingWidth.Insulating_80), 100, 150)
+            Dim tapeWidthY As Double = IIf(m_position.GeneralStatements.InsulatingWidth.Equals(EInsulatingWidth.HP), 100, 150)
 
 
             OffsetYBearing = OffsetYBearing + specialElements.HTElements.YHTElementsParts(i).Margin(Linear.mm) - tapeWidthY / 2
@@ -166,7 +166,7 @@ Public Class HTElementsValidation
         Dim OffsetXBearing As Double = 0
         Dim TapesListX As New List(Of Area)
         For i As Integer = 0 To specialElements.HTElements.XHTElementsParts.Count - 1
-            Dim tapeWidthX As Double = IIf(m_position.GeneralStatements.InsulatingWidth.Equals(EInsulatingWidth.Insulating_80), 100, 150)
+            Dim tapeWidthX As Double = IIf(m_position.GeneralStatements.InsulatingWidth.Equals(EInsulatingWidth.HP), 100, 150)
 
             OffsetXBearing = OffsetXBearing + specialElements.HTElements.XHTElementsParts(i).Margin(Linear.mm) - tapeWidthX / 2
 
@@ -224,7 +224,7 @@ Public Class HTElementsValidation
         Dim yExceeded = False
 
         ' The allowed width is 2200 mm for Insulating_80 and 2300 mm otherwise.
-        Dim width As Double = IIf(m_position.GeneralStatements.InsulatingWidth = EInsulatingWidth.Insulating_80, 2200, 2300)
+        Dim width As Double = IIf(m_position.GeneralStatements.InsulatingWidth = EInsulatingWidth.HP, 2200, 2300)
 
         If IPE.Piece.Equals(BearingPieceType.One_Part) And Not specialElements.HTElements.XHTElementsParts.Count <= 1 Then
 

@@ -170,7 +170,7 @@ Public Class TAElementsValidation
         Dim prev As Double = 0.0
         Dim listHTArea = New List(Of Area)
         For i = 0 To ht.HTElements.XHTElementsParts.Count - 1
-            Dim htWidth As Double = IIf(m_position.GeneralStatements.InsulatingWidth.Equals(EInsulatingWidth._80), 100.0, 150.0)
+            Dim htWidth As Double = IIf(m_position.GeneralStatements.InsulatingWidth.Equals(EInsulatingWidth.HP), 100.0, 150.0)
             ' Unlike the anchors, the HT margin is the gap after the end of the previous
             ' element. Every element has a fixed width: 100 mm for insulation width 80,
             ' otherwise 150 mm.
@@ -222,7 +222,7 @@ Public Class TAElementsValidation
         Else
             listHTArea = New List(Of Area)
             For i = 0 To ht.HTElements.YHTElementsParts.Count - 1
-                Dim htWidth As Double = IIf(m_position.GeneralStatements.InsulatingWidth.Equals(EInsulatingWidth._80), 100.0, 150.0)
+                Dim htWidth As Double = IIf(m_position.GeneralStatements.InsulatingWidth.Equals(EInsulatingWidth.HP), 100.0, 150.0)
                 prev += ht.HTElements.YHTElementsParts(i).Margin.Value(mm)
                 listHTArea.Add(New Area With {
                 .StartArea = prev,
@@ -326,7 +326,7 @@ Public Class TAElementsValidation
         xDirectionExceeded = False
         yDirectionExceeded = False
         'Grundmass aufgrund Dämmbreite
-        Dim basisMass As Double = IIf(m_position.GeneralStatements.InsulatingWidth = EInsulatingWidth._80, 2200, 2300)
+        Dim basisMass As Double = IIf(m_position.GeneralStatements.InsulatingWidth = EInsulatingWidth.HP, 2200, 2300)
         'Wenn eine oder mehere Sockel ohne Mauerwerk
         If bearing.Piece.Equals(BearingPieceType._without) And ht.TransportAnchors.XTransportAnchorParts.Count > 1 Then
             firstLength = ht.TransportAnchors.XTransportAnchorParts.First.Margin.Value(mm)

@@ -52,7 +52,7 @@ Public Class ValidatingController : Implements IValidatingController, IDelayLoad
 
 
 #Region "Properties"
-    Public ReadOnly Property Name As String Implements IController.Name
+    Public ReadOnly Property Name As String Implements IService.Name
         Get
             Return Me.GetType().Name
         End Get

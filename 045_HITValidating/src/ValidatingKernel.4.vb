@@ -236,7 +236,7 @@ Partial Friend Class ValidatingKernel
                             ' Inside this Case the code name always contains "HIT2", so only
                             ' the insulating width decides. A 120 mm width adds 12 cm instead
                             ' of 8, giving 182 cm in the example above.
-                            If Me.locPosition.GeneralStatements.DesignCode.Contains("HIT2") And Me.locPosition.GeneralStatements.InsulatingWidth = EInsulatingWidth.mm120 Then
+                            If Me.locPosition.GeneralStatements.DesignCode.Contains("HIT2") And Me.locPosition.GeneralStatements.InsulatingWidth = EInsulatingWidth.SP Then
                                 slabLenth.Value(Linear.cm) = suplenth + 12 + slytop
                             End If
                             ' An overrun is an Error. A length within maxLk still gets the DIN

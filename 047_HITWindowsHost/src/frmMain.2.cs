@@ -1277,8 +1277,8 @@ namespace HIT.Windows.Host
                     }));
                 };
 
-            this.radToggleButtonElementHP.Tag = EInsulatingWidth.Width_80mm;
-            this.radToggleButtonElementSP.Tag = EInsulatingWidth.Width_120mm;
+            this.radToggleButtonElementHP.Tag = EInsulatingWidth.HP;
+            this.radToggleButtonElementSP.Tag = EInsulatingWidth.SP;
             this.radRibbonBarGroupInsulatingWidth.Items.OfType<RadToggleButtonElement>().ToList().ForEach(n => n.Click += clickEvent);
         }
 

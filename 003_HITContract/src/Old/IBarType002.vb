@@ -25,6 +25,8 @@ Namespace Old
 
         ReadOnly Property BarList As List(Of ITensionBar)
 
+        Sub Add(ds As Double, l As Double, dx As Double, y As Double, barType As Integer)
+
     End Interface
 
 

@@ -47,7 +47,7 @@ namespace HIT.GraphicDataBase.PlugIn.DXFElementGraphic.Filters {
             };
             this.InsulatingWidthCondition = new FilterCondition {
                 Header = PluginResource.InsulatingWidth,
-                View = CollectionViewSource.GetDefaultView(new[] { EInsulatingWidth.Beta80, EInsulatingWidth.Beta120 })
+                View = CollectionViewSource.GetDefaultView(new[] { EInsulatingWidth.HP, EInsulatingWidth.SP })
             };
             this.HeightCondition = new LinearFilterCondition {
                 Header = PluginResource.Height

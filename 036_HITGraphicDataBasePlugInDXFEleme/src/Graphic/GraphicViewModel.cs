@@ -1,7 +1,6 @@
 using System.ComponentModel;
 using System.Windows.Forms.Integration;
 using HIT.Contract;
-using HIT.Contract.MarkupExtension;
 using HIT.Data.Graphic;
 using HIT.PlugIn;
 

@@ -309,7 +309,7 @@ namespace HIT.GraphicDataBase.PlugIn.DXFElementGraphic.Views
             InvalidateCanExport();
         }
 
-        private void OnProgressChanged(object sender, ProgressChangedEventArgs e)
+        private void OnProgressChanged(object sender, System.ComponentModel.ProgressChangedEventArgs e)
         {
         }
 

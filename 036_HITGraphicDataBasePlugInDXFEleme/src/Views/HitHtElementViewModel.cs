@@ -68,8 +68,8 @@ namespace HIT.GraphicDataBase.PlugIn.DXFElementGraphic.Views
                 //10mm和15mm隔热垫片HT插座。
                 for (var height = 0x10; height <= 35; height++)
                 {
-                    yield return CreateElement(factory, Contract.EInsulatingWidth.I10mm, type, height);
-                    yield return CreateElement(factory, Contract.EInsulatingWidth.I15mm, type, height);
+                    yield return CreateElement(factory, Contract.EInsulatingWidth.HP, type, height);
+                    yield return CreateElement(factory, Contract.EInsulatingWidth.SP, type, height);
                 }
             }
         }
@@ -79,7 +79,7 @@ namespace HIT.GraphicDataBase.PlugIn.DXFElementGraphic.Views
         {
             // Example: I10mm, type 1, height 16 gives "HIT-I10mm HT1-16-010"; the enum name is
             // printed as it stands.
-            var title = $"HIT-{insulatingWidth} HT{type}-{height:00}-{(insulatingWidth == Contract.EInsulatingWidth.I10mm ? 10 : 15):000}";
+            var title = $"HIT-{insulatingWidth} HT{type}-{height:00}-{(insulatingWidth == Contract.EInsulatingWidth.HP ? 10 : 15):000}";
             // Height is scaled by ten for the factory, e.g. 16 becomes 160.
             var element = elementFactory.Create(type, insulatingWidth, height * 10d);
 

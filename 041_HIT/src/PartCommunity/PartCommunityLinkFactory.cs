@@ -39,7 +39,7 @@ namespace HIT.PartCommunity
             var type = dataElement.InsulatingWidth.ToString().ToLower();
             // Only HIT80 maps to the high performance folder; every other width uses superior
             // performance.
-            var perDir = dataElement.InsulatingWidth == EInsulatingWidth.HIT80 ? "high_performance" : "superior_performance";
+            var perDir = dataElement.InsulatingWidth == EInsulatingWidth.HP ? "high_performance" : "superior_performance";
             var adP1 = dataElement.MainType.ToLower();
 
             // Type and main type appear twice in the path, for example width HIT80 and type MV

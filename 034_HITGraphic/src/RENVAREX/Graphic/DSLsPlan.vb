@@ -1,6 +1,6 @@
 Imports HIT.Graphic
 Imports SellaVia.ViewGraphic
-Imports RENVAREX.Contract
+Imports HIT.Contract
 Namespace Global.RENVAREX.Graphic
 ''' <summary>
 ''' Places the DSL plan pictures of the list one after another along X.

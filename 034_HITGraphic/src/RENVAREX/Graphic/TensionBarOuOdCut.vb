@@ -1,5 +1,5 @@
 Imports HIT.Graphic
-Imports RENVAREX.Contract
+Imports HIT.Contract
 Imports SellaVia.ViewGraphic
 
 Namespace Global.RENVAREX.Graphic

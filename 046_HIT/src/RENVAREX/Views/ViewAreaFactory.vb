@@ -1,4 +1,4 @@
-Imports RENVAREX.Contract
+Imports HIT.Contract
 
 Namespace RENVAREX.Views
 Public Class ViewAreaFactory

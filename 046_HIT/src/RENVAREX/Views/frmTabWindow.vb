@@ -1,7 +1,7 @@
 Imports System.Windows.Forms
 Imports SellaVia
 Imports SellaVia.Common
-Imports RENVAREX.Contract
+Imports HIT.Contract
 Imports RENVAREX.Views
 
 Namespace RENVAREX.Views

@@ -2,6 +2,7 @@ using SellaVia.ViewGraphic;
 using HIT.Data.Graphic.Sc;
 using HIT.Graphic.Sc.Factories;
 using System.Linq;
+using HIT.Contract.Sc;
 
 namespace HIT.Graphic.Sc
 {

@@ -199,7 +199,7 @@ namespace HIT.Data.Graphic.Sc
             return new ComponentPosition
             {
                 X = GetInsertPosition2(typeInfo).X,
-                Y = typeInfo.InsulatingWidth == EInsulatingWidth._80
+                Y = typeInfo.InsulatingWidth == EInsulatingWidth.HP
                     ? 110
                     : 150,
                 Z = 30
@@ -214,7 +214,7 @@ namespace HIT.Data.Graphic.Sc
             return new ComponentPosition
             {
                 X = GetInsertPosition3(typeInfo).X,
-                Y = typeInfo.InsulatingWidth == EInsulatingWidth._80
+                Y = typeInfo.InsulatingWidth == EInsulatingWidth.HP
                     ? 110
                     : 150,
                 Z = 30

@@ -1,7 +1,7 @@
 using SellaVia.Math;
 
-using RENVAREX.Contract;
-using RENVAREX.Contract.Sc;
+using HIT.Contract;
+using HIT.Contract.Sc;
 using RENVAREX.Data.Graphic.Contracts;
 using RENVAREX.Data.Graphic.Sc.Query;
 using RENVAREX.Data.Models.Graphic.Sc;
@@ -222,7 +222,7 @@ namespace RENVAREX.Data.Graphic.Sc
             {
                 Width = 250,
                 Height = info.Height,
-                Depth = info.InsulatingWidth == EInsulatingWidth.Mm80 ? 80 : 120,
+                Depth = info.InsulatingWidth == EInsulatingWidth.HP ? 80 : 120,
                 StartPosition = new ComponentPosition { X = 0, Y = 0, Z = 0 }
             };
         }
@@ -343,7 +343,7 @@ namespace RENVAREX.Data.Graphic.Sc
                     result.HeadWidth = 40;
                     // Anchor length grows by 40 for the wider insulation: 184 for 80 mm, otherwise
                     // 224.
-                    result.Length = info.InsulatingWidth == EInsulatingWidth.Mm80 ? 184 : 224;
+                    result.Length = info.InsulatingWidth == EInsulatingWidth.HP ? 184 : 224;
                     result.TreadLength = 108;
                     result.Nut = GetNormalNut(info);
                     result.Disc = GetDisc(info);
@@ -353,7 +353,7 @@ namespace RENVAREX.Data.Graphic.Sc
                     result.HeadDepth = 10;
                     result.HeadLength = 42;
                     result.HeadWidth = 34;
-                    result.Length = info.InsulatingWidth == EInsulatingWidth.Mm80 ? 184 : 224;
+                    result.Length = info.InsulatingWidth == EInsulatingWidth.HP ? 184 : 224;
                     result.TreadLength = 108;
                     result.Nut = GetNormalNut(info);
                     result.Disc = GetDisc(info);

@@ -1,7 +1,7 @@
 using SellaVia.Math;
 
-using RENVAREX.Contract;
-using RENVAREX.Contract.Sc;
+using HIT.Contract;
+using HIT.Contract.Sc;
 using RENVAREX.Data.Models.Graphic.Sc;
 
 using System;

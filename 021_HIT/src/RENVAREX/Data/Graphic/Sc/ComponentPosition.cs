@@ -1,4 +1,4 @@
-using RENVAREX.Contract;
+using HIT.Contract.Sc;
 
 
 namespace RENVAREX.Data.Graphic.Sc

@@ -2,6 +2,7 @@ using SellaVia.Math;
 using SellaVia.ViewGraphic;
 using HIT.Data.Graphic.Sc;
 using System.Drawing;
+using HIT.Contract.Sc;
 
 namespace HIT.Graphic.Sc.Factories
 {

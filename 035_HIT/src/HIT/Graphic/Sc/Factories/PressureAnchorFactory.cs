@@ -3,6 +3,7 @@ using SellaVia.ViewGraphic;
 using HIT.Data.Graphic.Sc;
 using System.Collections.Generic;
 using System.Drawing;
+using HIT.Contract.Sc;
 
 namespace HIT.Graphic.Sc.Factories
 {

@@ -4,6 +4,7 @@ using HIT.Data.Graphic.Sc;
 using System.Collections.Generic;
 using System.Drawing;
 using System.Linq;
+using HIT.Contract.Sc;
 
 namespace HIT.Graphic.Sc.Factories
 {

@@ -1,6 +1,7 @@
 using SellaVia.ViewGraphic;
 using HIT.Data.Graphic.Sc;
 using System.Drawing;
+using HIT.Contract.Sc;
 
 namespace HIT.Graphic.Sc.Factories
 {

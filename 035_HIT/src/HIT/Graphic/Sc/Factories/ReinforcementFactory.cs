@@ -4,6 +4,7 @@ using System.Linq;
 using SellaVia.Math;
 
 using HIT.Data.Graphic.Sc;
+using HIT.Contract.Sc;
 
 namespace HIT.Graphic.Sc.Factories
 {

@@ -6,6 +6,7 @@ using SellaVia.ViewGraphic;
 using SellaVia.Math;
 
 using HIT.Data.Graphic.Sc;
+using HIT.Contract.Sc;
 
 namespace HIT.Graphic.Sc.Factories
 {

@@ -5,6 +5,7 @@ using System.Linq;
 using SellaVia.ViewGraphic;
 
 using HIT.Data.Graphic.Sc;
+using HIT.Contract.Sc;
 
 namespace HIT.Graphic.Sc.Factories
 {

@@ -3,6 +3,7 @@ using SellaVia.ViewGraphic;
 using RENVAREX.Data.Graphic.Sc;
 using System;
 using System.Drawing;
+using HIT.Contract.Sc;
 
 namespace RENVAREX.Graphic.Sc.Factories
 {

@@ -3,6 +3,7 @@ using SellaVia.ViewGraphic;
 using RENVAREX.Data.Graphic.Sc;
 using System.Drawing;
 using System.Linq;
+using HIT.Contract.Sc;
 
 namespace RENVAREX.Graphic.Sc.Factories
 {

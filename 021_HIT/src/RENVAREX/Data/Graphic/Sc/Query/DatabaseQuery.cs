@@ -1,7 +1,7 @@
 using System;
 using System.IO;
 using System.Linq;
-using RENVAREX.Contract;
+using HIT.Contract;
 using RENVAREX.Data.Models.Graphic.Sc;
 using LinqToDB;
 using LinqToDB.Common;
