@@ -45,7 +45,7 @@ Public Class HitBearingCase3 : Inherits HitBearingBase
             ' The value is stored in whole millimetres. For example, 12.34 cm becomes 123.4 mm and
             ' is stored as 123 mm. Math.Round with 0 digits rounds a .5 to the even neighbour, so
             ' 122.5 mm becomes 122 mm.
-            m_bearingSideLength(Linear.mm) = Math.Round(SellaVia.Measurement.MeasurementBase(Of Linear, MeasurementUnit(Of Linear)).Convert(value, unit, Linear.mm), 0)
+            m_bearingSideLength(Linear.mm) = System.Math.Round(SellaVia.Measurement.MeasurementBase(Of Linear, MeasurementUnit(Of Linear)).Convert(value, unit, Linear.mm), 0)
             Me.OnPropertyChanged("BearingSideLength")
         End Set
     End Property
@@ -255,7 +255,7 @@ Public Class HitBearingCase5 : Inherits HitBearingCase4
             ' The same rule as BearingSideLength applies. The value is compared in the caller's
             ' unit, then stored rounded to whole millimetres.
             If value = Me.EdgeElementLength(unit) Then Exit Property
-            m_edgeElementLength(Linear.mm) = Math.Round(SellaVia.Measurement.MeasurementBase(Of Linear, MeasurementUnit(Of Linear)).Convert(value, unit, Linear.mm), 0)
+            m_edgeElementLength(Linear.mm) = System.Math.Round(SellaVia.Measurement.MeasurementBase(Of Linear, MeasurementUnit(Of Linear)).Convert(value, unit, Linear.mm), 0)
             Me.OnPropertyChanged("EdgeElementLength")
         End Set
     End Property
@@ -374,6 +374,17 @@ End Class
 <HitBearingAttribute(6, "Case2, Case3, Case4, Case5, Case6", "All")>
 Public Class SpringConstant : Implements IDataXMLValues, IModel, IBearingData
     Public Event PropertyChanged As System.ComponentModel.PropertyChangedEventHandler Implements IModel.PropertyChanged
+    ''' <summary>The spring constants hold no bearing parts: one piece, no parts.</summary>
+    ReadOnly Property Piece As BearingPieceType Implements IBearingData.Piece
+        Get
+            Return BearingPieceType.OnePiece
+        End Get
+    End Property
+    ReadOnly Property XBearingParts As BearingPartList Implements IBearingData.XBearingParts
+        Get
+            Return New BearingPartList
+        End Get
+    End Property
 
 #Region "Variables"
     'Spring constant
@@ -401,7 +412,7 @@ Public Class SpringConstant : Implements IDataXMLValues, IModel, IBearingData
     End Property
 
 
-    Property Cvz(ByVal unit As MeasurementUnit(Of SpringStiffness)) As Double Implements IBearingData.Cvz
+    Property Cvz(ByVal unit As MeasurementUnit(Of SpringStiffness)) As Double
         Get
             Return _Cvz(unit)
         End Get
@@ -419,7 +430,7 @@ Public Class SpringConstant : Implements IDataXMLValues, IModel, IBearingData
         End Get
     End Property
 
-    Property Cm(ByVal unit As MeasurementUnit(Of TorsionalStiffness)) As Double Implements IBearingData.Cm
+    Property Cm(ByVal unit As MeasurementUnit(Of TorsionalStiffness)) As Double
         Get
             Return _Cm(unit)
         End Get
@@ -456,7 +467,15 @@ Public Class SpringConstant : Implements IDataXMLValues, IModel, IBearingData
 #End Region
 
 #Region "Constructors"
+    ''' <summary>Starts with the values SetXMLValues falls back to.</summary>
     Sub New()
+        _Cvz = SpringStiffness.Create(250000, SpringStiffness.kN_m_m)
+        _CvzDefault = SpringStiffness.Create(250000, SpringStiffness.kN_m_m)
+        _Cm = TorsionalStiffness.Create(10000, TorsionalStiffness.kNm_rad_m)
+        _CmDefault = TorsionalStiffness.Create(10000, TorsionalStiffness.kNm_rad_m)
+        _CalcValuesTop = New SpringConstantCalculationValues
+        _CalcValuesSlab = New SpringConstantCalculationValues
+        _CalcValuesBottom = New SpringConstantCalculationValues
     End Sub
 #End Region
 
@@ -518,7 +537,7 @@ Public Class SpringConstant : Implements IDataXMLValues, IModel, IBearingData
     ''' This function will return values in order to be saved in DB
     ''' </summary>
     ''' <param name="dictionary">by reference, to keep values passed during recursion</param>
-    Overridable Sub getValues(ByRef dictionary As IDictionary, args As PropertyChangedEventArgs) Implements IDataXMLValues.getValues
+    Overridable Sub getValues(ByRef dictionary As IDictionary, args As PropertyChangedEventArgs) Implements IMap.getValues
         ' Keys use the fixed SpringConstant type name, so a subclass reads and writes the same
         ' keys.
         If dictionary.Contains(GetType(SpringConstant).ToString & "._DefaultValues") Then dictionary.Remove(GetType(SpringConstant).ToString & "._DefaultValues")
@@ -544,7 +563,7 @@ Public Class SpringConstant : Implements IDataXMLValues, IModel, IBearingData
     ''' This function will take values from DB and rebuild Obj
     ''' </summary>
     ''' <param name="dictionary">if recursive, each sub DataObj or savable obj will be passed as dictionary and will request to take it values from it</param>
-    Overridable Sub setValues(dictionary As IDictionary, args As PropertyChangedEventArgs) Implements IDataXMLValues.setValues
+    Overridable Sub setValues(dictionary As IDictionary, args As PropertyChangedEventArgs) Implements IMap.setValues
         ' Each field is replaced only when its key is present. Missing keys leave the current
         ' value in place.
         If dictionary.Contains(GetType(SpringConstant).ToString & "._DefaultValues") Then _DefaultValues = dictionary.Item(GetType(SpringConstant).ToString & "._DefaultValues")

@@ -17,7 +17,7 @@ Public Class BearingPart
     Public Event PropertyChanged As System.ComponentModel.PropertyChangedEventHandler Implements System.ComponentModel.INotifyPropertyChanged.PropertyChanged
 
     Private _x0 As Linear = Linear.Create(unit:=Linear.mm)
-    Public Property x0(ByVal unit As MeasurementUnit(Of Linear)) As Double
+    Public Property x0(ByVal unit As MeasurementUnit(Of Linear)) As Double Implements IBearingPart.x0
         Get
             Return _x0.Value(unit)
         End Get
@@ -45,7 +45,7 @@ Public Class BearingPart
 
 
     Private _Support As SupportType = SupportType.Fixed
-    Public Property Support() As SupportType
+    Public Property Support() As SupportType Implements IBearingPart.Support
         Get
             Return _Support
         End Get
@@ -62,7 +62,7 @@ Public Class BearingPart
     <NonSerialized()>
     Private m_bearingPartErrorItem As BearingPartErrorItem
 
-    Public Property Errors() As BearingPartErrorItem
+    Public Property Errors() As BearingPartErrorItem Implements IBearingPart.Errors
         Get
             If m_bearingPartErrorItem Is Nothing Then m_bearingPartErrorItem = New BearingPartErrorItem
             Return m_bearingPartErrorItem
@@ -113,7 +113,7 @@ Public Class BearingPart
 #End Region
 
     Private _HeightOffsetType As HeightOffsetType = HeightOffsetType.PositiveAtStart
-    Public Property HeightOffsetType() As HeightOffsetType
+    Public Property HeightOffsetType() As HeightOffsetType Implements IBearingPart.HeightOffsetType
         Get
             Return _HeightOffsetType
         End Get

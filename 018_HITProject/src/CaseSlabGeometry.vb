@@ -9,7 +9,7 @@ Imports HIT.Contract
 ''' MVVM ViewModel
 ''' </summary>
 <Serializable> _
-<HitGeometry(EDesignCode.All, EHitGeometryCase.All)> Public Class hHitGeometry
+<HitGeometry(1, "All", "All")> Public Class hHitGeometry
     Implements IGeoData
     Implements IModel
 
@@ -88,7 +88,7 @@ Imports HIT.Contract
     ''' Puts the current measurement objects into the dictionary under type-qualified keys. Existing
     ''' entries are removed first because IDictionary.Add throws on a duplicate key.
     ''' </summary>
-    Public Sub getValues(ByRef dictionary As IDictionary, ByVal args As System.ComponentModel.PropertyChangedEventArgs) Implements IModel.getValues
+    Public Sub getValues(ByRef dictionary As IDictionary, ByVal args As System.ComponentModel.PropertyChangedEventArgs) Implements IMap.getValues
         If dictionary.Contains(Me.GetType.ToString & ".mh") Then
             dictionary.Remove(Me.GetType.ToString & ".mh")
         End If
@@ -107,7 +107,7 @@ Imports HIT.Contract
     ''' A missing key leaves the current value unchanged, and values set here raise no
     ''' PropertyChanged.
     ''' </summary>
-    Public Sub setValues(ByVal dictionary As IDictionary, ByVal args As System.ComponentModel.PropertyChangedEventArgs) Implements IModel.setValues
+    Public Sub setValues(ByVal dictionary As IDictionary, ByVal args As System.ComponentModel.PropertyChangedEventArgs) Implements IMap.setValues
         If dictionary.Contains(Me.GetType.ToString & ".mh") Then
             mh = dictionary.Item(Me.GetType.ToString & ".mh")
         End If
@@ -179,7 +179,7 @@ Public MustInherit Class CaseSlabGeomerie
         RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(String.Format("{0}.{1}", Me.GetType.Name, info)))
     End Sub
 
-    Public Overridable Sub getValues(ByRef dictionary As IDictionary, ByVal args As System.ComponentModel.PropertyChangedEventArgs) Implements IModel.getValues
+    Public Overridable Sub getValues(ByRef dictionary As IDictionary, ByVal args As System.ComponentModel.PropertyChangedEventArgs) Implements IMap.getValues
         ' Keys use the fixed base type name, not the runtime type, so every subclass writes and
         ' reads the same two entries.
         If dictionary.Contains(GetType(CaseSlabGeomerie).ToString & "._nomC") Then
@@ -192,7 +192,7 @@ Public MustInherit Class CaseSlabGeomerie
         End If
         dictionary.Add(GetType(CaseSlabGeomerie).ToString & "._nomCy", Me._nomCy)
     End Sub
-    Public Overridable Sub setValues(ByVal dictionary As IDictionary, ByVal args As System.ComponentModel.PropertyChangedEventArgs) Implements IModel.setValues
+    Public Overridable Sub setValues(ByVal dictionary As IDictionary, ByVal args As System.ComponentModel.PropertyChangedEventArgs) Implements IMap.setValues
         If dictionary.Contains(GetType(CaseSlabGeomerie).ToString & "._nomC") Then
             Me._nomC = dictionary.Item(GetType(CaseSlabGeomerie).ToString & "._nomC")
         End If
@@ -208,7 +208,7 @@ End Class
 ''' </summary>
 ''' <remarks>Case 1.1</remarks>
 <Serializable> _
-<HitGeometry(EDesignCode.All, EHitGeometryCase.Case1_1)> Public Class Case1Dot1SlabGeometrie
+<HitGeometry(2, "Case1_1", "All")> Public Class Case1Dot1SlabGeometrie
     Inherits CaseSlabGeomerie
     Private mCount As Integer = 0
     Public Property Count() As Integer

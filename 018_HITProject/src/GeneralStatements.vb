@@ -29,7 +29,7 @@ Public Class GeneralStatements
 	Private _ElementSorting As ElementSorting = ElementSorting.PriceAndBuildingPhysics
 	Private _UsableElements As New UsableElements()
 
-    Private m_insultingWidth As  EInsulatingWidth = EInsulatingWidth.EInsulationWidth80
+    Private m_insultingWidth As  EInsulatingWidth = EInsulatingWidth.HP
 	Private m_arrangeInfillsBetweenBearings As Boolean = False
 	Private m_useEdgeInfills As Boolean = False
 	Private m_With2ndBearingway As Boolean = True
@@ -273,7 +273,7 @@ Public Class GeneralStatements
 			' II_MeterElements_Module.
 			Me._CuttingType = xmlParam.ParseEnum(Of CuttingType)("CuttingType", "value", CuttingType.I_MeterElements)
 			Me._UsableElements.SetXMLValues(xmlParam)
-            Me.m_insultingWidth = xmlParam.ParseEnum(Of EInsulatingWidth)("InsulatingWidth", "value", EInsulatingWidth.EInsulationWidth80)
+            Me.m_insultingWidth = xmlParam.ParseEnum(Of EInsulatingWidth)("InsulatingWidth", "value", EInsulatingWidth.HP)
 			Me.ArrangeInfillsBetweenBearings = xmlParam.SelectSingleNode("ArrangeInfillsBetweenBearings").GetAttributes(Of Boolean)("value", Me.ArrangeInfillsBetweenBearings)
 			Me.UseEdgeInfills = xmlParam.SelectSingleNode("UseEdgeInfills").GetAttributes(Of Boolean)("value", Me.UseEdgeInfills)
 			Me.With2ndBearingway = xmlParam.SelectSingleNode("With2ndBearingway").GetAttributes(Of Boolean)("value", True)

@@ -24,7 +24,7 @@ Public Class HITSpecialElements
         ' Assigning through the properties instead of the fields attaches the forwarding
         ' handlers.
         Me.HTElements = New HITHTElements
-        Me.TransportAnchors = New TransportAncors
+        Me.TransportAnchors = New TransportAnchors
     End Sub
 
     Public Property HTElements As HITHTElements Implements ISpecialElements.HTElements
@@ -45,18 +45,18 @@ Public Class HITSpecialElements
     Private _HTElements As HITHTElements
 
 
-    Public Property TransportAnchors As TransportAncors Implements ISpecialElements.TransportAnchors
+    Public Property TransportAnchors As TransportAnchors Implements ISpecialElements.TransportAnchors
         Get
             Return _TransportAnchors
         End Get
-        Set(value As TransportAncors)
+        Set(value As TransportAnchors)
             If _TransportAnchors IsNot Nothing Then RemoveHandler _TransportAnchors.PropertyChanged, AddressOf HITSpecialElements_PropertyChanged
             _TransportAnchors = value
             If _TransportAnchors IsNot Nothing Then AddHandler _TransportAnchors.PropertyChanged, AddressOf HITSpecialElements_PropertyChanged
             OnPropertyChanged("TransportAnchors")
         End Set
     End Property
-    Private _TransportAnchors As TransportAncors
+    Private _TransportAnchors As TransportAnchors
 
     Public Event PropertyChanged(sender As Object, e As PropertyChangedEventArgs) Implements INotifyPropertyChanged.PropertyChanged
 

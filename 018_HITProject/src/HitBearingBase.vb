@@ -33,7 +33,7 @@ Public MustInherit Class HitBearingBase
     ''' <summary>
     ''' The setter raises no event. The value is not written by GetXMLValues or getValues.
     ''' </summary>
-    Public Property ShiftSupportAllowed() As Boolean Implements IBearingData.ShiftSupportAllowed
+    Public Property ShiftSupportAllowed() As Boolean
         Get
             Return _ShiftSupportAllowed
         End Get
@@ -52,7 +52,7 @@ Public MustInherit Class HitBearingBase
     ''' The constructor subscribes only to the instance that exists at construction. An instance
     ''' assigned here is not forwarded.
     ''' </summary>
-    Public Property HeightOffsetParallelToX() As HeightOffset Implements IBearingData.HeightOffsetParallelToX
+    Public Property HeightOffsetParallelToX() As HeightOffset
         Get
             Return _HeightOffsetParallelToX
         End Get
@@ -62,7 +62,7 @@ Public MustInherit Class HitBearingBase
     End Property
 
     Private _OnePieceSupport As SupportType = SupportType.Hinged
-    Public Overridable Property OnePieceSupport() As SupportType Implements IBearingData.OnePieceSupport
+    Public Overridable Property OnePieceSupport() As SupportType
         Get
             Return _OnePieceSupport
         End Get
@@ -83,7 +83,7 @@ Public MustInherit Class HitBearingBase
     ''' <summary>
     ''' Because this is the default property, instance(unit) reads or writes NotchStart.
     ''' </summary>
-    Default Public Property NotchStart(unit As SellaVia.Measurement.MeasurementUnit(Of Linear)) As Double Implements IBearingData.NotchStart
+    Default Public Property NotchStart(unit As SellaVia.Measurement.MeasurementUnit(Of Linear)) As Double
         Get
             Return Me.m_notchStart.Value(unit)
         End Get
@@ -96,7 +96,7 @@ Public MustInherit Class HitBearingBase
 
     Private m_notchEnd As Linear = Linear.Create()
 
-    Public Property NotchEnd(unit As SellaVia.Measurement.MeasurementUnit(Of Linear)) As Double Implements IBearingData.NotchEnd
+    Public Property NotchEnd(unit As SellaVia.Measurement.MeasurementUnit(Of Linear)) As Double
         Get
             Return m_notchEnd.Value(unit)
         End Get
@@ -139,6 +139,18 @@ Public MustInherit Class HitBearingBase
             "</HeightOffsetParallelToX>"
     End Function
 
+    ''' <summary>
+    ''' Reads what GetXMLValues wrote. Missing values keep the current ones.
+    ''' </summary>
+    Public Overridable Sub SetXMLValues(ByVal xmlNode As System.Xml.XmlNode) Implements IDataXMLValues.SetXMLValues
+        Me._Piece = XML.ParseEnum(Of BearingPieceType)(xmlNode.SelectSingleNode("Piece"), "value", Me._Piece)
+        Me._OnePieceSupport = XML.ParseEnum(Of SupportType)(xmlNode.SelectSingleNode("OnePieceSupport"), "value", Me._OnePieceSupport)
+        m_notchStart.Value(Linear.mm) = XML.GetAttributes(Of Double)(xmlNode.SelectSingleNode("NotchStart"), "value", m_notchStart.Value(Linear.mm))
+        m_notchEnd.Value(Linear.mm) = XML.GetAttributes(Of Double)(xmlNode.SelectSingleNode("NotchEnd"), "value", m_notchEnd.Value(Linear.mm))
+        If xmlNode.SelectSingleNode("BearingParallelToX") IsNot Nothing Then _XBearingParts.SetXMLValues(xmlNode.SelectSingleNode("BearingParallelToX"))
+        If xmlNode.SelectSingleNode("HeightOffsetParallelToX") IsNot Nothing Then _HeightOffsetParallelToX.SetXMLValues(xmlNode.SelectSingleNode("HeightOffsetParallelToX"))
+    End Sub
+
 
 #End Region
 
@@ -166,7 +178,7 @@ Public MustInherit Class HitBearingBase
     ''' same keys. Existing keys are removed first, because IDictionary.Add throws on a
     ''' duplicate key. args is not read.
     ''' </summary>
-    Public Overridable Sub getValues(ByRef dictionary As System.Collections.IDictionary, ByVal args As System.ComponentModel.PropertyChangedEventArgs)
+    Public Overridable Sub getValues(ByRef dictionary As System.Collections.IDictionary, ByVal args As System.ComponentModel.PropertyChangedEventArgs) Implements IMap.getValues
 
         If dictionary.Contains($"{GetType(HitBearingBase).ToString}._Piece") Then dictionary.Remove($"{GetType(HitBearingBase).ToString}._Piece")
         If dictionary.Contains($"{GetType(HitBearingBase).ToString}._OnePieceSupport") Then dictionary.Remove($"{GetType(HitBearingBase).ToString}._OnePieceSupport")
@@ -191,6 +203,16 @@ Public MustInherit Class HitBearingBase
 
     End Sub
 
+
+    ''' <summary>
+    ''' Takes back the values getValues stored. Missing keys leave the current value in place.
+    ''' </summary>
+    Public Overridable Sub setValues(ByVal dictionary As System.Collections.IDictionary, ByVal args As System.ComponentModel.PropertyChangedEventArgs) Implements IMap.setValues
+        If dictionary.Contains($"{GetType(HitBearingBase).ToString}._Piece") Then _Piece = dictionary.Item($"{GetType(HitBearingBase).ToString}._Piece")
+        If dictionary.Contains($"{GetType(HitBearingBase).ToString}._OnePieceSupport") Then _OnePieceSupport = dictionary.Item($"{GetType(HitBearingBase).ToString}._OnePieceSupport")
+        If dictionary.Contains($"{GetType(HitBearingBase).ToString}.m_notchStart") Then m_notchStart = dictionary.Item($"{GetType(HitBearingBase).ToString}.m_notchStart")
+        If dictionary.Contains($"{GetType(HitBearingBase).ToString}.m_notchEnd") Then m_notchEnd = dictionary.Item($"{GetType(HitBearingBase).ToString}.m_notchEnd")
+    End Sub
 
 End Class
 

@@ -75,8 +75,7 @@ Partial Public Class HitFileXmlConverter
         End Using
         XML = "<?xml version='1.0' encoding='ISO-8859-1'?><DOCUMENT >"
         XML = XML & "<HEADER>"
-        ' ProductName becomes an attribute name, so it has to be a valid XML name.
-        XML = XML & "<Version " & System.Windows.Forms.Application.ProductName & "='" & System.Windows.Forms.Application.ProductVersion & "'/>"
+        XML = XML & HD.XML.ValueString("Version", System.Windows.Forms.Application.ProductVersion)
         XML = XML & ProjectGetXML()
         XML = XML & "</HEADER>"
         If AnzPos = 0 Then

@@ -58,6 +58,46 @@ Class HitMeasurementService
     Private InchFormats As Dictionary(Of EVarNameID, String)
 #End Region 'Fields
 
+''' <summary>
+    ''' Takes each unit from the settings (section "MeasurementUnit", key = property name, value =
+    ''' symbol), falling back to the metric units of DesignCode. The id lists follow the units the
+    ''' input forms show each value in.
+    ''' </summary>
+    Public Sub New()
+        mhHITLinearUnit = StoredUnit(NameOf(hHITLinearUnit), Linear.cm)
+        mMainLinearUnit = StoredUnit(NameOf(MainLinearUnit), Linear.cm)
+        mSlabLinearUnit = StoredUnit(NameOf(SlabLinearUnit), Linear.m)
+        mLineloadUnit = StoredUnit(NameOf(LineloadUnit), Lineload.kN_m)
+        mPointloadUnit = StoredUnit(NameOf(PointloadUnit), Pointload.kN)
+        mLineMomentUnit = StoredUnit(NameOf(LineMomentUnit), LineMoment.kNm_m)
+        mPointMomentUnit = StoredUnit(NameOf(PointMomentUnit), PointMoment.kNm)
+        mDistributedload = StoredUnit(NameOf(DistributedloadUnit), Distributedload.kN_m2)
+        mEModulUnit = StoredUnit(NameOf(EModulUnit), Distributedload.MN_m2)
+        mCvzSpringStiffnessUnit = StoredUnit(NameOf(CvzSpringStiffnessUnit), SpringStiffness.kN_m_m)
+        mCmTorsionalStiffnessUnit = StoredUnit(NameOf(CmTorsionalStiffnessUnit), TorsionalStiffness.kNm_rad_m)
+        VarNamesInSlabLinearUnit = New List(Of EVarNameID) From {EVarNameID.B, EVarNameID.L, EVarNameID.tx, EVarNameID.ty, EVarNameID.Lk, EVarNameID.Lkx, EVarNameID.Lky, EVarNameID.LSt,
+            EVarNameID.BearingDistance, EVarNameID.BearingWidth, EVarNameID.BearingPartLength, EVarNameID.BearingPartX0, EVarNameID.bearingPartL, EVarNameID.bearingPartX0, EVarNameID.Y_l_Offset, EVarNameID.Y_x0_Offset,
+            EVarNameID.Margin_slab_SpecialElement, EVarNameID.Margin_slab_Y_SpecialElement, EVarNameID.Margin_slab_XTransportAnchor, EVarNameID.Margin_slab_YTransportAnchor, EVarNameID.Width_XTransportAnchor, EVarNameID.Width_YTransportAnchor,
+            EVarNameID.ExtraLineLoadL, EVarNameID.ExtraLineLoadX, EVarNameID.ExtraLineLoadY, EVarNameID.e_add_l, EVarNameID.e_add_x, EVarNameID.e_add_y, EVarNameID.lAddLineLoad2, EVarNameID.xAddLineLoad2, EVarNameID.yAddLineLoad2,
+            EVarNameID.lEx, EVarNameID.xEx, EVarNameID.yEx, EVarNameID.lExtra, EVarNameID.xExtra, EVarNameID.yExtra, EVarNameID.vnPlatten_l, EVarNameID.vnPlatten_x, EVarNameID.vnPlatten_y}
+        VarNamesInMainLinearUnit = New List(Of EVarNameID) From {EVarNameID.hHIT, EVarNameID.h, EVarNameID.v, EVarNameID.D, EVarNameID.T, EVarNameID.nomC, EVarNameID.nomCx, EVarNameID.nomCy, EVarNameID.ConcreteCover, EVarNameID.Concrete_Cover,
+            EVarNameID.HeightOffset, EVarNameID.heightOffsetWidth, EVarNameID.BearingHeightOffSetWidth, EVarNameID.BearingSideLength, EVarNameID.EdgeElementLenght, EVarNameID.Y_ComponentWidth_Offset,
+            EVarNameID.bearingNotchStart, EVarNameID.bearingNotchEnd, EVarNameID.bearingPartComponentWidth}
+        VarNamesInLineloadUnit = New List(Of EVarNameID) From {EVarNameID.Lineload, EVarNameID.Lineload_q, EVarNameID.gBal, EVarNameID.gBal2, EVarNameID.gGel, EVarNameID.gGelExtra, EVarNameID.gLineEx, EVarNameID.pExtra, EVarNameID.ExtraLineLoadG,
+            EVarNameID.e_add_g, EVarNameID.e_gBal, EVarNameID.gAddLineLoad2, EVarNameID.vnPlatten_SExtra, EVarNameID.vnPlatten_gBal, EVarNameID.vnPlatten_gExtra, EVarNameID.vnPlatten_pExtra}
+        VarNamesInLineMomentUnit = New List(Of EVarNameID) From {EVarNameID.LineMoment, EVarNameID.mR, EVarNameID.mR2, EVarNameID.e_mR, EVarNameID.vnPlatten_mR}
+        VarNamesInDistributedloadUnit = New List(Of EVarNameID) From {EVarNameID.p, EVarNameID.p3, EVarNameID.gSlab, EVarNameID.gSlab3, EVarNameID.gPL, EVarNameID.gCover, EVarNameID.gCover3, EVarNameID.gBel,
+            EVarNameID.e_p, EVarNameID.e_gSlab, EVarNameID.e_gCover, EVarNameID.vnPlatten_p, EVarNameID.vnPlatten__gSlab, EVarNameID.vnPlatten_gCover}
+        VarNamesInPointloadUnit = New List(Of EVarNameID)
+        VarNamesInPointMomentUnit = New List(Of EVarNameID)
+        InchFormats = New Dictionary(Of EVarNameID, String)
+    End Sub
+
+    Private Shared Function StoredUnit(Of T)(name As String, fallback As MeasurementUnit(Of T)) As MeasurementUnit(Of T)
+        Dim symbol = SellaVia.Setting.GetValue(Of String)("MeasurementUnit", name, fallback.Symbol)
+        Return If(MeasurementUnit(Of T).GetUnits().FirstOrDefault(Function(u) u.Symbol = symbol), fallback)
+    End Function
+
 #Region "Properties"
     ''' <summary>
     ''' Raised with the changed property's name after the new unit is saved to settings.
@@ -71,7 +111,7 @@ Class HitMeasurementService
         End Get
     End Property
 
-    Public Property MainLinearUnit As MeasurementUnit(Of Linear)
+    Public Property MainLinearUnit As MeasurementUnit(Of Linear) Implements IHitMeasurementService.MainLinearUnit
         Get
             Return mMainLinearUnit
         End Get
@@ -96,7 +136,7 @@ Class HitMeasurementService
         End Set
     End Property
 
-    Public Property SlabLinearUnit As MeasurementUnit(Of Linear)
+    Public Property SlabLinearUnit As MeasurementUnit(Of Linear) Implements IHitMeasurementService.SlabLinearUnit
         Get
             Return mSlabLinearUnit
         End Get
@@ -114,7 +154,7 @@ Class HitMeasurementService
         End Set
     End Property
 
-    Public Property hHITLinearUnit As MeasurementUnit(Of Linear)
+    Public Property hHITLinearUnit As MeasurementUnit(Of Linear) Implements IHitMeasurementService.hHITLinearUnit
         Get
             Return mhHITLinearUnit
         End Get
@@ -132,7 +172,7 @@ Class HitMeasurementService
         End Set
     End Property
 
-    Public Property LineloadUnit As MeasurementUnit(Of Lineload)
+    Public Property LineloadUnit As MeasurementUnit(Of Lineload) Implements IHitMeasurementService.LineloadUnit
         Get
             Return mLineloadUnit
         End Get
@@ -150,7 +190,7 @@ Class HitMeasurementService
         End Set
     End Property
 
-    Public Property PointloadUnit As MeasurementUnit(Of Pointload)
+    Public Property PointloadUnit As MeasurementUnit(Of Pointload) Implements IHitMeasurementService.PointloadUnit
         Get
             Return mPointloadUnit
         End Get
@@ -168,7 +208,7 @@ Class HitMeasurementService
         End Set
     End Property
 
-    Public Property LineMomentUnit As MeasurementUnit(Of LineMoment)
+    Public Property LineMomentUnit As MeasurementUnit(Of LineMoment) Implements IHitMeasurementService.LineMomentUnit
         Get
             Return mLineMomentUnit
         End Get
@@ -186,7 +226,7 @@ Class HitMeasurementService
         End Set
     End Property
 
-    Public Property PointMomentUnit As MeasurementUnit(Of PointMoment)
+    Public Property PointMomentUnit As MeasurementUnit(Of PointMoment) Implements IHitMeasurementService.PointMomentUnit
         Get
             Return mPointMomentUnit
         End Get
@@ -204,7 +244,7 @@ Class HitMeasurementService
         End Set
     End Property
 
-    Public Property DistributedloadUnit As MeasurementUnit(Of Distributedload)
+    Public Property DistributedloadUnit As MeasurementUnit(Of Distributedload) Implements IHitMeasurementService.DistributedloadUnit
         Get
             Return mDistributedload
         End Get
@@ -226,7 +266,7 @@ Class HitMeasurementService
     ''' Saved and reported under its own key, separate from DistributedloadUnit, even though both
     ''' use the same unit type.
     ''' </summary>
-    Public Property EModulUnit As MeasurementUnit(Of Distributedload)
+    Public Property EModulUnit As MeasurementUnit(Of Distributedload) Implements IHitMeasurementService.EModulUnit
         Get
             Return mEModulUnit
         End Get
@@ -247,7 +287,7 @@ Class HitMeasurementService
     ''' <summary>
     ''' No id list maps to this unit, so neither Format nor ValueToStringWithFormat reads it.
     ''' </summary>
-    Public Property CvzSpringStiffnessUnit As MeasurementUnit(Of SpringStiffness)
+    Public Property CvzSpringStiffnessUnit As MeasurementUnit(Of SpringStiffness) Implements IHitMeasurementService.CvzSpringStiffnessUnit
         Get
             Return mCvzSpringStiffnessUnit
         End Get
@@ -265,7 +305,7 @@ Class HitMeasurementService
         End Set
     End Property
 
-    Public Property CmTorsionalStiffnessUnit As MeasurementUnit(Of TorsionalStiffness)
+    Public Property CmTorsionalStiffnessUnit As MeasurementUnit(Of TorsionalStiffness) Implements IHitMeasurementService.CmTorsionalStiffnessUnit
         Get
             Return mCmTorsionalStiffnessUnit
         End Get

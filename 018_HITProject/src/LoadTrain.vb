@@ -74,7 +74,7 @@ Public Class LoadTrain
     ''' Lengths are written in mm with at most one decimal, so 0.1 m becomes "100" and 12.34 mm
     ''' becomes "12.3". q keeps up to five decimals in kN/m.
     ''' </summary>
-    Public Function GetXMLValues() As String Implements SellaVia.Common.IModel.GetXMLValues
+    Public Function GetXMLValues() As String Implements ILoadData.GetXMLValues
         Dim strResult = String.Empty
         strResult = SellaVia.XML.ValueString("LoadTrain",
                                            "a", Me.m_a.Value(Linear.mm).ToString("0.#"),
@@ -87,8 +87,8 @@ Public Class LoadTrain
     ''' If the LoadTrain node is absent, all values stay as they are. Fields are written directly,
     ''' so no PropertyChanged is raised here.
     ''' </summary>
-    Public Sub SetXMLValues(xmlNode As Xml.XmlNode) Implements SellaVia.Common.IModel.SetXMLValues
-        Dim node As Xml.XmlNode = xmlNode.SelectSingleNode("LoadTrain")
+    Public Sub SetXMLValues(xmlNode As System.Xml.XmlNode) Implements ILoadData.SetXMLValues
+        Dim node As System.Xml.XmlNode = xmlNode.SelectSingleNode("LoadTrain")
         If Not node Is Nothing Then
             Me.m_a.Value(Linear.mm) = SellaVia.XML.GetAttributes(Of Double)(node, "a", 100)
             Me.m_l.Value(Linear.mm) = SellaVia.XML.GetAttributes(Of Double)(node, "l", 1000)
@@ -236,14 +236,14 @@ Public Class SnowLoad
     ''' <summary>
     ''' The value is written in kN/m² with up to five decimals.
     ''' </summary>
-    Public Function GetXMLValues() As String Implements SellaVia.Common.IModel.GetXMLValues
+    Public Function GetXMLValues() As String Implements ILoadData.GetXMLValues
         Return SellaVia.XML.ValueString("s0", Me._s0.Value(Distributedload.kN_m2).ToString("0.#####"))
     End Function
 
     ''' <summary>
     ''' A missing value attribute falls back to 2 kN/m², the constructor default.
     ''' </summary>
-    Public Sub SetXMLValues(xmlNode As Xml.XmlNode) Implements SellaVia.Common.IModel.SetXMLValues
+    Public Sub SetXMLValues(xmlNode As System.Xml.XmlNode) Implements ILoadData.SetXMLValues
         Me._s0.Value(Distributedload.kN_m2) = SellaVia.XML.GetAttributes(Of Double)(xmlNode.SelectSingleNode("s0"), "value", 2)
     End Sub
 

@@ -144,7 +144,7 @@ Public Class LoadsCase4To6
 
 #Region "Methods"
 
-    Public Overridable Function GetXMLValues() As String
+    Public Overridable Function GetXMLValues() As String Implements ILoadData.GetXMLValues
 
         ' Values are always written in fixed units (kN/m², kN/m, kNm/m) with up to five decimals,
         ' e.g. 1.234567 gives "1.23457". SetXMLValues reads them back in the same units.
@@ -155,7 +155,7 @@ Public Class LoadsCase4To6
 
     End Function
 
-    Public Overridable Sub SetXMLValues(ByVal xmlNode As System.Xml.XmlNode)
+    Public Overridable Sub SetXMLValues(ByVal xmlNode As System.Xml.XmlNode) Implements ILoadData.SetXMLValues
 
         ' Fields are written directly, so loading raises no PropertyChanged. If the gSlab node is
         ' missing, the result is 0.0 kN/m² with auto on.
@@ -189,7 +189,7 @@ Public Class LoadsCase4To6
         OnPropertyChanged(sender, e)
     End Sub
 
-    Public Overridable Sub getValues(ByRef dictionary As System.Collections.IDictionary, ByVal args As System.ComponentModel.PropertyChangedEventArgs) Implements IModel.getValues
+    Public Overridable Sub getValues(ByRef dictionary As System.Collections.IDictionary, ByVal args As System.ComponentModel.PropertyChangedEventArgs) Implements IMap.getValues
         If dictionary.Contains(GetType(LoadsCase4To6).ToString & "._gSlab") Then dictionary.Remove(GetType(LoadsCase4To6).ToString & "._gSlab")
         If dictionary.Contains(GetType(LoadsCase4To6).ToString & "._gSlabAuto") Then dictionary.Remove(GetType(LoadsCase4To6).ToString & "._gSlabAuto")
         If dictionary.Contains(GetType(LoadsCase4To6).ToString & "._p") Then dictionary.Remove(GetType(LoadsCase4To6).ToString & "._p")
@@ -211,7 +211,7 @@ Public Class LoadsCase4To6
         dictionary.Add(GetType(LoadsCase4To6).ToString & "._ExtraLineLoadList", Me._ExtraLineLoadList)
     End Sub
 
-    Public Overridable Sub setValues(ByVal dictionary As System.Collections.IDictionary, ByVal args As System.ComponentModel.PropertyChangedEventArgs) Implements IModel.setValues
+    Public Overridable Sub setValues(ByVal dictionary As System.Collections.IDictionary, ByVal args As System.ComponentModel.PropertyChangedEventArgs) Implements IMap.setValues
         ' A key that is absent leaves its field unchanged. Fields are assigned directly, so no
         ' PropertyChanged is raised here.
         If dictionary.Contains(GetType(LoadsCase4To6).ToString & "._gSlab") Then Me._gSlab = CType(dictionary(GetType(LoadsCase4To6).ToString & "._gSlab"), Distributedload)

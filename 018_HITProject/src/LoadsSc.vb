@@ -12,7 +12,7 @@ Public NotInheritable Class LoadsSc
     Implements SellaVia.Common.IModel
 
 #Region "Fields"
-    Private m_section As HIT.Contract.EScSection = Nothing
+    Private m_section As HIT.Contract.Sc.EScSection = Nothing
     Private m_maxVed As SellaVia.Measurement.Pointload = SellaVia.Measurement.Pointload.Create
     Private m_maxMed As SellaVia.Measurement.PointMoment = SellaVia.Measurement.PointMoment.Create
     Private m_minMed As SellaVia.Measurement.PointMoment = SellaVia.Measurement.PointMoment.Create
@@ -30,11 +30,11 @@ Public NotInheritable Class LoadsSc
 #End Region
 
 #Region "Properties"
-    Public Property Section As HIT.Contract.EScSection
+    Public Property Section As HIT.Contract.Sc.EScSection
         Get
             Return m_section
         End Get
-        Set(ByVal value As HIT.Contract.EScSection)
+        Set(ByVal value As HIT.Contract.Sc.EScSection)
             If m_section <> value Then
                 m_section = value
                 Call firePropertyChangedEvent(m_sectionArgs)
@@ -92,10 +92,21 @@ Public NotInheritable Class LoadsSc
     End Function
 
     ''' <summary>
+    ''' Reads what GetXMLValues wrote, in the same units. Fields are set directly, so no
+    ''' PropertyChanged is raised.
+    ''' </summary>
+    Public Sub SetXMLValues(ByVal xmlNode As System.Xml.XmlNode) Implements SellaVia.Data.IDataXMLValues.SetXMLValues
+        m_section = SellaVia.XML.ParseEnum(Of HIT.Contract.Sc.EScSection)(xmlNode.SelectSingleNode("Section"), "value", m_section)
+        m_maxVed.Value(SellaVia.Measurement.Pointload.N) = SellaVia.XML.GetAttributes(Of Double)(xmlNode.SelectSingleNode("maxVed"), "value", 0)
+        m_maxMed.Value(SellaVia.Measurement.PointMoment.kNm) = SellaVia.XML.GetAttributes(Of Double)(xmlNode.SelectSingleNode("maxMed"), "value", 0)
+        m_minMed.Value(SellaVia.Measurement.PointMoment.kNm) = SellaVia.XML.GetAttributes(Of Double)(xmlNode.SelectSingleNode("minMed"), "value", 0)
+    End Sub
+
+    ''' <summary>
     ''' Every field is always stored, whatever args holds. Keys are the full type name plus the
     ''' field name, and any existing entry is replaced.
     ''' </summary>
-    Public Sub getValues(ByRef dictionary As System.Collections.IDictionary, args As System.ComponentModel.PropertyChangedEventArgs) Implements SellaVia.Common.IModel.getValues
+    Public Sub getValues(ByRef dictionary As System.Collections.IDictionary, args As System.ComponentModel.PropertyChangedEventArgs) Implements IMap.getValues
         If dictionary.Contains(GetType(LoadsSc).ToString & ".m_section") Then dictionary.Remove(GetType(LoadsSc).ToString & ".m_section")
         If dictionary.Contains(GetType(LoadsSc).ToString & ".m_maxVed") Then dictionary.Remove(GetType(LoadsSc).ToString & ".m_maxVed")
         If dictionary.Contains(GetType(LoadsSc).ToString & ".m_maxMed") Then dictionary.Remove(GetType(LoadsSc).ToString & ".m_maxMed")
@@ -111,7 +122,7 @@ Public NotInheritable Class LoadsSc
     ''' A missing key leaves its field unchanged. Fields are assigned directly, so no
     ''' PropertyChanged is raised.
     ''' </summary>
-    Public Sub setValues(ByVal dictionary As System.Collections.IDictionary, ByVal args As System.ComponentModel.PropertyChangedEventArgs) Implements SellaVia.Common.IModel.setValues
+    Public Sub setValues(ByVal dictionary As System.Collections.IDictionary, ByVal args As System.ComponentModel.PropertyChangedEventArgs) Implements IMap.setValues
         If dictionary.Contains(GetType(LoadsSc).ToString & ".m_section") Then m_section = dictionary(GetType(LoadsSc).ToString & ".m_section")
         If dictionary.Contains(GetType(LoadsSc).ToString & ".m_maxVed") Then m_maxVed = dictionary(GetType(LoadsSc).ToString & ".m_maxVed")
         If dictionary.Contains(GetType(LoadsSc).ToString & ".m_maxMed") Then m_maxMed = dictionary(GetType(LoadsSc).ToString & ".m_maxMed")

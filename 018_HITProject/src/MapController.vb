@@ -11,7 +11,7 @@ Imports SellaVia.Data
 ''' components after it.
 ''' </summary>
 Public Class MapController
-    Implements IView, IDelayLoadService
+    Implements IView, IDelayLoadService, IService
     Dim dictionary As IDictionary = New Dictionary(Of String, Object)
     Dim ViewController As IViewController
 

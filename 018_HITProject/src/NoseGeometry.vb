@@ -36,7 +36,7 @@ Public Class NoseGeometry
     ''' <summary>Gets or sets the width of the strip
     ''' </summary>
     <System.Runtime.CompilerServices.IndexerName("nh")>
-    Default Public Property nh(ByVal unit As MeasurementUnit(Of Linear)) As Double Implements IGeoData.nh
+    Default Public Property nh(ByVal unit As MeasurementUnit(Of Linear)) As Double
         Get
             Return Me._nh.Value(unit)
         End Get
@@ -50,7 +50,7 @@ Public Class NoseGeometry
 
     ''' <summary>Gets or sets the width of the strip
     ''' </summary>
-    Public Property nt(ByVal unit As MeasurementUnit(Of Linear)) As Double Implements IGeoData.nt
+    Public Property nt(ByVal unit As MeasurementUnit(Of Linear)) As Double
         Get
             Return Me._nt.Value(unit)
         End Get
@@ -63,7 +63,7 @@ Public Class NoseGeometry
 
     ''' <summary>Gets or sets the width of the hole
     ''' </summary>
-    Public Property nb(ByVal unit As MeasurementUnit(Of Linear)) As Double Implements IGeoData.nb
+    Public Property nb(ByVal unit As MeasurementUnit(Of Linear)) As Double
         Get
             Return Me._nb.Value(unit)
         End Get
@@ -137,7 +137,7 @@ Public Class NoseGeometry
     ''' <summary>
     ''' Kopiert alle Werte in das Dictionary
     ''' </summary>
-    Public Sub getValues(ByRef dictionary As System.Collections.IDictionary, ByVal args As System.ComponentModel.PropertyChangedEventArgs)
+    Public Sub getValues(ByRef dictionary As System.Collections.IDictionary, ByVal args As System.ComponentModel.PropertyChangedEventArgs) Implements IMap.getValues
 
         ' Keys use the runtime type's full name. Old entries are removed because
         ' IDictionary.Add throws on a duplicate key.
@@ -162,7 +162,7 @@ Public Class NoseGeometry
     ''' <summary>
     ''' Setzt alle Werte aus dem Dictionary
     ''' </summary>
-    Public Sub setValues(ByVal dictionary As System.Collections.IDictionary, ByVal args As System.ComponentModel.PropertyChangedEventArgs)
+    Public Sub setValues(ByVal dictionary As System.Collections.IDictionary, ByVal args As System.ComponentModel.PropertyChangedEventArgs) Implements IMap.setValues
 
         ' Missing keys leave the field as it is. Fields are set directly, so no
         ' PropertyChanged is raised.

@@ -55,13 +55,13 @@ Imports System.ComponentModel
 
     Protected MustOverride Sub SetDefaultValues()
 
-    Public Overridable Sub getValues(ByRef dictionary As System.Collections.IDictionary, args As System.ComponentModel.PropertyChangedEventArgs) Implements SellaVia.Common.IModel.getValues
+    Public Overridable Sub getValues(ByRef dictionary As System.Collections.IDictionary, args As System.ComponentModel.PropertyChangedEventArgs) Implements IMap.getValues
         ' The key uses the base type name, so every subclass shares this one entry.
         If dictionary.Contains(GetType(PartialSafetyFactor).ToString & "._DefaultValues") Then dictionary.Remove(GetType(PartialSafetyFactor).ToString & "._DefaultValues")
         dictionary.Add(GetType(PartialSafetyFactor).ToString & "._DefaultValues", Me._DefaultValues)
     End Sub
 
-    Public Overridable Sub setValues(ByVal dictionary As System.Collections.IDictionary, ByVal args As System.ComponentModel.PropertyChangedEventArgs) Implements SellaVia.Common.IModel.setValues
+    Public Overridable Sub setValues(ByVal dictionary As System.Collections.IDictionary, ByVal args As System.ComponentModel.PropertyChangedEventArgs) Implements IMap.setValues
         If dictionary.Contains(GetType(PartialSafetyFactor).ToString & "._DefaultValues") Then Me._DefaultValues = dictionary.Item(GetType(PartialSafetyFactor).ToString & "._DefaultValues")
     End Sub
 

@@ -59,7 +59,7 @@ Public Class ResultController
     ''' <summary>
     ''' Handlers are added on every call, while Dispose removes one set, so call this once.
     ''' </summary>
-    Public Sub Run()
+    Public Sub Run() Implements IResultController.Run
         Dim locViewController As IViewController = StaticServiceLocator.GetService(Of IViewController)()
         If Not Object.ReferenceEquals(locViewController, Nothing) Then
             locViewController.Attach(Me)

@@ -9,7 +9,11 @@ Imports SellaVia.Common
 Public Interface IBearingPart
     Inherits INotifyPropertyChanged, SellaVia.Data.IDataXMLValues
 
+    Default Property x0(unit As Measurement.MeasurementUnit(Of Measurement.Linear)) As Double
     Property l(unit As Measurement.MeasurementUnit(Of Measurement.Linear)) As Double
+    Property Support As SupportType
+    Property HeightOffsetType As HIT.Contract.HeightOffsetType
+    Property Errors As BearingPartErrorItem
     Property HeightOffsetWidth(unit As Measurement.MeasurementUnit(Of Measurement.Linear)) As Double
     Property ConcreteCover(unit As Measurement.MeasurementUnit(Of Measurement.Linear)) As Double
 

@@ -127,7 +127,7 @@ Public Class LoadsMassVAndVasM
         RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs($"{Me.GetType().Name}.{info}"))
     End Sub
 
-    Public Function GetXMLValues() As String Implements IModel.GetXMLValues
+    Public Function GetXMLValues() As String Implements ILoadData.GetXMLValues
         ' Values are always written in kNm/m and kN/m, whatever unit they were entered in.
         ' Forces use the "Stress" format key and moments use "LineMoment". With the default
         ' "0.#####", 12.3456789 is saved as "12.34568", so digits past the fifth decimal are
@@ -142,7 +142,7 @@ Public Class LoadsMassVAndVasM
                XML.ValueString("assM_minV", _assM_minV(LineMoment.kNm_m).ToString(GetIniValue("Formats", "LineMoment", "0.#####")))
     End Function
 
-    Public Sub SetXMLValues(ByVal xmlNode As System.Xml.XmlNode) Implements IModel.SetXMLValues
+    Public Sub SetXMLValues(ByVal xmlNode As System.Xml.XmlNode) Implements ILoadData.SetXMLValues
         ' Values are read back in the same fixed units they were written in. Fields are set
         ' directly, so loading raises no change events. Zero is passed as the fallback for
         ' every entry. A Nothing xmlNode throws on SelectSingleNode.
@@ -156,7 +156,7 @@ Public Class LoadsMassVAndVasM
         _assM_minV(LineMoment.kNm_m) = XML.GetAttributes(Of Double)(xmlNode.SelectSingleNode("assM_minV"), "value", 0)
     End Sub
 
-    Public Overridable Sub getValues(ByRef dictionary As IDictionary, args As PropertyChangedEventArgs) Implements IModel.getValues
+    Public Overridable Sub getValues(ByRef dictionary As IDictionary, args As PropertyChangedEventArgs) Implements IMap.getValues
         ' Each key is the full type name plus the field name. It is built from the declared
         ' type, not Me.GetType, so a subclass uses the same keys. An existing key is removed
         ' first because IDictionary.Add rejects a duplicate key.
@@ -181,7 +181,7 @@ Public Class LoadsMassVAndVasM
         dictionary.Add(GetType(LoadsMassVAndVasM).ToString & "._assM_minV", _assM_minV)
     End Sub
 
-    Public Overridable Sub setValues(ByVal dictionary As IDictionary, args As PropertyChangedEventArgs) Implements IModel.setValues
+    Public Overridable Sub setValues(ByVal dictionary As IDictionary, args As PropertyChangedEventArgs) Implements IMap.setValues
         ' A field is overwritten only when its key is present; a missing key leaves the
         ' current value. Fields are assigned directly, so restoring values raises no change
         ' event.
@@ -222,14 +222,14 @@ Public Class Case5AreaLoadingSectioning
     End Property
 
     
-    Public Function GetXMLValues() As String Implements IModel.GetXMLValues
+    Public Function GetXMLValues() As String Implements ILoadData.GetXMLValues
         Dim strData As String = String.Empty
         ' Boolean.ToString writes "True" or "False", which SetXMLValues reads back.
         strData &= XML.ValueString("IsPartialAreaLoading", IsPartialAreaLoading.ToString())
         Return strData
     End Function
 
-    Public Sub SetXMLValues(ByVal xmlNode As System.Xml.XmlNode) Implements IModel.SetXMLValues
+    Public Sub SetXMLValues(ByVal xmlNode As System.Xml.XmlNode) Implements ILoadData.SetXMLValues
         ' The value is read only when the element exists, so a file without it keeps the
         ' current setting. Assignment goes through the property, so a changed value raises
         ' PropertyChanged.
@@ -238,12 +238,12 @@ Public Class Case5AreaLoadingSectioning
     Protected Sub OnPropertyChanged(ByVal info As String)
         RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs($"{Me.GetType().Name}.{info}"))
     End Sub
-    Public Overridable Sub getValues(ByRef dictionary As IDictionary, args As PropertyChangedEventArgs) Implements IModel.getValues
+    Public Overridable Sub getValues(ByRef dictionary As IDictionary, args As PropertyChangedEventArgs) Implements IMap.getValues
         ' The key is removed before adding because IDictionary.Add rejects a duplicate key.
         If dictionary.Contains(GetType(Case5AreaLoadingSectioning).ToString & ".m_isPartialAreaLoading") Then dictionary.Remove(GetType(Case5AreaLoadingSectioning).ToString & ".m_isPartialAreaLoading")
         dictionary.Add(GetType(Case5AreaLoadingSectioning).ToString & ".m_isPartialAreaLoading", m_isPartialAreaLoading)
     End Sub
-    Public Overridable Sub setValues(ByVal dictionary As IDictionary, args As PropertyChangedEventArgs) Implements IModel.setValues
+    Public Overridable Sub setValues(ByVal dictionary As IDictionary, args As PropertyChangedEventArgs) Implements IMap.setValues
         ' A missing key keeps the current value. The field is set directly, so no change event
         ' is raised.
         If dictionary.Contains(GetType(Case5AreaLoadingSectioning).ToString & ".m_isPartialAreaLoading") Then m_isPartialAreaLoading = dictionary(GetType(Case5AreaLoadingSectioning).ToString & ".m_isPartialAreaLoading")

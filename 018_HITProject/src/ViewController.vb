@@ -175,7 +175,7 @@ Public Class ViewController
         RemoveHandler PropertyChanged, AddressOf view.ModelPropertyChanged
     End Sub
 
-    Public Sub Refresh()
+    Public Sub Refresh() Implements IViewController.Refresh
         OnPropertyChanged(Me, New System.ComponentModel.PropertyChangedEventArgs("IModel"))
     End Sub
 
@@ -279,7 +279,7 @@ Public Class ViewController
         Dim Pos As StructurePosition = CType(Me.Model, StructurePosition)
         ' The handler does nothing outside standard program mode. CType throws if the model is
         ' not a StructurePosition.
-        If Pos Is Nothing Or Not ProgramProperties.ProgramMode = ProgramMode.Standard Then Exit Sub
+        If Pos Is Nothing Or Not ProgramProperties.ProgramMode = EProgramMode.Standard Then Exit Sub
 
         ' A new user is attached after each calculation. Without a plus service, HasPlusTools
         ' keeps the value the factory gave it.

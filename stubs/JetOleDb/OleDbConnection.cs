@@ -36,7 +36,10 @@ namespace JetOleDb
         public override void Open()
         {
             try { Inner.Open(); }
-            catch (SQLiteException ex) { throw new OleDbException("Could not find file '" + DataSource + "'.", ex); }
+            catch (SQLiteException ex)
+            {
+                throw new OleDbException(System.IO.File.Exists(DataSource) ? ex.Message : "Could not find file '" + DataSource + "'.", ex);
+            }
         }
 
         public override void Close() => Inner.Close();

@@ -5,7 +5,7 @@ using System;
 using System.Collections.Generic;
 using System.ComponentModel.Composition;
 using System.Data;
-using System.Data.OleDb;
+using JetOleDb;
 using System.Linq;
 using System.IO;
 

@@ -27,22 +27,25 @@ Public Module XML
         Return builder.Append(" />").ToString()
     End Function
 
-    ''' <summary>The attribute of the node converted to T, or <paramref name="defaultValue"/> when the node or the attribute is missing.</summary>
+    ''' <summary>
+    ''' The attribute of the node converted to T, or <paramref name="defaultValue"/> when the node
+    ''' or the attribute is missing, or the attribute is empty and T is not String.
+    ''' </summary>
     <Extension>
     Public Function GetAttributes(Of T)(node As XmlNode, attribute As String, Optional defaultValue As T = Nothing) As T
         Dim text As String = node?.Attributes?(attribute)?.Value
-        If text Is Nothing Then Return defaultValue
+        If text Is Nothing OrElse (text.Length = 0 AndAlso GetType(T) IsNot GetType(String)) Then Return defaultValue
         Dim target As Type = If(Nullable.GetUnderlyingType(GetType(T)), GetType(T))
         If target Is GetType(Object) Then Return CType(CObj(text), T)
         If target.IsEnum Then Return CType([Enum].Parse(target, text, True), T)
         Return CType(Convert.ChangeType(text, target, CultureInfo.CurrentCulture), T)
     End Function
 
-    ''' <summary>The attribute of the node as a member of the enum T, or <paramref name="defaultValue"/> when the node or the attribute is missing.</summary>
+    ''' <summary>The attribute of the node as a member of the enum T, or <paramref name="defaultValue"/> when the node or the attribute is missing or empty.</summary>
     <Extension>
     Public Function ParseEnum(Of T As Structure)(node As XmlNode, attribute As String, Optional defaultValue As T = Nothing) As T
         Dim text As String = node?.Attributes?(attribute)?.Value
-        If text Is Nothing Then Return defaultValue
+        If String.IsNullOrEmpty(text) Then Return defaultValue
         Return CType([Enum].Parse(GetType(T), text, True), T)
     End Function
 
