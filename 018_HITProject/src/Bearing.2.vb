@@ -89,6 +89,14 @@ Public Class HitBearingCase3 : Inherits HitBearingBase
         Return returnValue
     End Function
 
+    ''' <summary>Reads back what GetXMLValues wrote.</summary>
+    Public Overrides Sub SetXMLValues(xmlNode As System.Xml.XmlNode)
+        MyBase.SetXMLValues(xmlNode)
+        If xmlNode.SelectSingleNode("BearingParallelToY") IsNot Nothing Then _YBearingParts.SetXMLValues(xmlNode.SelectSingleNode("BearingParallelToY"))
+        m_bearingSideLength(Linear.mm) = GetAttributes(Of Double)(xmlNode.SelectSingleNode("BearingSideLength"), "value", m_bearingSideLength(Linear.mm))
+        If xmlNode.SelectSingleNode("HeightOffsetParallelToY") IsNot Nothing Then _HeightOffsetParallelToY.SetXMLValues(xmlNode.SelectSingleNode("HeightOffsetParallelToY"))
+    End Sub
+
     Private Sub HitBearingCase3_PropertyChanged(sender As Object, e As System.ComponentModel.PropertyChangedEventArgs)
         ' Events from the parts list are passed on with their sender and name unchanged.
         OnPropertyChanged(sender, e)
@@ -283,6 +291,12 @@ Public Class HitBearingCase5 : Inherits HitBearingCase4
 
         Return returnValue
     End Function
+    Public Overrides Sub SetXMLValues(xmlNode As System.Xml.XmlNode)
+        MyBase.SetXMLValues(xmlNode)
+        _LeftPointSupport = GetAttributes(Of Boolean)(xmlNode.SelectSingleNode("LeftPointSupport"), "value", False)
+        _RightPointSupport = GetAttributes(Of Boolean)(xmlNode.SelectSingleNode("RightPointSupport"), "value", False)
+        m_edgeElementLength(Linear.mm) = GetAttributes(Of Double)(xmlNode.SelectSingleNode("EdgeElementLength"), "value", m_edgeElementLength(Linear.mm))
+    End Sub
     Public Overrides Sub getValues(ByRef dictionary As IDictionary, args As PropertyChangedEventArgs)
         'if we need sub datas types which are Data or Saveable classes we keep it simple
         MyBase.getValues(dictionary, args)

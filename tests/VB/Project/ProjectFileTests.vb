@@ -33,9 +33,11 @@ Public Class ProjectFileTests
     <Fact>
     Public Sub SavedPositionLoadsBackWithItsInput()
         Dim position = NewPosition("A1")
+        position.Geometry.GeometryCase = "Case3"
         position.Count = 3
         position.Comment = "Balkon Nord"
         position.Geometry.GetComponentObject(Of hHitGeometry)().hHIT(Linear.mm) = 220
+        position.Bearing.GetComponentObject(Of HitBearingCase3)().BearingSideLength(Linear.mm) = 300
         StructureComponent.SpecificationForNewPosition = position
         mData.Clear()
         mData.AddElement(position)
@@ -48,8 +50,9 @@ Public Class ProjectFileTests
         Dim loaded = mData.RootComponent.List.OfType(Of HitPosition)().Single(Function(p) p.Text = "A1")
         Assert.Equal(3, loaded.Count)
         Assert.Equal("Balkon Nord", loaded.Comment)
-        Assert.Equal("Case2", loaded.Geometry.GeometryCase)
+        Assert.Equal("Case3", loaded.Geometry.GeometryCase)
         Assert.Equal(220, loaded.Geometry.GetComponentObject(Of hHitGeometry)().hHIT(Linear.mm), 3)
+        Assert.Equal(300, loaded.Bearing.GetComponentObject(Of HitBearingCase3)().BearingSideLength(Linear.mm), 3)
     End Sub
 
     <Fact>
