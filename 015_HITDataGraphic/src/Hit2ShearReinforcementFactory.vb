@@ -3,7 +3,7 @@ Imports FentaVan.Extensions
 Imports HIT.Contract
 Imports HIT.Data.Graphic.Contracts
 Imports System.Globalization
-Imports System.Data.OleDb
+Imports JetOleDb
 Imports HIT.Data
 Imports System.Text.RegularExpressions
 Imports HIT.Project

@@ -2,7 +2,7 @@ Imports HIT.Contract
 Imports HIT.Data.Graphic.Sc
 Imports HIT.Data.Graphic.Contracts
 Imports HIT.Project
-Imports System.Data.OleDb
+Imports JetOleDb
 Imports System.IO
 Imports SellaVia.Common
 Imports FentaVan.Extensions

@@ -1,5 +1,5 @@
 Imports HIT.Contract
-Imports System.Data.OleDb
+Imports JetOleDb
 
 ''' <summary>
 ''' Builds shear reinforcement items from rows of the stored Access queries. It uses a connection

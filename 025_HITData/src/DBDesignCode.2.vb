@@ -1,7 +1,7 @@
 Imports FentaVan.Extensions
 Imports HIT.Data.Contracts
 Imports HIT.Data.Extensions
-Imports System.Data.OleDb
+Imports JetOleDb
 Imports System.Text.RegularExpressions
 
 ''' <summary>

@@ -1,5 +1,5 @@
 Option Strict On
-Imports System.Data.OleDb
+Imports JetOleDb
 Imports SellaVia.DataBase
 Imports HIT.Contract
 

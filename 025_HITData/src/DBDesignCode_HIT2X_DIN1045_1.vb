@@ -1,4 +1,4 @@
-Imports System.Data.OleDb
+Imports JetOleDb
 Imports HIT.Contract
 Imports HIT.Contract.Sc
 Imports HIT.Data.Elements

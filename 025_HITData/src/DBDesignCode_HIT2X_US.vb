@@ -1,6 +1,6 @@
 Imports FentaVan.Extensions
 Imports HIT.Data.Contracts
-Imports System.Data.OleDb
+Imports JetOleDb
 Imports HIT.Data.Elements.Poco
 
 Friend Class DBDesignCode_HIT2X_US

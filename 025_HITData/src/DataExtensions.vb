@@ -1,6 +1,6 @@
 Imports System.Runtime.CompilerServices
 Imports System.Data
-Imports System.Data.OleDb
+Imports JetOleDb
 Imports HIT.Contract
 Imports SellaVia.DataBase
 Imports FentaVan.Extensions

@@ -1,5 +1,5 @@
 Imports SellaVia.DataBase
-Imports System.Data.OleDb
+Imports JetOleDb
 Imports System.IO
 Imports HIT.Contract
 Imports FentaVan.Extensions

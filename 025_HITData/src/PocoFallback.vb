@@ -1,5 +1,5 @@
 Imports System.Data.Common
-Imports System.Data.OleDb
+Imports JetOleDb
 Imports FentaVan.Extensions
 Imports HIT.Data.Conversation
 Imports HIT.Data.Conversation.Repository

@@ -1,7 +1,7 @@
 using System;
 using System.Data;
 using System.Data.Common;
-using System.Data.OleDb;
+using JetOleDb;
 using HIT.Contract;
 
 namespace HIT.Data.Conversation

@@ -6,7 +6,7 @@ namespace HIT.Data
     using LinqToDB.Data;
     using LinqToDB.DataProvider.Access;
     using System.Collections.Generic;
-    using System.Data.OleDb;
+    using JetOleDb;
     using System.Linq;
 
     /// <summary>

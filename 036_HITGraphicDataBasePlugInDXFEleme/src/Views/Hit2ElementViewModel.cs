@@ -1,7 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;
-using System.Data.OleDb;
+using JetOleDb;
 using System.IO;
 using System.Linq;
 using System.Windows;
