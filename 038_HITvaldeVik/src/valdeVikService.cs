@@ -291,16 +291,16 @@ namespace HIT.valdeVik
                     // Slab and element thickness are given in cm, while the widths and lengths in
                     // the other cases are in m.
                     hitGeometry11.set_h(Linear.cm, doubleParse(GetXmlValue("DefMatQS", "Plattendicke")));
-                    hitGeometry11.set_hHIT(Linear.cm, doubleParse(GetXmlValue("DefMatQS", "HITElementstaerke")));
+                    hitGeometry11[Linear.cm] = doubleParse(GetXmlValue("DefMatQS", "HITElementstaerke"));
 
                     var case1_1Geometry = position.Geometry.GetComponentObject<Case1Dot1SlabGeometrie>();
-                    case1_1Geometry.set_nomC(Linear.cm, doubleParse(GetXmlValue("DefMatQS", "c_nom")));
+                    case1_1Geometry[Linear.cm] = doubleParse(GetXmlValue("DefMatQS", "c_nom"));
                     // The element count is parsed as an integer, so a missing or non-integer value
                     // gives 0.
                     case1_1Geometry.Count = intParse(GetXmlValue("DefSystem", "AnzahlDerElemente"));
 
                     var case1_1Load = position.Loads.GetComponent<LoadsMassVAndVasM>() as LoadsMassVAndVasM;
-                    case1_1Load.set_maxM(LineMoment.kNm_m, doubleParse(GetXmlValue("DefBelastung", "MomentMax")));
+                    case1_1Load[LineMoment.kNm_m] = doubleParse(GetXmlValue("DefBelastung", "MomentMax"));
                     case1_1Load.set_minM(LineMoment.kNm_m, doubleParse(GetXmlValue("DefBelastung", "MomentMin")));
                     case1_1Load.set_maxV(Lineload.kN_m, doubleParse(GetXmlValue("DefBelastung", "QuerkraftMax")));
                     case1_1Load.set_minV(Lineload.kN_m, doubleParse(GetXmlValue("DefBelastung", "QuerkraftMin")));
@@ -308,27 +308,27 @@ namespace HIT.valdeVik
                 case "Case1_2":
                     var hitGeometry12 = position.Geometry.GetComponentObject<hHitGeometry>();
                     hitGeometry12.set_h(Linear.cm, doubleParse(GetXmlValue("DefMatQS", "Plattendicke")));
-                    hitGeometry12.set_hHIT(Linear.cm, doubleParse(GetXmlValue("DefMatQS", "HITElementstaerke")));
+                    hitGeometry12[Linear.cm] = doubleParse(GetXmlValue("DefMatQS", "HITElementstaerke"));
 
                     var case1_2Geometry = position.Geometry.GetComponentObject<Case1Dot2SlabGeometrie>();
-                    case1_2Geometry.set_B(Linear.m, doubleParse(GetXmlValue("DefSystem", "Plattenbreite")));
-                    case1_2Geometry.set_nomC(Linear.cm, doubleParse(GetXmlValue("DefMatQS", "c_nom")));
+                    case1_2Geometry[Linear.m] = doubleParse(GetXmlValue("DefSystem", "Plattenbreite"));
+                    ((CaseSlabGeomerie)case1_2Geometry)[Linear.cm] = doubleParse(GetXmlValue("DefMatQS", "c_nom"));
 
                     var case1_2Load = position.Loads.GetComponent<LoadsMassVAndVasM>() as LoadsMassVAndVasM;
-                    case1_2Load.set_maxM(LineMoment.kNm_m, doubleParse(GetXmlValue("DefBelastung", "MomentMax")));
+                    case1_2Load[LineMoment.kNm_m] = doubleParse(GetXmlValue("DefBelastung", "MomentMax"));
                     case1_2Load.set_minM(LineMoment.kNm_m, doubleParse(GetXmlValue("DefBelastung", "MomentMin")));
                     case1_2Load.set_maxV(Lineload.kN_m, doubleParse(GetXmlValue("DefBelastung", "QuerkraftMax")));
                     case1_2Load.set_minV(Lineload.kN_m, doubleParse(GetXmlValue("DefBelastung", "QuerkraftMin")));
                     break;
                 case "Case2":
                     var case2Geometry = position.Geometry.GetComponentObject<Case2SlabGeometrie>();
-                    case2Geometry.set_B(Linear.m, doubleParse(GetXmlValue("DefSystem", "Plattenbreite")));
+                    case2Geometry[Linear.m] = doubleParse(GetXmlValue("DefSystem", "Plattenbreite"));
                     case2Geometry.set_L(Linear.m, doubleParse(GetXmlValue("DefSystem", "Plattenbereichslaenge")));
-                    case2Geometry.set_nomC(Linear.cm, doubleParse(GetXmlValue("DefMatQS", "c_nom")));
+                    ((CaseSlabGeomerie)case2Geometry)[Linear.cm] = doubleParse(GetXmlValue("DefMatQS", "c_nom"));
 
                     var case2GeometryHit = position.Geometry.GetComponentObject<hHitGeometry>();
                     case2GeometryHit.set_h(Linear.cm, doubleParse(GetXmlValue("DefMatQS", "Plattendicke")));
-                    case2GeometryHit.set_hHIT(Linear.cm, doubleParse(GetXmlValue("DefMatQS", "HITElementstaerke")));
+                    case2GeometryHit[Linear.cm] = doubleParse(GetXmlValue("DefMatQS", "HITElementstaerke"));
 
                     var loadCase2To3 = position.Loads.GetComponent<LoadsCase2To3>() as LoadsCase2To3;
                     // When the self-weight type is "automatisch", the slab weight is left for the
@@ -336,7 +336,7 @@ namespace HIT.valdeVik
                     loadCase2To3.gSlabAuto = string.Equals("automatisch", GetXmlValue("DefBelastung", "EigengewichtArt"), StringComparison.InvariantCultureIgnoreCase);
                     if (!loadCase2To3.gSlabAuto)
                     {
-                        loadCase2To3.set_gSlab(Distributedload.kN_m2, doubleParse(GetXmlValue("DefBelastung", "EigenlastPlatte")));
+                        loadCase2To3[Distributedload.kN_m2] = doubleParse(GetXmlValue("DefBelastung", "EigenlastPlatte"));
                     }
                     loadCase2To3.set_gCover(Distributedload.kN_m2, doubleParse(GetXmlValue("DefBelastung", "Belaggewicht")));
                     // "Vorgabewerte" selects the default live-load value element. Any other type,
@@ -348,20 +348,20 @@ namespace HIT.valdeVik
                     break;
                 case "Case3":
                     var case3Geometry = position.Geometry.GetComponentObject<Case3SlabGeometrie>();
-                    case3Geometry.set_B(Linear.m, doubleParse(GetXmlValue("DefSystem", "Plattenbreite")));
+                    ((Case2SlabGeometrie)case3Geometry)[Linear.m] = doubleParse(GetXmlValue("DefSystem", "Plattenbreite"));
                     case3Geometry.set_L(Linear.m, doubleParse(GetXmlValue("DefSystem", "Plattenbereichslaenge")));
-                    case3Geometry.set_Lk(Linear.m, doubleParse(GetXmlValue("DefSystem", "Plattenausleger")));
-                    case3Geometry.set_nomC(Linear.cm, doubleParse(GetXmlValue("DefMatQS", "c_nom")));
+                    case3Geometry[Linear.m] = doubleParse(GetXmlValue("DefSystem", "Plattenausleger"));
+                    ((CaseSlabGeomerie)case3Geometry)[Linear.cm] = doubleParse(GetXmlValue("DefMatQS", "c_nom"));
 
                     var case3GeometryHit = position.Geometry.GetComponentObject<hHitGeometry>();
                     case3GeometryHit.set_h(Linear.cm, doubleParse(GetXmlValue("DefMatQS", "Plattendicke")));
-                    case3GeometryHit.set_hHIT(Linear.cm, doubleParse(GetXmlValue("DefMatQS", "HITElementstaerke")));
+                    case3GeometryHit[Linear.cm] = doubleParse(GetXmlValue("DefMatQS", "HITElementstaerke"));
 
                     var loadCase3 = position.Loads.GetComponent<LoadsCase2To3>() as LoadsCase2To3;
                     loadCase3.gSlabAuto = string.Equals("automatisch", GetXmlValue("DefBelastung", "EigengewichtArt"), StringComparison.InvariantCultureIgnoreCase);
                     if (!loadCase3.gSlabAuto)
                     {
-                        loadCase3.set_gSlab(Distributedload.kN_m2, doubleParse(GetXmlValue("DefBelastung", "EigenlastPlatte")));
+                        loadCase3[Distributedload.kN_m2] = doubleParse(GetXmlValue("DefBelastung", "EigenlastPlatte"));
                     }
                     loadCase3.set_gCover(Distributedload.kN_m2, doubleParse(GetXmlValue("DefBelastung", "Belaggewicht")));
                     bool isPLive3 = string.Equals("Vorgabewerte", GetXmlValue("DefBelastung", "VerkehrslastArt"), StringComparison.InvariantCultureIgnoreCase);
@@ -371,19 +371,19 @@ namespace HIT.valdeVik
                     break;
                 case "Case4":
                     var case4Geometry = position.Geometry.GetComponentObject<Case4SlabGeometrie>();
-                    case4Geometry.set_B(Linear.m, doubleParse(GetXmlValue("DefSystem", "Plattenbreite")));
+                    case4Geometry[Linear.m] = doubleParse(GetXmlValue("DefSystem", "Plattenbreite"));
                     case4Geometry.set_L(Linear.m, doubleParse(GetXmlValue("DefSystem", "Plattenbereichslaenge")));
-                    case4Geometry.set_nomC(Linear.cm, doubleParse(GetXmlValue("DefMatQS", "c_nom")));
+                    ((CaseSlabGeomerie)case4Geometry)[Linear.cm] = doubleParse(GetXmlValue("DefMatQS", "c_nom"));
 
                     var case4GeometryHit = position.Geometry.GetComponentObject<hHitGeometry>();
                     case4GeometryHit.set_h(Linear.cm, doubleParse(GetXmlValue("DefMatQS", "Plattendicke")));
-                    case4GeometryHit.set_hHIT(Linear.cm, doubleParse(GetXmlValue("DefMatQS", "HITElementstaerke")));
+                    case4GeometryHit[Linear.cm] = doubleParse(GetXmlValue("DefMatQS", "HITElementstaerke"));
 
                     var loadCase4 = position.Loads.GetComponent<LoadsCase4To6>() as LoadsCase4To6;
                     loadCase4.gSlabAuto = string.Equals("automatisch", GetXmlValue("DefBelastung", "EigengewichtArt"), StringComparison.InvariantCultureIgnoreCase);
                     if (!loadCase4.gSlabAuto)
                     {
-                        loadCase4.set_gSlab(Distributedload.kN_m2, doubleParse(GetXmlValue("DefBelastung", "EigenlastPlatte")));
+                        loadCase4[Distributedload.kN_m2] = doubleParse(GetXmlValue("DefBelastung", "EigenlastPlatte"));
                     }
                     loadCase4.set_gCover(Distributedload.kN_m2, doubleParse(GetXmlValue("DefBelastung", "Belaggewicht")));
                     bool isPLive4 = string.Equals("Vorgabewerte", GetXmlValue("DefBelastung", "VerkehrslastArt"), StringComparison.InvariantCultureIgnoreCase);
@@ -393,21 +393,21 @@ namespace HIT.valdeVik
                     break;
                 case "Case5":
                     var case5Geometry = position.Geometry.GetComponentObject<Case5SlabGeometrie>();
-                    case5Geometry.set_B(Linear.m, doubleParse(GetXmlValue("DefSystem", "Plattenbreite")));
+                    ((Case2SlabGeometrie)case5Geometry)[Linear.m] = doubleParse(GetXmlValue("DefSystem", "Plattenbreite"));
                     case5Geometry.set_L(Linear.m, doubleParse(GetXmlValue("DefSystem", "Plattenbereichslaenge")));
-                    case5Geometry.set_Lkx(Linear.m, doubleParse(GetXmlValue("DefSystem", "PlattenauslegerX")));
+                    case5Geometry[Linear.m] = doubleParse(GetXmlValue("DefSystem", "PlattenauslegerX"));
                     case5Geometry.set_Lky(Linear.m, doubleParse(GetXmlValue("DefSystem", "PlattenauslegerY")));
-                    case5Geometry.set_nomC(Linear.cm, doubleParse(GetXmlValue("DefMatQS", "c_nom")));
+                    ((CaseSlabGeomerie)case5Geometry)[Linear.cm] = doubleParse(GetXmlValue("DefMatQS", "c_nom"));
 
                     var case5GeometryHit = position.Geometry.GetComponentObject<hHitGeometry>();
                     case5GeometryHit.set_h(Linear.cm, doubleParse(GetXmlValue("DefMatQS", "Plattendicke")));
-                    case5GeometryHit.set_hHIT(Linear.cm, doubleParse(GetXmlValue("DefMatQS", "HITElementstaerke")));
+                    case5GeometryHit[Linear.cm] = doubleParse(GetXmlValue("DefMatQS", "HITElementstaerke"));
 
                     var loadCase5 = position.Loads.GetComponent<LoadsCase4To6>() as LoadsCase4To6;
                     loadCase5.gSlabAuto = string.Equals("automatisch", GetXmlValue("DefBelastung", "EigengewichtArt"), StringComparison.InvariantCultureIgnoreCase);
                     if (!loadCase5.gSlabAuto)
                     {
-                        loadCase5.set_gSlab(Distributedload.kN_m2, doubleParse(GetXmlValue("DefBelastung", "EigenlastPlatte")));
+                        loadCase5[Distributedload.kN_m2] = doubleParse(GetXmlValue("DefBelastung", "EigenlastPlatte"));
                     }
                     loadCase5.set_gCover(Distributedload.kN_m2, doubleParse(GetXmlValue("DefBelastung", "Belaggewicht")));
                     bool isPLive5 = string.Equals("Vorgabewerte", GetXmlValue("DefBelastung", "VerkehrslastArt"), StringComparison.InvariantCultureIgnoreCase);
@@ -417,20 +417,20 @@ namespace HIT.valdeVik
                     break;
                 case "Case6":
                     var case6Geometry = position.Geometry.GetComponentObject<Case6SlabGeometrie>();
-                    case6Geometry.set_B(Linear.m, doubleParse(GetXmlValue("DefSystem", "Plattenbreite")));
+                    ((Case2SlabGeometrie)case6Geometry)[Linear.m] = doubleParse(GetXmlValue("DefSystem", "Plattenbreite"));
                     case6Geometry.set_L(Linear.m, doubleParse(GetXmlValue("DefSystem", "Plattenbereichslaenge")));
-                    case6Geometry.set_LSt(Linear.m, doubleParse(GetXmlValue("DefSystem", "Spannlaenge")));
-                    case6Geometry.set_nomC(Linear.cm, doubleParse(GetXmlValue("DefMatQS", "c_nom")));
+                    case6Geometry[Linear.m] = doubleParse(GetXmlValue("DefSystem", "Spannlaenge"));
+                    ((CaseSlabGeomerie)case6Geometry)[Linear.cm] = doubleParse(GetXmlValue("DefMatQS", "c_nom"));
 
                     var case6GeometryHit = position.Geometry.GetComponentObject<hHitGeometry>();
                     case6GeometryHit.set_h(Linear.cm, doubleParse(GetXmlValue("DefMatQS", "Plattendicke")));
-                    case6GeometryHit.set_hHIT(Linear.cm, doubleParse(GetXmlValue("DefMatQS", "HITElementstaerke")));
+                    case6GeometryHit[Linear.cm] = doubleParse(GetXmlValue("DefMatQS", "HITElementstaerke"));
 
                     var loadCase6 = position.Loads.GetComponent<LoadsCase4To6>() as LoadsCase4To6;
                     loadCase6.gSlabAuto = string.Equals("automatisch", GetXmlValue("DefBelastung", "EigengewichtArt"), StringComparison.InvariantCultureIgnoreCase);
                     if (!loadCase6.gSlabAuto)
                     {
-                        loadCase6.set_gSlab(Distributedload.kN_m2, doubleParse(GetXmlValue("DefBelastung", "EigenlastPlatte")));
+                        loadCase6[Distributedload.kN_m2] = doubleParse(GetXmlValue("DefBelastung", "EigenlastPlatte"));
                     }
                     loadCase6.set_gCover(Distributedload.kN_m2, doubleParse(GetXmlValue("DefBelastung", "Belaggewicht")));
                     bool isPLive6 = string.Equals("Vorgabewerte", GetXmlValue("DefBelastung", "VerkehrslastArt"), StringComparison.InvariantCultureIgnoreCase);

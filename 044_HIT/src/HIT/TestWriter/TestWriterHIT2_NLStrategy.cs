@@ -77,7 +77,7 @@ namespace HIT.TestWriter
             sb.AppendLine("//Lastzug");
             var load = position.Loads.GetComponent<LoadTrain>() as LoadTrain;
             sb.AppendLine("LoadTrain loadTrain = position.Loads.GetComponent<LoadTrain>() as LoadTrain;");
-            sb.AppendLine(string.Format("loadTrain.set_a(Linear.mm, {0});", load.get_a(Linear.mm)));
+            sb.AppendLine(string.Format("loadTrain.set_a(Linear.mm, {0});", load[Linear.mm]));
             sb.AppendLine(string.Format("loadTrain.set_l(Linear.mm, {0});", load.get_l(Linear.mm)));
             sb.AppendLine(string.Format("loadTrain.set_q(Lineload.kN_m, {0});", load.get_q(Lineload.kN_m)));
         }

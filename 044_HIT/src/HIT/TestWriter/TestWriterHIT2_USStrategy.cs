@@ -74,7 +74,7 @@ namespace HIT.TestWriter
             sb.AppendLine("//Schneelast");
             var load = position.Loads.GetComponent<SnowLoad>() as SnowLoad;
             sb.AppendLine("SnowLoad snowLoad = position.Loads.GetComponent<SnowLoad>() as SnowLoad;");
-            sb.AppendLine(string.Format("snowLoad.set_s0(Distributedload.kN_m2, {0});", load.get_s0(Distributedload.kN_m2)));
+            sb.AppendLine(string.Format("snowLoad.set_s0(Distributedload.kN_m2, {0});", load[Distributedload.kN_m2]));
         }
 
     }

@@ -1,6 +1,5 @@
 using SellaVia.Common;
 using SellaVia.Measurement;
-using HIT.Common;
 using HIT.Project;
 using System;
 
@@ -139,7 +138,7 @@ namespace HIT.TestWriter
             sb.AppendLine("LoadTrain loadTrain = position.Loads.GetComponent<LoadTrain>() as LoadTrain;");
             // Lengths are written in mm and the line load in kN/m, and each getter uses the same
             // unit as its setter, so values round-trip without conversion.
-            sb.AppendLine($"loadTrain.set_a(Linear.mm, {lt.get_a(Linear.mm)});");
+            sb.AppendLine($"loadTrain.set_a(Linear.mm, {lt[Linear.mm]});");
             sb.AppendLine($"loadTrain.set_l(Linear.mm, {lt.get_l(Linear.mm)});");
             sb.AppendLine($"loadTrain.set_q(Lineload.kN_m, {lt.get_q(Lineload.kN_m)});");
         }

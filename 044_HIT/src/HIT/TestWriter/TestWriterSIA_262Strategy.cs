@@ -1,5 +1,4 @@
 using SellaVia.Common;
-using HIT.Common;
 using HIT.Project;
 using System;
 

@@ -191,7 +191,7 @@ namespace HIT.TestWriter
             sb.AppendLine("//Anzahl Elemente");
             sb.AppendLine(string.Format("geo1.Count = {0};", geo1.Count));
             sb.AppendLine("//Betonüberdeckung");
-            sb.AppendLine(string.Format("geo1.set_nomC(Linear.mm, {0});", geo1.get_nomC(Linear.mm)));
+            sb.AppendLine(string.Format("geo1.set_nomC(Linear.mm, {0});", geo1[Linear.mm]));
         }
 
         /// <summary>
@@ -213,7 +213,7 @@ namespace HIT.TestWriter
             sb.AppendLine("HitBearingCase1_1 bearing1_1 = position.Bearing.GetComponent<HitBearingCase1_1>() as HitBearingCase1_1;");
             sb.AppendLine("//Auflager");
             sb.AppendLine(string.Format("bearing1_1.HeightOffsetParallelToX.OffsetType = HeightOffsetType.{0};", bearing1_1.HeightOffsetParallelToX.OffsetType));
-            sb.AppendLine(string.Format("bearing1_1.HeightOffsetParallelToX.set_Width(Linear.mm, {0});", bearing1_1.HeightOffsetParallelToX.get_Width(Linear.mm)));
+            sb.AppendLine(string.Format("bearing1_1.HeightOffsetParallelToX.set_Width(Linear.mm, {0});", bearing1_1.HeightOffsetParallelToX[Linear.mm]));
         }
 
         protected virtual void CreateCase1_2SpecificInput()
@@ -241,9 +241,9 @@ namespace HIT.TestWriter
             var geo12 = position.Geometry.GetComponentObject<Case1Dot2SlabGeometrie>();
             sb.AppendLine("Case1Dot2SlabGeometrie geo12 = position.Geometry.GetComponentObject<HIT.Project.Case1Dot2SlabGeometrie>();");
             sb.AppendLine("//Plattenbreite");
-            sb.AppendLine(string.Format("geo12.set_B(Linear.mm, {0});", geo12.get_B(Linear.mm)));
+            sb.AppendLine(string.Format("geo12.set_B(Linear.mm, {0});", geo12[Linear.mm]));
             sb.AppendLine("//Betonüberdeckung");
-            sb.AppendLine(string.Format("geo12.set_nomC(Linear.mm, {0});", geo12.get_nomC(Linear.mm)));
+            sb.AppendLine(string.Format("geo12.set_nomC(Linear.mm, {0});", ((CaseSlabGeomerie)geo12)[Linear.mm]));
         }
 
         /// <summary>
@@ -263,7 +263,7 @@ namespace HIT.TestWriter
             sb.AppendLine("HitBearingCase1_2 bearing1_2 = position.Bearing.GetComponent<HitBearingCase1_2>() as HitBearingCase1_2;");
             sb.AppendLine("//Auflager");
             sb.AppendLine(string.Format("bearing1_2.HeightOffsetParallelToX.OffsetType = HeightOffsetType.{0};", bearing1_2.HeightOffsetParallelToX.OffsetType));
-            sb.AppendLine(string.Format("bearing1_2.HeightOffsetParallelToX.set_Width(Linear.mm, {0});", bearing1_2.HeightOffsetParallelToX.get_Width(Linear.mm)));
+            sb.AppendLine(string.Format("bearing1_2.HeightOffsetParallelToX.set_Width(Linear.mm, {0});", bearing1_2.HeightOffsetParallelToX[Linear.mm]));
         }
 
         protected virtual void CreateCase1_3SpecificInput()
@@ -292,7 +292,7 @@ namespace HIT.TestWriter
             sb.AppendLine("//Anzahl Elemente");
             sb.AppendLine(string.Format("geo1.Count = {0};", geo1.Count));
             sb.AppendLine("//Betonüberdeckung");
-            sb.AppendLine(string.Format("geo1.set_nomC(Linear.mm, {0});", geo1.get_nomC(Linear.mm)));
+            sb.AppendLine(string.Format("geo1.set_nomC(Linear.mm, {0});", ((CaseSlabGeomerie)geo1)[Linear.mm]));
         }
 
         /// <summary>
@@ -308,7 +308,7 @@ namespace HIT.TestWriter
             sb.AppendLine(string.Format("loads2.Section = EScSection.{0};", loads3.Section));
             sb.AppendLine(string.Format("loads2.set_maxMed(PointMoment.kNm, {0});", loads3.get_maxMed(PointMoment.kNm)));
             sb.AppendLine(string.Format("loads2.set_minMed(PointMoment.kNm, {0});", loads3.get_minMed(PointMoment.kNm)));
-            sb.AppendLine(string.Format("loads2.set_maxVed(Pointload.kN, {0});", loads3.get_maxVed(Pointload.kN)));
+            sb.AppendLine(string.Format("loads2.set_maxVed(Pointload.kN, {0});", loads3[Pointload.kN]));
         }
 
         private void CreateCase2SpecificInput()
@@ -338,14 +338,14 @@ namespace HIT.TestWriter
             var geo2 = position.Geometry.GetComponentObject<Case2SlabGeometrie>();
             sb.AppendLine("Case2SlabGeometrie geo2 = position.Geometry.GetComponentObject<HIT.Project.Case2SlabGeometrie>();");
             sb.AppendLine("//Plattenbreite");
-            sb.AppendLine(string.Format("geo2.set_B(Linear.mm, {0});", geo2.get_B(Linear.mm)));
+            sb.AppendLine(string.Format("geo2.set_B(Linear.mm, {0});", geo2[Linear.mm]));
             sb.AppendLine("//Plattenbereichslänge");
             sb.AppendLine(string.Format("geo2.set_L(Linear.mm, {0});", geo2.get_L(Linear.mm)));
             sb.AppendLine("//rechnerische Auflagertiefe");
             sb.AppendLine(string.Format("geo2.set_ty(Linear.mm, {0});", geo2.get_ty(Linear.mm)));
             sb.AppendLine(string.Format("geo2.set_tx(Linear.mm, {0});", geo2.get_tx(Linear.mm)));
             sb.AppendLine("//Betonüberdeckung");
-            sb.AppendLine(string.Format("geo2.set_nomC(Linear.mm, {0});", geo2.get_nomC(Linear.mm)));
+            sb.AppendLine(string.Format("geo2.set_nomC(Linear.mm, {0});", ((CaseSlabGeomerie)geo2)[Linear.mm]));
         }
 
         /// <summary>
@@ -361,10 +361,10 @@ namespace HIT.TestWriter
             // bool.ToString() yields "True"/"False". Lowercasing turns it into the C# literals
             // true/false that the generated test needs.
             sb.AppendLine(string.Format("bearing2.ShiftSupportAllowed = {0};", bearing2.ShiftSupportAllowed.ToString().ToLower()));
-            sb.AppendLine(string.Format("bearing2.set_NotchStart(Linear.mm, {0});", bearing2.get_NotchStart(Linear.mm).ToString().ToLower()));
+            sb.AppendLine(string.Format("bearing2.set_NotchStart(Linear.mm, {0});", bearing2[Linear.mm].ToString().ToLower()));
             sb.AppendLine(string.Format("bearing2.set_NotchEnd(Linear.mm, {0});", bearing2.get_NotchEnd(Linear.mm).ToString().ToLower()));
             sb.AppendLine(string.Format("bearing2.HeightOffsetParallelToX.OffsetType = HeightOffsetType.{0};", bearing2.HeightOffsetParallelToX.OffsetType));
-            sb.AppendLine(string.Format("bearing2.HeightOffsetParallelToX.set_Width(Linear.mm, {0});", bearing2.HeightOffsetParallelToX.get_Width(Linear.mm)));
+            sb.AppendLine(string.Format("bearing2.HeightOffsetParallelToX.set_Width(Linear.mm, {0});", bearing2.HeightOffsetParallelToX[Linear.mm]));
 
             // The generated test clears the list first, so the Add calls below start at index 0.
             // The literal indices [i] then point at the part just added.
@@ -380,7 +380,7 @@ namespace HIT.TestWriter
                     sb.AppendLine(string.Format("//X-Bearing Part {0}", i));
                     sb.AppendLine("bearing2.XBearingParts.Add(new BearingPart());");
                     sb.AppendLine(string.Format("bearing2.XBearingParts[{0}].set_l(Linear.mm, {1});", i, bearing2.XBearingParts[i].get_l(Linear.mm)));
-                    sb.AppendLine(string.Format("bearing2.XBearingParts[{0}].set_x0(Linear.mm, {1});", i, bearing2.XBearingParts[i].get_x0(Linear.mm)));
+                    sb.AppendLine(string.Format("bearing2.XBearingParts[{0}].set_x0(Linear.mm, {1});", i, bearing2.XBearingParts[i][Linear.mm]));
                     sb.AppendLine(string.Format("bearing2.XBearingParts[{0}].Support = SupportType.{1};", i, bearing2.XBearingParts[i].Support));
                     sb.AppendLine(string.Format("bearing2.XBearingParts[{0}].HeightOffsetType = HeightOffsetType.{1};", i, bearing2.XBearingParts[i].HeightOffsetType));
                     sb.AppendLine(string.Format("bearing2.XBearingParts[{0}].set_HeightOffsetWidth(Linear.mm, {1});", i, bearing2.XBearingParts[i].get_HeightOffsetWidth(Linear.mm)));
@@ -414,17 +414,17 @@ namespace HIT.TestWriter
             var geo3 = position.Geometry.GetComponentObject<Case3SlabGeometrie>();
             sb.AppendLine("Case3SlabGeometrie geo3 = position.Geometry.GetComponentObject<HIT.Project.Case3SlabGeometrie>();");
             sb.AppendLine("//Plattenbreite");
-            sb.AppendLine(string.Format("geo3.set_B(Linear.mm, {0});", geo3.get_B(Linear.mm)));
+            sb.AppendLine(string.Format("geo3.set_B(Linear.mm, {0});", geo3[Linear.mm]));
             sb.AppendLine("//Plattenbereichslänge");
             sb.AppendLine(string.Format("geo3.set_L(Linear.mm, {0});", geo3.get_L(Linear.mm)));
             sb.AppendLine("//rechnerische Auflagertiefe");
             sb.AppendLine(string.Format("geo3.set_ty(Linear.mm, {0});", geo3.get_ty(Linear.mm)));
             sb.AppendLine(string.Format("geo3.set_tx(Linear.mm, {0});", geo3.get_tx(Linear.mm)));
             sb.AppendLine("//Plattenausleger");
-            sb.AppendLine(string.Format("geo3.set_Lk(Linear.mm, {0});", geo3.get_Lk(Linear.mm)));
-            sb.AppendLine(string.Format("geo3.set_Lk(Linear.mm, {0});", geo3.get_Lk(Linear.mm)));
+            sb.AppendLine(string.Format("geo3.set_Lk(Linear.mm, {0});", geo3[Linear.mm]));
+            sb.AppendLine(string.Format("geo3.set_Lk(Linear.mm, {0});", geo3[Linear.mm]));
             sb.AppendLine("//Betonüberdeckung");
-            sb.AppendLine(string.Format("geo3.set_nomC(Linear.mm, {0});", geo3.get_nomC(Linear.mm)));
+            sb.AppendLine(string.Format("geo3.set_nomC(Linear.mm, {0});", ((CaseSlabGeomerie)geo3)[Linear.mm]));
             sb.AppendLine(string.Format("geo3.set_nomCy(Linear.mm, {0});", geo3.get_nomCy(Linear.mm)));
         }
 
@@ -440,7 +440,7 @@ namespace HIT.TestWriter
             sb.AppendLine(string.Format("bearing3.OnePieceSupport = SupportType.{0};", bearing3.OnePieceSupport));
             sb.AppendLine(string.Format("bearing3.ShiftSupportAllowed = {0};", bearing3.ShiftSupportAllowed.ToString().ToLower()));
             sb.AppendLine(string.Format("bearing3.HeightOffsetParallelToX.OffsetType = HeightOffsetType.{0};", bearing3.HeightOffsetParallelToX.OffsetType));
-            sb.AppendLine(string.Format("bearing3.HeightOffsetParallelToY.set_Width(Linear.mm, {0});", bearing3.HeightOffsetParallelToY.get_Width(Linear.mm)));
+            sb.AppendLine(string.Format("bearing3.HeightOffsetParallelToY.set_Width(Linear.mm, {0});", bearing3.HeightOffsetParallelToY[Linear.mm]));
             // Both directions are cleared in the generated code, even though parts are only
             // re-added for two-piece bearings.
             sb.AppendLine("bearing3.XBearingParts.Clear();");
@@ -452,7 +452,7 @@ namespace HIT.TestWriter
                     sb.AppendLine(string.Format("//X-Bearing Part {0}", i));
                     sb.AppendLine("bearing3.XBearingParts.Add(new BearingPart());");
                     sb.AppendLine(string.Format("bearing3.XBearingParts[{0}].set_l(Linear.mm, {1});", i, bearing3.XBearingParts[i].get_l(Linear.mm)));
-                    sb.AppendLine(string.Format("bearing3.XBearingParts[{0}].set_x0(Linear.mm, {1});", i, bearing3.XBearingParts[i].get_x0(Linear.mm)));
+                    sb.AppendLine(string.Format("bearing3.XBearingParts[{0}].set_x0(Linear.mm, {1});", i, bearing3.XBearingParts[i][Linear.mm]));
                     sb.AppendLine(string.Format("bearing3.XBearingParts[{0}].Support = SupportType.{1};", i, bearing3.XBearingParts[i].Support));
                     sb.AppendLine(string.Format("bearing3.XBearingParts[{0}].HeightOffsetType = HeightOffsetType.{1};", i, bearing3.XBearingParts[i].HeightOffsetType));
                     sb.AppendLine(string.Format("bearing3.XBearingParts[{0}].set_HeightOffsetWidth(Linear.mm, {1});", i, bearing3.XBearingParts[i].get_HeightOffsetWidth(Linear.mm)));
@@ -463,7 +463,7 @@ namespace HIT.TestWriter
                     sb.AppendLine(string.Format("//Y-Bearing Part {0}", i));
                     sb.AppendLine("bearing3.YBearingParts.Add(new BearingPart());");
                     sb.AppendLine(string.Format("bearing3.YBearingParts[{0}].set_l(Linear.mm, {1});", i, bearing3.YBearingParts[i].get_l(Linear.mm)));
-                    sb.AppendLine(string.Format("bearing3.YBearingParts[{0}].set_x0(Linear.mm, {1});", i, bearing3.YBearingParts[i].get_x0(Linear.mm)));
+                    sb.AppendLine(string.Format("bearing3.YBearingParts[{0}].set_x0(Linear.mm, {1});", i, bearing3.YBearingParts[i][Linear.mm]));
                     sb.AppendLine(string.Format("bearing3.YBearingParts[{0}].Support = SupportType.{1};", i, bearing3.YBearingParts[i].Support));
                     sb.AppendLine(string.Format("bearing3.YBearingParts[{0}].HeightOffsetType = HeightOffsetType.{1};", i, bearing3.YBearingParts[i].HeightOffsetType));
                     sb.AppendLine(string.Format("bearing3.YBearingParts[{0}].set_HeightOffsetWidth(Linear.mm, {1});", i, bearing3.YBearingParts[i].get_HeightOffsetWidth(Linear.mm)));
@@ -502,14 +502,14 @@ namespace HIT.TestWriter
             var geo4 = position.Geometry.GetComponentObject<Case4SlabGeometrie>();
             sb.AppendLine("Case4SlabGeometrie geo4 = position.Geometry.GetComponentObject<HIT.Project.Case4SlabGeometrie>();");
             sb.AppendLine("//Plattenbreite");
-            sb.AppendLine(string.Format("geo4.set_B(Linear.mm, {0});", geo4.get_B(Linear.mm)));
+            sb.AppendLine(string.Format("geo4.set_B(Linear.mm, {0});", geo4[Linear.mm]));
             sb.AppendLine("//Plattenbereichslänge");
             sb.AppendLine(string.Format("geo4.set_L(Linear.mm, {0});", geo4.get_L(Linear.mm)));
             sb.AppendLine("//rechnerische Auflagertiefe");
             sb.AppendLine(string.Format("geo4.set_ty(Linear.mm, {0});", geo4.get_ty(Linear.mm)));
             sb.AppendLine(string.Format("geo4.set_tx(Linear.mm, {0});", geo4.get_tx(Linear.mm)));
             sb.AppendLine("//Betonüberdeckung");
-            sb.AppendLine(string.Format("geo4.set_nomC(Linear.mm, {0});", geo4.get_nomC(Linear.mm)));
+            sb.AppendLine(string.Format("geo4.set_nomC(Linear.mm, {0});", ((CaseSlabGeomerie)geo4)[Linear.mm]));
             sb.AppendLine(string.Format("geo4.set_nomCy(Linear.mm, {0});", geo4.get_nomCy(Linear.mm)));
         }
 
@@ -526,7 +526,7 @@ namespace HIT.TestWriter
             sb.AppendLine(string.Format("bearing4.ShiftSupportAllowed = {0};", bearing4.ShiftSupportAllowed.ToString().ToLower()));
             sb.AppendLine(string.Format("bearing4.CornerPointSupport = {0};", bearing4.CornerPointSupport.ToString().ToLower()));
             sb.AppendLine(string.Format("bearing4.HeightOffsetParallelToX.OffsetType = HeightOffsetType.{0};", bearing4.HeightOffsetParallelToX.OffsetType));
-            sb.AppendLine(string.Format("bearing4.HeightOffsetParallelToY.set_Width(Linear.mm, {0});", bearing4.HeightOffsetParallelToY.get_Width(Linear.mm)));
+            sb.AppendLine(string.Format("bearing4.HeightOffsetParallelToY.set_Width(Linear.mm, {0});", bearing4.HeightOffsetParallelToY[Linear.mm]));
             sb.AppendLine("bearing4.XBearingParts.Clear();");
             sb.AppendLine("bearing4.YBearingParts.Clear();");
             if (bearing4.Piece == BearingPieceType.TwoPieces)
@@ -536,7 +536,7 @@ namespace HIT.TestWriter
                     sb.AppendLine(string.Format("//X-Bearing Part {0}", i));
                     sb.AppendLine("bearing4.XBearingParts.Add(new BearingPart());");
                     sb.AppendLine(string.Format("bearing4.XBearingParts[{0}].set_l(Linear.mm, {1});", i, bearing4.XBearingParts[i].get_l(Linear.mm)));
-                    sb.AppendLine(string.Format("bearing4.XBearingParts[{0}].set_x0(Linear.mm, {1});", i, bearing4.XBearingParts[i].get_x0(Linear.mm)));
+                    sb.AppendLine(string.Format("bearing4.XBearingParts[{0}].set_x0(Linear.mm, {1});", i, bearing4.XBearingParts[i][Linear.mm]));
                     sb.AppendLine(string.Format("bearing4.XBearingParts[{0}].Support = SupportType.{1};", i, bearing4.XBearingParts[i].Support));
                     sb.AppendLine(string.Format("bearing4.XBearingParts[{0}].HeightOffsetType = HeightOffsetType.{1};", i, bearing4.XBearingParts[i].HeightOffsetType));
                     sb.AppendLine(string.Format("bearing4.XBearingParts[{0}].set_HeightOffsetWidth(Linear.mm, {1});", i, bearing4.XBearingParts[i].get_HeightOffsetWidth(Linear.mm)));
@@ -547,7 +547,7 @@ namespace HIT.TestWriter
                     sb.AppendLine(string.Format("//Y-Bearing Part {0}", i));
                     sb.AppendLine("bearing4.YBearingParts.Add(new BearingPart());");
                     sb.AppendLine(string.Format("bearing4.YBearingParts[{0}].set_l(Linear.mm, {1});", i, bearing4.YBearingParts[i].get_l(Linear.mm)));
-                    sb.AppendLine(string.Format("bearing4.YBearingParts[{0}].set_x0(Linear.mm, {1});", i, bearing4.YBearingParts[i].get_x0(Linear.mm)));
+                    sb.AppendLine(string.Format("bearing4.YBearingParts[{0}].set_x0(Linear.mm, {1});", i, bearing4.YBearingParts[i][Linear.mm]));
                     sb.AppendLine(string.Format("bearing4.YBearingParts[{0}].Support = SupportType.{1};", i, bearing4.YBearingParts[i].Support));
                     sb.AppendLine(string.Format("bearing4.YBearingParts[{0}].HeightOffsetType = HeightOffsetType.{1};", i, bearing4.YBearingParts[i].HeightOffsetType));
                     sb.AppendLine(string.Format("bearing4.YBearingParts[{0}].set_HeightOffsetWidth(Linear.mm, {1});", i, bearing4.YBearingParts[i].get_HeightOffsetWidth(Linear.mm)));
@@ -580,17 +580,17 @@ namespace HIT.TestWriter
             var geo5 = position.Geometry.GetComponentObject<Case5SlabGeometrie>();
             sb.AppendLine("Case5SlabGeometrie geo5 = position.Geometry.GetComponentObject<HIT.Project.Case5SlabGeometrie>();");
             sb.AppendLine("//Plattenbreite");
-            sb.AppendLine(string.Format("geo5.set_B(Linear.mm, {0});", geo5.get_B(Linear.mm)));
+            sb.AppendLine(string.Format("geo5.set_B(Linear.mm, {0});", geo5[Linear.mm]));
             sb.AppendLine("//Plattenbereichslänge");
             sb.AppendLine(string.Format("geo5.set_L(Linear.mm, {0});", geo5.get_L(Linear.mm)));
             sb.AppendLine("//rechnerische Auflagertiefe");
             sb.AppendLine(string.Format("geo5.set_ty(Linear.mm, {0});", geo5.get_ty(Linear.mm)));
             sb.AppendLine(string.Format("geo5.set_tx(Linear.mm, {0});", geo5.get_tx(Linear.mm)));
             sb.AppendLine("//Plattenausleger");
-            sb.AppendLine(string.Format("geo5.set_Lkx(Linear.mm, {0});", geo5.get_Lkx(Linear.mm)));
+            sb.AppendLine(string.Format("geo5.set_Lkx(Linear.mm, {0});", geo5[Linear.mm]));
             sb.AppendLine(string.Format("geo5.set_Lky(Linear.mm, {0});", geo5.get_Lky(Linear.mm)));
             sb.AppendLine("//Betonüberdeckung");
-            sb.AppendLine(string.Format("geo5.set_nomC(Linear.mm, {0});", geo5.get_nomC(Linear.mm)));
+            sb.AppendLine(string.Format("geo5.set_nomC(Linear.mm, {0});", ((CaseSlabGeomerie)geo5)[Linear.mm]));
             sb.AppendLine(string.Format("geo5.set_nomCy(Linear.mm, {0});", geo5.get_nomCy(Linear.mm)));
         }
 
@@ -607,7 +607,7 @@ namespace HIT.TestWriter
             sb.AppendLine(string.Format("bearing5.ShiftSupportAllowed = {0};", bearing5.ShiftSupportAllowed.ToString().ToLower()));
             sb.AppendLine(string.Format("bearing5.CornerPointSupport = {0};", bearing5.CornerPointSupport.ToString().ToLower()));
             sb.AppendLine(string.Format("bearing5.HeightOffsetParallelToX.OffsetType = HeightOffsetType.{0};", bearing5.HeightOffsetParallelToX.OffsetType));
-            sb.AppendLine(string.Format("bearing5.HeightOffsetParallelToY.set_Width(Linear.mm, {0});", bearing5.HeightOffsetParallelToY.get_Width(Linear.mm)));
+            sb.AppendLine(string.Format("bearing5.HeightOffsetParallelToY.set_Width(Linear.mm, {0});", bearing5.HeightOffsetParallelToY[Linear.mm]));
             sb.AppendLine("bearing5.XBearingParts.Clear();");
             sb.AppendLine("bearing5.YBearingParts.Clear();");
             if (bearing5.Piece == BearingPieceType.TwoPieces)
@@ -617,7 +617,7 @@ namespace HIT.TestWriter
                     sb.AppendLine(string.Format("//X-Bearing Part {0}", i));
                     sb.AppendLine("bearing5.XBearingParts.Add(new BearingPart());");
                     sb.AppendLine(string.Format("bearing5.XBearingParts[{0}].set_l(Linear.mm, {1});", i, bearing5.XBearingParts[i].get_l(Linear.mm)));
-                    sb.AppendLine(string.Format("bearing5.XBearingParts[{0}].set_x0(Linear.mm, {1});", i, bearing5.XBearingParts[i].get_x0(Linear.mm)));
+                    sb.AppendLine(string.Format("bearing5.XBearingParts[{0}].set_x0(Linear.mm, {1});", i, bearing5.XBearingParts[i][Linear.mm]));
                     sb.AppendLine(string.Format("bearing5.XBearingParts[{0}].Support = SupportType.{1};", i, bearing5.XBearingParts[i].Support));
                     sb.AppendLine(string.Format("bearing5.XBearingParts[{0}].HeightOffsetType = HeightOffsetType.{1};", i, bearing5.XBearingParts[i].HeightOffsetType));
                     sb.AppendLine(string.Format("bearing5.XBearingParts[{0}].set_HeightOffsetWidth(Linear.mm, {1});", i, bearing5.XBearingParts[i].get_HeightOffsetWidth(Linear.mm)));
@@ -628,7 +628,7 @@ namespace HIT.TestWriter
                     sb.AppendLine(string.Format("//Y-Bearing Part {0}", i));
                     sb.AppendLine("bearing5.YBearingParts.Add(new BearingPart());");
                     sb.AppendLine(string.Format("bearing5.YBearingParts[{0}].set_l(Linear.mm, {1});", i, bearing5.YBearingParts[i].get_l(Linear.mm)));
-                    sb.AppendLine(string.Format("bearing5.YBearingParts[{0}].set_x0(Linear.mm, {1});", i, bearing5.YBearingParts[i].get_x0(Linear.mm)));
+                    sb.AppendLine(string.Format("bearing5.YBearingParts[{0}].set_x0(Linear.mm, {1});", i, bearing5.YBearingParts[i][Linear.mm]));
                     sb.AppendLine(string.Format("bearing5.YBearingParts[{0}].Support = SupportType.{1};", i, bearing5.YBearingParts[i].Support));
                     sb.AppendLine(string.Format("bearing5.YBearingParts[{0}].HeightOffsetType = HeightOffsetType.{1};", i, bearing5.YBearingParts[i].HeightOffsetType));
                     sb.AppendLine(string.Format("bearing5.YBearingParts[{0}].set_HeightOffsetWidth(Linear.mm, {1});", i, bearing5.YBearingParts[i].get_HeightOffsetWidth(Linear.mm)));
@@ -668,15 +668,15 @@ namespace HIT.TestWriter
             var geo6 = position.Geometry.GetComponentObject<Case6SlabGeometrie>();
             sb.AppendLine("Case6SlabGeometrie geo6 = position.Geometry.GetComponentObject<HIT.Project.Case6SlabGeometrie>();");
             sb.AppendLine("//Plattenbreite");
-            sb.AppendLine(string.Format("geo6.set_B(Linear.mm, {0});", geo6.get_B(Linear.mm)));
+            sb.AppendLine(string.Format("geo6.set_B(Linear.mm, {0});", geo6[Linear.mm]));
             sb.AppendLine("//Plattenbereichslänge");
             sb.AppendLine(string.Format("geo6.set_L(Linear.mm, {0});", geo6.get_L(Linear.mm)));
             sb.AppendLine("//rechnerische Auflagertiefe");
             sb.AppendLine(string.Format("geo6.set_ty(Linear.mm, {0});", geo6.get_ty(Linear.mm)));
             sb.AppendLine(string.Format("geo6.set_tx(Linear.mm, {0});", geo6.get_tx(Linear.mm)));
-            sb.AppendLine(string.Format("geo6.set_LSt(Linear.mm, {0});", geo6.get_LSt(Linear.mm)));
+            sb.AppendLine(string.Format("geo6.set_LSt(Linear.mm, {0});", geo6[Linear.mm]));
             sb.AppendLine("//Betonüberdeckung");
-            sb.AppendLine(string.Format("geo6.set_nomC(Linear.mm, {0});", geo6.get_nomC(Linear.mm)));
+            sb.AppendLine(string.Format("geo6.set_nomC(Linear.mm, {0});", ((CaseSlabGeomerie)geo6)[Linear.mm]));
         }
 
         /// <summary>
@@ -693,7 +693,7 @@ namespace HIT.TestWriter
             // Case 6 writes PointSupport where cases 4 and 5 write CornerPointSupport.
             sb.AppendLine(string.Format("bearing6.PointSupport = {0};", bearing6.PointSupport.ToString().ToLower()));
             sb.AppendLine(string.Format("bearing6.HeightOffsetParallelToX.OffsetType = HeightOffsetType.{0};", bearing6.HeightOffsetParallelToX.OffsetType));
-            sb.AppendLine(string.Format("bearing6.HeightOffsetParallelToX.set_Width(Linear.mm, {0});", bearing6.HeightOffsetParallelToX.get_Width(Linear.mm)));
+            sb.AppendLine(string.Format("bearing6.HeightOffsetParallelToX.set_Width(Linear.mm, {0});", bearing6.HeightOffsetParallelToX[Linear.mm]));
             sb.AppendLine("bearing6.XBearingParts.Clear();");
             if (bearing6.Piece == BearingPieceType.TwoPieces)
             {
@@ -702,7 +702,7 @@ namespace HIT.TestWriter
                     sb.AppendLine(string.Format("//X-Bearing Part {0}", i));
                     sb.AppendLine("bearing6.XBearingParts.Add(new BearingPart());");
                     sb.AppendLine(string.Format("bearing6.XBearingParts[{0}].set_l(Linear.mm, {1});", i, bearing6.XBearingParts[i].get_l(Linear.mm)));
-                    sb.AppendLine(string.Format("bearing6.XBearingParts[{0}].set_x0(Linear.mm, {1});", i, bearing6.XBearingParts[i].get_x0(Linear.mm)));
+                    sb.AppendLine(string.Format("bearing6.XBearingParts[{0}].set_x0(Linear.mm, {1});", i, bearing6.XBearingParts[i][Linear.mm]));
                     sb.AppendLine(string.Format("bearing6.XBearingParts[{0}].Support = SupportType.{1};", i, bearing6.XBearingParts[i].Support));
                     sb.AppendLine(string.Format("bearing6.XBearingParts[{0}].HeightOffsetType = HeightOffsetType.{1};", i, bearing6.XBearingParts[i].HeightOffsetType));
                     sb.AppendLine(string.Format("bearing6.XBearingParts[{0}].set_HeightOffsetWidth(Linear.mm, {1});", i, bearing6.XBearingParts[i].get_HeightOffsetWidth(Linear.mm)));
@@ -800,7 +800,7 @@ namespace HIT.TestWriter
             sb.AppendLine("LoadsCase2To3 loads2 = position.Loads.GetComponent<LoadsCase2To3>() as LoadsCase2To3;");
             sb.AppendLine(string.Format("loads2.set_p(Distributedload.kN_m2, {0});", loads3.get_p(Distributedload.kN_m2)));
             sb.AppendLine(string.Format("loads2.set_gBal(Lineload.kN_m, {0});", loads3.get_gBal(Lineload.kN_m)));
-            sb.AppendLine(string.Format("loads2.set_gSlab(Distributedload.kN_m2, {0});", loads3.get_gSlab(Distributedload.kN_m2)));
+            sb.AppendLine(string.Format("loads2.set_gSlab(Distributedload.kN_m2, {0});", loads3[Distributedload.kN_m2]));
             sb.AppendLine(string.Format("loads2.set_mR(LineMoment.kNm_m, {0});", loads3.get_mR(LineMoment.kNm_m)));
             sb.AppendLine(string.Format("loads2.set_gCover(Distributedload.kN_m2, {0});", loads3.get_gCover(Distributedload.kN_m2)));
             sb.AppendLine(string.Format("loads2.gBalSurrounding = {0};", loads3.gBalSurrounding.ToString().ToLower()));
@@ -814,7 +814,7 @@ namespace HIT.TestWriter
                 sb.AppendLine(string.Format("loads2.ExtraLineLoadList[{0}].set_g(Lineload.kN_m, {1});", i, loads3.ExtraLineLoadList[i].get_g(Lineload.kN_m)));
                 sb.AppendLine(string.Format("loads2.ExtraLineLoadList[{0}].set_l(Linear.mm, {1});", i, loads3.ExtraLineLoadList[i].get_l(Linear.mm)));
                 sb.AppendLine(string.Format("loads2.ExtraLineLoadList[{0}].set_p(Lineload.kN_m, {1});", i, loads3.ExtraLineLoadList[i].get_p(Lineload.kN_m)));
-                sb.AppendLine(string.Format("loads2.ExtraLineLoadList[{0}].set_x(Linear.mm, {1});", i, loads3.ExtraLineLoadList[i].get_x(Linear.mm)));
+                sb.AppendLine(string.Format("loads2.ExtraLineLoadList[{0}].set_x(Linear.mm, {1});", i, loads3.ExtraLineLoadList[i][Linear.mm]));
                 sb.AppendLine(string.Format("loads2.ExtraLineLoadList[{0}].set_y(Linear.mm, {1});", i, loads3.ExtraLineLoadList[i].get_y(Linear.mm)));
             }
         }
@@ -832,7 +832,7 @@ namespace HIT.TestWriter
             sb.AppendLine(string.Format("loads4.set_gBal(Lineload.kN_m, {0});", loads4.get_gBal(Lineload.kN_m)));
             sb.AppendLine(string.Format("loads4.set_mR(LineMoment.kNm_m, {0});", loads4.get_mR(LineMoment.kNm_m)));
             sb.AppendLine(string.Format("loads4.set_gCover(Distributedload.kN_m2, {0});", loads4.get_gCover(Distributedload.kN_m2)));
-            sb.AppendLine(string.Format("loads4.set_gSlab(Distributedload.kN_m2, {0});", loads4.get_gSlab(Distributedload.kN_m2)));
+            sb.AppendLine(string.Format("loads4.set_gSlab(Distributedload.kN_m2, {0});", loads4[Distributedload.kN_m2]));
             sb.AppendLine(string.Format("loads4.gSlabAuto = {0};", loads4.gSlabAuto.ToString().ToLower()));
             sb.AppendLine(string.Format("loads4.gBalSurrounding = {0};", loads4.gBalSurrounding.ToString().ToLower()));
             for (int i = 0; i < loads4.ExtraLineLoadList.Count; i++)
@@ -843,7 +843,7 @@ namespace HIT.TestWriter
                 sb.AppendLine(string.Format("loads4.ExtraLineLoadList[{0}].set_g(Lineload.kN_m, {1});", i, loads4.ExtraLineLoadList[i].get_g(Lineload.kN_m)));
                 sb.AppendLine(string.Format("loads4.ExtraLineLoadList[{0}].set_l(Linear.mm, {1});", i, loads4.ExtraLineLoadList[i].get_l(Linear.mm)));
                 sb.AppendLine(string.Format("loads4.ExtraLineLoadList[{0}].set_p(Lineload.kN_m, {1});", i, loads4.ExtraLineLoadList[i].get_p(Lineload.kN_m)));
-                sb.AppendLine(string.Format("loads4.ExtraLineLoadList[{0}].set_x(Linear.mm, {1});", i, loads4.ExtraLineLoadList[i].get_x(Linear.mm)));
+                sb.AppendLine(string.Format("loads4.ExtraLineLoadList[{0}].set_x(Linear.mm, {1});", i, loads4.ExtraLineLoadList[i][Linear.mm]));
                 sb.AppendLine(string.Format("loads4.ExtraLineLoadList[{0}].set_y(Linear.mm, {1});", i, loads4.ExtraLineLoadList[i].get_y(Linear.mm)));
             }
             // The area sectioning component is not present in every case, so it is written only

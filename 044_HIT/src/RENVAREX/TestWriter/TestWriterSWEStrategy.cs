@@ -1,9 +1,9 @@
-using AS.Page;
 using SellaVia.TestWriter.Contracts;
-using RENVAREX.Project;
+using HIT.Project;
+using RENVAREX = HIT;
 using System;
 
-namespace RENVAREX.TestWriter
+namespace HIT.TestWriter
 {
     /// <summary>
     /// Writes regression-test source for the Swedish design code: the common input and result
@@ -168,7 +168,7 @@ namespace RENVAREX.TestWriter
 
             sb.AppendLine(" NoseGeometry nose = position.Geometry.GetComponentObject<RENVAREX.Project.NoseGeometry>() as NoseGeometry;");
             sb.AppendLine("nose.set_nb(Linear.mm, " + nose.get_nb(SellaVia.Measurement.Linear.mm) + ");");
-            sb.AppendLine("nose.set_nh(Linear.mm, " + nose.get_nh(SellaVia.Measurement.Linear.mm) + ");");
+            sb.AppendLine("nose.set_nh(Linear.mm, " + nose[SellaVia.Measurement.Linear.mm] + ");");
             sb.AppendLine("nose.set_nt(Linear.mm, " + nose.get_nt(SellaVia.Measurement.Linear.mm) + ");");
         }
 
@@ -182,7 +182,7 @@ namespace RENVAREX.TestWriter
             if (lz != null)
             {
                 sb.AppendLine("LoadTrain loadTrain = position.Loads.GetComponent<LoadTrain>() as LoadTrain;");
-                sb.AppendLine("loadTrain.set_a(Linear.mm, " + lz.get_a(SellaVia.Measurement.Linear.mm) + ");");
+                sb.AppendLine("loadTrain.set_a(Linear.mm, " + lz[SellaVia.Measurement.Linear.mm] + ");");
                 sb.AppendLine("loadTrain.set_l(Linear.mm, " + lz.get_l(SellaVia.Measurement.Linear.mm) + ");");
                 sb.AppendLine("loadTrain.set_q(Lineload.kN_m, " + lz.get_q(SellaVia.Measurement.Lineload.kN_m) + ");");
             }
@@ -196,7 +196,7 @@ namespace RENVAREX.TestWriter
 
             sb.AppendLine("SnowLoad snowLoad = position.Loads.GetComponent<SnowLoad>() as SnowLoad;");
             // Read and written in kN/m², so the value round-trips without conversion.
-            sb.AppendLine("snowLoad.set_s0(Distributedload.kN_m2, " + sl.get_s0(SellaVia.Measurement.Distributedload.kN_m2) + ");");
+            sb.AppendLine("snowLoad.set_s0(Distributedload.kN_m2, " + sl[SellaVia.Measurement.Distributedload.kN_m2] + ");");
         }
 
         #endregion

@@ -1,8 +1,7 @@
-using AS.Page;
 using SellaVia.TestWriter.Contracts;
 using System;
 
-namespace RENVAREX.TestWriter
+namespace HIT.TestWriter
 {
     /// <summary>
     /// Writes regression-test source for ÖNorm_01 using only the common blocks, with no
