@@ -8,6 +8,7 @@ Public Interface IOption
 End Interface
 
 Public Interface IOption(Of T)
+    Inherits IOption
     ReadOnly Property Value As T
 End Interface
 
@@ -18,6 +19,7 @@ End Interface
 
 ''' <summary>The colours of the 3D view.</summary>
 Public Interface IOptions3D
+    Sub SetDefault()
     ReadOnly Property BackgroundColorOption As IOption(Of Color)
     ReadOnly Property SlabColorOption As IOption(Of Color)
     ReadOnly Property InteriorSlabColorOption As IOption(Of Color)
@@ -46,9 +48,11 @@ Public Interface IOptions3D
 End Interface
 
 Public Interface IOptions2D
+    Sub SetDefault()
 End Interface
 
 Public Interface IOptionsPrinting
+    Sub SetDefault()
     ReadOnly Property FontFamily As IOption(Of String)
     ReadOnly Property FontSize As IOption(Of Single)
 End Interface

@@ -78,7 +78,7 @@ Namespace Global.FentaVan.Printing.Table
                 If onPage Then DrawRow(g, row, y, RowsHeight(r))
                 y += RowsHeight(r)
             Next
-            pageFrame.SetRowAtCurrentY(y)
+            pageFrame.SetRowAtCurrentY(y + pageFrame.HeightRow)
         End Sub
 
         Private Sub DrawRow(g As Graphics, row As Cell(), y As Single, height As Single)

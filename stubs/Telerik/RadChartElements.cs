@@ -11,6 +11,8 @@ namespace Telerik.Charting.Styles
 
     public enum ChartAxisLayoutMode { Normal }
 
+    public enum LabelLocation { InsidePlotArea, OutsidePlotArea, Bottom }
+
     public class Position
     {
         public AlignedPositions AlignedPosition { get; set; }
@@ -33,6 +35,7 @@ namespace Telerik.Charting.Styles
         public StyleBorder Border { get; } = new StyleBorder();
         public FillStyle FillStyle { get; } = new FillStyle();
         public Position Position { get; } = new Position();
+        public LabelLocation Location { get; set; } = LabelLocation.OutsidePlotArea;
         public bool Visible { get; set; } = true;
     }
 

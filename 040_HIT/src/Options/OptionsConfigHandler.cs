@@ -61,10 +61,10 @@ namespace HIT.Options
                     }
                     else if (defaultValue is Color)
                     {
-                        // A default written as "a, r, g, b", for example "255, 0, 128, 255", is
-                        // rebuilt directly from the file, and the stored user value is not read in
-                        // that case. Other colour forms fall through to the saved setting.
-                        var match = Regex.Match(valueAttribute.Value, @"(?<alpha>\d*), ?(?<R>\d*), ?(?<G>\d*), ?(?<B>\d*)");
+                        // The stored user value (else the file's default) written as "a, r, g, b",
+                        // for example "255, 0, 128, 255", is rebuilt directly. Other colour forms
+                        // fall through to the converter.
+                        var match = Regex.Match(Setting.GetValue("Option", name, valueAttribute.Value), @"(?<alpha>\d*), ?(?<R>\d*), ?(?<G>\d*), ?(?<B>\d*)");
                         if (match.Success)
                         {
                             var alpha = Convert.ToInt32(match.Groups["alpha"].Value);

@@ -21,9 +21,12 @@ namespace HIT.Tests.Registration
             var thread = new Thread(() =>
             {
                 var starter = new frmStarter(Tuple.Create("F2D", "GEN_KEY_PLACEHOLDER", thirdParty));
-                var panel = starter.Controls.Find("RegistrationPanel", false)[0];
-                registrationShown = panel.Visible && panel.Controls.Count == 3 && panel.Controls[2] is SellaVia.SoftRegAuto.frmRegistration;
-                starter.Shown += (s, e) => ((Button)starter.Controls.Find("ButtonOK", true)[0]).PerformClick();
+                starter.Shown += (s, e) =>
+                {
+                    var panel = starter.Controls.Find("RegistrationPanel", false)[0];
+                    registrationShown = panel.Visible && panel.Controls[2] is SellaVia.SoftRegAuto.frmRegistration registration && registration.Visible;
+                    ((Button)starter.Controls.Find("ButtonOK", true)[0]).PerformClick();
+                };
                 Application.Run(starter);
                 exitCode = Common.GetInstance().ReturnCode;
             });

@@ -40,6 +40,8 @@ namespace HIT.Tests.ValdeVik
         public void Dispose()
         {
             ProgramProperties.ProgramMode = mode;
+            File.Delete(folder + @"\balkon.hit");
+            Directory.Delete(folder, true);
         }
 
         /// <summary>An exchange file as the AEC program writes it, for the slab "balkon" in the test folder.</summary>
@@ -48,7 +50,7 @@ namespace HIT.Tests.ValdeVik
             var file = Path.Combine(folder, "exchange.xml");
             new XDocument(new XElement("mbAEC",
                 new XElement("Allgemein",
-                    new XElement("m_strEingabePfad", folder + " "),
+                    new XElement("m_strEingabePfad", folder),
                     new XElement("m_strEingabeDateiname", "balkon"),
                     new XElement("m_nSprache", "0"),
                     new XElement("m_strProzessUUID", "a1b2-3c")),
@@ -134,15 +136,21 @@ namespace HIT.Tests.ValdeVik
         public void SaveWritesTheHitFileAndTheResultsIntoTheExchangeFile()
         {
             var file = Case3File();
+            // A new project, as the program starts: its position is the view's model and the
+            // specification for new positions.
+            HitData.GetInstance().Clear();
             var service = ApplicationServices.getSingletonService<ImbAECService>();
             service.Init(new[] { "HIT.exe", file });
             service.Load();
             service.Save();
 
-            // The service builds the name with a backslash (a folder separator under MONO_IOMAP).
+            // The service joins the name with a backslash: a folder separator under MONO_IOMAP=all.
             var hit = new XmlDocument();
-            hit.Load(folder + @"\balkon.hit");
-            Assert.Equal(1, hit.DocumentElement.SelectSingleNode("CALCULATION_LIST").ChildNodes.Count);
+            hit.LoadXml(File.ReadAllText(folder + @"\balkon.hit"));
+            // The loaded position is added last (the cleared data keeps its new position "1").
+            var geometry = hit.DocumentElement.SelectSingleNode("CALCULATION_LIST").LastChild.SelectSingleNode("Geometry");
+            Assert.Equal("Case3", geometry.SelectSingleNode("GeometryCase/@value").Value);
+            Assert.Equal("4500", geometry.SelectSingleNode("B/@value").Value);
             var results = XDocument.Load(file).Root.Elements("Ergebnisse").Single();
             // The UUID "a1b2-3c" comes back as its digit sum.
             Assert.Equal("6", results.Element("m_strProzessUUID").Value);

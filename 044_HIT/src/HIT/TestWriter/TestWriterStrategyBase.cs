@@ -371,7 +371,7 @@ namespace HIT.TestWriter
             sb.AppendLine("bearing2.XBearingParts.Clear();");
             // Bearing parts are written only for two-piece bearings. In the one-piece case the
             // generated test keeps an empty list.
-            if (bearing2.Piece == BearingPieceType.TwoPieces)
+            if (bearing2.Piece == BearingPieceType.Multipiece)
             {
                 // Each iteration emits one Add followed by setters on index i. The order of the
                 // parts in the test therefore matches the order in the model.
@@ -414,7 +414,7 @@ namespace HIT.TestWriter
             var geo3 = position.Geometry.GetComponentObject<Case3SlabGeometrie>();
             sb.AppendLine("Case3SlabGeometrie geo3 = position.Geometry.GetComponentObject<HIT.Project.Case3SlabGeometrie>();");
             sb.AppendLine("//Plattenbreite");
-            sb.AppendLine(string.Format("geo3.set_B(Linear.mm, {0});", geo3[Linear.mm]));
+            sb.AppendLine(string.Format("geo3.set_B(Linear.mm, {0});", ((Case2SlabGeometrie)geo3)[Linear.mm]));
             sb.AppendLine("//Plattenbereichslänge");
             sb.AppendLine(string.Format("geo3.set_L(Linear.mm, {0});", geo3.get_L(Linear.mm)));
             sb.AppendLine("//rechnerische Auflagertiefe");
@@ -445,7 +445,7 @@ namespace HIT.TestWriter
             // re-added for two-piece bearings.
             sb.AppendLine("bearing3.XBearingParts.Clear();");
             sb.AppendLine("bearing3.YBearingParts.Clear();");
-            if (bearing3.Piece == BearingPieceType.TwoPieces)
+            if (bearing3.Piece == BearingPieceType.Multipiece)
             {
                 for (int i = 0; i < bearing3.XBearingParts.Count; i++)
                 {
@@ -529,7 +529,7 @@ namespace HIT.TestWriter
             sb.AppendLine(string.Format("bearing4.HeightOffsetParallelToY.set_Width(Linear.mm, {0});", bearing4.HeightOffsetParallelToY[Linear.mm]));
             sb.AppendLine("bearing4.XBearingParts.Clear();");
             sb.AppendLine("bearing4.YBearingParts.Clear();");
-            if (bearing4.Piece == BearingPieceType.TwoPieces)
+            if (bearing4.Piece == BearingPieceType.Multipiece)
             {
                 for (int i = 0; i < bearing4.XBearingParts.Count; i++)
                 {
@@ -580,7 +580,7 @@ namespace HIT.TestWriter
             var geo5 = position.Geometry.GetComponentObject<Case5SlabGeometrie>();
             sb.AppendLine("Case5SlabGeometrie geo5 = position.Geometry.GetComponentObject<HIT.Project.Case5SlabGeometrie>();");
             sb.AppendLine("//Plattenbreite");
-            sb.AppendLine(string.Format("geo5.set_B(Linear.mm, {0});", geo5[Linear.mm]));
+            sb.AppendLine(string.Format("geo5.set_B(Linear.mm, {0});", ((Case2SlabGeometrie)geo5)[Linear.mm]));
             sb.AppendLine("//Plattenbereichslänge");
             sb.AppendLine(string.Format("geo5.set_L(Linear.mm, {0});", geo5.get_L(Linear.mm)));
             sb.AppendLine("//rechnerische Auflagertiefe");
@@ -610,7 +610,7 @@ namespace HIT.TestWriter
             sb.AppendLine(string.Format("bearing5.HeightOffsetParallelToY.set_Width(Linear.mm, {0});", bearing5.HeightOffsetParallelToY[Linear.mm]));
             sb.AppendLine("bearing5.XBearingParts.Clear();");
             sb.AppendLine("bearing5.YBearingParts.Clear();");
-            if (bearing5.Piece == BearingPieceType.TwoPieces)
+            if (bearing5.Piece == BearingPieceType.Multipiece)
             {
                 for (int i = 0; i < bearing5.XBearingParts.Count; i++)
                 {
@@ -668,7 +668,7 @@ namespace HIT.TestWriter
             var geo6 = position.Geometry.GetComponentObject<Case6SlabGeometrie>();
             sb.AppendLine("Case6SlabGeometrie geo6 = position.Geometry.GetComponentObject<HIT.Project.Case6SlabGeometrie>();");
             sb.AppendLine("//Plattenbreite");
-            sb.AppendLine(string.Format("geo6.set_B(Linear.mm, {0});", geo6[Linear.mm]));
+            sb.AppendLine(string.Format("geo6.set_B(Linear.mm, {0});", ((Case2SlabGeometrie)geo6)[Linear.mm]));
             sb.AppendLine("//Plattenbereichslänge");
             sb.AppendLine(string.Format("geo6.set_L(Linear.mm, {0});", geo6.get_L(Linear.mm)));
             sb.AppendLine("//rechnerische Auflagertiefe");
@@ -695,7 +695,7 @@ namespace HIT.TestWriter
             sb.AppendLine(string.Format("bearing6.HeightOffsetParallelToX.OffsetType = HeightOffsetType.{0};", bearing6.HeightOffsetParallelToX.OffsetType));
             sb.AppendLine(string.Format("bearing6.HeightOffsetParallelToX.set_Width(Linear.mm, {0});", bearing6.HeightOffsetParallelToX[Linear.mm]));
             sb.AppendLine("bearing6.XBearingParts.Clear();");
-            if (bearing6.Piece == BearingPieceType.TwoPieces)
+            if (bearing6.Piece == BearingPieceType.Multipiece)
             {
                 for (int i = 0; i < bearing6.XBearingParts.Count; i++)
                 {
@@ -758,10 +758,10 @@ namespace HIT.TestWriter
             sb.AppendLine(string.Format("usableElements.Elements50cm = {0};", usableElements.Elements50cm.ToString().ToLower()));
             sb.AppendLine(string.Format("usableElements.ElementsInfills = {0};", usableElements.ElementsInfills.ToString().ToLower()));
             sb.AppendLine(string.Format("usableElements.ElementsCuttingWasteOptimization = EElementsCuttingWasteOptimization.{0};", usableElements.ElementsCuttingWasteOptimization.ToString()));
-            // CustomFitAtLoggiaSides is written only when KG050 cutting-waste optimization is
+            // CustomFitAtLoggiaSides is written only when Endless cutting-waste optimization is
             // chosen and the geometry is Case3. In every other combination the test keeps its
             // default.
-            if (usableElements.ElementsCuttingWasteOptimization == EElementsCuttingWasteOptimization.KG050 && position.Geometry.GeometryCase== "Case3")
+            if (usableElements.ElementsCuttingWasteOptimization == EElementsCuttingWasteOptimization.Endless && position.Geometry.GeometryCase== "Case3")
             {
                 sb.AppendLine(string.Format("usableElements.CustomFitAtLoggiaSides = {0};", usableElements.CustomFitAtLoggiaSides.ToString().ToLower()));
             }
@@ -898,7 +898,7 @@ namespace HIT.TestWriter
             {
                 // Margins in X and Y are written only for two-piece bearings. Loads on HT elements
                 // are written whenever HT elements are on.
-                if (bearing.Piece == BearingPieceType.TwoPieces)
+                if (bearing.Piece == BearingPieceType.Multipiece)
                 {
                     sb.AppendLine();
                     sb.AppendLine("//Abstände");
@@ -946,7 +946,7 @@ namespace HIT.TestWriter
             if (position.SpecialElements.TransportAnchors.TransportAnchors)
             {
                 sb.AppendLine("position.SpecialElements.TransportAnchors.TransportAnchors = " + position.SpecialElements.TransportAnchors.TransportAnchors.ToString().ToLower() + ";");
-                if (bearing.Piece == BearingPieceType.TwoPieces)
+                if (bearing.Piece == BearingPieceType.Multipiece)
                 {
                     sb.AppendLine();
                     sb.AppendLine("//Abstände");
@@ -961,7 +961,7 @@ namespace HIT.TestWriter
                             sb.AppendLine();
                         sb.AppendLine("newTransportAnchorPart = new TransportAnchorPart();");
                         sb.AppendLine("position.SpecialElements.TransportAnchors.XTransportAnchorParts.Add(newTransportAnchorPart);");
-                        sb.AppendLine(string.Format("newTransportAnchorPart.set_Margin(Linear.mm, {0});", position.SpecialElements.TransportAnchors.XTransportAnchorParts[i].get_Margin(Linear.mm)));
+                        sb.AppendLine(string.Format("newTransportAnchorPart.set_Margin(Linear.mm, {0});", ((TransportAnchorPart)position.SpecialElements.TransportAnchors.XTransportAnchorParts[i]).get_Margin(Linear.mm)));
                         sb.AppendLine(string.Format("newTransportAnchorPart.set_Width(Linear.mm, {0});", position.SpecialElements.TransportAnchors.XTransportAnchorParts[i].get_Width(Linear.mm)));
                     }
                     // Transport anchor parts in the Y direction are written for Case4 and Case5, a
@@ -976,7 +976,7 @@ namespace HIT.TestWriter
                                 sb.AppendLine();
                             sb.AppendLine("newTransportAnchorPart = new TransportAnchorPart();");
                             sb.AppendLine("position.SpecialElements.TransportAnchors.YTransportAnchorParts.Add(newTransportAnchorPart);");
-                            sb.AppendLine(string.Format("newTransportAnchorPart.set_Margin(Linear.mm, {0});", position.SpecialElements.TransportAnchors.YTransportAnchorParts[i].get_Margin(Linear.mm)));
+                            sb.AppendLine(string.Format("newTransportAnchorPart.set_Margin(Linear.mm, {0});", ((TransportAnchorPart)position.SpecialElements.TransportAnchors.YTransportAnchorParts[i]).get_Margin(Linear.mm)));
                             sb.AppendLine(string.Format("newTransportAnchorPart.set_Width(Linear.mm, {0});", position.SpecialElements.TransportAnchors.YTransportAnchorParts[i].get_Width(Linear.mm)));
                         }
                     }
