@@ -6,7 +6,7 @@ using System.IO;
 
 namespace HIT.Batch
 {
-    public class Program : Application
+    public class Program : Application, SellaVia.Kernel.IMain
     {
         public void Main(string[] args)
         {

@@ -58,7 +58,12 @@ Public Class FString
             Dim run = item.Item1
             Dim runTop As Single = top + If(run.Shift > 0, height * 0.45F, 0) - If(run.Shift < 0, height * 0.1F, 0)
             Dim runBrush As Brush = If(run.Colour.HasValue, New SolidBrush(run.Colour.Value), brush)
-            g.DrawString(run.Text, item.Item3, runBrush, left + item.Item2, runTop, format)
+            ' The run is placed by moving the origin, so it lands right in every page unit (libgdiplus
+            ' takes DrawString's point in pixels whatever the page unit).
+            Dim state = g.Save()
+            g.TranslateTransform(left + item.Item2, runTop)
+            g.DrawString(run.Text, item.Item3, runBrush, 0, 0, format)
+            g.Restore(state)
             If runBrush IsNot brush Then runBrush.Dispose()
             item.Item3.Dispose()
         Next

@@ -1,5 +1,4 @@
 using System;
-using FentaVan.DatabaseAccess;
 using FentaVan.Extensions;
 using HIT.Data.Elements.Poco;
 

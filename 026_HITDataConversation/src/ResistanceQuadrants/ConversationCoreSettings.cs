@@ -3,9 +3,9 @@ using System;
 namespace HIT.Data.Conversation.ResistanceQuadrants
 {
     /// <summary>
-    /// Struct die die Parameter für das tool enthällt
+    /// Klasse die die Parameter für das tool enthällt
     /// </summary>
-    public struct ConversationCoreSettings
+    public class ConversationCoreSettings
     {
         /// <summary>
         /// Callback Funktion die aufgerufen wird um einen Log Text einzutragen (i.e. label)

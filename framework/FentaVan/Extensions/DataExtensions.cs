@@ -18,6 +18,16 @@ namespace FentaVan.Extensions
             if (connection.State != ConnectionState.Closed) connection.Close();
         }
 
+        public static void OpenIfNot(this IDbConnection connection)
+        {
+            if (connection.State != ConnectionState.Open) connection.Open();
+        }
+
+        public static void CloseIfOpen(this IDbConnection connection)
+        {
+            if (connection.State != ConnectionState.Closed) connection.Close();
+        }
+
         /// <summary>Reads the rest of the reader into a table and closes it.</summary>
         public static DataTable ToDataTable(this IDataReader reader)
         {

@@ -80,7 +80,8 @@ Public Class PageFrameTests
             Assert.True(rows >= 3, $"{rows} rows")
             Dim written As New RectangleF(client.Left, client.Top, 60, rows * frame.HeightRow)
             Assert.True(Ink(sheet, written) > 0)
-            ' Nothing right of the narrowed width; the last line is on the last row.
+            ' The first line fills the narrowed width, nothing lies right of it, and the last line is on the last row.
+            Assert.True(Ink(sheet, New RectangleF(client.Left + 45, client.Top, 15, frame.HeightRow)) > 0)
             Assert.Equal(0, Ink(sheet, New RectangleF(client.Left + 61, client.Top, client.Width - 61, rows * frame.HeightRow)))
             Assert.True(Ink(sheet, New RectangleF(client.Left, client.Top + (rows - 1) * frame.HeightRow, 60, frame.HeightRow)) > 0)
         End Using

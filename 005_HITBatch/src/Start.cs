@@ -1,0 +1,19 @@
+using System;
+using HIT.Contract;
+
+namespace HIT.Batch
+{
+    /// <summary>
+    /// The start in place of the missing launcher: it sets the switch this program runs under and
+    /// calls the program's Main with the command line (args[1]: the exchange file 038 reads).
+    /// </summary>
+    public static class Start
+    {
+        [STAThread]
+        public static void Main()
+        {
+            ProgramProperties.ProgramMode = EProgramMode.BatchMode;
+            new Program().Main(Environment.GetCommandLineArgs());
+        }
+    }
+}
