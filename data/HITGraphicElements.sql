@@ -45,10 +45,10 @@ INSERT INTO TAB_SHEAR_PARTS (ShearReinforcementID, Position, Diameter, ArcStart,
 INSERT INTO TAB_SHEAR_PARTS_XTYPES (ShearReinforcementID, Position, Diameter, ArcStart, ArcEnd, ArcMx, ArcMy, ArcRadius, IsStainlessSteel, Length, LengthRotation)
  SELECT ShearReinforcementID, Position, Diameter, ArcStart, ArcEnd, ArcMx, ArcMy, ArcRadius, IsStainlessSteel, Length, -LengthRotation FROM TAB_SHEAR_PARTS WHERE Position = 2
  UNION ALL SELECT ShearReinforcementID, Position, Diameter, ArcStart, ArcEnd, ArcMx, ArcMy, ArcRadius, IsStainlessSteel, Length, LengthRotation FROM TAB_SHEAR_PARTS WHERE Position <> 2;
--- Bars spread evenly over one metre of element.
+-- Bars spread evenly over one metre of element. XPosition is the distance from the previous bar (the first: from the element's end); the factories and drawings add them up.
 WITH RECURSIVE i(n) AS (SELECT 1 UNION ALL SELECT n + 1 FROM i WHERE n < 12)
 INSERT INTO TAB_SHEAR_REINFORCEMENT_PLAN_ARRANGEMENT (MainType, BarCount, CSBCount, BarDiameter, Length, [Index], XPosition, YPosition, Mirrored)
- SELECT t.ID, b.column1, c.column1, d.column1, 1000, i.n, ROUND((i.n - 0.5) * 1000.0 / b.column1, 1), 0, i.n % 2 = 0
+ SELECT t.ID, b.column1, c.column1, d.column1, 1000, i.n, ROUND(CASE i.n WHEN 1 THEN 500.0 ELSE 1000.0 END / b.column1, 1), 0, i.n % 2 = 0
  FROM TAB_HIT_MAIN_TYPES t, (VALUES (5), (6), (10), (12)) b, (VALUES (0)) c, (VALUES (8), (10)) d, i WHERE i.n <= b.column1;
 INSERT INTO TAB_SHEARBAR_ASSIGNMENT (MainTypeId, JointWidthId, SBDiameter, hCv, CsbCount, ShearbarId)
  SELECT t.ID, j.ID, d.column1, NULL, NULL, CASE j.ID WHEN 1 THEN 0 ELSE 2 END + d.column1 / 2 - 3
@@ -61,10 +61,10 @@ INSERT INTO TAB_TENSION_PARTS (TensionBarID, Position, Diameter, ArcStart, ArcEn
  FROM TAB_TENSION_BARS b, (VALUES (1), (2), (3)) p;
 WITH RECURSIVE i(n) AS (SELECT 1 UNION ALL SELECT n + 1 FROM i WHERE n < 18)
 INSERT INTO TAB_TENSION_BAR_PLAN_ARRANGEMENT (MainType, BarCount, BarDiameter, Length, [Index], XPosition, YPosition, Mirrored)
- SELECT t.ID, b.column1, d.column1, 1000, i.n, ROUND((i.n - 0.5) * 1000.0 / b.column1, 1), 0, 0
+ SELECT t.ID, b.column1, d.column1, 1000, i.n, ROUND(CASE i.n WHEN 1 THEN 500.0 ELSE 1000.0 END / b.column1, 1), 0, 0
  FROM TAB_HIT_MAIN_TYPES t, (VALUES (8), (9), (16), (18)) b, (VALUES (8), (12)) d, i WHERE i.n <= b.column1;
 -- Compound shear brackets: five positions per metre, for every insulating type ("ALL").
-INSERT INTO TAB_CSB_PLAN_POSITIONS VALUES (1, 100, 0, 0), (2, 300, 0, 1), (3, 500, 0, 0), (4, 700, 0, 1), (5, 900, 0, 0);
+INSERT INTO TAB_CSB_PLAN_POSITIONS VALUES (1, 100, 0, 0), (2, 200, 0, 1), (3, 200, 0, 0), (4, 200, 0, 1), (5, 200, 0, 0);
 INSERT INTO TAB_CSB_PLAN_KEYS (MainTypeId, InsulatingTypeId, BarCount, CsbCount, BarDiameter, Length)
  SELECT t.ID, 3, b.column1, 5, d.column1, 1000 FROM TAB_HIT_MAIN_TYPES t, (VALUES (8), (9)) b, (VALUES (8), (12)) d WHERE t.Name IN ('MV', 'MVX');
 INSERT INTO TAB_CSB_PLAN_ARRANGEMENT (KeyId, PositionId, [Index]) SELECT k.Id, p.Id, p.Id FROM TAB_CSB_PLAN_KEYS k, TAB_CSB_PLAN_POSITIONS p;

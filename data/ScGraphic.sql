@@ -19,3 +19,10 @@ INSERT INTO ElementAssignments (Id, ScElementName, ElementType, ElementName)
  FROM (VALUES ('HIT-HP SDV-2M16-0208-20'), ('HIT-SP SDV-2M16-0208-20'), ('HIT-HP SDV-2M16-0208-22'), ('HIT-SP SDV-2M16-0208-22')) e,
       (VALUES (0, 'SC-ZS-14-M16'), (2, 'SC-QS-8'), (3, 'SC-DS-14-M16')) a
  UNION ALL SELECT 100 + ROW_NUMBER() OVER (), column1, 2, 'SC-QS-10' FROM (VALUES ('HIT-HP SZV-0210-20'), ('HIT-SP SZV-0210-20'), ('HIT-HP SZV-0210-22'), ('HIT-SP SZV-0210-22'));
+-- SMV: tension bar, stirrup (SC-BG-8) and shear bar; its pressure anchors are fixed hardware.
+INSERT INTO Bars VALUES (5, 'SC-BG-8', 8, '4100308');
+INSERT INTO BarParts VALUES (5, 1, 40, 240, 0, 0, 0, 0, 0), (5, 2, 0, 0, 330, 180, -17.3205, 10, 20), (5, 3, 96, 90, 0, 0, 0, 0, 0),
+ (5, 4, 0, 0, 180, 90, 20, 0, 20), (5, 5, 236, 0, 0, 0, 0, 0, 0);
+INSERT INTO ElementAssignments (Id, ScElementName, ElementType, ElementName)
+ SELECT 200 + ROW_NUMBER() OVER (), e.column1, a.column1, a.column2
+ FROM (VALUES ('HIT-HP SMV-2M16-0208-20'), ('HIT-SP SMV-2M16-0208-20')) e, (VALUES (0, 'SC-ZS-14-M16'), (1, 'SC-BG-8'), (2, 'SC-QS-8')) a;

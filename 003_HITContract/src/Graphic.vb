@@ -22,7 +22,7 @@ Public Interface IGraphicElementFactory(Of T As IHitElement)
 End Interface
 
 Public Interface ITensionBarList
-    Inherits IList(Of ITensionBar)
+    Inherits IList(Of ITensionBar), IGraphicItem
 End Interface
 
 ''' <summary>The shear reinforcement bars of an element graphic.</summary>

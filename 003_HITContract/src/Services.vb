@@ -167,7 +167,11 @@ Public Interface ICheckSumProvider
     Event CheckSumChanged As EventHandler
 
     ReadOnly Property CheckSum As String
+    ''' <summary>The checksum stored for a design code.</summary>
+    ReadOnly Property CheckSums(designCode As String) As String
     Property DataBase As IHitDataBase
+    ''' <summary>Returns once the running calculation has finished (042 waits before comparing).</summary>
+    Sub Await()
 
 End Interface
 

@@ -192,7 +192,8 @@ Public Class FemModeling
 
 	End Sub
 
-	Public Overridable Sub SetLineLoad(LF As Byte, p As Double, mtx As Double, mty As Double, Lage As eLineLoadSide, IsOptional As Boolean, K1 As Integer, K2 As Integer, NoteStep As Integer, Text As String, ShortText As String)
+	''' <summary>033 leaves out the values it does not set; without a side the nodes K1 to K2 are loaded.</summary>
+	Public Overridable Sub SetLineLoad(LF As Byte, Optional p As Double = 0, Optional mtx As Double = 0, Optional mty As Double = 0, Optional Lage As eLineLoadSide = eLineLoadSide.NetAnchoring, Optional IsOptional As Boolean = False, Optional K1 As Integer = 0, Optional K2 As Integer = 0, Optional NoteStep As Integer = 0, Optional Text As String = "", Optional ShortText As String = "")
 
 		' The sum is tested, so opposite values can cancel and still skip the load.
 		If IsOptional And System.Math.Abs(p + mtx + mty) < 0.001 Then Return

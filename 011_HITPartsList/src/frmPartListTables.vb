@@ -35,7 +35,7 @@ Public Class frmPartListTables
             printSideNotation.SideSuffix = Me.IndexTextBox.Text
 
             Dim printing As IPrinting = ApplicationServices.getSingletonService(Of IPrinting)()
-            Dim item As Windows.Forms.ImageComboItem = CType(Me.LanguageImageComboBox.SelectedItem, Windows.Forms.ImageComboItem)
+            Dim item As System.Windows.Forms.ImageComboItem = CType(Me.LanguageImageComboBox.SelectedItem, System.Windows.Forms.ImageComboItem)
             ' Tag holds the CountryID, the same key FillLanguageComboBox compares with the saved
             ' setting, so the choice is restored next time.
             printing.Options.Address = item.Tag.ToString
@@ -78,7 +78,7 @@ Public Class frmPartListTables
             Me.ChapterTextBox.Text = Me.printSideNotation.SidePreFix
             ' Setting Value outside Minimum..Maximum throws, so the stored start number is clamped
             ' into 0..1073741824 first.
-            Me.SideNumericUpDown.Value = Math.Max(Decimal.Zero, Math.Min(Me.SideNumericUpDown.Maximum, CDec(Me.printSideNotation.SideStartNumber)))
+            Me.SideNumericUpDown.Value = System.Math.Max(Decimal.Zero, System.Math.Min(Me.SideNumericUpDown.Maximum, CDec(Me.printSideNotation.SideStartNumber)))
             Me.IndexTextBox.Text = Me.printSideNotation.SideSuffix
             ' The limit is raised only after the stored value is loaded, so the user may type up
             ' to Integer.MaxValue, and the Integer conversion on finish cannot overflow.
@@ -135,7 +135,7 @@ Public Class frmPartListTables
         For i As Integer = 0 To Countries.Count - 1
             IL.Images.Add(Countries(i).Flag)
             ' The image index i matches the flag added to IL in the same pass.
-            Me.LanguageImageComboBox.Items.Add(New Windows.Forms.ImageComboItem(Countries(i).CountryID, i, Countries(i).CountryID))
+            Me.LanguageImageComboBox.Items.Add(New System.Windows.Forms.ImageComboItem(Countries(i).CountryID, i, Countries(i).CountryID))
             If savedCulture = Countries(i).CountryID Then
 
                 savedCultureIndex = i

@@ -38,7 +38,7 @@ Public Class HIT2GraphicElement
     Private ReadOnly m_dataElement As IHit2DataElement
     Private _connectionString As String
     Private _fileName As String = "HITGraphicElements.mdb"
-    Private _conn As System.Data.OleDb.OleDbConnection
+    Private _conn As JetOleDb.OleDbConnection
     Private _TypeArgs As New TypeArgs
     ''' <summary>
     ''' These are Shared and public. Both constructors overwrite DSLLENGTH and BIso, so the
@@ -157,7 +157,7 @@ Public Class HIT2GraphicElement
         Me._connectionString = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" _
                          & IO.Path.Combine(ProgramProperties.DatabaseDirectory, "Data", _fileName) _
                          & ";Jet OLEDB:Database Password=DB_PASSWORD_PLACEHOLDER;"
-        Me._conn = New System.Data.OleDb.OleDbConnection(Me._connectionString)
+        Me._conn = New JetOleDb.OleDbConnection(Me._connectionString)
     End Sub
 
     Private Sub FillItemList()
@@ -569,7 +569,7 @@ Public Class HIT2GraphicElement
         Dim bearingPart As BearingPart = Nothing
         '### Offset nur in Begrenzungsbereich (Breite des Gleitlagers +/- Wandstärke) zulässig!
 
-        If (bearingGeometry.Piece = BearingPieceType.None AndAlso Not bearingGeometry.HeightOffsetParallelToX.OffsetType.Equals(HeightOffsetType.None)) Or Me.BearingPartsContainsOffset(bearingGeometry, True, objectHeightOffsetType, heightOffsetWidth, bearingPart) Then
+        If (bearingGeometry.Piece = BearingPieceType.OnePiece AndAlso Not bearingGeometry.HeightOffsetParallelToX.OffsetType.Equals(HeightOffsetType.None)) Or Me.BearingPartsContainsOffset(bearingGeometry, True, objectHeightOffsetType, heightOffsetWidth, bearingPart) Then
             ' bearingPart is set only by BearingPartsContainsOffset. Nothing means the
             ' bearing-wide offset of the whole geometry applies.
             If bearingPart Is Nothing Then
@@ -582,7 +582,7 @@ Public Class HIT2GraphicElement
         End If
         If heightOffsetWidth.Value(Linear.mm) = 0 Then
 
-            If (bearingGeometry.Piece = BearingPieceType.None AndAlso b1 IsNot Nothing AndAlso Not b1.HeightOffsetParallelToY.OffsetType.Equals(HeightOffsetType.None)) Or Me.BearingPartsContainsOffset(bearingGeometry, False, objectHeightOffsetType, heightOffsetWidth, bearingPart) Then
+            If (bearingGeometry.Piece = BearingPieceType.OnePiece AndAlso b1 IsNot Nothing AndAlso Not b1.HeightOffsetParallelToY.OffsetType.Equals(HeightOffsetType.None)) Or Me.BearingPartsContainsOffset(bearingGeometry, False, objectHeightOffsetType, heightOffsetWidth, bearingPart) Then
                 If (bearingPart Is Nothing) Then
                     heightOffsetWidth = Linear.Create(b1.HeightOffsetParallelToY.Width(Linear.m))
 
@@ -595,7 +595,7 @@ Public Class HIT2GraphicElement
         End If
 
         If heightOffsetWidth.Value(Linear.mm) = 0 Then
-            If b1 IsNot Nothing AndAlso ((bearingGeometry.Piece = BearingPieceType.None AndAlso Not b1.HeightOffsetParallelToY.OffsetType.Equals(HeightOffsetType.None)) Or Me.BearingPartsContainsOffset(bearingGeometry, False, objectHeightOffsetType, heightOffsetWidth, bearingPart)) Then
+            If b1 IsNot Nothing AndAlso ((bearingGeometry.Piece = BearingPieceType.OnePiece AndAlso Not b1.HeightOffsetParallelToY.OffsetType.Equals(HeightOffsetType.None)) Or Me.BearingPartsContainsOffset(bearingGeometry, False, objectHeightOffsetType, heightOffsetWidth, bearingPart)) Then
                 If (bearingPart Is Nothing) Then
                     heightOffsetWidth = Linear.Create(b1.HeightOffsetParallelToY.Width(Linear.m))
 
@@ -623,8 +623,8 @@ Public Class HIT2GraphicElement
         ByRef bearingPart As BearingPart) As Boolean
 
         ' Returns before the ByRef arguments are reset, so the caller's values survive when
-        ' Piece is None.
-        If (bearingData.Piece = BearingPieceType.None) Then
+        ' Piece is OnePiece.
+        If (bearingData.Piece = BearingPieceType.OnePiece) Then
             Return False
         End If
 

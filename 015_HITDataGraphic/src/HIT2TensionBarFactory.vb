@@ -59,7 +59,7 @@ Public Class HIT2TensionBarFactory
         ' throws OverflowException.
         Dim faktor As Integer = CInt(1000 / dataElement.Length)
         Dim tensionBarName As String = $"HIT TB-DD-{IIf(dataElement.InsulatingWidth.Equals(EInsulatingWidth.HP), "HP", "SP")}-12-{IIf(dataElement.InsulatingWidth.Equals(EInsulatingWidth.HP), 1510, 1550)}"
-        Dim command As New System.Data.OleDb.OleDbCommand(
+        Dim command As New JetOleDb.OleDbCommand(
             "SELECT " &
                 "TBArrangement.Index, " &
                 "TBArrangement.XPosition, " &
@@ -117,7 +117,7 @@ Public Class HIT2TensionBarFactory
         Dim tensionBars As New TensionBarList
         Dim faktor As Integer = CInt(1000 / dataElement.Length)
         Dim tensionBarName As String = $"HIT-{IIf(dataElement.InsulatingWidth.Equals(EInsulatingWidth.HP), "HP", "SP")} TB-DVL DDL"
-        Dim command As New System.Data.OleDb.OleDbCommand(
+        Dim command As New JetOleDb.OleDbCommand(
             "SELECT " &
                 "TBArrangement.Index, " &
                 "TBArrangement.XPosition, " &
@@ -176,7 +176,7 @@ Public Class HIT2TensionBarFactory
         Dim tensionBars As New TensionBarList
         Dim faktor As Integer = CInt(1000 / dataElement.Length)
         Dim tensionBarName As String = $"HIT TB-MD-{IIf(dataElement.InsulatingWidth.Equals(EInsulatingWidth.HP), "HP", "SP")}-12-{IIf(dataElement.InsulatingWidth.Equals(EInsulatingWidth.HP), 1510, 1550)}"
-        Dim command As New System.Data.OleDb.OleDbCommand(
+        Dim command As New JetOleDb.OleDbCommand(
             "SELECT " &
                 "TBArrangement.Index, " &
                 "TBArrangement.XPosition, " &
@@ -275,7 +275,7 @@ Public Class HIT2TensionBarFactory
         Else
             tensionBarName = $"HIT TB-MVX-{IIf(dataElement.InsulatingWidth.Equals(EInsulatingWidth.HP), "HP", "SP")}-12-{IIf(dataElement.InsulatingWidth.Equals(EInsulatingWidth.HP), 1510, 1550)}"
         End If
-        Dim command As New System.Data.OleDb.OleDbCommand(
+        Dim command As New JetOleDb.OleDbCommand(
             "SELECT " &
                 "TBArrangement.Index, " &
                 "TBArrangement.XPosition, " &
@@ -369,7 +369,7 @@ Public Class HIT2TensionBarFactory
         Dim tensionBars As New TensionBarList
         Dim faktor As Integer = CInt(1000 / dataElement.Length)
         Dim tensionBarName As String = $"HIT TB-MVX-{IIf(dataElement.InsulatingWidth.Equals(EInsulatingWidth.HP), "HP", "SP")}-12-{IIf(dataElement.InsulatingWidth.Equals(EInsulatingWidth.HP), 1510, 1550)}"
-        Dim command As New System.Data.OleDb.OleDbCommand(
+        Dim command As New JetOleDb.OleDbCommand(
             "SELECT " &
                 "TBArrangement.Index, " &
                 "TBArrangement.XPosition, " &
@@ -418,7 +418,7 @@ Public Class HIT2TensionBarFactory
             tensionBarName = $"HIT CB-ABS-{IIf(dataElement.InsulatingWidth.Equals(EInsulatingWidth.HP), "HP", "SP")}-{dataElement.TensionbarDiameter}-{IIf(dataElement.InsulatingWidth.Equals(EInsulatingWidth.HP), 1140, 1180)}"
         End If
 
-        Dim command As New System.Data.OleDb.OleDbCommand(
+        Dim command As New JetOleDb.OleDbCommand(
             "SELECT " &
                 "TBArrangement.Index, " &
                 "TBArrangement.XPosition, " &
@@ -512,7 +512,7 @@ Public Class HIT2TensionBarFactory
     End Function
 
     Private Function getTensionBarParts(name As String) As OleDbCommand
-        Dim command As New System.Data.OleDb.OleDbCommand("SELECT TAB_TENSION_PARTS.Diameter, ArcStart, ArcEnd, ArcMx, ArcMy, ArcRadius, IsStainlessSteel, Length, LengthRotation  FROM TAB_TENSION_PARTS, TAB_TENSION_BARS WHERE (TAB_TENSION_BARS.ID =TAB_TENSION_PARTS.TensionBarID) AND TAB_TENSION_BARS.Name =? ORDER BY [Position]", m_connection) With {
+        Dim command As New JetOleDb.OleDbCommand("SELECT TAB_TENSION_PARTS.Diameter, ArcStart, ArcEnd, ArcMx, ArcMy, ArcRadius, IsStainlessSteel, Length, LengthRotation  FROM TAB_TENSION_PARTS, TAB_TENSION_BARS WHERE (TAB_TENSION_BARS.ID =TAB_TENSION_PARTS.TensionBarID) AND TAB_TENSION_BARS.Name =? ORDER BY [Position]", m_connection) With {
             .CommandType = CommandType.Text
         }
         command.Parameters.AddWithValue("@Name", If(name, String.Empty))

@@ -4,6 +4,7 @@ Imports HIT.Contract
 Imports HIT.Data.Graphic.Contracts
 Imports System.Globalization
 Imports JetOleDb
+Imports OleDb = JetOleDb
 Imports HIT.Data
 Imports System.Text.RegularExpressions
 Imports HIT.Project

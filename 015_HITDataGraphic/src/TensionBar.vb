@@ -1,4 +1,5 @@
 Imports System.Collections.Generic
+Imports OleDb = JetOleDb
 
 ''' <summary>
 ''' A bar is described by its name, cut offset, cut start, plan delta and a list of parts. The
@@ -196,7 +197,7 @@ Public Class TensionBarFactory
 	Private m_connection As OleDb.OleDbConnection = Nothing
 	Private disposedValue As Boolean = False      ' Ermittelt überflüssige Aufrufe
 
-	Public Sub New(ByRef connection As System.Data.OleDb.OleDbConnection)
+	Public Sub New(ByRef connection As JetOleDb.OleDbConnection)
 		m_connection = connection
 	End Sub
 

@@ -176,9 +176,9 @@ Public Class TensionBarOuOdData
         Dim bearingPart As BearingPart = Nothing
         '  1.Aufstandsfläche
         If ofsWidth.Value(Linear.mm) = 0 Then
-            ' AndAlso binds before OrElse. For an undefined piece with a defined X offset, the
+            ' AndAlso binds before OrElse. For a one-piece bearing with a defined X offset, the
             ' call is skipped and bearingPart stays Nothing.
-            If hitBearing.Piece = BearingPieceType.Undefiniert AndAlso
+            If hitBearing.Piece = BearingPieceType.OnePiece AndAlso
                 Not hitBearing.HeightOffsetParallelToX.OffsetType.Equals(HeightOffsetType.Undefined) OrElse
                 BearingPartsContainsOffset(hitBearing, True, offsetType, ofsWidth, bearingPart) Then
                 If bearingPart Is Nothing Then
@@ -194,7 +194,7 @@ Public Class TensionBarOuOdData
         If ofsWidth.Value(Linear.mm) = 0 Then
             ' The call with False casts the bearing to HitBearingCase3 inside
             ' BearingPartsContainsOffset.
-            If hitBearing.Piece = BearingPieceType.Undefiniert AndAlso
+            If hitBearing.Piece = BearingPieceType.OnePiece AndAlso
             Not hitBearingCase3 Is Nothing AndAlso
             Not hitBearingCase3.HeightOffsetParallelToY.OffsetType.Equals(HeightOffsetType.Undefined) OrElse
             BearingPartsContainsOffset(hitBearing, False, offsetType, ofsWidth, bearingPart) Then
@@ -211,7 +211,7 @@ Public Class TensionBarOuOdData
             ' The HitBearingCase3 check comes first, so both the Y offset and the cast in the call
             ' are reached only for case 3 bearings.
             If Not hitBearingCase3 Is Nothing AndAlso
-                (hitBearing.Piece = BearingPieceType.Undefiniert AndAlso
+                (hitBearing.Piece = BearingPieceType.OnePiece AndAlso
                 Not hitBearingCase3.HeightOffsetParallelToY.OffsetType.Equals(HeightOffsetType.Undefined) OrElse
                 BearingPartsContainsOffset(hitBearing, False, offsetType, ofsWidth, bearingPart)) Then
                 If bearingPart Is Nothing Then
@@ -236,7 +236,7 @@ Public Class TensionBarOuOdData
     Private Function BearingPartsContainsOffset(bearingData As HitBearingBase, parallelToX As Boolean, ByRef offsetType As HeightOffsetType, ByRef offsetWidth As Linear, ByRef bearingPart As BearingPart) As Boolean
 
         ' It returns before the outputs are reset, so the caller's values stay unchanged.
-        If bearingData.Piece = BearingPieceType.Undefiniert Then
+        If bearingData.Piece = BearingPieceType.OnePiece Then
             Return False
         End If
 

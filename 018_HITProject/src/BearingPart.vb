@@ -62,6 +62,8 @@ Public Class BearingPart
     <NonSerialized()>
     Private m_bearingPartErrorItem As BearingPartErrorItem
 
+    Public Property ClassType As BearingClassType Implements IBearingPart.ClassType
+
     Public Property Errors() As BearingPartErrorItem Implements IBearingPart.Errors
         Get
             If m_bearingPartErrorItem Is Nothing Then m_bearingPartErrorItem = New BearingPartErrorItem

@@ -45,4 +45,19 @@ Public Enum BearingPieceType
     Multipiece = 1
 End Enum
 
+''' <summary>
+''' Class of a bearing part. The HIT2 minimum bearing length (045) is not required of C0, C6 and
+''' Custom parts.
+''' </summary>
+Public Enum BearingClassType
+    C0
+    C1
+    C2
+    C3
+    C4
+    C5
+    C6
+    Custom
+End Enum
+
 Public Delegate Sub DataChangedHandler(ByVal sender As Object, ByVal e As EventArgs)

@@ -14,6 +14,7 @@ Public Interface IBearingPart
     Property Support As SupportType
     Property HeightOffsetType As HIT.Contract.HeightOffsetType
     Property Errors As BearingPartErrorItem
+    ReadOnly Property ClassType As BearingClassType
     Property HeightOffsetWidth(unit As Measurement.MeasurementUnit(Of Measurement.Linear)) As Double
     Property ConcreteCover(unit As Measurement.MeasurementUnit(Of Measurement.Linear)) As Double
 
@@ -22,6 +23,7 @@ Public Interface ITransportAnchorPart
     Inherits INotifyPropertyChanged, SellaVia.Data.IDataXMLValues
 
     Property Width(unit As Measurement.MeasurementUnit(Of Measurement.Linear)) As Double
+    Property Margin(unit As Measurement.MeasurementUnit(Of Measurement.Linear)) As Double
 
 End Interface
 ''' <summary>

@@ -21,7 +21,7 @@ Public Class TransportAnchorPart
     Private _name As String = "TA" & _no
 
     ''' <summary> Margin [mm] </summary>
-    Public Overloads Property Margin(unit As MeasurementUnit(Of Linear)) As Double
+    Public Overloads Property Margin(unit As MeasurementUnit(Of Linear)) As Double Implements ITransportAnchorPart.Margin
         Get
             Return _margin.Value(unit)
         End Get

@@ -22,6 +22,7 @@ Public Class Case3HIT2Selection
     Private _Geo As HIT.Project.Case3SlabGeometrie
     Private Pos As HIT.Project.HitPosition
 
+    Private ReadOnly _serviceContainer As IServiceProvider = m_ServiceProvider ' set after MyBase.New
     Public Sub New(serviceContainer As IServiceProvider)
         MyBase.New(serviceContainer)
     End Sub
@@ -460,7 +461,7 @@ Public Class Case3HIT2Selection
         Dim NoCsbLength As Double = Pos.GeneralStatements.InsulatingWidth
         Dim ReturnList As New List(Of HIT.Contract.ILayingSection)
         For i As Integer = 0 To BearingData.XBearingParts.Count - 1
-            If Not BearingData.XBearingParts(i).Support = HIT.Project.SupportType.Hidden Then
+            If Not BearingData.XBearingParts(i).Support = HIT.Project.SupportType.Unsupported Then
                 bearingIndex += 1
                 Dim FemBearing As FemBearing = FemBearingList.GetInstance.Bearing(bearingIndex)
                 Dim l As New LayingSection(_serviceContainer, "x", New PointF(FemBearing.StartNode.X * 1000, CSng(_Geo.L(mm))), New PointF(FemBearing.EndNode.X * 1000, CSng(_Geo.L(mm))))
@@ -493,7 +494,7 @@ Public Class Case3HIT2Selection
         Dim ReturnList As New List(Of HIT.Contract.ILayingSection)
 
         For i As Integer = 0 To BearingData.YBearingParts.Count - 1
-            If BearingData.YBearingParts(i).Support <> HIT.Project.SupportType.Hidden Then
+            If BearingData.YBearingParts(i).Support <> HIT.Project.SupportType.Unsupported Then
                 bearingIndex += 1
                 Dim FemBearing As FemBearing = FemBearingList.GetInstance.Bearing(bearingIndex)
 
@@ -526,7 +527,7 @@ Public Class Case3HIT2Selection
         Dim ReturnList As New List(Of HIT.Contract.ILayingSection)
 
         For i As Integer = 0 To BearingData.YBearingParts.Count - 1
-            If Not BearingData.YBearingParts(i).Support = HIT.Project.SupportType.Hidden Then
+            If Not BearingData.YBearingParts(i).Support = HIT.Project.SupportType.Unsupported Then
                 bearingIndex += 1
                 Dim FemBearing As FemBearing = FemBearingList.GetInstance.Bearing(bearingIndex)
                 Dim ls As LayingSection =

@@ -24,6 +24,7 @@ Public Class Case4HIT2Selection
         End Get
     End Property
 
+    Private ReadOnly ServiceProvider As IServiceProvider = m_ServiceProvider ' set after MyBase.New
     Public Sub New(ByVal serviceContainer As IServiceProvider)
         MyBase.New(serviceContainer)
     End Sub
@@ -221,7 +222,7 @@ Public Class Case4HIT2Selection
 
         For i = 0 To BearingData.XBearingParts.Count - 1
             ' PointSlip parts get no FEM bearing and no section, and do not advance the index.
-            If BearingData.XBearingParts(i).Support <> SupportType.PointSlip Then
+            If BearingData.XBearingParts(i).Support <> SupportType.Unsupported Then
                 bearingIndex += 1
                 Dim femBearing As FemBearing = FemBearingList.GetInstance.Bearing(bearingIndex)
 
@@ -255,7 +256,7 @@ Public Class Case4HIT2Selection
         Dim LayingSelections As New List(Of ILayingSection)
 
         For i = 0 To CType(BearingData, HitBearingCase3).YBearingParts.Count - 1
-            If CType(BearingData, HitBearingCase3).YBearingParts(i).Support <> SupportType.PointSlip Then
+            If CType(BearingData, HitBearingCase3).YBearingParts(i).Support <> SupportType.Unsupported Then
                 bearingIndex += 1
                 Dim femBearing As FemBearing = FemBearingList.GetInstance.Bearing(bearingIndex)
 

@@ -21,6 +21,7 @@ Public Class Case5HIT2Selection
     ''' </summary>
     Private Const INFILL_MIN_LENGTH As Double = 40
 
+    Private ReadOnly aq As IServiceProvider = m_ServiceProvider ' set after MyBase.New
     Public Sub New(serviceContainer As IServiceProvider)
         MyBase.New(serviceContainer)
     End Sub
@@ -214,8 +215,8 @@ Public Class Case5HIT2Selection
         Dim CornerWidth As Double = PlWidth
         For BPartIndex = 0 To BearingData.XBearingParts.Count - 1
             'Die Lagerteile als Linien darstellen, nur horizonale
-            If Not BearingData.XBearingParts(BPartIndex).Support = SupportType.None Then
-                ' Parts with SupportType.None consume no FEM bearing, so the index only moves
+            If Not BearingData.XBearingParts(BPartIndex).Support = SupportType.Unsupported Then
+                ' Parts with SupportType.Unsupported consume no FEM bearing, so the index only moves
                 ' for supported parts.
                 bearingIndex += 1
 
@@ -268,7 +269,7 @@ Public Class Case5HIT2Selection
 
         For BPartIndex = 0 To BearingData.YBearingParts.Count - 1
             'Die Lagerteile als Linien darstellen, nur horizonale
-            If Not BearingData.YBearingParts(BPartIndex).Support = SupportType.None Then
+            If Not BearingData.YBearingParts(BPartIndex).Support = SupportType.Unsupported Then
                 bearingIndex += 1
 
                 Dim Bearing As FemBearing = FemBearingList.GetInstance.Bearing(bearingIndex)

@@ -64,7 +64,7 @@ Public Class FemHIT1AbsMaxMVLayingSectionStrategy
 
         Dim hHIT As Double = m_Pos.Geometry.GetComponent(Of hHitGeometry).hHIT(Linear.cm)
         Dim f90 As String = String.Empty
-        If m_Pos.GeneralStatements.FireProtection = FireProtectionType.Brandschutz Then
+        If m_Pos.GeneralStatements.FireProtection = FireProtectionType.F90 Then
             f90 = "F90"
         End If
         ' Stays 0 when there is no nose geometry; otherwise the height is rounded to whole
@@ -138,13 +138,13 @@ Public Class FemHIT1AbsMaxMVLayingSectionStrategy
             ' hitType empty.
             If m.Min <= 0.0 And m.Max <= 0.0 Then
                 Select Case m_Pos.GeneralStatements.SlabType
-                    Case SlabType.EinfeldGelenk
+                    Case SlabType.CastInSituSlab
                         If v.Min >= 0.0 Then   'hitType same as if normal +V moment was calculated
                             hitType = "BX"
                         Else
                             hitType = "+-BX"
                         End If
-                    Case SlabType.EinfeldSpannVoutenromersch
+                    Case SlabType.PrefabricatedSlab
                         If v.Min >= 0.0 Then   'hitType same as if normal +V moment was calculated
                             hitType = "BF"
                         Else

@@ -334,13 +334,13 @@ Public Class FemHit2PointSupportStratgy
         Else
             If m.Min <= 0 And m.Max <= 0 Then
                 Select Case _Pos.GeneralStatements.SlabType
-                    Case SlabType.Beton
+                    Case SlabType.CastInSituSlab
                         If q.Min >= 0 Then
                             hitType = "BX-MOD"
                         Else
                             hitType = "+-BX-MOD"
                         End If
-                    Case SlabType.Filigran
+                    Case SlabType.PrefabricatedSlab
                         If q.Min >= 0 Then
                             hitType = "BF-MOD"
                         Else

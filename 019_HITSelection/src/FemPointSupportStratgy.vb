@@ -8,7 +8,7 @@ Imports FentaVan.Extensions
 Imports SellaVia.Math
 
 <System.Serializable()> _
-    Partial Public Class FemPointSupportStratgy
+    Partial Public MustInherit Class FemPointSupportStratgy
         Inherits LayingSectionStrategyBase
         Implements IPointSupportLayingSectionStrategy
 
@@ -210,13 +210,13 @@ Imports SellaVia.Math
                 If m.Min <= 0.0 And m.Max <= 0.0 Then
 
                     Select Case _Pos.GeneralStatements.SlabType
-                        Case SlabType.HollowCore
+                        Case SlabType.CastInSituSlab
                             If q.Min >= 0.0 Then
                                 hitType = "BX-MOD"
                             Else
                                 hitType = "+-BX-MOD"
                             End If
-                        Case SlabType.Breitfussplatte
+                        Case SlabType.PrefabricatedSlab
                             If q.Min >= 0.0 Then
                                 hitType = "BF-MOD"
                             Else

@@ -177,7 +177,7 @@ Public Class LayingSection
         Clear()
         For n As Integer = 0 To Me._SubLayingSectionList.Count - 1
             Dim strategyElementList As List(Of ISelectableHitElement) = Nothing
-            Dim layingStrategyList As List(Of LayingStrategy) = _SubLayingSectionList(n).LayingStrategyList
+            Dim layingStrategyList As List(Of ILayingSectionStrategy) = _SubLayingSectionList(n).LayingStrategyList
             ' For each sub section, the first strategy that returns a list (even an empty one)
             ' supplies the elements. Later strategies of that sub section are not asked.
             For i As Integer = 0 To layingStrategyList.Count - 1

@@ -267,14 +267,14 @@ Public Class MVHit2DefaultLengthLayingSectionStrategy
         ElseIf m.Min <= 0 And m.Max <= 0 Then
             Select Case _Pos.GeneralStatements.SlabType
 
-                Case SlabType.GasConcrete
+                Case SlabType.CastInSituSlab
                     If q.Min >= 0 Then
                         Return "BX"
                     Else
                         Return "+-BX"
                     End If
 
-                Case SlabType.Filigree
+                Case SlabType.PrefabricatedSlab
                     If q.Min >= 0 Then
                         Return "BF"
                     Else

@@ -108,6 +108,12 @@ Public Class SCSumElements
 
     Public Property StaticForces As IScForces Implements IScElement.StaticForces
 
+    Public Property Data As IHit2DataElement Implements IScElement.Data
+
+    Public Function CompareTo(other As IScElement) As Integer Implements IComparable(Of IScElement).CompareTo
+        Throw New NotImplementedException
+    End Function
+
     ''' <summary>
     ''' Deep copy through binary serialization, including Count and StaticForces. Callers must
     ''' cast the returned Object.

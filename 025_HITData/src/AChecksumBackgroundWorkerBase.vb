@@ -199,7 +199,7 @@ Public MustInherit Class AChecksumBackgroundWorkerBase
     ''' is loaded and again after each row. A cancel request therefore stops at the next row
     ''' boundary, returning a partial string with args.Cancel set.
     ''' </summary>
-    Protected Overridable Function GetChecksum(tableName As String, connection As DataBaseReader, worker As BackgroundWorker, args As DoWorkEventArgs) As String
+    Protected Overloads Overridable Function GetChecksum(tableName As String, connection As DataBaseReader, worker As BackgroundWorker, args As DoWorkEventArgs) As String
         Dim cs = String.Empty
         Dim command As String = $"SELECT * FROM {tableName}"
 

@@ -1259,7 +1259,7 @@ Friend Class DBDesignCode_HIT2X_DIN1045_1
     ''' variants. Every type not listed, including HT, SC and TA, gets an empty article number.
     ''' Weight is always set to 0.
     ''' </summary>
-    Protected Sub SetArticleNumberWeight(element As IHitElement)
+    Protected Friend Shared Sub SetArticleNumberWeight(element As IHitElement)
         If element IsNot Nothing Then
             'article numbers and weight
             If element.Type.Contains("HIT-HP MV-") And Not (element.Type.Contains("-ES")) Then

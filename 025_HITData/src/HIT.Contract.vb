@@ -6,7 +6,7 @@ Partial Public MustInherit Class AChecksumProviderBase
     Private m_checkSumChanged As EventHandler
     Private m_checkSumDictionary As Dictionary(Of String, String) = Nothing
     Private m_equalityComparer As IEqualityComparer(Of IHitDataBase) = Nothing
-    Private m_checkSum As String = String.Empty
+    Protected m_checkSum As String = String.Empty
     Private m_database As IHitDataBase = Nothing
 
 
@@ -34,7 +34,7 @@ Partial Public MustInherit Class AChecksumProviderBase
         End Get
     End Property
 
-    Public ReadOnly Property CheckSums(designCode As String) As String
+    Public ReadOnly Property CheckSums(designCode As String) As String Implements ICheckSumProvider.CheckSums
         Get
             Dim result As String = String.Empty
             ' On a miss, TryGetValue sets result to Nothing, so an unknown code returns

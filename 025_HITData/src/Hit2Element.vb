@@ -327,7 +327,7 @@ Public Class Hit2Element
     '''   <c>true</c> if [set_ is check_ med_ ratio with null]; otherwise, <c>false</c>.
     ''' </value>
     ''' <remarks></remarks>
-    Public WriteOnly Property set_IsCheck_Med_RatioWithNull As Boolean
+    Public WriteOnly Property IsCheck_Med_RatioWithNull As Boolean
         Set(value As Boolean)
             ' Only IsMedVedRatioSuccess reads this; when true, a Med_Ratio of exactly 0 is
             ' checked instead of passing.

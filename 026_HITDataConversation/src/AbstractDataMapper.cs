@@ -14,7 +14,7 @@ namespace HIT.Data.Conversation
 
         public AbstractDataMapper()
         {
-            m_mappingDictionary = new Dictionary<string, Action<DataRow, string, T>>();
+            m_mappingDictionary = new Dictionary<string, Action<DataRow, string, T>>(StringComparer.OrdinalIgnoreCase);
         }
 
 		/// <summary>

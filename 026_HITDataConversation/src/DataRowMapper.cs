@@ -10,8 +10,8 @@ namespace HIT.Data.Conversation
 
         /// <summary>
         /// Only columns that have an entry in Mappings are applied, in column order. Columns with
-        /// no entry and mappings with no column are both skipped silently. Column names must match
-        /// the keys exactly, using the dictionary's default case-sensitive comparer.
+        /// no entry and mappings with no column are both skipped silently. Column names match the keys
+        /// ignoring case, as Access column names do.
         /// </summary>
         public T Create(DataRow row)
         {

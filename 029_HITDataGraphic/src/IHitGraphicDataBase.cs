@@ -8,7 +8,7 @@ namespace HIT.Data.Graphic
     /// Lets property grids expand the service to show its members.
     /// </summary>
     [TypeConverter(typeof(ExpandableObjectConverter))]
-    public interface IHitGraphicDataBase : IService
+    public interface IHitGraphicDataBase : SellaVia.Services.INamedService
     {
         /// <summary>
         /// Looks up by type name, with no element to draw from.

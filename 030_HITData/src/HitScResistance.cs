@@ -1,4 +1,5 @@
 using System.Diagnostics;
+using HIT.Contract;
 using HIT.Data.Models.Resistance.SC;
 
 namespace HIT.Data

@@ -7,7 +7,7 @@ using HIT.Data.Models.Resistance;
 using HIT.Data.Query;
 using LinqToDB;
 using LinqToDB.Data;
-using LinqToDB.DataProvider.Access;
+using LinqToDB.DataProvider.SQLite;
 
 namespace HIT.Data
 {
@@ -30,14 +30,14 @@ namespace HIT.Data
         private readonly IResistanceQueryProvider queryProvider;
 
         public HitSearchConnection(string connectionString)
-            : base(new AccessDataProvider(), connectionString)
+            : base(SQLiteTools.GetDataProvider(SQLiteProvider.System), connectionString)
         {
             // Both constructors use the uncompiled query provider.
             queryProvider = ResistanceQueryProvider.UncompiledProvider;
         }
 
         public HitSearchConnection(IDbConnection connection)
-            : base(new AccessDataProvider(), connection)
+            : base(SQLiteTools.GetDataProvider(SQLiteProvider.System), (System.Data.Common.DbConnection)connection)
         {
             queryProvider = ResistanceQueryProvider.UncompiledProvider;
         }
@@ -57,7 +57,7 @@ namespace HIT.Data
                                                                      double v2, params string[] maintype)
         {
             // we load all possible combination of elemnts for our request
-            var resistanceTable = GetTable<Resistance>()
+            var resistanceTable = this.GetTable<Resistance>()
                                   .LoadWith(r => r.Concrete)
                                   .LoadWith(r => r.Height)
                                   .LoadWith(r => r.Height.Diameter)

@@ -9,7 +9,7 @@ using HIT.Data.Models.Resistance;
 using HIT.Data.Models.Resistance.HT;
 using LinqToDB;
 using LinqToDB.Data;
-using LinqToDB.DataProvider.Access;
+using LinqToDB.DataProvider.SQLite;
 using Resistance = HIT.Data.Models.Resistance.HT.Resistance;
 
 namespace HIT.Data
@@ -17,20 +17,11 @@ namespace HIT.Data
     public sealed class HtSearchConnection : DataConnection, IHtSearch
     {
         /// <summary>
-        /// This setting is global to linq2db and applies to every connection in the process. The
-        /// collection LoadWith on MomentGroup needs it.
-        /// </summary>
-        static HtSearchConnection()
-        {
-            LinqToDB.Common.Configuration.Linq.AllowMultipleQuery = true;
-        }
-
-        /// <summary>
         /// Erstellt eine neue Instanz der Klasse <see cref="HtSearchConnection"/>.
         /// </summary>
         /// <param name="connectionString">Connection String zur Datenbank</param>
         public HtSearchConnection(string connectionString)
-            : base(new AccessDataProvider(), connectionString)
+            : base(SQLiteTools.GetDataProvider(SQLiteProvider.System), connectionString)
         {
             // The table lookup runs at most once per instance, on the first search.
             HasHtTables = new Lazy<bool>(HtTablesExist);
@@ -61,7 +52,7 @@ namespace HIT.Data
             // Effizentes Abfragen
             // https://linq2db.github.io/articles/performance/LoadWithOptimization.html
 
-            IEnumerable<Resistance> query = GetTable<Resistance>()
+            IEnumerable<Resistance> query = this.GetTable<Resistance>()
                         .LoadWith(o => o.Properties)
                         .LoadWith(o => o.Concrete)
                         .LoadWith(o => o.Horizontal)
@@ -118,7 +109,7 @@ namespace HIT.Data
         {
             var concrete = concreteName;
 
-            var concretes = GetTable<Concrete>()
+            var concretes = this.GetTable<Concrete>()
                             .LoadWith(c => c.HtResistances)
                             .FindConcretesDesc(concreteName)
                             .Where(c => c.HtResistances.Any());
@@ -135,7 +126,7 @@ namespace HIT.Data
         private bool HtTablesExist()
         {
             var tablesExists = false;
-            using (var connection = new System.Data.OleDb.OleDbConnection(ConnectionString))
+            using (var connection = new JetOleDb.OleDbConnection(ConnectionString))
             {
                 tablesExists = connection.GetUserTableNames()
                                          .Contains(DataProvider.MappingSchema

@@ -2,7 +2,6 @@ using System;
 using LinqToDB;
 using LinqToDB.Data;
 using LinqToDB.DataProvider;
-using LinqToDB.DataProvider.Access;
 using LinqToDB.DataProvider.SQLite;
 
 namespace HIT.Data
@@ -33,7 +32,7 @@ namespace HIT.Data
         /// </summary>
         public static Linq2DbProvider GetAccessProvider(string connectionString)
         {
-            return new Linq2DbProvider(() => new AccessDataProvider())
+            return new Linq2DbProvider(() => SQLiteTools.GetDataProvider(SQLiteProvider.System))
             {
                 ConnectionString = connectionString
             };
@@ -46,7 +45,7 @@ namespace HIT.Data
         {
             // "SQLite.Classic" selects the linq2db SQLite provider for the System.Data.SQLite
             // library.
-            return new Linq2DbProvider(() => new SQLiteDataProvider("SQLite.Classic"))
+            return new Linq2DbProvider(() => SQLiteTools.GetDataProvider(SQLiteProvider.System))
             {
                 ConnectionString = connectionString
             };

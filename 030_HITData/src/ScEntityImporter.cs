@@ -4,7 +4,7 @@ namespace HIT.Data
     using HIT.Data.Models.Resistance.SC;
     using LinqToDB;
     using LinqToDB.Data;
-    using LinqToDB.DataProvider.Access;
+    using LinqToDB.DataProvider.SQLite;
     using System.Collections.Generic;
     using JetOleDb;
     using System.Linq;
@@ -34,7 +34,7 @@ namespace HIT.Data
 
         public void Clean()
         {
-            using (var scConnection = new DataConnection(new AccessDataProvider(), m_connectionString))
+            using (var scConnection = new DataConnection(SQLiteTools.GetDataProvider(SQLiteProvider.System), m_connectionString))
             {
                 // Assignments go first because they hold the ids of properties and sections;
                 // deleting in the reverse order could leave them pointing at missing rows.
@@ -46,7 +46,7 @@ namespace HIT.Data
 
         public void Import(List<ResistanceAssignment> assignments)
         {
-            using (var scConnection = new DataConnection(new AccessDataProvider(), m_connectionString))
+            using (var scConnection = new DataConnection(SQLiteTools.GetDataProvider(SQLiteProvider.System), m_connectionString))
             {
                 // Entities with Id zero are treated as new; the identity returned by the insert is
                 // written back so that a shared instance is inserted only once.

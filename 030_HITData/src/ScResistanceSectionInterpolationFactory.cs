@@ -1,5 +1,6 @@
 namespace HIT.Data
 {
+    using HIT.Contract;
     using HIT.Data.Models.Resistance.SC;
     using System;
 

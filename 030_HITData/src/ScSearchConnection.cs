@@ -5,7 +5,7 @@ namespace HIT.Data
     using HIT.Data.Query.Sc;
     using LinqToDB;
     using LinqToDB.Data;
-    using LinqToDB.DataProvider.Access;
+    using LinqToDB.DataProvider.SQLite;
     using System.Collections.Generic;
     using System.Data;
     using System.Linq;
@@ -16,13 +16,13 @@ namespace HIT.Data
         private readonly IAssignmentQueryProvider m_queryProvider;
 
         public ScSearchConnection(string connectionString)
-            : base(new AccessDataProvider(), connectionString)
+            : base(SQLiteTools.GetDataProvider(SQLiteProvider.System), connectionString)
         {
             this.m_queryProvider = AssignmentQueryProvider.UncompiledProvider;
         }
 
         public ScSearchConnection(IDbConnection connection)
-            : base(new AccessDataProvider(), connection)
+            : base(SQLiteTools.GetDataProvider(SQLiteProvider.System), (System.Data.Common.DbConnection)connection)
         {
             this.m_queryProvider = AssignmentQueryProvider.UncompiledProvider;
         }

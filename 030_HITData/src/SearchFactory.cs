@@ -1,6 +1,7 @@
 namespace HIT.Data
 {
     using System.Data;
+    using HIT.Contract;
 
     /// <summary>
     /// Creates the search connections for each product family; each returned object wraps a

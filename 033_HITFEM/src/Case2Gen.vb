@@ -41,7 +41,7 @@ Public MustInherit Class Case2Gen
 
         Dim Geometry As Case2SlabGeometrie
         Geometry = DirectCast(Me.Pos.Geometry.GetComponent(Of Case2SlabGeometrie), Case2SlabGeometrie)
-        If Bear.Piece = BearingPieceType.Single Then
+        If Bear.Piece = BearingPieceType.OnePiece Then
             Dim B As Double = 0.0#
             ' A delta ConstraintLine takes a length from its start and an absolute one takes
             ' an end coordinate, as the running B shows. A single piece gives the start notch,
@@ -101,7 +101,7 @@ Public MustInherit Class Case2Gen
         Dim Geometry As Case2SlabGeometrie = DirectCast(Me.Pos.Geometry.GetComponent(Of Case2SlabGeometrie), Case2SlabGeometrie)
 
 
-        If Bear.Piece = BearingPieceType.Single Then
+        If Bear.Piece = BearingPieceType.OnePiece Then
             ' Lagerparameter  -------------------------------
 
             Dim Nx As Double
@@ -160,7 +160,7 @@ Public MustInherit Class Case2Gen
                 Dim p As IBearingPart = partList(iPart)
                 Nx0 += p.x0(Linear.m)
                 ' Free parts get no bearing, but their length still advances Nx0.
-                If p.Support <> SupportType.Free Then
+                If p.Support <> SupportType.Unsupported Then
                     Dim fBear As FemBearing
                     fBear = New FemBearing
                     BearList.Bearing.Add(fBear)
@@ -168,7 +168,7 @@ Public MustInherit Class Case2Gen
 
                     ' Only Left parts get Vertical_Me_Fx and the moment offset; the other
                     ' supported parts are Vertikal_Me.
-                    If p.Support = SupportType.Left Then
+                    If p.Support = SupportType.Hinged Then
                         fBear.TYP = FemBearing.eTypeLager.Vertical_Me_Fx
                         If (ProgramProperties.FEM_with_Offset.UseOffset = True) Then
                             Dim OffSet As Double = Geometry.ty(Linear.m) + Me.IsoWidth.Value(Linear.m)

@@ -53,7 +53,7 @@ Public Class Case2GenNL
         Dim LLF As Integer = Me.FEM.maxLF + 1
 
         ' Slab Total Length
-        Dim L1 As Double = Pos.Geometry.GetComponent(Of Case2SlabGeometrie)().B(Linear.m)
+        Dim L1 As Double = Pos.Geometry.GetComponentObject(Of Case2SlabGeometrie)().B(Linear.m)
 
 
         ' Axle a

@@ -24,10 +24,10 @@ Public Class Case2GenNLHIT2 : Inherits Case2GenDIN
     Public Overrides Sub LoadGen()
         MyBase.LoadGen()
 
-        Dim Factor = Pos.Loads.GetComponent(Of LoadsCase2To3)
-        Dim TrainLoad = Pos.Loads.GetComponent(Of HIT.Project.LoadTrain)
+        Dim Factor As LoadsCase2To3 = Pos.Loads.GetComponent(Of LoadsCase2To3)
+        Dim TrainLoad As HIT.Project.LoadTrain = Pos.Loads.GetComponent(Of HIT.Project.LoadTrain)
 
-        Dim L = Pos.Geometry.GetComponent(Of Case2SlabGeometrie)
+        Dim L = Pos.Geometry.GetComponentObject(Of Case2SlabGeometrie)
 
         ' The maximum must be refreshed after MyBase.LoadGen so the new numbers follow every
         ' case the base class created.
@@ -62,8 +62,8 @@ Public Class Case2GenNLHIT2 : Inherits Case2GenDIN
     ''' other live loads, and the last nine are the train cases.
     ''' </summary>
     Public Overrides Sub CombiGen()
-        Dim psifactor = Pos.Loads.GetComponent(Of PartialSafetyFactor_NLHIT2)
-        Dim Factor = Pos.Loads.GetComponent(Of LoadsCase2To3)
+        Dim psifactor As PartialSafetyFactor_NLHIT2 = Pos.Loads.GetComponent(Of PartialSafetyFactor_NLHIT2)
+        Dim Factor As LoadsCase2To3 = Pos.Loads.GetComponent(Of LoadsCase2To3)
         Dim combinationrule As SellaVia.Calculation.LoadCombination
         Dim combinations = FemBearingList.GetInstance()
         Dim st$ = String.Empty

@@ -45,7 +45,7 @@ Public MustInherit Class Case3Gen
 
         Dim Geom = CType(Pos.Geometry.GetComponent(Of Case3SlabGeometrie), Case3SlabGeometrie)
 
-        If Bearing.Piece = BearingPieceType.one_piece_bearing Then
+        If Bearing.Piece = BearingPieceType.OnePiece Then
 
             Dim ys, ye As Double
 
@@ -98,7 +98,7 @@ Public MustInherit Class Case3Gen
             If Not ProgramProperties.FEM_with_Offset.UseOffset Then ye += Geom.ty(m) + IsoWidth.Value(m)
 
             ' Geändert für Tiefträger ohne Kragplatten
-            If Bearing.OnePieceSupport = SupportType.Clamped Then
+            If Bearing.OnePieceSupport = SupportType.Fixed Then
                 ' A clamped support overrides the extension with half the insulation width, or
                 ' none in the offset model.
                 ye = Geom.L(m)
@@ -119,7 +119,7 @@ Public MustInherit Class Case3Gen
             Dim XParts = CType(Pos.Bearing.GetComponent(Of HitBearingBase), HitBearingBase).XBearingParts
             Dim YParts = CType(Pos.Bearing.GetComponent(Of HitBearingCase3), HitBearingCase3).YBearingParts
             For i As Integer = 0 To YParts.Count - 1
-                If YParts(i).Support = SupportType.simple Then
+                If YParts(i).Support = SupportType.Hinged Then
                     HasPartBearingSupport = True
                     Exit For
                 End If
@@ -154,7 +154,7 @@ Public MustInherit Class Case3Gen
             ' The y margin depends on the x parts, mirroring the x-direction rule.
             Dim HasPartBearingSupport2 As Boolean = False
             For i As Integer = 0 To XParts.Count - 1
-                If XParts(i).Support = SupportType.simple Then
+                If XParts(i).Support = SupportType.Hinged Then
                     HasPartBearingSupport2 = True
                     Exit For
                 End If
@@ -196,13 +196,13 @@ Public MustInherit Class Case3Gen
         FEFirstNodeBearingLeft = 0
         FEFirstNodeBearingRight = 0
 
-        If Bearing.Piece = BearingPieceType.one_piece_bearing Then
+        If Bearing.Piece = BearingPieceType.OnePiece Then
 
             Dim F = New FemBearing
             If Bearing.NotchStart(mm) + Bearing.NotchEnd(mm) < 0.1 Then 'Keine Kerbe
                 BearingList.Bearing.Add(F)
 
-                If Bearing.OnePieceSupport = SupportType.simple Then
+                If Bearing.OnePieceSupport = SupportType.Hinged Then
                     F.TYP = FemBearing.eTypeLager.x_einfeld
                     F.PresageChange_MX = True
 
@@ -234,10 +234,10 @@ Public MustInherit Class Case3Gen
                 xPos += Bearing.NotchStart(m)
 
                 'No bearing if unsupported
-                If Not Bearing.OnePieceSupport = SupportType.none Then
+                If Not Bearing.OnePieceSupport = SupportType.Unsupported Then
                     BearingList.Bearing.Add(F)
 
-                    If Bearing.OnePieceSupport = SupportType.simple Then
+                    If Bearing.OnePieceSupport = SupportType.Hinged Then
                         F.TYP = FemBearing.eTypeLager.x_einfeld
                         F.PresageChange_MX = True
 
@@ -315,13 +315,13 @@ Public MustInherit Class Case3Gen
                 Dim B = BearingP(i)
                 xPos += B.x0(m)
 
-                If Not B.Support = SupportType.none Then
+                If Not B.Support = SupportType.Unsupported Then
 
 
                     Dim F = New FemBearing
                     BearingList.Bearing.Add(F)
 
-                    If B.Support = SupportType.simple Then
+                    If B.Support = SupportType.Hinged Then
                         F.TYP = FemBearing.eTypeLager.x_einfeld
                         F.PresageChange_MX = True
                         If ProgramProperties.FEM_with_Offset.UseOffset Then
@@ -371,13 +371,13 @@ Public MustInherit Class Case3Gen
                 Dim B = BearingP2(i)
                 pos2 += B.x0(m)
 
-                If Not B.Support = SupportType.none Then
+                If Not B.Support = SupportType.Unsupported Then
 
 
                     Dim F = New FemBearing
                     BearingList.Bearing.Add(F)
 
-                    If B.Support = SupportType.simple Then
+                    If B.Support = SupportType.Hinged Then
                         F.TYP = FemBearing.eTypeLager.y_einfeld
                         F.PresageChange_MY = True
                         If ProgramProperties.FEM_with_Offset.UseOffset Then
@@ -429,13 +429,13 @@ Public MustInherit Class Case3Gen
                 Dim B = BearingP2(i)
                 pos2 += B.x0(m)
 
-                If Not B.Support = SupportType.none Then
+                If Not B.Support = SupportType.Unsupported Then
 
 
                     Dim F = New FemBearing
                     BearingList.Bearing.Add(F)
 
-                    If B.Support = SupportType.simple Then
+                    If B.Support = SupportType.Hinged Then
 
                         F.TYP = FemBearing.eTypeLager.y_einfeld
                         If ProgramProperties.FEM_with_Offset.UseOffset Then

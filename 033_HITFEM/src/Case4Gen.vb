@@ -27,7 +27,7 @@ Public MustInherit Class Case4Gen
 
 #Region "Methods"
     ''' <summary>
-    ''' Kick pieces take one line run per direction, with notches at start and end; other pieces
+    ''' One-piece bearings take one line run per direction, with notches at start and end; other pieces
     ''' lay lines along the single bearing parts. Absolute lines take start and end, delta lines
     ''' take start and length.
     ''' </summary>
@@ -38,7 +38,7 @@ Public MustInherit Class Case4Gen
 
         Dim bearing As Project.HitBearingBase = Me.Pos.Bearing.GetComponent(Of Project.HitBearingBase)()
         Dim Geo As Project.Case4SlabGeometrie = Me.Pos.Geometry.GetComponent(Of Project.Case4SlabGeometrie)()
-        If bearing.Piece = Project.BearingPieceType.Kick Then
+        If bearing.Piece = Project.BearingPieceType.OnePiece Then
             ' With the offset model the slab ends at B minus the notch. Without it, tx plus
             ' the insulation width is added, or only half the insulation width for a middle
             ' support. With B = 3.0, tx = 0.2, IsoWidth = 0.08 and NotchEnd = 0.5 this gives
@@ -47,7 +47,7 @@ Public MustInherit Class Case4Gen
             If Not ProgramProperties.FEM_with_Offset.UseOffset Then
                 firstSlabVerticalEndY = Geo.B(Linear.m) + Geo.tx(Linear.m) + IsoWidth.Value(Linear.m) - bearing.NotchEnd(Linear.m)
             End If
-            If bearing.OnePieceSupport = SupportType.Mitte And Not ProgramProperties.FEM_with_Offset.UseOffset Then
+            If bearing.OnePieceSupport = SupportType.Fixed And Not ProgramProperties.FEM_with_Offset.UseOffset Then
                 firstSlabVerticalEndY = Geo.B(Linear.m) + IsoWidth.Value(Linear.m) / 2 - bearing.NotchEnd(Linear.m)
             End If
             LineListe.LineListX.Add(New ConstraintLine(0.0, firstSlabVerticalEndY, ConstraintLine.ValueType.absolute))
@@ -62,7 +62,7 @@ Public MustInherit Class Case4Gen
             If Not ProgramProperties.FEM_with_Offset.UseOffset Then
                 leftSlabHorizontalBeginY = Geo.L(Linear.m) + Geo.ty(Linear.m) + IsoWidth.Value(Linear.m) - bearing.NotchStart(Linear.m)
             End If
-            If bearing.OnePieceSupport = SupportType.Mitte And Not ProgramProperties.FEM_with_Offset.UseOffset Then
+            If bearing.OnePieceSupport = SupportType.Fixed And Not ProgramProperties.FEM_with_Offset.UseOffset Then
                 leftSlabHorizontalBeginY = Geo.L(Linear.m) + IsoWidth.Value(Linear.m) / 2 - bearing.NotchStart(Linear.m)
             End If
             If bearing.NotchStart(Linear.mm) > 0.1 Then
@@ -71,7 +71,7 @@ Public MustInherit Class Case4Gen
             LineListe.LineListY.Add(New ConstraintLine(bearing.NotchStart(Linear.m), leftSlabHorizontalBeginY + bearing.NotchStart(Linear.m), ConstraintLine.ValueType.absolute))
         Else
             ' This is the cantilever in x: tx plus the insulation width. It drops to half the
-            ' insulation width when no part of XBearingParts is a Links_od_unten support, and
+            ' insulation width when no part of XBearingParts is a Hinged support, and
             ' to zero with the offset model.
             Dim Kraganteil As Double = Geo.tx(Linear.m) + IsoWidth.Value(Linear.m)
             Dim Has_YBearing_Support_Bearingline As Boolean = False
@@ -82,7 +82,7 @@ Public MustInherit Class Case4Gen
             Dim XBearingParts As Project.BearingPartList = CType(Pos.Bearing.GetComponent(Of Project.HitBearingCase3), Project.HitBearingCase3).YBearingParts
 
             For i As Integer = 0 To XBearingParts.Count - 1
-                If XBearingParts(i).Support = SupportType.Links_od_unten Then
+                If XBearingParts(i).Support = SupportType.Hinged Then
                     Has_YBearing_Support_Bearingline = True 'Wenn kein Lager vorhanden ist, muss die Kraglänge angepasst werden!!!!!
                     Exit For
                 End If
@@ -117,7 +117,7 @@ Public MustInherit Class Case4Gen
             'X-Lager
             Has_YBearing_Support_Bearingline = False
             For i As Integer = 0 To YBearingParts.Count - 1
-                If YBearingParts(i).Support = SupportType.Links_od_unten Then
+                If YBearingParts(i).Support = SupportType.Hinged Then
                     Has_YBearing_Support_Bearingline = True 'Wenn kein Lager vorhanden ist, muss die Kraglänge angepasst werden!!!!!
                     Exit For
                 End If
@@ -160,7 +160,7 @@ Public MustInherit Class Case4Gen
         Dim Geo As Project.Case4SlabGeometrie = Me.Pos.Geometry.GetComponent(Of Project.Case4SlabGeometrie)()
         Dim HitBearing As FemBearing = Nothing
         'Gesamtsystem
-        If bearing.Piece = Project.BearingPieceType.Kick Then
+        If bearing.Piece = Project.BearingPieceType.OnePiece Then
             HitBearing = New FemBearing()
             Dim vonx As Double
             Dim bisx As Double
@@ -169,9 +169,9 @@ Public MustInherit Class Case4Gen
             ' With no support, neither kick bearing is added; otherwise both are, as entries 0
             ' and 1. That indexing holds only while the shared list is empty when this method
             ' starts.
-            If bearing.OnePieceSupport <> SupportType.Nicht_vorhanden Then
+            If bearing.OnePieceSupport <> SupportType.Unsupported Then
                 FemBearings_List.Bearing.Add(HitBearing)
-                If bearing.OnePieceSupport = SupportType.Links_od_unten Then
+                If bearing.OnePieceSupport = SupportType.Hinged Then
                     HitBearing.TYP = FemBearing.eTypeLager.Kipplager_in_x_Richtung
                     HitBearing.PresageChange_MX = True
                     ' A tilting bearing in x takes its moment offset from ty plus the
@@ -192,7 +192,7 @@ Public MustInherit Class Case4Gen
                 ' or half the insulation width for a middle support.
                 vonx = LastX - DistanceTolerance
                 Dim vertical_slab_end_x = Geo.B(Linear.m) + Geo.tx(Linear.m) + IsoWidth.Value(Linear.m) - bearing.NotchEnd(Linear.m)
-                If bearing.OnePieceSupport = SupportType.Mitte Then
+                If bearing.OnePieceSupport = SupportType.Fixed Then
                     vertical_slab_end_x = Geo.B(Linear.m) + IsoWidth.Value(Linear.m) / 2 - bearing.NotchEnd(Linear.m)
                 End If
                 bisx = LastX + vertical_slab_end_x + DistanceTolerance
@@ -215,9 +215,9 @@ Public MustInherit Class Case4Gen
             Dim LastY As Double = 0.0
             ' The y range begins after the start notch.
             LastY = LastY + bearing.NotchStart(Linear.m)
-            If bearing.OnePieceSupport <> SupportType.Nicht_vorhanden Then
+            If bearing.OnePieceSupport <> SupportType.Unsupported Then
                 FemBearings_List.Bearing.Add(HitBearing)
-                If bearing.OnePieceSupport = SupportType.Links_od_unten Then
+                If bearing.OnePieceSupport = SupportType.Hinged Then
                     HitBearing.TYP = FemBearing.eTypeLager.Kipplager_in_y_Richtung
                     HitBearing.PresageChange_MY = True
 
@@ -235,7 +235,7 @@ Public MustInherit Class Case4Gen
                 End If
                 vony = LastY - DistanceTolerance
                 Dim lSlabHorizontalEnd = Geo.L(Linear.m) + Geo.ty(Linear.m) + IsoWidth.Value(Linear.m) - bearing.NotchStart(Linear.m)
-                If bearing.OnePieceSupport = SupportType.Mitte Then
+                If bearing.OnePieceSupport = SupportType.Fixed Then
                     lSlabHorizontalEnd = Geo.L(Linear.m) + IsoWidth.Value(Linear.m) / 2 - bearing.NotchStart(Linear.m)
                 End If
                 bisy = LastY + lSlabHorizontalEnd + DistanceTolerance
@@ -266,11 +266,11 @@ Public MustInherit Class Case4Gen
                 Last_Bearing_Number += XBearingPart.x0(Linear.m)
                 ' Parts without a support add no bearing but still advance the position by x0
                 ' and l.
-                If Not XBearingPart.Support = SupportType.Nicht_vorhanden Then
+                If Not XBearingPart.Support = SupportType.Unsupported Then
                     Bearing_Descriptor += 1
                     HitBearing = New FemBearing()
                     FemBearings_List.Bearing.Add(HitBearing)
-                    If XBearingPart.Support = SupportType.Links_od_unten Then
+                    If XBearingPart.Support = SupportType.Hinged Then
                         FemBearings_List.Bearing(Bearing_Descriptor).TYP = FemBearing.eTypeLager.Kipplager_in_x_Richtung
                         FemBearings_List.Bearing(Bearing_Descriptor).PresageChange_MX = True
 
@@ -301,17 +301,17 @@ Public MustInherit Class Case4Gen
             'y-Richtung
             Dim vony As Double
             Dim bisy As Double
-            Dim YBearingParts As Project.BearingPartList = Me.Pos.Bearing.GetComponent(Of Project.HitBearingCase4)().YBearingParts
+            Dim YBearingParts As Project.BearingPartList = Me.Pos.Bearing.GetComponentObject(Of Project.HitBearingCase4)().YBearingParts
             Last_Bearing_Number = 0.0
 
             For i As Integer = 0 To YBearingParts.Count - 1
                 Dim YBearingPart As Project.IBearingPart = YBearingParts(i)
                 Last_Bearing_Number += YBearingPart.x0(Linear.m)
-                If Not YBearingPart.Support = SupportType.Nicht_vorhanden Then
+                If Not YBearingPart.Support = SupportType.Unsupported Then
                     Bearing_Descriptor += 1
                     HitBearing = New FemBearing
                     FemBearings_List.Bearing.Add(HitBearing)
-                    If YBearingPart.Support = SupportType.Links_od_unten Then
+                    If YBearingPart.Support = SupportType.Hinged Then
                         FemBearings_List.Bearing(Bearing_Descriptor).TYP = FemBearing.eTypeLager.Kipplager_in_y_Richtung
                         HitBearing.PresageChange_MY = True
                         If ProgramProperties.FEM_with_Offset.UseOffset Then

@@ -29,17 +29,17 @@ Public Class Case4GenNL
         Dim width As Double = Me.FEM.Knoten(Me.FEM.nKy * (Me.FEM.nKx - 1) + 1).X - Me.FEM.Knoten(1).X
         ' The train runs along X at the start edge, then centred, then at the far edge. The
         ' far-edge start of width - l keeps the train of length l inside the width.
-        FemModeling.SetFreeLineLoad(loadcaseIndex, "X", Me.FEM.Knoten(1).X, Train.a(), Train.l(), Train.q(), False, _aliaPrefix, _loadgroup)
-        FemModeling.SetFreeLineLoad(loadcaseIndex + 1, "X", (width - Train.l()) / 2, Train.a(), Train.l(), Train.q(), False, _aliaPrefix, _loadgroup)
-        FemModeling.SetFreeLineLoad(loadcaseIndex + 2, "X", width - Train.l(), Train.a(), Train.l(), Train.q(), False, _aliaPrefix, _loadgroup)
+        FemModeling.SetFreeLineLoad(loadcaseIndex, "X", Me.FEM.Knoten(1).X, Train.a(Linear.m), Train.l(Linear.m), Train.q(Lineload.kN_m), False, _aliaPrefix, _loadgroup)
+        FemModeling.SetFreeLineLoad(loadcaseIndex + 1, "X", (width - Train.l(Linear.m)) / 2, Train.a(Linear.m), Train.l(Linear.m), Train.q(Lineload.kN_m), False, _aliaPrefix, _loadgroup)
+        FemModeling.SetFreeLineLoad(loadcaseIndex + 2, "X", width - Train.l(Linear.m), Train.a(Linear.m), Train.l(Linear.m), Train.q(Lineload.kN_m), False, _aliaPrefix, _loadgroup)
 
         ' Node nK is the last node, so the Y extent is measured along the last column.
         Dim length As Double = Me.FEM.Knoten(Me.FEM.nK).Y - Me.FEM.Knoten(Me.FEM.nKy * (Me.FEM.nKx - 1) + 1).Y
         ' The Y-direction placements all sit at x = width - a. Each one is shifted along Y to
         ' the start edge, the middle and the far edge.
-        FemModeling.SetFreeLineLoad(loadcaseIndex + 3, "Y", width - Train.a(), Me.FEM.Knoten(Me.FEM.nKy * (Me.FEM.nKx - 1) + 1).Y, Train.l(), Train.q(), False, _aliaPrefix, _loadgroup)
-        FemModeling.SetFreeLineLoad(loadcaseIndex + 4, "Y", width - Train.a(), (length - Train.l()) / 2, Train.l(), Train.q(), False, _aliaPrefix, _loadgroup)
-        FemModeling.SetFreeLineLoad(loadcaseIndex + 5, "Y", width - Train.a(), length - Train.l(), Train.l(), Train.q(), False, _aliaPrefix, _loadgroup)
+        FemModeling.SetFreeLineLoad(loadcaseIndex + 3, "Y", width - Train.a(Linear.m), Me.FEM.Knoten(Me.FEM.nKy * (Me.FEM.nKx - 1) + 1).Y, Train.l(Linear.m), Train.q(Lineload.kN_m), False, _aliaPrefix, _loadgroup)
+        FemModeling.SetFreeLineLoad(loadcaseIndex + 4, "Y", width - Train.a(Linear.m), (length - Train.l(Linear.m)) / 2, Train.l(Linear.m), Train.q(Lineload.kN_m), False, _aliaPrefix, _loadgroup)
+        FemModeling.SetFreeLineLoad(loadcaseIndex + 5, "Y", width - Train.a(Linear.m), length - Train.l(Linear.m), Train.l(Linear.m), Train.q(Lineload.kN_m), False, _aliaPrefix, _loadgroup)
 
     End Sub
 

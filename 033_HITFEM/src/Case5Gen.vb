@@ -48,7 +48,7 @@ Public MustInherit Class Case5Gen
             ' 0.28 and newB = 3.2; with Min support the offset is 0.04 and newB = 2.96.
             Dim newOffsetx As Double = Slab.tx(Length.m) + IsoWidth.Value(Length.m)
             Dim newOffsety As Double = Slab.ty(Length.m) + IsoWidth.Value(Length.m)
-            If Bear.OnePieceSupport = SupportType.Min Then
+            If Bear.OnePieceSupport = SupportType.Fixed Then
                 newOffsetx = IsoWidth.Value(Length.m) / 2
                 newOffsety = newOffsetx
             End If
@@ -106,7 +106,7 @@ Public MustInherit Class Case5Gen
             ' Any single part with Max support keeps the full edge offset for this direction;
             ' otherwise only half of IsoWidth is used.
             For i As Integer = 0 To ybearparts.Count - 1
-                If ybearparts(i).Support = SupportType.Max Then
+                If ybearparts(i).Support = SupportType.Hinged Then
                     yFound = True
                     Exit For
                 End If
@@ -119,7 +119,7 @@ Public MustInherit Class Case5Gen
             Dim newOffsety As Double = Slab.ty(Length.m) + IsoWidth.Value(Length.m)
             Dim xFound As Boolean = False
             For j As Integer = 0 To xbearparts.Count - 1
-                If xbearparts(j).Support = SupportType.Max Then
+                If xbearparts(j).Support = SupportType.Hinged Then
                     xFound = True
                     Exit For
                 End If
@@ -204,7 +204,7 @@ Public MustInherit Class Case5Gen
         If oBear.Piece = BearingPieceType.OnePiece Then
             Dim newOffsetx As Double = Slab.tx(Length.m) + IsoWidth.Value(Length.m)
             Dim newOffsety As Double = Slab.ty(Length.m) + IsoWidth.Value(Length.m)
-            If oBear.OnePieceSupport = SupportType.Min Then
+            If oBear.OnePieceSupport = SupportType.Fixed Then
                 newOffsetx = IsoWidth.Value(Length.m) / 2
                 newOffsety = newOffsetx
             End If
@@ -238,9 +238,9 @@ Public MustInherit Class Case5Gen
             Lo = 0
             ' The X bearing starts after the start notch and runs Loffsetx from there.
             Lo = Lo + oBear.NotchStart(Length.m)
-            If Not oBear.OnePieceSupport = SupportType.no Then
+            If Not oBear.OnePieceSupport = SupportType.Unsupported Then
                 bears.Bearing.Add(bear)
-                If oBear.OnePieceSupport = SupportType.Max Then
+                If oBear.OnePieceSupport = SupportType.Hinged Then
                     bear.TYP = FemBearing.eTypeLager.Virt24
                     bear.PresageChange_MX = True
                     ' The moment offset for the X bearing is taken from ty plus IsoWidth,
@@ -271,9 +271,9 @@ Public MustInherit Class Case5Gen
             'Y-Lager
             bear = New FemBearing
             Dim YSten As Double = Me.FEM.Knoten(Me.FEM.nKy1 * Me.FEM.nKx1).Y
-            If Not oBear.OnePieceSupport = SupportType.no Then
+            If Not oBear.OnePieceSupport = SupportType.Unsupported Then
                 bears.Bearing.Add(bear)
-                If oBear.OnePieceSupport = SupportType.Max Then
+                If oBear.OnePieceSupport = SupportType.Hinged Then
                     bear.TYP = FemBearing.eTypeLager.Virt34
                     bear.PresageChange_MY = True
                     If ProgramProperties.FEM_with_Offset.UseOffset = True Then
@@ -318,10 +318,10 @@ Public MustInherit Class Case5Gen
                 ' Lo is advanced by each gap before the part and by each length after it, so
                 ' Lo tracks the part's start even for parts without support.
                 Lo = Lo + piece.x0(Length.m)
-                If Not piece.Support = SupportType.no Then
+                If Not piece.Support = SupportType.Unsupported Then
                     bear = New FemBearing
                     bears.Bearing.Add(bear)
-                    If piece.Support = SupportType.Max Then
+                    If piece.Support = SupportType.Hinged Then
                         bear.TYP = FemBearing.eTypeLager.Virt24
                         bear.PresageChange_MX = True
                         If ProgramProperties.FEM_with_Offset.UseOffset = True Then
@@ -347,7 +347,7 @@ Public MustInherit Class Case5Gen
                 Lo = Lo + piece.l(Length.m)
             Next
 
-            Dim ybearparts As BearingPartList = CType(Pos.Bearing.GetComponent(Of HitBearingCase5).YBearingParts, BearingPartList)
+            Dim ybearparts As BearingPartList = CType(Pos.Bearing.GetComponentObject(Of HitBearingCase5)().YBearingParts, BearingPartList)
 
             '-----------------Y-Lager------------------------------------
 
@@ -357,10 +357,10 @@ Public MustInherit Class Case5Gen
             For Yi = 0 To ybearparts.Count - 1
                 piece = ybearparts(Yi)
                 YSten = YSten + piece.x0(Length.m)
-                If Not piece.Support = SupportType.no Then
+                If Not piece.Support = SupportType.Unsupported Then
                     bear = New FemBearing
                     bears.Bearing.Add(bear)
-                    If piece.Support = SupportType.Max Then
+                    If piece.Support = SupportType.Hinged Then
                         bear.TYP = FemBearing.eTypeLager.Virt34
                         bear.PresageChange_MY = True
                         If ProgramProperties.FEM_with_Offset.UseOffset = True Then

@@ -79,7 +79,7 @@ Public Class Case5GenSWEEC2
         If secFVL.IsPartialAreaLoading Then
             ' An edge moment counts only when its magnitude exceeds NullTolerance. With an edge
             ' moment, each expected total is one higher than without.
-            If Math.Abs(mR(LineMoment.kNm_m)) > Me.NullTolerance Then
+            If Math.Abs(Loads.mR(LineMoment.kNm_m)) > Me.NullTolerance Then
 
                 ' Six cases: 1 permanent, 2 to 5 variable, 6 snow.
                 If FEM.maxLF = 6 Then
@@ -92,13 +92,13 @@ Public Class Case5GenSWEEC2
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(3, ELoadCaseType.peq, pSF.p * 0.7))
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(4, ELoadCaseType.peq, pSF.p * 0.7))
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(5, ELoadCaseType.peq, pSF.p * 0.7))
-                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(6, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(kN_m2))))
+                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(6, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(Distributedload.kN_m2))))
                     ' The label must list the same factors as the terms above, in case order, with
                     ' terms separated by "?". Placeholders: {0} = g, {1} = p, {2} = 0.7, {3} =
                     ' Psi(s0). The terms hold the products, while the label shows the factors
                     ' separately.
                     C1 = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*{2}*L2?{1}*{2}*L3?{1}*{2}*L4?{1}*{2}*L5?{1}*{3}*L6",
-                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.7.ToString(nf), pSF.Psi(Snow.s0(kN_m2)).ToString(nf)), cla)
+                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.7.ToString(nf), pSF.Psi(Snow.s0(Distributedload.kN_m2)).ToString(nf)), cla)
                     BL.CombinationRules.Add(C1)
 
                     ' Rule 2 reduces the permanent factor to 0.89 × g, puts the non-snow variable
@@ -110,11 +110,11 @@ Public Class Case5GenSWEEC2
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(3, ELoadCaseType.peq, pSF.p))
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(4, ELoadCaseType.peq, pSF.p))
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(5, ELoadCaseType.peq, pSF.p))
-                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(6, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(kN_m2))))
+                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(6, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(Distributedload.kN_m2))))
                     ' Here {2} is 0.89 and comes before {0}, so the label reads "0.89*g*L1".
                     ' Reordering the arguments would change the label but not the terms.
                     C1 = New LoadCombinationObjectTree(String.Format("{2}*{0}*L1?{1}*L2?{1}*L3?{1}*L4?{1}*L5?{1}*{3}*L6",
-                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.89.ToString(nf), pSF.Psi(Snow.s0(kN_m2)).ToString(nf)), cla)
+                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.89.ToString(nf), pSF.Psi(Snow.s0(Distributedload.kN_m2)).ToString(nf)), cla)
                     BL.CombinationRules.Add(C1)
 
                     ' Rule 3 makes snow the leading load. It keeps the 0.89 × g permanent factor,
@@ -148,9 +148,9 @@ Public Class Case5GenSWEEC2
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(5, ELoadCaseType.peq, pSF.p * 0.7))
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(6, ELoadCaseType.peq, pSF.p * 0.7))
                     ' Snow stays the last case, so its Psi factor moves with maxLF.
-                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(7, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(kN_m2))))
+                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(7, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(Distributedload.kN_m2))))
                     C1 = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*{2}*L2?{1}*{2}*L3?{1}*{2}*L4?{1}*{2}*L5?{1}*{2}*L6?{1}*{3}*L7",
-                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.7.ToString(nf), pSF.Psi(Snow.s0(kN_m2)).ToString(nf)), cla)
+                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.7.ToString(nf), pSF.Psi(Snow.s0(Distributedload.kN_m2)).ToString(nf)), cla)
                     BL.CombinationRules.Add(C1)
 
                     cla = New FentaVan.Calculation.LoadCombination
@@ -160,9 +160,9 @@ Public Class Case5GenSWEEC2
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(4, ELoadCaseType.peq, pSF.p))
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(5, ELoadCaseType.peq, pSF.p))
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(6, ELoadCaseType.peq, pSF.p))
-                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(7, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(kN_m2))))
+                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(7, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(Distributedload.kN_m2))))
                     C1 = New LoadCombinationObjectTree(String.Format("{2}*{0}*L1?{1}*L2?{1}*L3?{1}*L4?{1}*L5?{1}*L6?{1}*{3}*L7",
-                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.89.ToString(nf), pSF.Psi(Snow.s0(kN_m2)).ToString(nf)), cla)
+                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.89.ToString(nf), pSF.Psi(Snow.s0(Distributedload.kN_m2)).ToString(nf)), cla)
                     BL.CombinationRules.Add(C1)
 
                     cla = New FentaVan.Calculation.LoadCombination
@@ -194,9 +194,9 @@ Public Class Case5GenSWEEC2
                     ' The snow factor Psi is evaluated from s0 again for each term and label. Term
                     ' and label therefore show the same value only as long as Psi(s0) returns the
                     ' same result on each call.
-                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(5, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(kN_m2))))
+                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(5, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(Distributedload.kN_m2))))
                     C1 = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*{2}*L2?{1}*{2}*L3?{1}*{2}*L4?{1}*{3}*L5",
-                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.7.ToString(nf), pSF.Psi(Snow.s0(kN_m2)).ToString(nf)), cla)
+                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.7.ToString(nf), pSF.Psi(Snow.s0(Distributedload.kN_m2)).ToString(nf)), cla)
                     BL.CombinationRules.Add(C1)
 
                     ' Variable-leading rule: 0.89 × g, full p on cases 2 to 4, snow reduced by
@@ -206,9 +206,9 @@ Public Class Case5GenSWEEC2
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(2, ELoadCaseType.peq, pSF.p))
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(3, ELoadCaseType.peq, pSF.p))
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(4, ELoadCaseType.peq, pSF.p))
-                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(5, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(kN_m2))))
+                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(5, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(Distributedload.kN_m2))))
                     C1 = New LoadCombinationObjectTree(String.Format("{2}*{0}*L1?{1}*L2?{1}*L3?{1}*L4?{1}*{3}*L5",
-                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.89.ToString(nf), pSF.Psi(Snow.s0(kN_m2)).ToString(nf)), cla)
+                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.89.ToString(nf), pSF.Psi(Snow.s0(Distributedload.kN_m2)).ToString(nf)), cla)
                     BL.CombinationRules.Add(C1)
 
                     ' Snow-leading rule: case 5 at full p, cases 2 to 4 at p × 0.7.
@@ -234,9 +234,9 @@ Public Class Case5GenSWEEC2
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(3, ELoadCaseType.peq, pSF.p * 0.7))
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(4, ELoadCaseType.peq, pSF.p * 0.7))
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(5, ELoadCaseType.peq, pSF.p * 0.7))
-                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(6, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(kN_m2))))
+                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(6, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(Distributedload.kN_m2))))
                     C1 = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*{2}*L2?{1}*{2}*L3?{1}*{2}*L4?{1}*{2}*L5?{1}*{3}*L6",
-                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.7.ToString(nf), pSF.Psi(Snow.s0(kN_m2)).ToString(nf)), cla)
+                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.7.ToString(nf), pSF.Psi(Snow.s0(Distributedload.kN_m2)).ToString(nf)), cla)
                     BL.CombinationRules.Add(C1)
 
                     cla = New FentaVan.Calculation.LoadCombination
@@ -245,9 +245,9 @@ Public Class Case5GenSWEEC2
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(3, ELoadCaseType.peq, pSF.p))
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(4, ELoadCaseType.peq, pSF.p))
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(5, ELoadCaseType.peq, pSF.p))
-                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(6, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(kN_m2))))
+                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(6, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(Distributedload.kN_m2))))
                     C1 = New LoadCombinationObjectTree(String.Format("{2}*{0}*L1?{1}*L2?{1}*L3?{1}*L4?{1}*L5?{1}*{3}*L6",
-                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.89.ToString(nf), pSF.Psi(Snow.s0(kN_m2)).ToString(nf)), cla)
+                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.89.ToString(nf), pSF.Psi(Snow.s0(Distributedload.kN_m2)).ToString(nf)), cla)
                     BL.CombinationRules.Add(C1)
 
                     cla = New FentaVan.Calculation.LoadCombination
@@ -268,7 +268,7 @@ Public Class Case5GenSWEEC2
         Else
             ' Full area loading with an edge moment. The expected totals are 4 and 5, one above
             ' the 3 and 4 expected without the moment.
-            If Math.Abs(mR(LineMoment.kNm_m)) > Me.NullTolerance Then
+            If Math.Abs(Loads.mR(LineMoment.kNm_m)) > Me.NullTolerance Then
 
 
                 ' Four cases: 1 permanent, 2 and 3 variable, 4 snow.
@@ -277,9 +277,9 @@ Public Class Case5GenSWEEC2
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(1, ELoadCaseType.Gc, pSF.g))
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(2, ELoadCaseType.peq, pSF.p * 0.7))
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(3, ELoadCaseType.peq, pSF.p * 0.7))
-                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(4, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(kN_m2))))
+                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(4, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(Distributedload.kN_m2))))
                     C1 = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*{2}*L2?{1}*{2}*L3?{1}*{3}*L4",
-                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.7.ToString(nf), pSF.Psi(Snow.s0(kN_m2)).ToString(nf)), cla)
+                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.7.ToString(nf), pSF.Psi(Snow.s0(Distributedload.kN_m2)).ToString(nf)), cla)
                     BL.CombinationRules.Add(C1)
 
                     ' Variable-leading rule for four cases: cases 2 and 3 at full p, with
@@ -288,9 +288,9 @@ Public Class Case5GenSWEEC2
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(1, ELoadCaseType.Gc, 0.89 * pSF.g))
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(2, ELoadCaseType.peq, pSF.p))
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(3, ELoadCaseType.peq, pSF.p))
-                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(4, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(kN_m2))))
+                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(4, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(Distributedload.kN_m2))))
                     C1 = New LoadCombinationObjectTree(String.Format("{2}*{0}*L1?{1}*L2?{1}*L3?{1}*{3}*L4",
-                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.89.ToString(nf), pSF.Psi(Snow.s0(kN_m2)).ToString(nf)), cla)
+                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.89.ToString(nf), pSF.Psi(Snow.s0(Distributedload.kN_m2)).ToString(nf)), cla)
                     BL.CombinationRules.Add(C1)
 
                     ' Snow-leading rule for four cases: case 4 at full p, cases 2 and 3 at p ×
@@ -314,9 +314,9 @@ Public Class Case5GenSWEEC2
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(2, ELoadCaseType.peq, pSF.p * 0.7))
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(3, ELoadCaseType.peq, pSF.p * 0.7))
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(4, ELoadCaseType.peq, pSF.p * 0.7))
-                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(5, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(kN_m2))))
+                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(5, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(Distributedload.kN_m2))))
                     C1 = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*{2}*L2?{1}*{2}*L3?{1}*{2}*L4?{1}*{3}*L5",
-                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.7.ToString(nf), pSF.Psi(Snow.s0(kN_m2)).ToString(nf)), cla)
+                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.7.ToString(nf), pSF.Psi(Snow.s0(Distributedload.kN_m2)).ToString(nf)), cla)
                     BL.CombinationRules.Add(C1)
 
                     ' Variable-leading rule for five cases, with snow kept at p × Psi(s0).
@@ -325,9 +325,9 @@ Public Class Case5GenSWEEC2
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(2, ELoadCaseType.peq, pSF.p))
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(3, ELoadCaseType.peq, pSF.p))
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(4, ELoadCaseType.peq, pSF.p))
-                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(5, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(kN_m2))))
+                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(5, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(Distributedload.kN_m2))))
                     C1 = New LoadCombinationObjectTree(String.Format("{2}*{0}*L1?{1}*L2?{1}*L3?{1}*L4?{1}*{3}*L5",
-                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.89.ToString(nf), pSF.Psi(Snow.s0(kN_m2)).ToString(nf)), cla)
+                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.89.ToString(nf), pSF.Psi(Snow.s0(Distributedload.kN_m2)).ToString(nf)), cla)
                     BL.CombinationRules.Add(C1)
 
                     ' Snow-leading rule for five cases, with only case 5 at full p.
@@ -354,18 +354,18 @@ Public Class Case5GenSWEEC2
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(2, ELoadCaseType.peq, pSF.p * 0.7))
                     ' For example, p = 1.5 and Psi(s0) = 0.6 give a snow factor of 0.9 in this
                     ' rule.
-                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(3, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(kN_m2))))
+                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(3, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(Distributedload.kN_m2))))
                     C1 = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*{2}*L2?{1}*{3}*L3",
-                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.7.ToString(nf), pSF.Psi(Snow.s0(kN_m2)).ToString(nf)), cla)
+                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.7.ToString(nf), pSF.Psi(Snow.s0(Distributedload.kN_m2)).ToString(nf)), cla)
                     BL.CombinationRules.Add(C1)
 
                     ' Variable-leading rule: case 2 at full p, permanent at 0.89 × g.
                     cla = New FentaVan.Calculation.LoadCombination
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(1, ELoadCaseType.Gc, 0.89 * pSF.g))
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(2, ELoadCaseType.peq, pSF.p))
-                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(3, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(kN_m2))))
+                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(3, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(Distributedload.kN_m2))))
                     C1 = New LoadCombinationObjectTree(String.Format("{2}*{0}*L1?{1}*L2?{1}*{3}*L3",
-                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.89.ToString(nf), pSF.Psi(Snow.s0(kN_m2)).ToString(nf)), cla)
+                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.89.ToString(nf), pSF.Psi(Snow.s0(Distributedload.kN_m2)).ToString(nf)), cla)
                     BL.CombinationRules.Add(C1)
 
                     ' Snow-leading rule: case 3 at full p, case 2 at p × 0.7.
@@ -386,9 +386,9 @@ Public Class Case5GenSWEEC2
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(1, ELoadCaseType.Gc, pSF.g))
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(2, ELoadCaseType.peq, pSF.p * 0.7))
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(3, ELoadCaseType.peq, pSF.p * 0.7))
-                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(4, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(kN_m2))))
+                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(4, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(Distributedload.kN_m2))))
                     C1 = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*{2}*L2?{1}*{2}*L3?{1}*{3}*L4",
-                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.7.ToString(nf), pSF.Psi(Snow.s0(kN_m2)).ToString(nf)), cla)
+                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.7.ToString(nf), pSF.Psi(Snow.s0(Distributedload.kN_m2)).ToString(nf)), cla)
                     BL.CombinationRules.Add(C1)
 
                     ' Variable-leading rule for four cases.
@@ -396,9 +396,9 @@ Public Class Case5GenSWEEC2
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(1, ELoadCaseType.Gc, 0.89 * pSF.g))
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(2, ELoadCaseType.peq, pSF.p))
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(3, ELoadCaseType.peq, pSF.p))
-                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(4, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(kN_m2))))
+                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(4, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(Distributedload.kN_m2))))
                     C1 = New LoadCombinationObjectTree(String.Format("{2}*{0}*L1?{1}*L2?{1}*L3?{1}*{3}*L4",
-                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.89.ToString(nf), pSF.Psi(Snow.s0(kN_m2)).ToString(nf)), cla)
+                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.89.ToString(nf), pSF.Psi(Snow.s0(Distributedload.kN_m2)).ToString(nf)), cla)
                     BL.CombinationRules.Add(C1)
 
                     ' Snow-leading rule for four cases.
@@ -437,7 +437,7 @@ Public Class Case5GenSWEEC2
         If secFVL.IsPartialAreaLoading Then
             ' As in the non-polygon table, an edge moment counts only above NullTolerance in
             ' magnitude and raises each expected total by one.
-            If Math.Abs(mR(LineMoment.kNm_m)) > Me.NullTolerance Then
+            If Math.Abs(Loads.mR(LineMoment.kNm_m)) > Me.NullTolerance Then
 
 
                 ' Five cases: 1 permanent, 2 to 4 variable, 5 snow.
@@ -447,9 +447,9 @@ Public Class Case5GenSWEEC2
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(2, ELoadCaseType.peq, pSF.p * 0.7))
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(3, ELoadCaseType.peq, pSF.p * 0.7))
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(4, ELoadCaseType.peq, pSF.p * 0.7))
-                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(5, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(kN_m2))))
+                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(5, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(Distributedload.kN_m2))))
                     C1 = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*{2}*L2?{1}*{2}*L3?{1}*{2}*L4?{1}*{3}*L5",
-                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.7.ToString(nf), pSF.Psi(Snow.s0(kN_m2)).ToString(nf)), cla)
+                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.7.ToString(nf), pSF.Psi(Snow.s0(Distributedload.kN_m2)).ToString(nf)), cla)
                     BL.CombinationRules.Add(C1)
 
                     ' Variable-leading rule: 0.89 × g, full p on cases 2 to 4, snow at p ×
@@ -459,9 +459,9 @@ Public Class Case5GenSWEEC2
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(2, ELoadCaseType.peq, pSF.p))
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(3, ELoadCaseType.peq, pSF.p))
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(4, ELoadCaseType.peq, pSF.p))
-                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(5, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(kN_m2))))
+                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(5, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(Distributedload.kN_m2))))
                     C1 = New LoadCombinationObjectTree(String.Format("{2}*{0}*L1?{1}*L2?{1}*L3?{1}*L4?{1}*{3}*L5",
-                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.89.ToString(nf), pSF.Psi(Snow.s0(kN_m2)).ToString(nf)), cla)
+                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.89.ToString(nf), pSF.Psi(Snow.s0(Distributedload.kN_m2)).ToString(nf)), cla)
                     BL.CombinationRules.Add(C1)
 
                     ' Snow-leading rule: case 5 at full p, the other variable cases at p × 0.7.
@@ -486,9 +486,9 @@ Public Class Case5GenSWEEC2
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(3, ELoadCaseType.peq, pSF.p * 0.7))
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(4, ELoadCaseType.peq, pSF.p * 0.7))
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(5, ELoadCaseType.peq, pSF.p * 0.7))
-                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(6, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(kN_m2))))
+                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(6, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(Distributedload.kN_m2))))
                     C1 = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*{2}*L2?{1}*{2}*L3?{1}*{2}*L4?{1}*{2}*L5?{1}*{3}*L6",
-                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.7.ToString(nf), pSF.Psi(Snow.s0(kN_m2)).ToString(nf)), cla)
+                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.7.ToString(nf), pSF.Psi(Snow.s0(Distributedload.kN_m2)).ToString(nf)), cla)
                     BL.CombinationRules.Add(C1)
 
                     ' Variable-leading rule for six cases.
@@ -498,9 +498,9 @@ Public Class Case5GenSWEEC2
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(3, ELoadCaseType.peq, pSF.p))
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(4, ELoadCaseType.peq, pSF.p))
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(5, ELoadCaseType.peq, pSF.p))
-                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(6, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(kN_m2))))
+                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(6, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(Distributedload.kN_m2))))
                     C1 = New LoadCombinationObjectTree(String.Format("{2}*{0}*L1?{1}*L2?{1}*L3?{1}*L4?{1}*L5?{1}*{3}*L6",
-                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.89.ToString(nf), pSF.Psi(Snow.s0(kN_m2)).ToString(nf)), cla)
+                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.89.ToString(nf), pSF.Psi(Snow.s0(Distributedload.kN_m2)).ToString(nf)), cla)
                     BL.CombinationRules.Add(C1)
 
                     ' Snow-leading rule for six cases. The label again takes {2} = 0.7 and {3} =
@@ -529,9 +529,9 @@ Public Class Case5GenSWEEC2
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(1, ELoadCaseType.Gc, pSF.g))
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(2, ELoadCaseType.peq, pSF.p * 0.7))
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(3, ELoadCaseType.peq, pSF.p * 0.7))
-                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(4, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(kN_m2))))
+                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(4, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(Distributedload.kN_m2))))
                     C1 = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*{2}*L2?{1}*{2}*L3?{1}*{3}*L4",
-                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.7.ToString(nf), pSF.Psi(Snow.s0(kN_m2)).ToString(nf)), cla)
+                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.7.ToString(nf), pSF.Psi(Snow.s0(Distributedload.kN_m2)).ToString(nf)), cla)
                     BL.CombinationRules.Add(C1)
 
                     ' Variable-leading rule for four cases.
@@ -539,9 +539,9 @@ Public Class Case5GenSWEEC2
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(1, ELoadCaseType.Gc, 0.89 * pSF.g))
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(2, ELoadCaseType.peq, pSF.p))
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(3, ELoadCaseType.peq, pSF.p))
-                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(4, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(kN_m2))))
+                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(4, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(Distributedload.kN_m2))))
                     C1 = New LoadCombinationObjectTree(String.Format("{2}*{0}*L1?{1}*L2?{1}*L3?{1}*{3}*L4",
-                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.89.ToString(nf), pSF.Psi(Snow.s0(kN_m2)).ToString(nf)), cla)
+                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.89.ToString(nf), pSF.Psi(Snow.s0(Distributedload.kN_m2)).ToString(nf)), cla)
                     BL.CombinationRules.Add(C1)
 
                     ' Snow-leading rule for four cases.
@@ -564,9 +564,9 @@ Public Class Case5GenSWEEC2
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(2, ELoadCaseType.peq, pSF.p * 0.7))
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(3, ELoadCaseType.peq, pSF.p * 0.7))
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(4, ELoadCaseType.peq, pSF.p * 0.7))
-                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(5, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(kN_m2))))
+                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(5, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(Distributedload.kN_m2))))
                     C1 = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*{2}*L2?{1}*{2}*L3?{1}*{2}*L4?{1}*{3}*L5",
-                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.7.ToString(nf), pSF.Psi(Snow.s0(kN_m2)).ToString(nf)), cla)
+                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.7.ToString(nf), pSF.Psi(Snow.s0(Distributedload.kN_m2)).ToString(nf)), cla)
                     BL.CombinationRules.Add(C1)
 
                     ' Variable-leading rule for five cases.
@@ -575,9 +575,9 @@ Public Class Case5GenSWEEC2
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(2, ELoadCaseType.peq, pSF.p))
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(3, ELoadCaseType.peq, pSF.p))
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(4, ELoadCaseType.peq, pSF.p))
-                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(5, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(kN_m2))))
+                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(5, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(Distributedload.kN_m2))))
                     C1 = New LoadCombinationObjectTree(String.Format("{2}*{0}*L1?{1}*L2?{1}*L3?{1}*L4?{1}*{3}*L5",
-                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.89.ToString(nf), pSF.Psi(Snow.s0(kN_m2)).ToString(nf)), cla)
+                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.89.ToString(nf), pSF.Psi(Snow.s0(Distributedload.kN_m2)).ToString(nf)), cla)
                     BL.CombinationRules.Add(C1)
 
                     ' Snow-leading rule for five cases.
@@ -597,7 +597,7 @@ Public Class Case5GenSWEEC2
         Else
             ' Full polygon loading uses the same counts as full non-polygon loading: 4 and 5 with
             ' an edge moment, 3 and 4 without.
-            If Math.Abs(mR(LineMoment.kNm_m)) > Me.NullTolerance Then
+            If Math.Abs(Loads.mR(LineMoment.kNm_m)) > Me.NullTolerance Then
 
 
                 ' Four cases with an edge moment: 1 permanent, 2 and 3 variable, 4 snow.
@@ -606,9 +606,9 @@ Public Class Case5GenSWEEC2
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(1, ELoadCaseType.Gc, pSF.g))
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(2, ELoadCaseType.peq, pSF.p * 0.7))
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(3, ELoadCaseType.peq, pSF.p * 0.7))
-                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(4, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(kN_m2))))
+                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(4, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(Distributedload.kN_m2))))
                     C1 = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*{2}*L2?{1}*{2}*L3?{1}*{3}*L4",
-                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.7.ToString(nf), pSF.Psi(Snow.s0(kN_m2)).ToString(nf)), cla)
+                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.7.ToString(nf), pSF.Psi(Snow.s0(Distributedload.kN_m2)).ToString(nf)), cla)
                     BL.CombinationRules.Add(C1)
 
                     ' Variable-leading rule for four cases.
@@ -616,9 +616,9 @@ Public Class Case5GenSWEEC2
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(1, ELoadCaseType.Gc, 0.89 * pSF.g))
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(2, ELoadCaseType.peq, pSF.p))
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(3, ELoadCaseType.peq, pSF.p))
-                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(4, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(kN_m2))))
+                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(4, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(Distributedload.kN_m2))))
                     C1 = New LoadCombinationObjectTree(String.Format("{2}*{0}*L1?{1}*L2?{1}*L3?{1}*{3}*L4",
-                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.89.ToString(nf), pSF.Psi(Snow.s0(kN_m2)).ToString(nf)), cla)
+                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.89.ToString(nf), pSF.Psi(Snow.s0(Distributedload.kN_m2)).ToString(nf)), cla)
                     BL.CombinationRules.Add(C1)
 
                     ' Snow-leading rule for four cases.
@@ -641,9 +641,9 @@ Public Class Case5GenSWEEC2
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(2, ELoadCaseType.peq, pSF.p * 0.7))
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(3, ELoadCaseType.peq, pSF.p * 0.7))
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(4, ELoadCaseType.peq, pSF.p * 0.7))
-                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(5, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(kN_m2))))
+                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(5, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(Distributedload.kN_m2))))
                     C1 = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*{2}*L2?{1}*{2}*L3?{1}*{2}*L4?{1}*{3}*L5",
-                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.7.ToString(nf), pSF.Psi(Snow.s0(kN_m2)).ToString(nf)), cla)
+                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.7.ToString(nf), pSF.Psi(Snow.s0(Distributedload.kN_m2)).ToString(nf)), cla)
                     BL.CombinationRules.Add(C1)
 
                     ' Variable-leading rule for five cases.
@@ -652,9 +652,9 @@ Public Class Case5GenSWEEC2
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(2, ELoadCaseType.peq, pSF.p))
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(3, ELoadCaseType.peq, pSF.p))
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(4, ELoadCaseType.peq, pSF.p))
-                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(5, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(kN_m2))))
+                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(5, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(Distributedload.kN_m2))))
                     C1 = New LoadCombinationObjectTree(String.Format("{2}*{0}*L1?{1}*L2?{1}*L3?{1}*L4?{1}*{3}*L5",
-                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.89.ToString(nf), pSF.Psi(Snow.s0(kN_m2)).ToString(nf)), cla)
+                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.89.ToString(nf), pSF.Psi(Snow.s0(Distributedload.kN_m2)).ToString(nf)), cla)
                     BL.CombinationRules.Add(C1)
 
                     ' Snow-leading rule for five cases.
@@ -677,18 +677,18 @@ Public Class Case5GenSWEEC2
                     cla = New FentaVan.Calculation.LoadCombination
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(1, ELoadCaseType.Gc, pSF.g))
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(2, ELoadCaseType.peq, pSF.p * 0.7))
-                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(3, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(kN_m2))))
+                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(3, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(Distributedload.kN_m2))))
                     C1 = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*{2}*L2?{1}*{3}*L3",
-                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.7.ToString(nf), pSF.Psi(Snow.s0(kN_m2)).ToString(nf)), cla)
+                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.7.ToString(nf), pSF.Psi(Snow.s0(Distributedload.kN_m2)).ToString(nf)), cla)
                     BL.CombinationRules.Add(C1)
 
                     ' Variable-leading rule for three cases.
                     cla = New FentaVan.Calculation.LoadCombination
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(1, ELoadCaseType.Gc, 0.89 * pSF.g))
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(2, ELoadCaseType.peq, pSF.p))
-                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(3, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(kN_m2))))
+                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(3, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(Distributedload.kN_m2))))
                     C1 = New LoadCombinationObjectTree(String.Format("{2}*{0}*L1?{1}*L2?{1}*{3}*L3",
-                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.89.ToString(nf), pSF.Psi(Snow.s0(kN_m2)).ToString(nf)), cla)
+                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.89.ToString(nf), pSF.Psi(Snow.s0(Distributedload.kN_m2)).ToString(nf)), cla)
                     BL.CombinationRules.Add(C1)
 
                     ' Snow-leading rule for three cases.
@@ -709,9 +709,9 @@ Public Class Case5GenSWEEC2
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(1, ELoadCaseType.Gc, pSF.g))
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(2, ELoadCaseType.peq, pSF.p * 0.7))
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(3, ELoadCaseType.peq, pSF.p * 0.7))
-                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(4, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(kN_m2))))
+                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(4, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(Distributedload.kN_m2))))
                     C1 = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*{2}*L2?{1}*{2}*L3?{1}*{3}*L4",
-                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.7.ToString(nf), pSF.Psi(Snow.s0(kN_m2)).ToString(nf)), cla)
+                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.7.ToString(nf), pSF.Psi(Snow.s0(Distributedload.kN_m2)).ToString(nf)), cla)
                     BL.CombinationRules.Add(C1)
 
                     ' Variable-leading rule for four cases.
@@ -719,9 +719,9 @@ Public Class Case5GenSWEEC2
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(1, ELoadCaseType.Gc, 0.89 * pSF.g))
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(2, ELoadCaseType.peq, pSF.p))
                     cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(3, ELoadCaseType.peq, pSF.p))
-                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(4, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(kN_m2))))
+                    cla.SubLoadCaseTerms.Add(cla.CreateNewLoadCaseTerm(4, ELoadCaseType.peq, pSF.p * pSF.Psi(Snow.s0(Distributedload.kN_m2))))
                     C1 = New LoadCombinationObjectTree(String.Format("{2}*{0}*L1?{1}*L2?{1}*L3?{1}*{3}*L4",
-                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.89.ToString(nf), pSF.Psi(Snow.s0(kN_m2)).ToString(nf)), cla)
+                                                       pSF.g.ToString(nf), pSF.p.ToString(nf), 0.89.ToString(nf), pSF.Psi(Snow.s0(Distributedload.kN_m2)).ToString(nf)), cla)
                     BL.CombinationRules.Add(C1)
 
                     ' Snow-leading rule for four cases. It is the last count tested, so any other

@@ -77,7 +77,7 @@ Public MustInherit Class Case6Gen
 
             ' Without rear support, the fixed edge lies at L plus half the insulation width,
             ' e.g. 2.0 + 0.04 = 2.04 m.
-            If Bear.OnePieceSupport = SupportType.Support_balcony Then
+            If Bear.OnePieceSupport = SupportType.Fixed Then
                 'bei freier hinterer Stützung
                 X = Slab.L(Linear.m)
                 If HIT.Contract.ProgramProperties.FEM_with_Offset.UseOffset = False Then
@@ -109,9 +109,9 @@ Public MustInherit Class Case6Gen
 
             'Test ob es hinten Stützung gibt
             Dim bHa As Boolean = False
-            ' Rear support counts as present as soon as one part is SupportType.Support.
+            ' Rear support counts as present as soon as one part is SupportType.Hinged.
             For i = 0 To BearList.Count - 1
-                If BearList(i).Support = SupportType.Support Then
+                If BearList(i).Support = SupportType.Hinged Then
                     bHa = True
                     Exit For
                 End If
@@ -163,7 +163,7 @@ Public MustInherit Class Case6Gen
 
             ' A supported edge is hinged and gets an MX offset when UseOffset is on. Any other
             ' support type is bedded.
-            If bear.OnePieceSupport = SupportType.Support Then
+            If bear.OnePieceSupport = SupportType.Hinged Then
                 NewBearing.TYP = SellaVia.FEM.FemBearing.eTypeLager.Gelenkig
                 NewBearing.PresageChange_MX = True
                 If HIT.Contract.ProgramProperties.FEM_with_Offset.UseOffset Then
@@ -220,11 +220,11 @@ Public MustInherit Class Case6Gen
                 ' still move the position on.
                 SupportWidthStart = SupportWidthStart + bp.x0(Linear.m)
                 ' NoSupport parts get no bearing.
-                If Not bp.Support = SupportType.NoSupport Then
+                If Not bp.Support = SupportType.Unsupported Then
                     NewBearing = New SellaVia.FEM.FemBearing
                     BearingList.Bearing.Add(NewBearing)
 
-                    If bp.Support = SupportType.Support Then
+                    If bp.Support = SupportType.Hinged Then
                         NewBearing.TYP = SellaVia.FEM.FemBearing.eTypeLager.Gelenkig
                         NewBearing.PresageChange_MX = True
                         If HIT.Contract.ProgramProperties.FEM_with_Offset.UseOffset Then

@@ -68,7 +68,7 @@ Public Class Case6GenUSHIT2
     Public Overrides Sub CombiGen()
         Dim PSF As PartialSafetyFactor_US = Pos.Loads.GetComponent(Of PartialSafetyFactor_US)
         Dim Lc23 As LoadsCase2To3 = Pos.Loads.GetComponent(Of LoadsCase2To3)
-        Dim com As LoadCombination
+        Dim com As SellaVia.Calculation.LoadCombination
         Dim fbl As FemBearingList = FemBearingList.GetInstance
 
         Dim lc As ILoadCombination = New FentaVan.Calculation.LoadCombination

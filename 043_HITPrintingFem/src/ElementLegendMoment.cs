@@ -29,7 +29,7 @@ namespace HIT.Printing.Fem
             // element is kept.
             if (element.utiliz_M > m_Utilization)
             {
-                m_mRd.Value = element.M_to_utiliz_M;
+                m_mRd.Value = element.MRes_to_utiliz_M;
                 m_Utilization = element.utiliz_M;
             }
         }

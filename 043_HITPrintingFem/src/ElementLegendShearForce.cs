@@ -29,7 +29,7 @@ namespace HIT.Printing.Fem
             // element is kept.
             if (element.utiliz_V > m_Utilization)
             {
-                m_vRd.Value = element.V_to_utiliz_V;
+                m_vRd.Value = element.VRes_to_utiliz_V;
                 m_Utilization = element.utiliz_V;
             }
         }

@@ -49,16 +49,16 @@ namespace HIT.Printing.Fem
                 // kNm, while line bearings use "Vz_m"/"M_m" per meter.
                 if (bearing.l == 0d) // Punktlager
                 {
-                    var f2 = bearing.CombinationValueList["Vz"].Ex[i];
+                    var f2 = bearing.CombinationValueList["Vz"].Ex.get_Note(i);
                     shearForce = MinMax.Create(f2.Min, f2.Max, Pointload.kN);
-                    f2 = bearing.CombinationValueList["M"].Ex[i];
+                    f2 = bearing.CombinationValueList["M"].Ex.get_Note(i);
                     momentForce = MinMax.Create(f2.Min, f2.Max, PointMoment.kNm);
                 }
                 else
                 {
-                    var f = bearing.CombinationValueList["Vz_m"].Ex[i];
+                    var f = bearing.CombinationValueList["Vz_m"].Ex.get_Note(i);
                     shearForcePerMeter = MinMax.Create(f.Min, f.Max, Lineload.kN_m);
-                    f = bearing.CombinationValueList["M_m"].Ex[i];
+                    f = bearing.CombinationValueList["M_m"].Ex.get_Note(i);
                     momentForcePerMeter = MinMax.Create(f.Min, f.Max, LineMoment.kNm_m);
 
                 }

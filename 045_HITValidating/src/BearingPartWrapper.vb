@@ -32,6 +32,12 @@ Friend Class BearingPartWrapper
         End Set
     End Property
 
+    Public ReadOnly Property ClassType As BearingClassType Implements IBearingPart.ClassType
+        Get
+            Return m_part.ClassType
+        End Get
+    End Property
+
     Public Property l(unit As MeasurementUnit(Of Linear)) As Double Implements IBearingPart.l
         Get
             Return m_part.l(unit)

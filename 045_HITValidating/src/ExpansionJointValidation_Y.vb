@@ -68,7 +68,7 @@ Public Class ExpansionJointValidation_Y
                 ' the first section always set it.
                 xStartPoint = Math.Min(xStartPoint, section.StartPoint.Y + startLength)
             Next
-            Dim geo = m_position.Geometry.GetComponent(Of Case3SlabGeometrie)()
+            Dim geo As Case3SlabGeometrie = m_position.Geometry.GetComponent(Of Case3SlabGeometrie)()
             ' Distance from the earliest covered Y start up to the slab length L, in millimetres.
             decisiveLength = geo.L(Linear.mm) - xStartPoint
         End If
@@ -88,7 +88,7 @@ Public Class ExpansionJointValidation_Y
                 End If
                 xStartPoint = Math.Min(xStartPoint, section.StartPoint.Y + startLength)
             Next
-            Dim geo = m_position.Geometry.GetComponent(Of Case4SlabGeometrie)()
+            Dim geo As Case4SlabGeometrie = m_position.Geometry.GetComponent(Of Case4SlabGeometrie)()
             decisiveLength = geo.L(Linear.mm) - xStartPoint
         End If
 
@@ -109,7 +109,7 @@ Public Class ExpansionJointValidation_Y
                 End If
                 xEndPoint = Math.Max(xEndPoint, section.EndPoint.Y - endLength)
             Next
-            Dim geo = m_position.Geometry.GetComponent(Of Case5SlabGeometrie)()
+            Dim geo As Case5SlabGeometrie = m_position.Geometry.GetComponent(Of Case5SlabGeometrie)()
             decisiveLength = xEndPoint - geo.Lky(Linear.mm)
         End If
 

@@ -226,7 +226,7 @@ Public Class HTElementsValidation
         ' The allowed width is 2200 mm for Insulating_80 and 2300 mm otherwise.
         Dim width As Double = IIf(m_position.GeneralStatements.InsulatingWidth = EInsulatingWidth.HP, 2200, 2300)
 
-        If IPE.Piece.Equals(BearingPieceType.One_Part) And Not specialElements.HTElements.XHTElementsParts.Count <= 1 Then
+        If IPE.Piece.Equals(BearingPieceType.OnePiece) And Not specialElements.HTElements.XHTElementsParts.Count <= 1 Then
 
             DistancesXFirst = specialElements.HTElements.XHTElementsParts.First.Margin(Linear.mm)
             For i = 0 To specialElements.HTElements.XHTElementsParts.Count - 1
@@ -240,7 +240,7 @@ Public Class HTElementsValidation
         End If
         DistancesXSumme = 0
 
-        If IPE.Piece.Equals(BearingPieceType.One_Part) And Not specialElements.HTElements.YHTElementsParts.Count <= 1 Then
+        If IPE.Piece.Equals(BearingPieceType.OnePiece) And Not specialElements.HTElements.YHTElementsParts.Count <= 1 Then
             DistancesYFirst = specialElements.HTElements.YHTElementsParts.First.Margin(Linear.mm)
 
             For i As Integer = 0 To specialElements.HTElements.YHTElementsParts.Count - 1

@@ -1,4 +1,5 @@
 Public Interface IValidatingKernel : Inherits Contract.IValidationKernel
+    Shadows Property MessageList As List(Of Contract.IValidatingMessage)
     Event MessageListChanged(ByVal sender As Object, ByVal e As Contract.MessageListEventArgs)
     ''' <summary>
     ''' propertyName is the change name, such as "IModel", "CheckSum", "Calculated" or

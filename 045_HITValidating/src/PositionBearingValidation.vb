@@ -40,7 +40,7 @@ Public Class PositionBearingValidation
     ''' X cutout, e.g. B = 100, Lkx = 20 gives 80.
     ''' </summary>
     Public Function GetBearingRangeX() As Double
-        Dim caseGeometry = m_Position.Geometry.GetComponent(Of Case2SlabGeometrie)()
+        Dim caseGeometry As Case2SlabGeometrie = m_Position.Geometry.GetComponent(Of Case2SlabGeometrie)()
         If caseGeometry Is Nothing Then Return Double.NaN
 
         Select Case True
@@ -60,7 +60,7 @@ Public Class PositionBearingValidation
     ''' off the continuous-bearing Y check in SelectionBearingValidation.
     ''' </summary>
     Public Function GetBearingRangeY() As Double
-        Dim caseGeometry = m_position.Geometry.GetComponent(Of Case2SlabGeometrie)()
+        Dim caseGeometry As Case2SlabGeometrie = m_position.Geometry.GetComponent(Of Case2SlabGeometrie)()
         If caseGeometry Is Nothing Then Return Double.NaN
 
         Select Case True
@@ -80,8 +80,8 @@ Public Class PositionBearingValidation
     ''' SelectionBearingValidation checks those through cutting variants instead.
     ''' </summary>
     Public Function GetBearingPartListX() As BearingPartList
-        Dim bearingCase = m_position.Bearing.GetComponent(Of HitBearingBase)()
-        If bearingCase Is Nothing OrElse bearingCase.Piece = BearingPieceType.None Then
+        Dim bearingCase As HitBearingBase = m_position.Bearing.GetComponent(Of HitBearingBase)()
+        If bearingCase Is Nothing OrElse bearingCase.Piece = BearingPieceType.OnePiece Then
             Return Nothing
         End If
 
@@ -106,8 +106,8 @@ Public Class PositionBearingValidation
     ''' therefore no Y message.
     ''' </summary>
     Public Function GetBearingPartListY() As BearingPartList
-        Dim bearingCase = m_position.Bearing.GetComponent(Of HitBearingBase)()
-        If bearingCase Is Nothing OrElse bearingCase.Piece = BearingPieceType.None Then
+        Dim bearingCase As HitBearingBase = m_position.Bearing.GetComponent(Of HitBearingBase)()
+        If bearingCase Is Nothing OrElse bearingCase.Piece = BearingPieceType.OnePiece Then
             Return Nothing
         End If
 
@@ -140,7 +140,7 @@ Public Class PositionBearingValidation
 
     '取得梁的高度
     Public Function GetSlabHeight() As Double
-        Dim Geometry = m_Position.Geometry.GetComponent(Of hHitGeometry)
+        Dim Geometry As hHitGeometry = m_Position.Geometry.GetComponent(Of hHitGeometry)
         If Geometry Is Nothing Then
             Return Double.NaN
         Else

@@ -20,9 +20,9 @@ Public Class SelectionBearingValidation
     End Sub
 
     Public Overrides Function GetMessageX() As ValidatingMessage
-        Dim bearingCase = m_position.Bearing.GetComponent(Of HitBearingBase)()
+        Dim bearingCase As HitBearingBase = m_position.Bearing.GetComponent(Of HitBearingBase)()
         ' A missing bearing component falls through to the base, which then returns Nothing.
-        If bearingCase IsNot Nothing AndAlso bearingCase.Piece = BearingPieceType.None Then
+        If bearingCase IsNot Nothing AndAlso bearingCase.Piece = BearingPieceType.OnePiece Then
             '100521024, Case 3 红色警报: 无法计算出连续支撑方案
             If Not CheckCuttingVariants("x") Then
                 Return New ValidatingMessage(IdErrorX2.ToString, GetStatus(Status.Error), My.Resources.NoContinuousBearingVariantCanBeCalculated)
@@ -35,8 +35,8 @@ Public Class SelectionBearingValidation
     End Function
 
     Public Overrides Function GetMessageY() As ValidatingMessage
-        Dim bearingCase = m_position.Bearing.GetComponent(Of HitBearingBase)()
-        If bearingCase IsNot Nothing AndAlso bearingCase.Piece = BearingPieceType.None Then
+        Dim bearingCase As HitBearingBase = m_position.Bearing.GetComponent(Of HitBearingBase)()
+        If bearingCase IsNot Nothing AndAlso bearingCase.Piece = BearingPieceType.OnePiece Then
             '100521024, 红色警报: 无法计算出连续支撑方案
             Dim range = GetBearingRange("y")
             ' Y is checked for both "y" and "-y" variants, and either failing raises the

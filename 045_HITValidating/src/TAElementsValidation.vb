@@ -50,7 +50,7 @@ Public Class TAElementsValidation
     Function CheckTAElementCutsBearing() As List(Of CuttingPoint)
         ' Returns one CuttingPoint per overlapping bearing part and anchor, X entries before
         ' Y. The list is empty when nothing overlaps.
-        Dim bearing = m_position.Bearing.GetComponent(Of HitBearingBase)
+        Dim bearing As HitBearingBase = m_position.Bearing.GetComponent(Of HitBearingBase)
         Dim ht = m_position.SpecialElements
         Dim resultList = New List(Of CuttingPoint)
         Dim prev As Double = 0.0
@@ -58,13 +58,13 @@ Public Class TAElementsValidation
         For i = 0 To bearing.XBearingParts.Count - 1
             ' For bearing parts, x0 is the gap after the end of the previous part. Example: x0
             ' 200 with l 1000, then x0 300 with l 500, give 200–1200 and 1500–2000.
-            prev += bearing.XBearingParts(i).x0.Value(mm)
+            prev += bearing.XBearingParts(i).x0(Linear.mm)
             listBearingArea.Add(New Area With {
             .StartArea = prev,
-            .EndArea = prev + bearing.XBearingParts(i).l.Value(mm),
+            .EndArea = prev + bearing.XBearingParts(i).l(Linear.mm),
             .PartIndex = i
             })
-            prev += bearing.XBearingParts(i).l.Value(mm)
+            prev += bearing.XBearingParts(i).l(Linear.mm)
         Next
 
         ' Anchor positions are measured from 0 on their own, not from the end of the bearing
@@ -72,11 +72,11 @@ Public Class TAElementsValidation
         prev = 0.0
         Dim listHTArea = New List(Of Area)
         For i = 0 To ht.TransportAnchors.XTransportAnchorParts.Count - 1
-            Dim width = ht.TransportAnchors.XTransportAnchorParts(i).Width.Value(mm)
+            Dim width = ht.TransportAnchors.XTransportAnchorParts(i).Width(Linear.mm)
             ' Margin is the centre-to-centre distance from the previous anchor, or from 0 for
             ' the first, so each area is centred on the running position. Example: margins 300
             ' and 500 with width 100 give areas 250–350 and 750–850.
-            prev += ht.TransportAnchors.XTransportAnchorParts(i).Margin.Value(mm) - width / 2
+            prev += ht.TransportAnchors.XTransportAnchorParts(i).Margin(Linear.mm) - width / 2
             listHTArea.Add(New Area With {
             .StartArea = prev,
             .EndArea = prev + width,
@@ -110,25 +110,25 @@ Public Class TAElementsValidation
         prev = 0.0
         ' Y overlaps are only checked when the bearing is a HitBearingCase3. Otherwise the
         ' result holds X entries only.
-        Dim bearing3 = m_position.Bearing.GetComponent(Of HitBearingCase3)
+        Dim bearing3 As HitBearingCase3 = m_position.Bearing.GetComponent(Of HitBearingCase3)
         If bearing3 IsNot Nothing Then
             listBearingArea = New List(Of Area)
             For i = 0 To bearing3.YBearingParts.Count - 1
-                prev += bearing3.YBearingParts(i).x0.Value(mm)
+                prev += bearing3.YBearingParts(i).x0(Linear.mm)
                 listBearingArea.Add(New Area With {
                 .StartArea = prev,
-                .EndArea = prev + bearing3.YBearingParts(i).l.Value(mm),
+                .EndArea = prev + bearing3.YBearingParts(i).l(Linear.mm),
                 .PartIndex = i
                 })
-                prev += bearing3.YBearingParts(i).l.Value(mm)
+                prev += bearing3.YBearingParts(i).l(Linear.mm)
             Next
 
             ' Both running positions restart at 0 for the Y direction.
             prev = 0.0
             listHTArea = New List(Of Area)
             For i = 0 To ht.TransportAnchors.YTransportAnchorParts.Count - 1
-                Dim width = ht.TransportAnchors.YTransportAnchorParts(i).Width.Value(mm)
-                prev += ht.TransportAnchors.YTransportAnchorParts(i).Margin.Value(mm) - width / 2
+                Dim width = ht.TransportAnchors.YTransportAnchorParts(i).Width(Linear.mm)
+                prev += ht.TransportAnchors.YTransportAnchorParts(i).Margin(Linear.mm) - width / 2
                 listHTArea.Add(New Area With {
                 .StartArea = prev,
                 .EndArea = prev + width,
@@ -174,7 +174,7 @@ Public Class TAElementsValidation
             ' Unlike the anchors, the HT margin is the gap after the end of the previous
             ' element. Every element has a fixed width: 100 mm for insulation width 80,
             ' otherwise 150 mm.
-            prev += ht.HTElements.XHTElementsParts(i).Margin.Value(Linear.mm)
+            prev += ht.HTElements.XHTElementsParts(i).Margin(Linear.mm)
             listHTArea.Add(New Area With {
             .StartArea = prev,
             .EndArea = prev + htWidth,
@@ -186,8 +186,8 @@ Public Class TAElementsValidation
         prev = 0.0
         Dim listTAArea = New List(Of Area)
         For i = 0 To ht.TransportAnchors.XTransportAnchorParts.Count - 1
-            Dim width = ht.TransportAnchors.XTransportAnchorParts(i).Width.Value(Linear.mm)
-            prev += ht.TransportAnchors.XTransportAnchorParts(i).Margin.Value(mm) - width / 2
+            Dim width = ht.TransportAnchors.XTransportAnchorParts(i).Width(Linear.mm)
+            prev += ht.TransportAnchors.XTransportAnchorParts(i).Margin(Linear.mm) - width / 2
             listTAArea.Add(New Area With {
                 .StartArea = prev,
                 .EndArea = prev + width,
@@ -223,7 +223,7 @@ Public Class TAElementsValidation
             listHTArea = New List(Of Area)
             For i = 0 To ht.HTElements.YHTElementsParts.Count - 1
                 Dim htWidth As Double = IIf(m_position.GeneralStatements.InsulatingWidth.Equals(EInsulatingWidth.HP), 100.0, 150.0)
-                prev += ht.HTElements.YHTElementsParts(i).Margin.Value(mm)
+                prev += ht.HTElements.YHTElementsParts(i).Margin(Linear.mm)
                 listHTArea.Add(New Area With {
                 .StartArea = prev,
                 .EndArea = prev + htWidth,
@@ -235,8 +235,8 @@ Public Class TAElementsValidation
             prev = 0.0
             listTAArea = New List(Of Area)
             For i = 0 To ht.TransportAnchors.YTransportAnchorParts.Count - 1
-                Dim width = ht.TransportAnchors.YTransportAnchorParts(i).Width.Value(Linear.mm)
-                prev += ht.TransportAnchors.YTransportAnchorParts(i).Margin.Value(mm) - width / 2
+                Dim width = ht.TransportAnchors.YTransportAnchorParts(i).Width(Linear.mm)
+                prev += ht.TransportAnchors.YTransportAnchorParts(i).Margin(Linear.mm) - width / 2
                 listTAArea.Add(New Area With {
                     .StartArea = prev,
                     .EndArea = prev + width,
@@ -276,8 +276,8 @@ Public Class TAElementsValidation
         Dim prev As Double = 0.0
         Dim listTAArea = New List(Of Area)
         For i = 0 To ht.TransportAnchors.XTransportAnchorParts.Count - 1
-            Dim width = ht.TransportAnchors.XTransportAnchorParts(i).Width.Value(Linear.mm)
-            prev += ht.TransportAnchors.XTransportAnchorParts(i).Margin.Value(mm) - width / 2
+            Dim width = ht.TransportAnchors.XTransportAnchorParts(i).Width(Linear.mm)
+            prev += ht.TransportAnchors.XTransportAnchorParts(i).Margin(Linear.mm) - width / 2
             listTAArea.Add(New Area With {
                 .StartArea = prev,
                 .EndArea = prev + width,
@@ -317,7 +317,7 @@ Public Class TAElementsValidation
     Public Function CheckOuterTAElementsDifferenceExceeded() As DirectionExceeded
 
         ' Both directions stay False unless the bearing piece is _without.
-        Dim bearing = m_position.Bearing.GetComponent(Of HitBearingBase)
+        Dim bearing As HitBearingBase = m_position.Bearing.GetComponent(Of HitBearingBase)
         Dim ht = m_position.SpecialElements
 
         Dim currentLength As Double = 0.0
@@ -328,10 +328,10 @@ Public Class TAElementsValidation
         'Grundmass aufgrund Dämmbreite
         Dim basisMass As Double = IIf(m_position.GeneralStatements.InsulatingWidth = EInsulatingWidth.HP, 2200, 2300)
         'Wenn eine oder mehere Sockel ohne Mauerwerk
-        If bearing.Piece.Equals(BearingPieceType._without) And ht.TransportAnchors.XTransportAnchorParts.Count > 1 Then
-            firstLength = ht.TransportAnchors.XTransportAnchorParts.First.Margin.Value(mm)
+        If bearing.Piece.Equals(BearingPieceType.Multipiece) And ht.TransportAnchors.XTransportAnchorParts.Count > 1 Then
+            firstLength = ht.TransportAnchors.XTransportAnchorParts.First.Margin(Linear.mm)
             For i = 0 To ht.TransportAnchors.XTransportAnchorParts.Count - 1
-                currentLength += ht.TransportAnchors.XTransportAnchorParts(i).Margin.Value(mm)
+                currentLength += ht.TransportAnchors.XTransportAnchorParts(i).Margin(Linear.mm)
             Next
             ' The sum of all margins minus the first is the distance from the first to the
             ' last anchor centre. Example: margins 300, 1200 and 1100 give 2300, which exceeds
@@ -346,10 +346,10 @@ Public Class TAElementsValidation
         currentLength = 0.0
         ' The Y check is also gated by the bearing piece type, not by the geometry case. With
         ' fewer than two Y anchors the result stays False.
-        If bearing.Piece.Equals(BearingPieceType._without) And ht.TransportAnchors.YTransportAnchorParts.Count > 1 Then
-            firstLength = ht.TransportAnchors.YTransportAnchorParts.First.Margin.Value(mm)
+        If bearing.Piece.Equals(BearingPieceType.Multipiece) And ht.TransportAnchors.YTransportAnchorParts.Count > 1 Then
+            firstLength = ht.TransportAnchors.YTransportAnchorParts.First.Margin(Linear.mm)
             For i = 0 To ht.TransportAnchors.YTransportAnchorParts.Count - 1
-                currentLength += ht.TransportAnchors.YTransportAnchorParts(i).Margin.Value(mm)
+                currentLength += ht.TransportAnchors.YTransportAnchorParts(i).Margin(Linear.mm)
             Next
             yDirectionExceeded = (currentLength - firstLength) > basisMass
         End If

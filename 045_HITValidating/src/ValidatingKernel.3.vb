@@ -454,7 +454,7 @@ End Sub
 ''' <param name="i"></param>
 ''' <remarks></remarks>
 Private Sub Check_hHitGeometryhHit(ByVal i As Integer)
-  Dim hc As hHitGeometry = locPosition.Geometry.GetComponent(Of hHitGeometry)()
+  Dim hc As hHitGeometry = locPosition.Geometry.GetComponentObject(Of hHitGeometry)()
   If hc IsNot Nothing Then
     ' CInt rounds half to even before the range test, so 80.5 mm is tested as 80 and 81.5 mm as
     ' 82.
@@ -482,7 +482,7 @@ End Sub
 ''' <param name="i"></param>
 ''' <remarks></remarks>
 Private Sub Check_hHitGeometryh(ByVal i As Integer)
-  Dim hc As hHitGeometry = locPosition.Geometry.GetComponent(Of hHitGeometry)()
+  Dim hc As hHitGeometry = locPosition.Geometry.GetComponentObject(Of hHitGeometry)()
   If hc IsNot Nothing Then
     ValidatingRange(Of Double)(hc.h(Linear.mm), CurrentMainLinearUnit, IDList(i), NameOf(hc.h), My.Resources.ValueOfSlabThickness)
     Dim messageID As Integer
@@ -509,9 +509,9 @@ Private Sub Check_hHitGeometryh_nom_c()
   ' Warns about the minimum slab height of 180 mm. It returns before RefreshMessageList when the
   ' slab geometry or the case geometry component is missing, so no message is refreshed for this
   ' ID in that case.
-  Dim hc As hHitGeometry = locPosition.Geometry.GetComponent(Of hHitGeometry)()
+  Dim hc As hHitGeometry = locPosition.Geometry.GetComponentObject(Of hHitGeometry)()
   If hc IsNot Nothing Then
-    Dim slabG As CaseSlabGeomerie = locPosition.Geometry.GetComponent(Of CaseSlabGeomerie)()
+    Dim slabG As CaseSlabGeomerie = locPosition.Geometry.GetComponentObject(Of CaseSlabGeomerie)()
     If slabG Is Nothing Then Return
     Dim bearingNumber As Integer = 0
     ' Loads
@@ -557,7 +557,7 @@ Private Sub Check_hHitGeometryh_nom_c()
         If b IsNot Nothing Then
           ' With Many pieces, each X and Y bearing part counts once. Example: 2 X parts and 1 Y
           ' part give 3.
-          If b.Piece = BearingPieceType.Many Then
+          If b.Piece = BearingPieceType.Multipiece Then
             bearingNumber += b.XBearingParts.Count
             bearingNumber += b.YBearingParts.Count
           End If
@@ -565,7 +565,7 @@ Private Sub Check_hHitGeometryh_nom_c()
 
         ' With One piece, the bearing counts as 1 instead of its parts.
         If b IsNot Nothing Then  'two Points at same Position
-          If b.Piece = BearingPieceType.One Then bearingNumber += 1
+          If b.Piece = BearingPieceType.OnePiece Then bearingNumber += 1
         End If
 
       Case "Case4"
@@ -574,14 +574,14 @@ Private Sub Check_hHitGeometryh_nom_c()
 
         Dim b As HitBearingCase4 = TryCast(locPosition.Bearing.GetComponent(Of HitBearingCase4)(), HitBearingCase4)
         If b IsNot Nothing Then
-          If b.Piece = BearingPieceType.Many Then
+          If b.Piece = BearingPieceType.Multipiece Then
             bearingNumber += b.XBearingParts.Count
             bearingNumber += b.YBearingParts.Count
           End If
         End If
 
         If b IsNot Nothing Then  'two Points at same Position
-          If b.Piece = BearingPieceType.One Then bearingNumber += 1
+          If b.Piece = BearingPieceType.OnePiece Then bearingNumber += 1
         End If
 
         If b IsNot Nothing Then
@@ -595,14 +595,14 @@ Private Sub Check_hHitGeometryh_nom_c()
 
         Dim b As HitBearingCase5 = TryCast(locPosition.Bearing.GetComponent(Of HitBearingCase5)(), HitBearingCase5)
         If b IsNot Nothing Then
-          If b.Piece = BearingPieceType.Many Then
+          If b.Piece = BearingPieceType.Multipiece Then
             bearingNumber += b.XBearingParts.Count
             bearingNumber += b.YBearingParts.Count
           End If
         End If
 
         If b IsNot Nothing Then  'two Points at same Position
-          If b.Piece = BearingPieceType.One Then bearingNumber += 1
+          If b.Piece = BearingPieceType.OnePiece Then bearingNumber += 1
         End If
 
         If b IsNot Nothing Then
@@ -621,14 +621,14 @@ Private Sub Check_hHitGeometryh_nom_c()
 
         Dim b As HitBearingCase6 = TryCast(locPosition.Bearing.GetComponent(Of HitBearingCase6)(), HitBearingCase6)
         If b IsNot Nothing Then
-          If b.Piece = BearingPieceType.Many Then
+          If b.Piece = BearingPieceType.Multipiece Then
             ' In Case6 only X bearing parts are counted.
             bearingNumber += b.XBearingParts.Count
           End If
         End If
 
         If b IsNot Nothing Then  'two Points at same Position
-          If b.Piece = BearingPieceType.One Then bearingNumber += 1
+          If b.Piece = BearingPieceType.OnePiece Then bearingNumber += 1
         End If
 
         If b IsNot Nothing Then
@@ -673,7 +673,7 @@ End Sub
 ''' </summary>
 ''' <remarks></remarks>
 Private Sub Check_hHitGeometryV(ByVal i As Integer)
-  Dim hc As hHitGeometry = locPosition.Geometry.GetComponent(Of hHitGeometry)()
+  Dim hc As hHitGeometry = locPosition.Geometry.GetComponentObject(Of hHitGeometry)()
   If hc IsNot Nothing Then
     ValidatingRange(Of Double)(hc.v(Linear.mm), CurrentMainLinearUnit, IDList(i), NameOf(hc.v), My.Resources.ValueOfHightDifference)
     Dim messageID As Integer

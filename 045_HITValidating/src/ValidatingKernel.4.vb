@@ -15,7 +15,7 @@ Partial Friend Class ValidatingKernel
     ''' <param name="i"></param>
     ''' <remarks></remarks>
     Private Sub Check_SlabGeometrie_Lkx(ByVal i As Integer)
-        Dim slab = Me.locPosition.Geometry.GetComponent(Of Case5SlabGeometrie)()
+        Dim slab As Case5SlabGeometrie = Me.locPosition.Geometry.GetComponent(Of Case5SlabGeometrie)()
 
         If Not slab Is Nothing Then
 
@@ -55,7 +55,7 @@ Partial Friend Class ValidatingKernel
     ''' <param name="i"></param>
     ''' <remarks></remarks>
     Private Sub Check_SlabGeometrie_Lky(ByVal i As Integer)
-        Dim slab = Me.locPosition.Geometry.GetComponent(Of Case5SlabGeometrie)()
+        Dim slab As Case5SlabGeometrie = Me.locPosition.Geometry.GetComponent(Of Case5SlabGeometrie)()
 
         If Not slab Is Nothing Then
 
@@ -92,7 +92,7 @@ Partial Friend Class ValidatingKernel
 
         Dim msgId = IDList(i)
 
-        Dim slab = Me.locPosition.Geometry.GetComponent(Of Case6SlabGeometrie)()
+        Dim slab As Case6SlabGeometrie = Me.locPosition.Geometry.GetComponent(Of Case6SlabGeometrie)()
 
         ' Without a Case6 geometry, both ids this check owns are refreshed with Nothing.
         If slab Is Nothing Then
@@ -148,7 +148,7 @@ Partial Friend Class ValidatingKernel
     ''' <param name="i"></param>
     ''' <remarks></remarks>
     Private Sub Check_SlabGeometrie_nom_c(ByVal i As Integer)
-        Dim slab = Me.locPosition.Geometry.GetComponent(Of CaseSlabGeomerie)()
+        Dim slab As CaseSlabGeomerie = Me.locPosition.Geometry.GetComponent(Of CaseSlabGeomerie)()
 
         If Not slab Is Nothing Then
             ' CInt rounds halves to even before the range check, so 30.5 mm is checked as 30
@@ -164,7 +164,7 @@ Partial Friend Class ValidatingKernel
     ''' <param name="i"></param>
     ''' <remarks></remarks>
     Private Sub Check_SpringConstant_Cvz(ByVal i As Integer)
-        Dim bearing = Me.locPosition.Bearing.GetComponent(Of SpringConstant)()
+        Dim bearing As SpringConstant = Me.locPosition.Bearing.GetComponent(Of SpringConstant)()
         If Not bearing Is Nothing Then
             ' The stiffness is read in kN/m/m. The current line-load unit is passed along for
             ' the message.
@@ -179,7 +179,7 @@ Partial Friend Class ValidatingKernel
     ''' <param name="i"></param>
     ''' <remarks></remarks>
     Private Sub Check_SpringConstant_Cm(ByVal i As Integer)
-        Dim bearing = Me.locPosition.Bearing.GetComponent(Of SpringConstant)()
+        Dim bearing As SpringConstant = Me.locPosition.Bearing.GetComponent(Of SpringConstant)()
         If Not bearing Is Nothing Then
             ' The stiffness is read in kNm/rad/m, with the line-moment unit for the message.
             Me.ValidatingRange(bearing.Cm(TorsionalStiffness.kNm_rad_m), Me.CurrentLineMomentUnit, Me.IDList(i), "Cm",
@@ -241,7 +241,7 @@ Partial Friend Class ValidatingKernel
                             End If
                             ' An overrun is an Error. A length within maxLk still gets the DIN
                             ' warning, so this branch always yields a message.
-                            If slabLenth > maxLk Then
+                            If slabLenth.ValueSI > maxLk.ValueSI Then
                                 msg = New ValidatingMessage(msgId.ToString(), Contract.Status.Error, String.Format(My.Resources.MaximumCantileverLength, slabLenth.Value(Me.CurrentSlabLinearUnit), maxLk.Value(Me.CurrentSlabLinearUnit), Me.CurrentSlabLinearUnit.Symbol))
                             Else
                                 msg = New ValidatingMessage(msgId.ToString(), Contract.Status.Warning, My.Resources.ConcerningTheMaximumCantileverLengthPleaseRegardToDIN)
@@ -262,7 +262,7 @@ Partial Friend Class ValidatingKernel
     ''' <param name="i"></param>
     ''' <remarks></remarks>
     Private Sub Check_SlabGeometrie_Nose_h(ByVal i As Integer)
-        Dim slab = Me.locPosition.Geometry.GetComponent(Of NoseGeometry)()
+        Dim slab As NoseGeometry = Me.locPosition.Geometry.GetComponent(Of NoseGeometry)()
 
         If Not slab Is Nothing Then
 
@@ -278,7 +278,7 @@ Partial Friend Class ValidatingKernel
     ''' <param name="i"></param>
     ''' <remarks></remarks>
     Private Sub Check_SlabGeometrie_Nose_t(ByVal i As Integer)
-        Dim slab = Me.locPosition.Geometry.GetComponent(Of NoseGeometry)()
+        Dim slab As NoseGeometry = Me.locPosition.Geometry.GetComponent(Of NoseGeometry)()
 
         If Not slab Is Nothing Then
 
@@ -293,7 +293,7 @@ Partial Friend Class ValidatingKernel
     ''' <param name="i"></param>
     ''' <remarks></remarks>
     Private Sub Check_SlabGeometrie_Nose_b(ByVal i As Integer)
-        Dim slab = Me.locPosition.Geometry.GetComponent(Of NoseGeometry)()
+        Dim slab As NoseGeometry = Me.locPosition.Geometry.GetComponent(Of NoseGeometry)()
 
         If Not slab Is Nothing Then
 
@@ -308,7 +308,7 @@ Partial Friend Class ValidatingKernel
     ''' <param name="i"></param>
     ''' <remarks></remarks>
     Private Sub Check_Bearing_ManyPartsX(i As Integer)
-        Dim bearing = Me.locPosition.Bearing.GetComponent(Of HitBearingBase)()
+        Dim bearing As HitBearingBase = Me.locPosition.Bearing.GetComponent(Of HitBearingBase)()
 
         ' Case1_1 to Case1_3 and missing bearings return before any message is refreshed.
         If (bearing Is Nothing Or Me.locPosition.Geometry.GeometryCase.Equals("Case1_1") Or _
@@ -316,12 +316,12 @@ Partial Friend Class ValidatingKernel
             Me.locPosition.Geometry.GeometryCase.Equals("Case1_3")) Then
             Exit Sub
         End If
-        If bearing.Piece = BearingPieceType.ManyParts Then
+        If bearing.Piece = BearingPieceType.Multipiece Then
             Dim msgId = IDList(i)
             Dim msg As IValidatingMessage = Nothing
             Dim suppCount As Integer = 0
             For nn As Integer = 0 To bearing.XBearingParts.Count - 1
-                If bearing.XBearingParts(nn).Support <> SupportType.NoSupport Then
+                If bearing.XBearingParts(nn).Support <> SupportType.Unsupported Then
                     suppCount += 1
                 End If
             Next
@@ -346,15 +346,15 @@ Partial Friend Class ValidatingKernel
     ''' <remarks></remarks>
     Private Sub Check_Bearing_ManyPartsY(i As Integer)
         ' Only HitBearingCase3 carries Y parts, so other bearings skip this check.
-        Dim bearing = Me.locPosition.Bearing.GetComponent(Of HitBearingCase3)()
+        Dim bearing As HitBearingCase3 = Me.locPosition.Bearing.GetComponent(Of HitBearingCase3)()
 
         If bearing Is Nothing Then Exit Sub
-        If bearing.Piece = BearingPieceType.ManyParts Then
+        If bearing.Piece = BearingPieceType.Multipiece Then
             Dim msgId = IDList(i)
             Dim msg As IValidatingMessage = Nothing
             Dim suppCount As Integer = 0
             For nn As Integer = 0 To bearing.YBearingParts.Count - 1
-                If bearing.YBearingParts(nn).Support <> SupportType.NoSupport Then
+                If bearing.YBearingParts(nn).Support <> SupportType.Unsupported Then
                     suppCount += 1
                 End If
             Next
@@ -375,12 +375,12 @@ Partial Friend Class ValidatingKernel
     ''' <remarks></remarks>
     Private Sub Check_BearingLength(i As Integer)
 
-        Dim bearing = Me.locPosition.Bearing.GetComponent(Of HitBearingBase)()
+        Dim bearing As HitBearingBase = Me.locPosition.Bearing.GetComponent(Of HitBearingBase)()
 
         If bearing Is Nothing Then Exit Sub
         ' One-part bearings have no summed length to check, so both ids are refreshed with
         ' Nothing.
-        If bearing.Piece = BearingPieceType.OnePart Then
+        If bearing.Piece = BearingPieceType.OnePiece Then
 
             Me.RefreshMessageList(Nothing, IDList(i))
             Me.RefreshMessageList(Nothing, IDList(i) + 1)
@@ -398,7 +398,7 @@ Partial Friend Class ValidatingKernel
 
             ' If the geometry has no Case2SlabGeometrie component, neither id is refreshed on
             ' this path.
-            Dim slab = Me.locPosition.Geometry.GetComponent(Of Case2SlabGeometrie)()
+            Dim slab As Case2SlabGeometrie = Me.locPosition.Geometry.GetComponent(Of Case2SlabGeometrie)()
 
             If Not slab Is Nothing Then
                 Dim msgId = IDList(i)
@@ -418,7 +418,7 @@ Partial Friend Class ValidatingKernel
                 Me.RefreshMessageList(msg, msgId)
 
                 'Y Direction
-                Dim bearing3 = Me.locPosition.Bearing.GetComponent(Of HitBearingCase3)()
+                Dim bearing3 As HitBearingCase3 = Me.locPosition.Bearing.GetComponent(Of HitBearingCase3)()
                 If Not bearing3 Is Nothing Then
                     ' LengthXSum is reused here for the Y parts. It must be reset so the X
                     ' total does not carry over.
@@ -452,10 +452,10 @@ Partial Friend Class ValidatingKernel
 
     <Obsolete()>
     Private Sub Check_BearingLength_Case3(i As Integer)
-        Dim bearing = Me.locPosition.Bearing.GetComponent(Of HitBearingCase3)()
+        Dim bearing As HitBearingCase3 = Me.locPosition.Bearing.GetComponent(Of HitBearingCase3)()
         Dim bps As BearingPartList = Nothing
 
-        If bearing Is Nothing OrElse bearing.Piece = BearingPieceType.OnePart Then
+        If bearing Is Nothing OrElse bearing.Piece = BearingPieceType.OnePiece Then
             bps = Nothing
         Else
             bps = bearing.YBearingParts
@@ -503,10 +503,10 @@ Partial Friend Class ValidatingKernel
     ''' <remarks></remarks>
     Private Sub Check_Bearing_MinLength(i As Integer)
 
-        Dim bearing = Me.locPosition.Bearing.GetComponent(Of HitBearingBase)()
+        Dim bearing As HitBearingBase = Me.locPosition.Bearing.GetComponent(Of HitBearingBase)()
 
         If bearing Is Nothing Then Exit Sub
-        If bearing.Piece = BearingPieceType.OnePart Then
+        If bearing.Piece = BearingPieceType.OnePiece Then
 
             Me.RefreshMessageList(Nothing, IDList(i))
             Me.RefreshMessageList(Nothing, IDList(i) + 1)
@@ -542,7 +542,7 @@ Partial Friend Class ValidatingKernel
             Me.RefreshMessageList(msg, msgId)
 
             'Y Direction
-            Dim bearing3 = Me.locPosition.Bearing.GetComponent(Of HitBearingCase3)()
+            Dim bearing3 As HitBearingCase3 = Me.locPosition.Bearing.GetComponent(Of HitBearingCase3)()
 
             If Not bearing3 Is Nothing Then
 
@@ -568,11 +568,11 @@ Partial Friend Class ValidatingKernel
     End Sub
 
     Private Sub Check_Bearing_Conflict(i As Integer)
-        Dim slab = Me.locPosition.Geometry.GetComponent(Of Case3SlabGeometrie)()
+        Dim slab As Case3SlabGeometrie = Me.locPosition.Geometry.GetComponent(Of Case3SlabGeometrie)()
 
         If Not slab Is Nothing Then
 
-            Dim bearing3 = Me.locPosition.Bearing.GetComponent(Of HitBearingCase3)()
+            Dim bearing3 As HitBearingCase3 = Me.locPosition.Bearing.GetComponent(Of HitBearingCase3)()
             If bearing3 IsNot Nothing _
                 AndAlso bearing3.YBearingParts.Count <> 0 Then
 
@@ -581,7 +581,7 @@ Partial Friend Class ValidatingKernel
 
                 ' Only the first Y part's x0 is compared with the cantilever Lk, with 0.001 mm
                 ' slack. The Count test above keeps index 0 valid.
-                If bearing3.Piece = BearingPieceType.ManyParts _
+                If bearing3.Piece = BearingPieceType.Multipiece _
                         AndAlso slab.Lk(Linear.mm) - 0.001 > bearing3.YBearingParts(0).x0(Linear.mm) Then
                     i_Msg = New ValidatingMessage(i_msgId.ToString(), GetStatus(Status.Failed), String.Format(My.Resources.ASupportIsWithinTheSlabCantilever))
 
@@ -595,8 +595,8 @@ Partial Friend Class ValidatingKernel
     End Sub
 
     Private Sub Check_Bearing_NotchStart(i As Integer)
-        Dim slab = Me.locPosition.Geometry.GetComponent(Of hHitGeometry)()
-        Dim bearing = Me.locPosition.Bearing.GetComponent(Of HitBearingBase)()
+        Dim slab As hHitGeometry = Me.locPosition.Geometry.GetComponent(Of hHitGeometry)()
+        Dim bearing As HitBearingBase = Me.locPosition.Bearing.GetComponent(Of HitBearingBase)()
         Dim i_msgId = IDList(i)
         Dim i_Msg As ValidatingMessage = Nothing
         If bearing IsNot Nothing Then
@@ -613,7 +613,7 @@ Partial Friend Class ValidatingKernel
                 Case "case2"
                     ' The second limit is B / 8. For example, B = 2000 mm gives 250 mm, and h
                     ' = 250 mm gives 375 mm for the first limit, so 250 mm applies.
-                    maxNotchStart2 = Me.locPosition.Geometry.GetComponent(Of Case2SlabGeometrie)().B(Me.locAppMeasureUnit.MainLinearUnit) * 0.125
+                    maxNotchStart2 = Me.locPosition.Geometry.GetComponentObject(Of Case2SlabGeometrie)().B(Me.locAppMeasureUnit.MainLinearUnit) * 0.125
                 Case "case3"
                     maxNotchStart2 = DirectCast(Me.locPosition.Geometry.GetComponent(Of Case3SlabGeometrie)(), Case2SlabGeometrie).B(Me.locAppMeasureUnit.MainLinearUnit) * 0.125
                 Case "case4"
@@ -624,7 +624,7 @@ Partial Friend Class ValidatingKernel
                     maxNotchStart2 = DirectCast(Me.locPosition.Geometry.GetComponent(Of Case6SlabGeometrie)(), Case2SlabGeometrie).B(Me.locAppMeasureUnit.MainLinearUnit) * 0.125
             End Select
             '配板是Only one part具有ManyParts的特征，所以要和ManyParts检查相同
-            If bearing.Piece = BearingPieceType.OnePart Then
+            If bearing.Piece = BearingPieceType.OnePiece Then
                 Dim bvalue As Double = bearing.NotchStart(Me.locAppMeasureUnit.MainLinearUnit)
                 ' The smaller of the two limits applies. If either limit is 0, any positive
                 ' notch start fails.

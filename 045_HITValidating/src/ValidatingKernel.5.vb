@@ -17,7 +17,7 @@ Partial Friend Class ValidatingKernel
         Dim mcheck As ValidatingMessage = Nothing
 
         If geo IsNot Nothing AndAlso p IsNot Nothing AndAlso bearing IsNot Nothing Then
-            If bearing.Piece <> BearingPieceType.NoBearing Then
+            If bearing.Piece <> BearingPieceType.OnePiece Then
                 Dim r2 As Double = p.h(Me.locAppMeasureUnit.MainLinearUnit) * 1.5
                 Dim r1 As Double = geo.B(Me.locAppMeasureUnit.MainLinearUnit) * 0.125
                 Dim current As Double = bearing.NotchEnd(Me.locAppMeasureUnit.MainLinearUnit)
@@ -77,21 +77,21 @@ Partial Friend Class ValidatingKernel
 
         ' X parts come from the first bearing that is present and not NoBearing, in the order
         ' Case2, Case6, Case3.
-        If bearing2 Is Nothing OrElse bearing2.Piece = BearingPieceType.NoBearing Then
+        If bearing2 Is Nothing OrElse bearing2.Piece = BearingPieceType.OnePiece Then
             BearingParts = Nothing
         Else
             BearingParts = bearing2.XBearingParts
         End If
 
         If BearingParts Is Nothing Then
-            If (bearing6 Is Nothing) OrElse (bearing6.Piece = BearingPieceType.NoBearing) Then
+            If (bearing6 Is Nothing) OrElse (bearing6.Piece = BearingPieceType.OnePiece) Then
                 BearingParts = Nothing
             Else
                 BearingParts = bearing6.XBearingParts
             End If
         End If
 
-        If (BearingParts Is Nothing) AndAlso Not (bearing3 Is Nothing) AndAlso Not (bearing3.Piece = BearingPieceType.NoBearing) Then
+        If (BearingParts Is Nothing) AndAlso Not (bearing3 Is Nothing) AndAlso Not (bearing3.Piece = BearingPieceType.OnePiece) Then
             BearingParts = bearing3.XBearingParts
         End If
 
@@ -103,7 +103,7 @@ Partial Friend Class ValidatingKernel
         Dim checkStatus As Status = Status.Error
         ' Without cutting-waste optimisation a wrong length is only a warning. Otherwise it is
         ' an error.
-        If locPosition.GeneralStatements.UsableElements.ElementsCuttingWasteOptimization = EElementsCuttingWasteOptimization.No Then
+        If locPosition.GeneralStatements.UsableElements.ElementsCuttingWasteOptimization = EElementsCuttingWasteOptimization.CustomFit Then
             checkStatus = Contract.Status.Warning
         End If
         locXID.Clear()
@@ -195,21 +195,21 @@ Partial Friend Class ValidatingKernel
         Dim BearingParts As BearingPartList = Nothing
 
         ' Same source order as in Check_HIT2_Bearing_Length: Case2, then Case6, then Case3.
-        If localPointLoad Is Nothing OrElse localPointLoad.Piece = BearingPieceType.NoBearing Then
+        If localPointLoad Is Nothing OrElse localPointLoad.Piece = BearingPieceType.OnePiece Then
             BearingParts = Nothing
         Else
             BearingParts = localPointLoad.XBearingParts
         End If
 
         If BearingParts Is Nothing Then
-            If (p6 Is Nothing) OrElse (p6.Piece = BearingPieceType.NoBearing) Then
+            If (p6 Is Nothing) OrElse (p6.Piece = BearingPieceType.OnePiece) Then
                 BearingParts = Nothing
             Else
                 BearingParts = p6.XBearingParts
             End If
         End If
 
-        If (BearingParts Is Nothing) AndAlso Not (p3 Is Nothing) AndAlso Not (p3.Piece = BearingPieceType.NoBearing) Then
+        If (BearingParts Is Nothing) AndAlso Not (p3 Is Nothing) AndAlso Not (p3.Piece = BearingPieceType.OnePiece) Then
             BearingParts = p3.XBearingParts
         End If
         Dim id As Integer = 20370
@@ -226,7 +226,7 @@ Partial Friend Class ValidatingKernel
                                   ' A part counts as too short only if its class is not C0, C6
                                   ' or Custom and its length is at most 25 cm. A part of
                                   ' exactly 25 cm is reported too.
-                                  Return (p.ClassType <> BearingClassType.C0) AndAlso (p.ClassType <> BearingClassType.C6) AndAlso ((p.ClassType <> BearingClassType.Custom) AndAlso (p.Length.cm <= locMinLength))
+                                  Return (p.ClassType <> BearingClassType.C0) AndAlso (p.ClassType <> BearingClassType.C6) AndAlso ((p.ClassType <> BearingClassType.Custom) AndAlso (p.l(Linear.cm) <= locMinLength))
                               End Function
         End If
 
@@ -273,68 +273,68 @@ Partial Friend Class ValidatingKernel
     Private Sub Check_LoadsMomentAndShearforce_q(ByVal i As Integer)
         Dim l5 As LoadsMomentAndShearforce = locPosition.Loads.GetComponent(Of LoadsMomentAndShearforce)()
         If Not l5 Is Nothing Then
-            Me.ValidatingRange(Of Double)(l5.q, Me.CurrentLineloadUnit, Me.IDList(i), "q", My.Resources.ValueOfAtcShearforce)
+            Me.ValidatingRange(Of Double)(l5.q(Lineload.kN_m), Me.CurrentLineloadUnit, Me.IDList(i), "q", My.Resources.ValueOfAtcShearforce)
         End If
     End Sub
     Private Sub Check_LoadsMomentAndShearforce_m(ByVal i As Integer)
         Dim l5 As LoadsMomentAndShearforce = locPosition.Loads.GetComponent(Of LoadsMomentAndShearforce)()
         If Not l5 Is Nothing Then
-            Me.ValidatingRange(Of Double)(l5.m, Me.CurrentLineMomentUnit, Me.IDList(i), "m", My.Resources.ValueOfAtcMoment)
+            Me.ValidatingRange(Of Double)(l5.m(LineMoment.kNm_m), Me.CurrentLineMomentUnit, Me.IDList(i), "m", My.Resources.ValueOfAtcMoment)
         End If
     End Sub
     Private Sub Check_Loads_gSlab(ByVal i As Integer)
         Dim l7 As LoadsCase4To6 = locPosition.Loads.GetComponent(Of LoadsCase4To6)()
         If Not l7 Is Nothing Then
-            Me.ValidatingRange(Of Double)(l7.gSlab, Me.CurrentDistributedloadUnit, Me.IDList(i), "gk_slab", My.Resources.ValueOfDeadLoadOfSlab)
+            Me.ValidatingRange(Of Double)(l7.gSlab(Distributedload.kN_m2), Me.CurrentDistributedloadUnit, Me.IDList(i), "gk_slab", My.Resources.ValueOfDeadLoadOfSlab)
         End If
     End Sub
     Private Sub Check_Loads_p(ByVal i As Integer)
         Dim l7 As LoadsCase4To6 = locPosition.Loads.GetComponent(Of LoadsCase4To6)()
         If Not l7 Is Nothing Then
-            Me.ValidatingRange(Of Double)(l7.p, Me.CurrentDistributedloadUnit, Me.IDList(i), "qk_slab", My.Resources.ValueOfLiveLoadOfSlab)
+            Me.ValidatingRange(Of Double)(l7.p(Distributedload.kN_m2), Me.CurrentDistributedloadUnit, Me.IDList(i), "qk_slab", My.Resources.ValueOfLiveLoadOfSlab)
         End If
     End Sub
     Private Sub Check_Loads_g_Bal(ByVal i As Integer)
         Dim l7 As LoadsCase4To6 = locPosition.Loads.GetComponent(Of LoadsCase4To6)()
         If Not l7 Is Nothing Then
-            Me.ValidatingRange(Of Double)(l7.gBal, Me.CurrentLineloadUnit, Me.IDList(i), "gk_Bal", My.Resources.WeightOfBalustrade)
+            Me.ValidatingRange(Of Double)(l7.gBal(Lineload.kN_m), Me.CurrentLineloadUnit, Me.IDList(i), "gk_Bal", My.Resources.WeightOfBalustrade)
         End If
     End Sub
     Private Sub Check_Loads_mR(ByVal i As Integer)
         Dim l7 As LoadsCase4To6 = locPosition.Loads.GetComponent(Of LoadsCase4To6)()
         If Not l7 Is Nothing Then
-            Me.ValidatingRange(Of Double)(l7.mR, Me.CurrentLineMomentUnit, Me.IDList(i), "mk", My.Resources.ValueOfEdgeMoment)
+            Me.ValidatingRange(Of Double)(l7.mR(LineMoment.kNm_m), Me.CurrentLineMomentUnit, Me.IDList(i), "mk", My.Resources.ValueOfEdgeMoment)
         End If
     End Sub
     Private Sub Check_Loads_gCover(ByVal i As Integer)
         Dim l7 As LoadsCase4To6 = locPosition.Loads.GetComponent(Of LoadsCase4To6)()
         If Not l7 Is Nothing Then
-            Me.ValidatingRange(Of Double)(l7.gCover, Me.CurrentDistributedloadUnit, Me.IDList(i), "gk_cover", My.Resources.WeightOfCovering)
+            Me.ValidatingRange(Of Double)(l7.gCover(Distributedload.kN_m2), Me.CurrentDistributedloadUnit, Me.IDList(i), "gk_cover", My.Resources.WeightOfCovering)
         End If
     End Sub
     Private Sub Check_Loads_s0(ByVal i As Integer)
         Dim l7 As SnowLoad = locPosition.Loads.GetComponent(Of SnowLoad)()
         If Not l7 Is Nothing Then
-            Me.ValidatingRange(Of Double)(l7.s0, Me.CurrentDistributedloadUnit, Me.IDList(i), "s0", My.Resources.ValueOfSnowLoad)
+            Me.ValidatingRange(Of Double)(l7.s0(Distributedload.kN_m2), Me.CurrentDistributedloadUnit, Me.IDList(i), "s0", My.Resources.ValueOfSnowLoad)
         End If
     End Sub
 
     Private Sub Check_LoadTrain_q(ByVal i As Integer)
         Dim l5 As LoadTrain = locPosition.Loads.GetComponent(Of LoadTrain)()
         If Not l5 Is Nothing Then
-            Me.ValidatingRange(Of Double)(l5.q, Me.CurrentLineloadUnit, Me.IDList(i), "q_LoadTrain", My.Resources.ValueOfLoadArrangement)
+            Me.ValidatingRange(Of Double)(l5.q(Lineload.kN_m), Me.CurrentLineloadUnit, Me.IDList(i), "q_LoadTrain", My.Resources.ValueOfLoadArrangement)
         End If
     End Sub
     Private Sub Check_LoadTrain_a(ByVal i As Integer)
         Dim l5 As LoadTrain = locPosition.Loads.GetComponent(Of LoadTrain)()
         If Not l5 Is Nothing Then
-            Me.ValidatingRange(Of Double)(l5.a, Me.CurrentSlabLinearUnit, Me.IDList(i), "a_LoadTrain", My.Resources.ValueOfLoadArrangementEdgeDistance)
+            Me.ValidatingRange(Of Double)(l5.a(Linear.mm), Me.CurrentSlabLinearUnit, Me.IDList(i), "a_LoadTrain", My.Resources.ValueOfLoadArrangementEdgeDistance)
         End If
     End Sub
     Private Sub Check_LoadTrain_l(ByVal i As Integer)
         Dim l5 As LoadTrain = locPosition.Loads.GetComponent(Of LoadTrain)()
         If Not l5 Is Nothing Then
-            Me.ValidatingRange(Of Double)(l5.l, Me.CurrentSlabLinearUnit, Me.IDList(i), "l_LoadTrain", My.Resources.ValueOfLoadArrangementLength)
+            Me.ValidatingRange(Of Double)(l5.l(Linear.mm), Me.CurrentSlabLinearUnit, Me.IDList(i), "l_LoadTrain", My.Resources.ValueOfLoadArrangementLength)
         End If
     End Sub
     Private Sub Check_LoadTrain_OutSide(ByVal i As Integer)
@@ -342,10 +342,10 @@ Partial Friend Class ValidatingKernel
         If Not l5 Is Nothing Then
             Dim id As Integer = Me.IDList(i)
             Dim mcheck As IValidatingMessage = Nothing
-            Dim measure_1 As New PointF(0, l5.a)
+            Dim measure_1 As New PointF(0, l5.a(Linear.mm))
             Dim measure_2 As New PointF()
             ' The train runs along x at distance a, from (0, a) to (l, a).
-            measure_2 = New PointF(measure_1.X + l5.l, measure_1.Y)
+            measure_2 = New PointF(measure_1.X + l5.l(Linear.mm), measure_1.Y)
             Dim p1Outside As Boolean = PointWithinSlab.Check(measure_1.X, measure_1.Y)
             Dim p2Outside As Boolean = PointWithinSlab.Check(measure_2.X, measure_2.Y)
             ' The error is raised unless both ends pass Check. The token index is 0 when the
@@ -371,8 +371,8 @@ Partial Friend Class ValidatingKernel
                         ' from (B - a, 0) to (B - a, l). A failure here replaces the message
                         ' of the first placement, and a pass keeps it, so one failing
                         ' placement is enough for the error.
-                        measure_1 = New PointF(geo.B - l5.a, 0)
-                        measure_2 = New PointF(measure_1.X, measure_1.Y + l5.l)
+                        measure_1 = New PointF(geo.B(Linear.mm) - l5.a(Linear.mm), 0)
+                        measure_2 = New PointF(measure_1.X, measure_1.Y + l5.l(Linear.mm))
                         p1Outside = PointWithinSlab.Check(measure_1.X, measure_1.Y)
                         p2Outside = PointWithinSlab.Check(measure_2.X, measure_2.Y)
                         If Not (p1Outside And p2Outside) Then
@@ -398,7 +398,7 @@ Partial Friend Class ValidatingKernel
                 ' Checking stops at the first load out of range, leaving the message that
                 ' ValidatingRange built with index j. The id is cleared only when every load
                 ' passes or the list is empty.
-                If Not Me.ValidatingRange(Of Double)(l7.ExtraLineLoadList(j).x, Me.CurrentSlabLinearUnit, Me.IDList(i), "x_AddLineLoad", My.Resources.TheXValueOfTheAdditionalLineLoad, j) Then Exit Sub
+                If Not Me.ValidatingRange(Of Double)(l7.ExtraLineLoadList(j).x(Linear.mm), Me.CurrentSlabLinearUnit, Me.IDList(i), "x_AddLineLoad", My.Resources.TheXValueOfTheAdditionalLineLoad, j) Then Exit Sub
             Next
             Me.RefreshMessageList(Nothing, Me.IDList(i))
         End If
@@ -408,7 +408,7 @@ Partial Friend Class ValidatingKernel
         If Not l7 Is Nothing Then
             For j = 0 To l7.ExtraLineLoadList.Count - 1
                 ' As for x: stop at the first failing load, and clear only when all pass.
-                If Not Me.ValidatingRange(Of Double)(l7.ExtraLineLoadList(j).y, Me.CurrentSlabLinearUnit, Me.IDList(i), "y_AddLineLoad", My.Resources.TheYValueOfTheAdditionalLineLoad, j) Then Exit Sub
+                If Not Me.ValidatingRange(Of Double)(l7.ExtraLineLoadList(j).y(Linear.mm), Me.CurrentSlabLinearUnit, Me.IDList(i), "y_AddLineLoad", My.Resources.TheYValueOfTheAdditionalLineLoad, j) Then Exit Sub
 
             Next
             Me.RefreshMessageList(Nothing, Me.IDList(i))
@@ -418,7 +418,7 @@ Partial Friend Class ValidatingKernel
         Dim l7 As LoadsCase4To6 = locPosition.Loads.GetComponent(Of LoadsCase4To6)()
         If Not l7 Is Nothing Then
             For j = 0 To l7.ExtraLineLoadList.Count - 1
-                If Not Me.ValidatingRange(Of Double)(l7.ExtraLineLoadList(j).l, Me.CurrentSlabLinearUnit, Me.IDList(i), "l_AddLineLoad", My.Resources.TheLengthOfTheAdditionalLineLoad, j) Then Exit Sub
+                If Not Me.ValidatingRange(Of Double)(l7.ExtraLineLoadList(j).l(Linear.mm), Me.CurrentSlabLinearUnit, Me.IDList(i), "l_AddLineLoad", My.Resources.TheLengthOfTheAdditionalLineLoad, j) Then Exit Sub
             Next
             Me.RefreshMessageList(Nothing, Me.IDList(i))
         End If
@@ -427,7 +427,7 @@ Partial Friend Class ValidatingKernel
         Dim l7 As LoadsCase4To6 = locPosition.Loads.GetComponent(Of LoadsCase4To6)()
         If Not l7 Is Nothing Then
             For j = 0 To l7.ExtraLineLoadList.Count - 1
-                If Not Me.ValidatingRange(Of Double)(l7.ExtraLineLoadList(j).g, Me.CurrentLineloadUnit, Me.IDList(i), "q_AddLineLoad", My.Resources.ValueOfTheAdditionalLineDeadLoad, j) Then Exit Sub
+                If Not Me.ValidatingRange(Of Double)(l7.ExtraLineLoadList(j).g(Lineload.kN_m), Me.CurrentLineloadUnit, Me.IDList(i), "q_AddLineLoad", My.Resources.ValueOfTheAdditionalLineDeadLoad, j) Then Exit Sub
             Next
             Me.RefreshMessageList(Nothing, Me.IDList(i))
         End If
@@ -436,7 +436,7 @@ Partial Friend Class ValidatingKernel
         Dim l7 As LoadsCase4To6 = locPosition.Loads.GetComponent(Of LoadsCase4To6)()
         If Not l7 Is Nothing Then
             For j = 0 To l7.ExtraLineLoadList.Count - 1
-                If Not Me.ValidatingRange(Of Double)(l7.ExtraLineLoadList(j).p, Me.CurrentLineloadUnit, Me.IDList(i), "q_AddLineLoad", My.Resources.ValueOfTheAdditionalLineLiveLoad, j) Then Exit Sub
+                If Not Me.ValidatingRange(Of Double)(l7.ExtraLineLoadList(j).p(Lineload.kN_m), Me.CurrentLineloadUnit, Me.IDList(i), "q_AddLineLoad", My.Resources.ValueOfTheAdditionalLineLiveLoad, j) Then Exit Sub
             Next
             Me.RefreshMessageList(Nothing, Me.IDList(i))
         End If
@@ -449,14 +449,14 @@ Partial Friend Class ValidatingKernel
 
             For j = 0 To l7.ExtraLineLoadList.Count - 1
 
-                Dim measure_1 As New PointF(l7.ExtraLineLoadList(j).x, l7.ExtraLineLoadList(j).y)
+                Dim measure_1 As New PointF(l7.ExtraLineLoadList(j).x(Linear.mm), l7.ExtraLineLoadList(j).y(Linear.mm))
                 Dim measure_2 As New PointF()
                 ' Any other direction leaves the end point at the origin.
                 Select Case l7.ExtraLineLoadList(j).Direction
                     Case ExtraLineLoad.DirectionType.x
-                        measure_2 = New PointF(measure_1.X + l7.ExtraLineLoadList(j).l, measure_1.Y)
+                        measure_2 = New PointF(measure_1.X + l7.ExtraLineLoadList(j).l(Linear.mm), measure_1.Y)
                     Case ExtraLineLoad.DirectionType.y
-                        measure_2 = New PointF(measure_1.X, measure_1.Y + l7.ExtraLineLoadList(j).l)
+                        measure_2 = New PointF(measure_1.X, measure_1.Y + l7.ExtraLineLoadList(j).l(Linear.mm))
                 End Select
                 Dim p1Outside As Boolean = PointWithinSlab.Check(measure_1.X, measure_1.Y)
                 Dim p2Outside As Boolean = PointWithinSlab.Check(measure_2.X, measure_2.Y)

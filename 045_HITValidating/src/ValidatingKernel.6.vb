@@ -16,21 +16,21 @@ Partial Friend Class ValidatingKernel
     ''' PartialSafetyFactor_PL component.
     ''' </summary>
     Private Sub Check_PartialSafetyFactor_PL_Cover(ByVal i As Integer)
-        Dim component = locPosition.Loads.GetComponent(Of PartialSafetyFactor_PL)()
+        Dim component As PartialSafetyFactor_PL = locPosition.Loads.GetComponent(Of PartialSafetyFactor_PL)()
 
         If component IsNot Nothing Then ValidatingRange(component.Cover, IDList(i), "PSF", My.Resources.ValueOfCoverDeadLoadPartialSafetyFactor)
 
     End Sub
 
     Private Sub Check_PartialSafetyFactor_PL_Balustrade(ByVal i As Integer)
-        Dim component = locPosition.Loads.GetComponent(Of PartialSafetyFactor_PL)()
+        Dim component As PartialSafetyFactor_PL = locPosition.Loads.GetComponent(Of PartialSafetyFactor_PL)()
 
         If component IsNot Nothing Then ValidatingRange(component.Balustrade, IDList(i), "PSF", My.Resources.ValueOfBalustradeDeadLoadPartialSafetyFactor)
 
     End Sub
 
     Private Sub Check_PartialSafetyFactor_PL_pSlab(ByVal i As Integer)
-        Dim component = locPosition.Loads.GetComponent(Of PartialSafetyFactor_PL)()
+        Dim component As PartialSafetyFactor_PL = locPosition.Loads.GetComponent(Of PartialSafetyFactor_PL)()
 
         If component IsNot Nothing Then ValidatingRange(component.pSlab, IDList(i), "PSF", My.Resources.ValueOfLiveLoadPartialSafetyFactor)
 
@@ -38,7 +38,7 @@ Partial Friend Class ValidatingKernel
 
     Private Sub Check_PartialSafetyFactor_PL_mR(ByVal i As Integer)
 
-        Dim component = locPosition.Loads.GetComponent(Of PartialSafetyFactor_PL)()
+        Dim component As PartialSafetyFactor_PL = locPosition.Loads.GetComponent(Of PartialSafetyFactor_PL)()
 
         If component IsNot Nothing Then ValidatingRange(component.mR, IDList(i), "PSF", My.Resources.ValueOfEgdeMomentPartialSafetyFactor)
 
@@ -46,7 +46,7 @@ Partial Friend Class ValidatingKernel
 
     Private Sub Check_PartialSafetyFactor_PL_ExLineLoads(ByVal i As Integer)
 
-        Dim component = locPosition.Loads.GetComponent(Of PartialSafetyFactor_PL)()
+        Dim component As PartialSafetyFactor_PL = locPosition.Loads.GetComponent(Of PartialSafetyFactor_PL)()
 
         If component IsNot Nothing Then ValidatingRange(component.ExLineLoads, IDList(i), "PSF", My.Resources.ValueOfAdditionalLineLoadPartialSafetyFactor)
 
@@ -55,7 +55,7 @@ Partial Friend Class ValidatingKernel
     Private Sub Check_PartialSafetyFactor_SWE_MueSnow(ByVal i As Integer)
 
         ' The snow shape factor comes from PartialSafetyFactor_SWE, not from the PL component.
-        Dim component = locPosition.Loads.GetComponent(Of PartialSafetyFactor_SWE)()
+        Dim component As PartialSafetyFactor_SWE = locPosition.Loads.GetComponent(Of PartialSafetyFactor_SWE)()
 
         If component IsNot Nothing Then ValidatingRange(component.MueSnow, IDList(i), "MueSnow", My.Resources.ValueOfSnowLoadShapeFactor)
 
@@ -63,7 +63,7 @@ Partial Friend Class ValidatingKernel
 
     Private Sub Check_PartialSafetyFactor_SWE_SaftyClass(ByVal i As Integer)
 
-        Dim component = locPosition.Loads.GetComponent(Of PartialSafetyFactor_SWE)()
+        Dim component As PartialSafetyFactor_SWE = locPosition.Loads.GetComponent(Of PartialSafetyFactor_SWE)()
 
         ' The safety class is converted to Integer so the range check runs on its numeric
         ' value.
@@ -117,7 +117,7 @@ Partial Friend Class ValidatingKernel
         Dim id = IDList(i)
         Dim message As IValidatingMessage = Nothing
 
-        Dim loads = locPosition.Loads.GetComponent(Of LoadsMassVAndVasM)()
+        Dim loads As LoadsMassVAndVasM = locPosition.Loads.GetComponent(Of LoadsMassVAndVasM)()
 
         ' Both values are read in N·mm/mm. Double.Epsilon is the smallest positive double, so
         ' the error appears whenever max mEd is not above min mEd, including when they are
@@ -137,7 +137,7 @@ Partial Friend Class ValidatingKernel
         Dim id = IDList(i)
         Dim message As IValidatingMessage = Nothing
 
-        Dim loads = locPosition.Loads.GetComponent(Of LoadsMassVAndVasM)()
+        Dim loads As LoadsMassVAndVasM = locPosition.Loads.GetComponent(Of LoadsMassVAndVasM)()
 
         ' Both values are read in N/mm. As with moments, equal values already fail.
         If loads IsNot Nothing AndAlso (loads.maxV(Lineload.N_mm) - loads.minV(Lineload.N_mm) < Double.Epsilon) Then
@@ -399,7 +399,7 @@ Partial Friend Class ValidatingKernel
             Dim hitSelection = m_serviceContainer.GetService(Of IHitSelection)()
             ' The count is only checked for a Svtr_Piece bearing with infills between bearings
             ' and edge infills both switched on.
-            If hitSelection.LayingSelectionList IsNot Nothing AndAlso hitBearing.Piece = BearingPieceType.Svtr_Piece AndAlso locPosition.GeneralStatements.ArrangeInfillsBetweenBearings AndAlso locPosition.GeneralStatements.UseEdgeInfills Then
+            If hitSelection.LayingSelectionList IsNot Nothing AndAlso hitBearing.Piece = BearingPieceType.Multipiece AndAlso locPosition.GeneralStatements.ArrangeInfillsBetweenBearings AndAlso locPosition.GeneralStatements.UseEdgeInfills Then
                 Dim edgeInfiillNumber = hitSelection.LayingSelectionList.Sum(Function(section) section.ElementList.Where(Function(element) TypeOf element.Element Is IHit2CornerElement).Count)
                 ' The error appears when fewer IHit2CornerElement entries are laid than the
                 ' case needs. For example, Case 3 with one corner element fails.
@@ -435,7 +435,7 @@ Partial Friend Class ValidatingKernel
 
         ' The hint is given only for Case 5 combined with cutting waste optimization
         ' Variante2. Both operands are evaluated because And does not short-circuit.
-        If locPosition.Geometry.GeometryCase.Equals("Case5") And (locPosition.GeneralStatements.UsableElements.ElementsCuttingWasteOptimization = EElementsCuttingWasteOptimization.Variante2) Then
+        If locPosition.Geometry.GeometryCase.Equals("Case5") And (locPosition.GeneralStatements.UsableElements.ElementsCuttingWasteOptimization = EElementsCuttingWasteOptimization.Endless) Then
             message = New ValidatingMessage(id.ToString, GetStatus(Status.InputNecessary_), My.Resources.EndlessAndCase5Hint)
         End If
 
@@ -492,7 +492,7 @@ Partial Friend Class ValidatingKernel
                     ' For Array_Of_Parts the single offset parallel to x is tested. Otherwise
                     ' each x bearing part is tested, and any upward or downward offset gives
                     ' the info.
-                    If hitBearingGeneric.Piece = BearingPieceType.Array_Of_Parts Then
+                    If hitBearingGeneric.Piece = BearingPieceType.Multipiece Then
 
                         If hitBearingGeneric.HeightOffsetParallelToX.OffsetType = HeightOffsetType.Downwards OrElse hitBearingGeneric.HeightOffsetParallelToX.OffsetType = HeightOffsetType.Upwards Then
 
@@ -511,7 +511,7 @@ Partial Friend Class ValidatingKernel
 
                     ' In cases 3 to 5 the x direction is checked first and y only if x has no
                     ' offset. Both give the same info text.
-                    If hitBearingCase3.Piece = BearingPieceType.Array_Of_Parts Then
+                    If hitBearingCase3.Piece = BearingPieceType.Multipiece Then
 
                         If hitBearingCase3.HeightOffsetParallelToX.OffsetType = HeightOffsetType.Downwards OrElse hitBearingCase3.HeightOffsetParallelToX.OffsetType = HeightOffsetType.Upwards Then
 

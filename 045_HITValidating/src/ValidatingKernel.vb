@@ -147,7 +147,7 @@ Partial Friend Class ValidatingKernel
         Dim htb As HitBearingBase = locPosition.Bearing.GetComponent(Of HitBearingBase)()
         If htb IsNot Nothing Then
             Dim istrings As New List(Of Integer)()
-            If (htb.Piece.Equals(BearingPieceType.TwoPiece)) Then
+            If (htb.Piece.Equals(BearingPieceType.Multipiece)) Then
                 For Each bp As BearingPart In htb.XBearingParts
                     If Not bp.HeightOffsetType.Equals(HeightOffsetType.DontHeightOffset) Then
                         width = bp.HeightOffsetWidth(Linear.mm)
@@ -184,7 +184,7 @@ Partial Friend Class ValidatingKernel
         Dim htb As HitBearingCase3 = locPosition.Bearing.GetComponent(Of HitBearingCase3)()
         If htb IsNot Nothing Then
             Dim istrings As New List(Of Integer)
-            If (htb.Piece.Equals(BearingPieceType.TwoPiece)) Then
+            If (htb.Piece.Equals(BearingPieceType.Multipiece)) Then
                 For Each bp As BearingPart In htb.YBearingParts
                     If Not bp.HeightOffsetType.Equals(HeightOffsetType.DontHeightOffset) Then
                         width = bp.HeightOffsetWidth(Linear.mm)
@@ -217,7 +217,7 @@ Partial Friend Class ValidatingKernel
         Dim htb As HitBearingCase3 = locPosition.Bearing.GetComponent(Of HitBearingCase3)()
         If htb IsNot Nothing Then
             Dim istrings As New List(Of Integer)
-            If (htb.Piece.Equals(BearingPieceType.TwoPiece)) Then
+            If (htb.Piece.Equals(BearingPieceType.Multipiece)) Then
                 For Each bp As BearingPart In htb.XBearingParts
                     If Not bp.HeightOffsetType.Equals(HeightOffsetType.DontHeightOffset) Then
                         width = bp.HeightOffsetWidth(Linear.mm)
@@ -249,7 +249,7 @@ Partial Friend Class ValidatingKernel
         Dim htb As HitBearingCase3 = locPosition.Bearing.GetComponent(Of HitBearingCase3)()
         If htb IsNot Nothing Then
             Dim istrings As New List(Of Integer)
-            If (htb.Piece.Equals(BearingPieceType.TwoPiece)) Then
+            If (htb.Piece.Equals(BearingPieceType.Multipiece)) Then
                 For Each bp As BearingPart In htb.YBearingParts
                     If Not bp.HeightOffsetType.Equals(HeightOffsetType.DontHeightOffset) Then
                         width = bp.HeightOffsetWidth(Linear.mm)
@@ -321,7 +321,7 @@ Partial Friend Class ValidatingKernel
             Dim msg As IValidatingMessage = Nothing
             ' `And` evaluates all three operands. Any OffsetType whose numeric value is not 0
             ' counts as an offset here.
-            If (htb.Piece.Equals(BearingPieceType.OnePiece) And htb.OnePieceSupport.Equals(SupportType.None) And (htb.HeightOffsetParallelToX.OffsetType) <> 0) Then
+            If (htb.Piece.Equals(BearingPieceType.OnePiece) And htb.OnePieceSupport.Equals(SupportType.Unsupported) And (htb.HeightOffsetParallelToX.OffsetType) <> 0) Then
                 msg = New ValidatingMessage(index.ToString(), GetStatus(Status.Warning), String.Format(My.Resources.ItIsRecommendedToAdhereTobxGreaterhHIT))
                 msg.Token = New ValidatingMessageToken(Me.propertyName)
             End If
@@ -338,7 +338,7 @@ Partial Friend Class ValidatingKernel
         If htb IsNot Nothing Then
             Dim index As Integer = 120003
             Dim msg As IValidatingMessage = Nothing
-            If (htb.Piece.Equals(BearingPieceType.OnePiece) And htb.OnePieceSupport.Equals(SupportType.None) And (htb.HeightOffsetParallelToY.OffsetType) <> 0) Then
+            If (htb.Piece.Equals(BearingPieceType.OnePiece) And htb.OnePieceSupport.Equals(SupportType.Unsupported) And (htb.HeightOffsetParallelToY.OffsetType) <> 0) Then
                 msg = New ValidatingMessage(index.ToString(), GetStatus(Status.Warning), String.Format(My.Resources.ItIsRecommendedToAdhereTobxGreaterhHIT))
                 msg.Token = New ValidatingMessageToken(Me.propertyName)
             End If
@@ -358,20 +358,20 @@ Partial Friend Class ValidatingKernel
         Dim htb_C3 As HitBearingCase3 = locPosition.Bearing.GetComponent(Of HitBearingCase3)()
         If htb IsNot Nothing Then
             Dim istrings As New List(Of Integer)
-            If (htb.Piece.Equals(BearingPieceType.TwoPiece)) Then
+            If (htb.Piece.Equals(BearingPieceType.Multipiece)) Then
                 For Each bp As BearingPart In htb.XBearingParts
                     If Not bp.HeightOffsetType.Equals(HeightOffsetType.DontHeightOffset) Then
-                        If bp.Support.Equals(SupportType.None) Then
+                        If bp.Support.Equals(SupportType.Unsupported) Then
                             istrings.Add(htb.XBearingParts.IndexOf(bp) + 1)
                         End If
                     End If
                 Next
             End If
             If htb_C3 IsNot Nothing Then
-                If (htb_C3.Piece.Equals(BearingPieceType.TwoPiece)) Then
+                If (htb_C3.Piece.Equals(BearingPieceType.Multipiece)) Then
                     For Each bp As BearingPart In htb_C3.YBearingParts
                         If Not bp.HeightOffsetType.Equals(HeightOffsetType.DontHeightOffset) Then
-                            If bp.Support.Equals(SupportType.None) Then
+                            If bp.Support.Equals(SupportType.Unsupported) Then
                                 istrings.Add(htb_C3.YBearingParts.IndexOf(bp) + 1)
                             End If
                         End If
@@ -398,10 +398,10 @@ Partial Friend Class ValidatingKernel
         Dim htb As HitBearingCase3 = locPosition.Bearing.GetComponent(Of HitBearingCase3)()
         If htb IsNot Nothing Then
             Dim istrings As New List(Of Integer)
-            If (htb.Piece.Equals(BearingPieceType.TwoPiece)) Then
+            If (htb.Piece.Equals(BearingPieceType.Multipiece)) Then
                 For Each bp As BearingPart In htb.YBearingParts
                     If Not bp.HeightOffsetType.Equals(HeightOffsetType.DontHeightOffset) Then
-                        If bp.Support.Equals(SupportType.None) Then
+                        If bp.Support.Equals(SupportType.Unsupported) Then
                             istrings.Add(htb.YBearingParts.IndexOf(bp) + 1)
                         End If
                     End If

@@ -66,7 +66,7 @@ Friend MustInherit Class ValidatingKernelBase
     End Sub
 
     ' Defining our Error Message-List.
-    Public Overridable Property MessageList() As System.Collections.Generic.List(Of IValidatingMessage) Implements IValidatingKernel.MessageList
+    Public Overridable Property MessageList() As System.Collections.Generic.List(Of IValidatingMessage) Implements IValidatingKernel.MessageList, IValidationKernel.MessageList
         Get
             Return _MessageList
         End Get
@@ -192,7 +192,7 @@ Friend MustInherit Class ValidatingKernelBase
         ' The text shows the raw values with an empty unit symbol. The error status may be
         ' turned into a warning by GetStatus.
         If Not RangeCheck(Of T)(value, locMin, locMax) Then
-            locMessage = New ValidatingMessage(id.ToString(), GetStatus(ValidatingStatusBase.Errors), String.Format(My.Resources.RangeOfValueFormatString, preText, locMin, locMax, "", value))
+            locMessage = New ValidatingMessage(id.ToString(), GetStatus(Status.Error), String.Format(My.Resources.RangeOfValueFormatString, preText, locMin, locMax, "", value))
             locMessage.Token = New ValidatingMessageToken(propertyName)
             passed = FALSE
         End If
@@ -256,9 +256,9 @@ Friend MustInherit Class ValidatingKernelBase
             ' 999.9 stays as it is, but 123.45 switches both bounds to E2 (125000 becomes
             ' 1.25E+005). The value itself always uses "0.##".
             If String.Format("{0:0.##}", locDefaultUnitMin).Length < 6 And String.Format("{0:0.##}", locDefaultUnitMax).Length < 6 Then
-                locMessage = New ValidatingMessage(id.ToString(), GetStatus(ValidatingStatusBase.Errors), String.Format(My.Resources.RangeOfValueFormatString, preText, locDefaultUnitMin.ToString("0.##"), locDefaultUnitMax.ToString("0.##"), unit.Symbol, locDefaultUnitValue.ToString("0.##")))
+                locMessage = New ValidatingMessage(id.ToString(), GetStatus(Status.Error), String.Format(My.Resources.RangeOfValueFormatString, preText, locDefaultUnitMin.ToString("0.##"), locDefaultUnitMax.ToString("0.##"), unit.Symbol, locDefaultUnitValue.ToString("0.##")))
             Else
-                locMessage = New ValidatingMessage(id.ToString(), GetStatus(ValidatingStatusBase.Errors), String.Format(My.Resources.RangeOfValueFormatString, preText, locDefaultUnitMin.ToString("E2"), locDefaultUnitMax.ToString("E2"), unit.Symbol, locDefaultUnitValue.ToString("0.##")))
+                locMessage = New ValidatingMessage(id.ToString(), GetStatus(Status.Error), String.Format(My.Resources.RangeOfValueFormatString, preText, locDefaultUnitMin.ToString("E2"), locDefaultUnitMax.ToString("E2"), unit.Symbol, locDefaultUnitValue.ToString("0.##")))
             End If
 
             ' An index of 0 or more lets the message point at one item of a collection
@@ -290,7 +290,7 @@ Friend MustInherit Class ValidatingKernelBase
         ' The source unit is fixed per quantity. Any unit type other than the four listed
         ' throws.
         Dim locValue As Double = Convert.ToDouble(value)
-        Dim locConvValue As T
+        Dim locConvValue As Object
 
         If TypeOf unit Is MeasurementUnit(Of Linear) Then
             locConvValue = MeasurementBase(Of Linear, MeasurementUnit(Of Linear)).Convert(locValue, Linear.mm, CType(unit, MeasurementUnit(Of Linear)))
@@ -325,8 +325,8 @@ Friend MustInherit Class ValidatingKernelBase
 
         Dim plusService As IPlusService = m_serviceContainer.GetService(Of IPlusService)()
 
-        If intentionalStatus = ValidatingStatusBase.Errors AndAlso Not plusService Is Nothing AndAlso plusService.Enabled AndAlso plusService.IsErrorAsWarning Then
-            Return ValidatingStatusBase.Warnings
+        If intentionalStatus = Status.Error AndAlso Not plusService Is Nothing AndAlso plusService.Enabled AndAlso plusService.IsErrorAsWarning Then
+            Return Status.Warning
         Else
             Return intentionalStatus
         End If

@@ -204,7 +204,7 @@ Partial Friend Class ValidatingKernel
                 ' hint is raised.
                 Dim concreteBearing = TryCast(locPosition.Bearing.GetComponent(Of HitBearingBase), HitBearingBase)
                 If concreteBearing IsNot Nothing Then
-                    If concreteBearing.Piece = BearingPieceType.OnePart Then
+                    If concreteBearing.Piece = BearingPieceType.OnePiece Then
                         If concreteBearing.HeightOffsetParallelToX.OffsetType = HeightOffsetType.Custom Then msgE = New ValidatingMessage(msgId.ToString, Contract.Status.Hint, msgText)
                     Else
                         If concreteBearing.XBearingParts.Any(Function(part) part.HeightOffsetType = HeightOffsetType.Custom) Then msgE = New ValidatingMessage(msgId.ToString, Contract.Status.Hint, msgText)
@@ -216,7 +216,7 @@ Partial Friend Class ValidatingKernel
             Case "Case3", "Case4", "Case5"
                 Dim Hitbearing = TryCast(locPosition.Bearing.GetComponent(Of HitBearingCase3), HitBearingCase3)
                 If Hitbearing IsNot Nothing Then
-                    If Hitbearing.Piece = BearingPieceType.OnePart Then
+                    If Hitbearing.Piece = BearingPieceType.OnePiece Then
                         If Hitbearing.HeightOffsetParallelToX.OffsetType = HeightOffsetType.Custom Then
                             msgE = New ValidatingMessage(msgId.ToString, Contract.Status.Hint, msgText)
                         ElseIf Hitbearing.HeightOffsetParallelToY.OffsetType = HeightOffsetType.Custom Then
@@ -251,7 +251,7 @@ Partial Friend Class ValidatingKernel
             Dim bearing = TryCast(locPosition.Bearing.GetComponent(Of HitBearingBase), HitBearingBase)
             ' Overlap with support areas is checked only for two-part bearings. One-part
             ' bearings, or bearings that are not a HitBearingBase, leave msgE as Nothing.
-            If bearing IsNot Nothing AndAlso bearing.Piece = BearingPieceType.TwoParts Then
+            If bearing IsNot Nothing AndAlso bearing.Piece = BearingPieceType.Multipiece Then
                 ' With HT elements switched off, no overlap is reported.
                 If locPosition.SpecialElements.HTElements.HTElements Then
                     'text
@@ -321,7 +321,7 @@ Partial Friend Class ValidatingKernel
             Dim bearing = TryCast(locPosition.Bearing.GetComponent(Of HitBearingBase), HitBearingBase)
             ' The spacing limit between the outer HT elements is checked only for two-part
             ' bearings.
-            If bearing IsNot Nothing AndAlso bearing.Piece = BearingPieceType.TwoParts Then
+            If bearing IsNot Nothing AndAlso bearing.Piece = BearingPieceType.Multipiece Then
                 If locPosition.SpecialElements.HTElements.HTElements Then
                     'text
                     Dim msgText = String.Format(My.Resources.TheMaximumDimensionBetweenCentreLinesOfTheOuterHTElementsMustNotExceedTheFollowingLimitHP0MSP1M, 2.3.ToString("N2"), 2.45.ToString("N2"))
@@ -356,7 +356,7 @@ Partial Friend Class ValidatingKernel
             Dim bearing = TryCast(locPosition.Bearing.GetComponent(Of HitBearingBase), HitBearingBase)
             ' Same preconditions as the HT support-area check: not Case1_1, Case1_2 or Case5,
             ' a two-part HitBearingBase, and transport anchors switched on.
-            If bearing IsNot Nothing AndAlso bearing.Piece = BearingPieceType.TwoParts Then
+            If bearing IsNot Nothing AndAlso bearing.Piece = BearingPieceType.Multipiece Then
                 If locPosition.SpecialElements.TransportAnchors.TransportAnchors Then
                     'text
                     Dim msgText = My.Resources.OverlappingOfTAElementsWithSupportAreasIsNotPermitted
@@ -451,7 +451,7 @@ Partial Friend Class ValidatingKernel
         If locPosition.Geometry.GeometryCase <> "Case1_1" And locPosition.Geometry.GeometryCase <> "Case1_2" And locPosition.Geometry.GeometryCase <> "Case5" Then
             Dim bearing = TryCast(locPosition.Bearing.GetComponent(Of HitBearingBase), HitBearingBase)
             ' The outer TA spacing is checked only for two-part bearings.
-            If bearing IsNot Nothing AndAlso bearing.Piece = BearingPieceType.TwoParts Then
+            If bearing IsNot Nothing AndAlso bearing.Piece = BearingPieceType.Multipiece Then
                 If locPosition.SpecialElements.TransportAnchors.TransportAnchors Then
                     'text
                     Dim msgText = String.Format(My.Resources.TheMaximumDimensionBetweenCentreLinesOfTheOuterTAElementsMustNotExceedTheFollowingLimitHP0MSP1M, 2.3.ToString("N2"), 2.45.ToString("N2"))

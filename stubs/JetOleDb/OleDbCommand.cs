@@ -93,10 +93,11 @@ namespace JetOleDb
             return command;
         }
 
-        /// <summary>Jet SQL that SQLite reads otherwise: the column name Index after a dot, and the function ISNULL(value).</summary>
+        /// <summary>Jet SQL that SQLite reads otherwise: the column name Index after a dot, a number run into AND/OR ("100AND"), and the function ISNULL(value).</summary>
         private static string ToSqlite(string sql)
         {
             sql = Regex.Replace(sql, @"\.(Index)\b", ".[$1]", RegexOptions.IgnoreCase);
+            sql = Regex.Replace(sql, @"\b(\d+)(AND|OR)\b", "$1 $2", RegexOptions.IgnoreCase);
             return Regex.Replace(sql, @"\bISNULL\s*\(", JetIsNull.Name + "(", RegexOptions.IgnoreCase);
         }
 

@@ -1,6 +1,7 @@
 Imports HIT.Contract.Old
 Imports FentaVan.Extensions
 Imports SellaVia.Common
+Imports OleDb = JetOleDb
 
 Namespace Old
 	''' <summary>
@@ -63,7 +64,7 @@ Namespace Old
 		Private ReadOnly m_serviceProvider As IServiceProvider
 		Private disposedValue As Boolean = False        ' Ermittelt überflüssige Aufrufe
 
-		Public Sub New(ByRef connection As System.Data.OleDb.OleDbConnection,
+		Public Sub New(ByRef connection As JetOleDb.OleDbConnection,
 									 serviceProvider As IServiceProvider)
 			m_connection = connection.ThrowIfNull("connection")
 			m_serviceProvider = serviceProvider.ThrowIfNull("serviceProvider")

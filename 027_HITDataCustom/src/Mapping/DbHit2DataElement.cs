@@ -9,7 +9,7 @@ namespace HIT.Data.Custom.Mapping
     internal class DbHit2DataElement : DataConnection
     {
         public DbHit2DataElement(IDataProvider dataProvider, IDbConnection connection)
-            : base(dataProvider, connection)
+            : base(new DataOptions().UseConnection(dataProvider, (System.Data.Common.DbConnection)connection))
         {
         }
 

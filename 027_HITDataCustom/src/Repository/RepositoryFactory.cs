@@ -36,7 +36,7 @@ namespace HIT.Data.Custom.Repository
         {
             // isNewCreated is true only when this call created the database file.
             var connection = m_connectionFactory.CreateConnection(path, out bool isNewCreated);
-            var dataContext = new DbHit2DataElement(new SQLiteDataProvider("SQLite.Classic"), connection);
+            var dataContext = new DbHit2DataElement(SQLiteTools.GetDataProvider(SQLiteProvider.System), connection);
             if (isNewCreated)
             {
                 // The table is created only for a fresh file; an existing file is assumed to

@@ -120,20 +120,148 @@ namespace HIT.Data.Query
         public static class Compiled
         {
             /// <summary>
-            /// Only the getter is declared, so the value comes from whatever initializes this
-            /// static class. The static constructor of the outer class needs it to be non-null.
+            /// Each query is compiled once from the same expression as its Uncompiled namesake.
             /// </summary>
-            public static Func<IDataContext, ElementQueryParameter, ResistanceQueryParameter, IQueryable<Models.Resistance.Resistance>> BasicQuery { get; }
+            public static Func<IDataContext, ElementQueryParameter, ResistanceQueryParameter, IQueryable<Models.Resistance.Resistance>> BasicQuery { get; } =
+                CompiledQuery.Compile<IDataContext, ElementQueryParameter, ResistanceQueryParameter, IQueryable<Models.Resistance.Resistance>>(
+                (db, elementParameter, resistanceParameter) => db.GetTable<Models.Resistance.Resistance>()
+                                                                 .Where(resistance => resistance.Height.Diameter.Properties.MainType.Name == elementParameter.MainType &&
+                                                                                      resistance.Height.Diameter.Properties.InsulatingWidthName == elementParameter.InsulatingWidthName &&
+                                                                                      resistance.Concrete.Name == elementParameter.Concrete &&
+                                                                                      resistance.Height.Height == elementParameter.Height &&
+                                                                                      resistance.Height.Diameter.Properties.Length == elementParameter.Length)
+                                                                 .OrderBy(resistance => resistance.Concrete.Name)
+                                                                 .ThenBy(resistance => resistance.Height.Diameter.Properties.MainType.Name)
+                                                                 .ThenBy(resistance => resistance.Height.Diameter.Properties.CSB + resistance.Height.Diameter.Properties.TB + resistance.Height.Diameter.Properties.SB)
+                                                                 .ThenBy(resistance => resistance.Height.Diameter.Properties.CSB)
+                                                                 .ThenBy(resistance => resistance.Height.Diameter.Properties.TB)
+                                                                 .ThenBy(resistance => resistance.Height.Diameter.Properties.SB)
+                                                                 .ThenBy(resistance => resistance.Height.Diameter.QsD + resistance.Height.Diameter.ZsD)
+                                                                 .ThenBy(resistance => resistance.Height.Diameter.QsD)
+                                                                 .ThenBy(resistance => resistance.Height.Diameter.ZsD)
+                                                                 .ThenBy(resistance => resistance.Height.Height));
 
-            public static Func<IDataContext, ElementQueryParameter, ResistanceQueryParameter, IQueryable<Models.Resistance.Resistance>> MvxQuery { get; }
+            public static Func<IDataContext, ElementQueryParameter, ResistanceQueryParameter, IQueryable<Models.Resistance.Resistance>> MvxQuery { get; } =
+                CompiledQuery.Compile<IDataContext, ElementQueryParameter, ResistanceQueryParameter, IQueryable<Models.Resistance.Resistance>>(
+                (db, elementParameter, resistanceParameter) => db.GetTable<Models.Resistance.Resistance>()
+                                                                 .LoadWith(r => r.Concrete)
+                                                                 .LoadWith(r => r.Height)
+                                                                 .LoadWith(r => r.Height.Diameter)
+                                                                 .LoadWith(r => r.Height.Diameter.Properties)
+                                                                 .LoadWith(r => r.Height.Diameter.Properties.InsulatingWidth)
+                                                                 .LoadWith(r => r.Height.Diameter.Properties.MainType)
+                                                                 .Where(resistance => resistance.Height.Diameter.Properties.MainType.Name == elementParameter.MainType &&
+                                                                                      resistance.Height.Diameter.Properties.InsulatingWidthName == elementParameter.InsulatingWidthName &&
+                                                                                      resistance.Concrete.Name == elementParameter.Concrete &&
+                                                                                      resistance.Height.Height == elementParameter.Height &&
+                                                                                      resistance.Height.Diameter.Properties.Length == elementParameter.Length)
+                                                                 .Where(resistance => Math.Max(Math.Abs(resistanceParameter.M1), Math.Abs(resistanceParameter.M2)) / Math.Max(Math.Abs(resistance.M1.Value), Math.Abs(resistance.M2.Value)) <= resistanceParameter.MaximumUtilization &&
+                                                                                      Math.Max(Math.Abs(resistanceParameter.V1), Math.Abs(resistanceParameter.V2)) / Math.Max(Math.Abs(resistance.V1.Value), Math.Abs(resistance.V2.Value)) <= resistanceParameter.MaximumUtilization)
+                                                                 .OrderBy(resistance => resistance.Concrete.Name)
+                                                                 .ThenBy(resistance => resistance.Height.Diameter.Properties.MainType.Name)
+                                                                 .ThenBy(resistance => resistance.Height.Diameter.Properties.CSB + resistance.Height.Diameter.Properties.TB + resistance.Height.Diameter.Properties.SB)
+                                                                 .ThenBy(resistance => resistance.Height.Diameter.Properties.CSB)
+                                                                 .ThenBy(resistance => resistance.Height.Diameter.Properties.TB)
+                                                                 .ThenBy(resistance => resistance.Height.Diameter.Properties.SB)
+                                                                 .ThenBy(resistance => resistance.Height.Diameter.QsD + resistance.Height.Diameter.ZsD)
+                                                                 .ThenBy(resistance => resistance.Height.Diameter.QsD)
+                                                                 .ThenBy(resistance => resistance.Height.Diameter.ZsD)
+                                                                 .ThenBy(resistance => resistance.Height.Height));
 
-            public static Func<IDataContext, ElementQueryParameter, ResistanceQueryParameter, IQueryable<Models.Resistance.Resistance>> GreaterQuery { get; }
+            public static Func<IDataContext, ElementQueryParameter, ResistanceQueryParameter, IQueryable<Models.Resistance.Resistance>> GreaterQuery { get; } =
+                CompiledQuery.Compile<IDataContext, ElementQueryParameter, ResistanceQueryParameter, IQueryable<Models.Resistance.Resistance>>(
+                (db, elementParameter, resistanceParameter) => db.GetTable<Models.Resistance.Resistance>()
+                                                                 .LoadWith(r => r.Concrete)
+                                                                 .LoadWith(r => r.Height)
+                                                                 .LoadWith(r => r.Height.Diameter)
+                                                                 .LoadWith(r => r.Height.Diameter.Properties)
+                                                                 .LoadWith(r => r.Height.Diameter.Properties.InsulatingWidth)
+                                                                 .LoadWith(r => r.Height.Diameter.Properties.MainType)
+                                                                 .Where(resistance => resistance.Height.Diameter.Properties.MainType.Name == elementParameter.MainType &&
+                                                                                      resistance.Height.Diameter.Properties.InsulatingWidthName == elementParameter.InsulatingWidthName &&
+                                                                                      resistance.Concrete.Name == elementParameter.Concrete &&
+                                                                                      resistance.Height.Height == elementParameter.Height &&
+                                                                                      resistance.Height.Diameter.Properties.Length == elementParameter.Length)
+                                                                 .Where(resistance => (resistance.M1.Value > resistanceParameter.M1 / resistanceParameter.MaximumUtilization || Math.Abs(resistance.M1.Value - resistanceParameter.M1 / resistanceParameter.MaximumUtilization) <= resistanceParameter.Delta) &&
+                                                                                      (resistance.M2.Value > resistanceParameter.M2 / resistanceParameter.MaximumUtilization || Math.Abs(resistance.M2.Value - resistanceParameter.M2 / resistanceParameter.MaximumUtilization) <= resistanceParameter.Delta) &&
+                                                                                      (resistance.V1.Value > resistanceParameter.V1 / resistanceParameter.MaximumUtilization || Math.Abs(resistance.V1.Value - resistanceParameter.V1 / resistanceParameter.MaximumUtilization) <= resistanceParameter.Delta) &&
+                                                                                      (resistance.V2.Value > resistanceParameter.V2 / resistanceParameter.MaximumUtilization || Math.Abs(resistance.V2.Value - resistanceParameter.V2 / resistanceParameter.MaximumUtilization) <= resistanceParameter.Delta))
+                                                                 .OrderBy(resistance => resistance.Concrete.Name)
+                                                                 .ThenBy(resistance => resistance.Height.Diameter.Properties.MainType.Name)
+                                                                 .ThenBy(resistance => resistance.Height.Diameter.Properties.CSB + resistance.Height.Diameter.Properties.TB + resistance.Height.Diameter.Properties.SB)
+                                                                 .ThenBy(resistance => resistance.Height.Diameter.Properties.CSB)
+                                                                 .ThenBy(resistance => resistance.Height.Diameter.Properties.TB)
+                                                                 .ThenBy(resistance => resistance.Height.Diameter.Properties.SB)
+                                                                 .ThenBy(resistance => resistance.Height.Diameter.QsD + resistance.Height.Diameter.ZsD)
+                                                                 .ThenBy(resistance => resistance.Height.Diameter.QsD)
+                                                                 .ThenBy(resistance => resistance.Height.Diameter.ZsD)
+                                                                 .ThenBy(resistance => resistance.Height.Height));
 
-            public static Func<IDataContext, ElementQueryParameter, ResistanceQueryParameter, IQueryable<Models.Resistance.Resistance>> MinMaxQuery { get; }
+            public static Func<IDataContext, ElementQueryParameter, ResistanceQueryParameter, IQueryable<Models.Resistance.Resistance>> MinMaxQuery { get; } =
+                CompiledQuery.Compile<IDataContext, ElementQueryParameter, ResistanceQueryParameter, IQueryable<Models.Resistance.Resistance>>(
+                (db, elementParameter, resistanceParameter) => db.GetTable<Models.Resistance.Resistance>()
+                                                                 .LoadWith(r => r.Concrete)
+                                                                 .LoadWith(r => r.Height)
+                                                                 .LoadWith(r => r.Height.Diameter)
+                                                                 .LoadWith(r => r.Height.Diameter.Properties)
+                                                                 .LoadWith(r => r.Height.Diameter.Properties.InsulatingWidth)
+                                                                 .LoadWith(r => r.Height.Diameter.Properties.MainType)
+                                                                 .Where(resistance => resistance.Height.Diameter.Properties.MainType.Name == elementParameter.MainType &&
+                                                                                      resistance.Height.Diameter.Properties.InsulatingWidthName == elementParameter.InsulatingWidthName &&
+                                                                                      resistance.Concrete.Name == elementParameter.Concrete &&
+                                                                                      resistance.Height.Height == elementParameter.Height &&
+                                                                                      resistance.Height.Diameter.Properties.Length == elementParameter.Length)
+                                                                 .Where(resistance => Math.Max(Math.Abs(resistanceParameter.M1), Math.Abs(resistanceParameter.M2)) / Math.Max(Math.Abs(resistance.M1.Value), Math.Abs(resistance.M2.Value)) <= resistanceParameter.MaximumUtilization &&
+                                                                                      Math.Max(Math.Abs(resistanceParameter.V1), Math.Abs(resistanceParameter.V2)) / Math.Max(Math.Abs(resistance.V1.Value), Math.Abs(resistance.V2.Value)) <= resistanceParameter.MaximumUtilization)
+                                                                 .OrderBy(resistance => resistance.Concrete.Name)
+                                                                 .ThenBy(resistance => resistance.Height.Diameter.Properties.MainType.Name)
+                                                                 .ThenBy(resistance => resistance.Height.Diameter.Properties.CSB + resistance.Height.Diameter.Properties.TB + resistance.Height.Diameter.Properties.SB)
+                                                                 .ThenBy(resistance => resistance.Height.Diameter.Properties.CSB)
+                                                                 .ThenBy(resistance => resistance.Height.Diameter.Properties.TB)
+                                                                 .ThenBy(resistance => resistance.Height.Diameter.Properties.SB)
+                                                                 .ThenBy(resistance => resistance.Height.Diameter.QsD + resistance.Height.Diameter.ZsD)
+                                                                 .ThenBy(resistance => resistance.Height.Diameter.QsD)
+                                                                 .ThenBy(resistance => resistance.Height.Diameter.ZsD)
+                                                                 .ThenBy(resistance => resistance.Height.Height));
 
-            public static Func<IDataContext, ElementQueryParameter, ResistanceQueryParameter, IQueryable<FallbackResistance>> MinMaxFallbackQuery { get; }
+            public static Func<IDataContext, ElementQueryParameter, ResistanceQueryParameter, IQueryable<FallbackResistance>> MinMaxFallbackQuery { get; } =
+                CompiledQuery.Compile<IDataContext, ElementQueryParameter, ResistanceQueryParameter, IQueryable<FallbackResistance>>(
+                (db, elementParameter, resistanceParameter) => db.GetTable<Models.Resistance.Resistance>()
+                                                                 .LoadWith(r => r.Concrete)
+                                                                 .LoadWith(r => r.Height)
+                                                                 .LoadWith(r => r.Height.Diameter)
+                                                                 .LoadWith(r => r.Height.Diameter.Properties)
+                                                                 .LoadWith(r => r.Height.Diameter.Properties.InsulatingWidth)
+                                                                 .LoadWith(r => r.Height.Diameter.Properties.MainType)
+                                                                 .Where(resistance => resistance.Height.Diameter.Properties.MainType.Name == elementParameter.MainType &&
+                                                                                      resistance.Height.Diameter.Properties.InsulatingWidthName == elementParameter.InsulatingWidthName &&
+                                                                                      resistance.Concrete.Name == elementParameter.Concrete &&
+                                                                                      resistance.Height.Height == elementParameter.Height &&
+                                                                                      resistance.Height.Diameter.Properties.Length == elementParameter.Length)
+                                                                 .OrderBy(resistance => resistance.Concrete.Name)
+                                                                 .ThenBy(resistance => resistance.Height.Diameter.Properties.MainType.Name)
+                                                                 .ThenBy(resistance => resistance.Height.Diameter.Properties.CSB + resistance.Height.Diameter.Properties.TB + resistance.Height.Diameter.Properties.SB)
+                                                                 .ThenBy(resistance => resistance.Height.Diameter.Properties.CSB)
+                                                                 .ThenBy(resistance => resistance.Height.Diameter.Properties.TB)
+                                                                 .ThenBy(resistance => resistance.Height.Diameter.Properties.SB)
+                                                                 .ThenBy(resistance => resistance.Height.Diameter.QsD + resistance.Height.Diameter.ZsD)
+                                                                 .ThenBy(resistance => resistance.Height.Diameter.QsD)
+                                                                 .ThenBy(resistance => resistance.Height.Diameter.ZsD)
+                                                                 .ThenBy(resistance => resistance.Height.Height)
+                                                                 .Select(resistance => new FallbackResistance
+                                                                 {
+                                                                     Concrete = resistance.Concrete,
+                                                                     Height = resistance.Height,
+                                                                     M1 = resistance.M1.Value,
+                                                                     M2 = resistance.M2.Value,
+                                                                     V1 = resistance.V1.Value,
+                                                                     V2 = resistance.V2.Value
+                                                                 }));
 
-            public static Func<IDataContext, string, IQueryable<Concrete>> ConcreteQuery { get; }
+            public static Func<IDataContext, string, IQueryable<Concrete>> ConcreteQuery { get; } =
+                CompiledQuery.Compile<IDataContext, string, IQueryable<Concrete>>(
+                (db, name) => db.GetTable<Concrete>()
+                                .Where(concrete => concrete.Name == name));
         }
 
         /// <summary>

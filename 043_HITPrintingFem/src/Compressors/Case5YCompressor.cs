@@ -31,7 +31,7 @@ namespace HIT.Printing.Fem.Compressors
 
             // Case5 edge pieces with infills arranged between bearings and edge infills enabled
             // shift the diagram by 5 cm; in every other case the offset stays zero.
-            var isEdgeBearingPiece = position.Bearing.GetComponentObject<HitBearingCase5>().Piece == BearingPieceType.Edge;
+            var isEdgeBearingPiece = position.Bearing.GetComponentObject<HitBearingCase5>().Piece == BearingPieceType.Multipiece;
             if (isEdgeBearingPiece && position.GeneralStatements.ArrangeInfillsBetweenBearings && position.GeneralStatements.UseEdgeInfills)
             {
                 diagramOffset.set_Value(SellaVia.Measurement.Linear.cm, 5d);
@@ -58,7 +58,7 @@ namespace HIT.Printing.Fem.Compressors
 
             SellaVia.Measurement.Linear diagramOffset = SellaVia.Measurement.Linear.Create();
 
-            var isEdgeBearingPiece = position.Bearing.GetComponentObject<HitBearingCase5>().Piece == BearingPieceType.Edge;
+            var isEdgeBearingPiece = position.Bearing.GetComponentObject<HitBearingCase5>().Piece == BearingPieceType.Multipiece;
             if (isEdgeBearingPiece && position.GeneralStatements.ArrangeInfillsBetweenBearings && position.GeneralStatements.UseEdgeInfills)
             {
                 diagramOffset.set_Value(SellaVia.Measurement.Linear.cm, 5d);

@@ -165,7 +165,7 @@ namespace HIT.Printing.Fem.Factories
 
         protected virtual Linear GetDiagramWidthX(HitPosition position)
         {
-            return Linear.Create(position.Geometry.GetComponentObject<Case2SlabGeometrie>().B);
+            return Linear.Create(position.Geometry.GetComponentObject<Case2SlabGeometrie>()[Linear.mm], Linear.mm);
         }
 
         protected virtual Linear GetDiagramWidthY(HitPosition position)

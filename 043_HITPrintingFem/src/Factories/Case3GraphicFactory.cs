@@ -12,7 +12,6 @@ using HIT.Printing.Fem.Extensions;
 using HIT.Printing.Fem.Factories.Providers;
 using HIT.Printing.Fem.Generators;
 using HIT.Printing.Fem.ViewGraphic;
-using HIT.Project.Contracts;
 using System.Drawing;
 using HIT.Printing.Fem.Contract;
 
@@ -40,7 +39,7 @@ namespace HIT.Printing.Fem.Factories
         /// Gets the diagram width along the y-axis
         /// </summary>
         protected override Linear GetDiagramWidthY(HitPosition position) =>
-            Linear.Create(position.Geometry.GetComponentObject<Case3SlabGeometrie>().L(Linear.mm), Linear.mm);
+            Linear.Create(position.Geometry.GetComponentObject<Case3SlabGeometrie>().get_L(Linear.mm), Linear.mm);
 
         /// <summary>
         /// Gets the graphics printed in the in x-direction
@@ -61,21 +60,21 @@ namespace HIT.Printing.Fem.Factories
             // For PIECE0 with infills between bearings and edge infills, the diagram used for
             // compression is 5 cm shorter. This matches the 5 cm X offset returned by
             // GetFeBearingXOffset for the same case.
-            if (position.Bearing.GetComponentObject<HitBearingCase3>().Piece == BearingPieceType.PIECE0 && position.GeneralStatements.ArrangeInfillsBetweenBearings && position.GeneralStatements.UseEdgeInfills)
+            if (position.Bearing.GetComponentObject<HitBearingCase3>().Piece == BearingPieceType.OnePiece && position.GeneralStatements.ArrangeInfillsBetweenBearings && position.GeneralStatements.UseEdgeInfills)
             {
                 sideOffset.set_Value(Linear.cm, 5);
             }
             // Compression changes the bearing list before forces are generated, so it has to come
             // first.
             CommonCompressor.CompressorX.CompressFeBearingNode(bearings, GetFeBearingXOffset(position), GetDiagramWidthX(position) - sideOffset);
-            var width = GetDiagramWidthX(position).Value(measurementSettings.LinearUnit);
+            var width = GetDiagramWidthX(position).get_Value(measurementSettings.LinearUnit);
             List<IEnumerable<IFemGraphicForce>> graphicForcesX;
             List<IEnumerable<IFemGraphicForce>> graphicForcesY;
             // Force positions are shifted by the bearing X offset in metres, while capacities
             // further down use the raw X. Both have to end up in the same frame for the diagram to
             // line up.
             new ForceGenerator { Units = measurementSettings, LinearFormat = GetFormat(measurementSettings.LinearDisplayUnit), ForceFormat = GetFormat(measurementSettings.LineMomentUnit) }
-                .Generate(position, bearings, p => p.X + (float)GetFeBearingXOffset(position).Value(Linear.m), out graphicForcesX, out graphicForcesY);
+                .Generate(position, bearings, p => p.X + (float)GetFeBearingXOffset(position).get_Value(Linear.m), out graphicForcesX, out graphicForcesY);
             List<IElementCapacity> graphicCapacityX;
             List<IElementCapacity> graphicCapacityY;
             List<IElementLegend> graphicLegendX;
@@ -147,17 +146,17 @@ namespace HIT.Printing.Fem.Factories
             var measurementSettings = new MeasurementSettings();
             SetUnits(measurementSettings);
             CommonCompressor.CompressorY.CompressFeBearingNode(bearings, GetFeBearingYOffset(position), GetDiagramWidthY(position));
-            var diagramYWidth = GetDiagramWidthY(position).Value(measurementSettings.LinearUnit);
+            var diagramYWidth = GetDiagramWidthY(position).get_Value(measurementSettings.LinearUnit);
             // Sections running in y and -y are both included.
             var layingSelectionList = selection.LayingSelectionList
                 .Where(ls => ls.Direction.ToLower() == "y" || ls.Direction.ToLower() == "-y");
 
             var feBearingXOffset = 0;
-            if (position.Bearing.GetComponentObject<HitBearingCase3>().Piece == BearingPieceType.PIECE1)
+            if (position.Bearing.GetComponentObject<HitBearingCase3>().Piece == BearingPieceType.Multipiece)
             {
                 // The cast to int truncates half the insulating width to whole mm, e.g. a width of
                 // 81 gives 40.
-                feBearingXOffset = (int)(position.GeneralStatements.InsulatingWidth / 2);
+                feBearingXOffset = (int)position.GeneralStatements.InsulatingWidth / 2;
             }
 
             // Bearings are grouped by their node X in mm, shifted by half the insulating width for
@@ -244,11 +243,11 @@ namespace HIT.Printing.Fem.Factories
             // cm. After that the slab geometry's ty is used when it is present, and only without
             // geometry does the offset setting or the notches decide.
             var piece = position.Bearing.GetComponentObject<HitBearingCase3>();
-            if (piece.Piece == BearingPieceType.PIECE1)
+            if (piece.Piece == BearingPieceType.Multipiece)
             {
                 return base.GetFeBearingXOffset(position);
             }
-            else if (piece.Piece == BearingPieceType.PIECE0 && position.GeneralStatements.ArrangeInfillsBetweenBearings && position.GeneralStatements.UseEdgeInfills)
+            else if (piece.Piece == BearingPieceType.OnePiece && position.GeneralStatements.ArrangeInfillsBetweenBearings && position.GeneralStatements.UseEdgeInfills)
             {
                 return Linear.Create(5, Linear.cm);
             }
@@ -257,7 +256,7 @@ namespace HIT.Printing.Fem.Factories
             var geo = position.Geometry.GetComponentObject<Case3SlabGeometrie>();
 
             if (geo != null)
-                return Linear.Create(geo.ty(Linear.mm), Linear.mm);
+                return Linear.Create(geo.get_ty(Linear.mm), Linear.mm);
 
 
             // With offsets enabled in the program settings, the offset is zero.
@@ -265,13 +264,13 @@ namespace HIT.Printing.Fem.Factories
                 return Linear.Create();
             else
             {
-                var notchStart = piece.NotchStart(Linear.mm);
-                var notchEnd = piece.NotchEnd(Linear.mm);
+                var notchStart = piece[Linear.mm];
+                var notchEnd = piece.get_NotchEnd(Linear.mm);
 
                 // Without notches the bearings are moved back by half the insulating width, and
                 // with any notch the offset is zero.
                 if (notchStart == 0 && notchEnd == 0)
-                    return Linear.Create(-(position.GeneralStatements.InsulatingWidth / 2), Linear.mm);
+                    return Linear.Create(-((int)position.GeneralStatements.InsulatingWidth / 2d), Linear.mm);
                 else
                     return Linear.Create(0, Linear.mm);
               
@@ -286,14 +285,14 @@ namespace HIT.Printing.Fem.Factories
         private bool TryExtendPointLoadY(IEnumerable<IFeBearing> bearings, IEnumerable<ILayingSection> sections, HitPosition position, MeasurementSettings units)
         {
             var piece = position.Bearing.GetComponentObject<HitBearingCase3>();
-            if (piece.Piece == BearingPieceType.PIECE0)
+            if (piece.Piece == BearingPieceType.OnePiece)
             {
                 if (bearings.Any(b => b.IsCase3PointBearing))
                 {
                     // The point moment and shear are spread over the bearing side length l in
                     // metres, e.g. 12 kNm over l = 0.4 m gives 30 kNm/m. A zero length divides by
                     // zero.
-                    var l = piece.BearingSideLength(Linear.m);
+                    var l = piece.get_BearingSideLength(Linear.m);
                     var feBearing = (FeBearing)bearings.First();
                     var node = (FeBearingNode)feBearing.Nodes.First();
                     var section = sections.First();
@@ -308,13 +307,13 @@ namespace HIT.Printing.Fem.Factories
                         ShearForce = node.ShearForce,
                         MomentForcePerMeter = new MinMax<LineMoment>
                         {
-                            Min = LineMoment.Create(node.MomentForce.Min.Value(PointMoment.kNm) / l, LineMoment.kNm_m),
-                            Max = LineMoment.Create(node.MomentForce.Max.Value(PointMoment.kNm) / l, LineMoment.kNm_m)
+                            Min = LineMoment.Create(node.MomentForce.Min.get_Value(PointMoment.kNm) / l, LineMoment.kNm_m),
+                            Max = LineMoment.Create(node.MomentForce.Max.get_Value(PointMoment.kNm) / l, LineMoment.kNm_m)
                         },
                         ShearForcePerMeter = new MinMax<Lineload>
                         {
-                            Min = Lineload.Create(node.ShearForce.Min.Value(Pointload.kN) / l, Lineload.kN_m),
-                            Max = Lineload.Create(node.ShearForce.Max.Value(Pointload.kN) / l, Lineload.kN_m)
+                            Min = Lineload.Create(node.ShearForce.Min.get_Value(Pointload.kN) / l, Lineload.kN_m),
+                            Max = Lineload.Create(node.ShearForce.Max.get_Value(Pointload.kN) / l, Lineload.kN_m)
                         }
                     };
                     var item2 = new FeBearingNode
@@ -324,13 +323,13 @@ namespace HIT.Printing.Fem.Factories
                         ShearForce = node.ShearForce,
                         MomentForcePerMeter = new MinMax<LineMoment>
                         {
-                            Min = LineMoment.Create(node.MomentForce.Min.Value(PointMoment.kNm) / l, LineMoment.kNm_m),
-                            Max = LineMoment.Create(node.MomentForce.Max.Value(PointMoment.kNm) / l, LineMoment.kNm_m)
+                            Min = LineMoment.Create(node.MomentForce.Min.get_Value(PointMoment.kNm) / l, LineMoment.kNm_m),
+                            Max = LineMoment.Create(node.MomentForce.Max.get_Value(PointMoment.kNm) / l, LineMoment.kNm_m)
                         },
                         ShearForcePerMeter = new MinMax<Lineload>
                         {
-                            Min = Lineload.Create(node.ShearForce.Min.Value(Pointload.kN) / l, Lineload.kN_m),
-                            Max = Lineload.Create(node.ShearForce.Max.Value(Pointload.kN) / l, Lineload.kN_m)
+                            Min = Lineload.Create(node.ShearForce.Min.get_Value(Pointload.kN) / l, Lineload.kN_m),
+                            Max = Lineload.Create(node.ShearForce.Max.get_Value(Pointload.kN) / l, Lineload.kN_m)
                         }
                     };
                     feBearing.Nodes = new IFeBearingNode[] { item1, item2 };

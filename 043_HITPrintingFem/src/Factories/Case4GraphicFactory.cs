@@ -40,7 +40,7 @@ namespace HIT.Printing.Fem.Factories {
             // A middle bearing with infills arranged between bearings and edge infills in use
             // keeps 5 cm clear, so the bearings are compressed into the diagram width minus that
             // inset.
-            if (((HitBearingCase4) position.Bearing.GetComponentObject<HitBearingCase4>()).Piece == BearingPieceType.Middle
+            if (((HitBearingCase4) position.Bearing.GetComponentObject<HitBearingCase4>()).Piece == BearingPieceType.OnePiece
                 && position.GeneralStatements.ArrangeInfillsBetweenBearings
                 && position.GeneralStatements.UseEdgeInfills) {
                 edgeInset.set_Value(Linear.cm, 5);
@@ -113,8 +113,8 @@ namespace HIT.Printing.Fem.Factories {
         protected override Linear GetFeBearingXOffset(HitPosition position) {
             var bearing = ((HitBearingCase4) position.Bearing.GetComponentObject<HitBearingCase4>());
             // Edge pieces keep the base offset unchanged.
-            if (bearing.Piece == BearingPieceType.Edge) return base.GetFeBearingXOffset(position);
-            if (bearing.Piece == BearingPieceType.Middle
+            if (bearing.Piece == BearingPieceType.Multipiece) return base.GetFeBearingXOffset(position);
+            if (bearing.Piece == BearingPieceType.OnePiece
                 && position.GeneralStatements.ArrangeInfillsBetweenBearings
                 && position.GeneralStatements.UseEdgeInfills) {
                 // Matches the 5 cm edge inset used when compressing, so the bearings start after

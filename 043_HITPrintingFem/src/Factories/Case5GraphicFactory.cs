@@ -24,8 +24,8 @@ namespace HIT.Printing.Fem.Factories {
         /// </summary>
         protected override Linear GetDiagramWidthX(HitPosition position) {
             Case5SlabGeometrie geo = position.Geometry.GetComponentObject<Case5SlabGeometrie>();
-            var slabWidth = geo.get_B(Linear.mm);
-            var obstacleWidth = geo.get_Lkx(Linear.mm);
+            var slabWidth = ((Case2SlabGeometrie) geo)[Linear.mm];
+            var obstacleWidth = geo[Linear.mm];
             // The cast truncates any fraction of the insulation width before subtracting.
             int insulationWidthOnBuilding = (int) position.GeneralStatements.InsulatingWidth;
             return Linear.Create(slabWidth - obstacleWidth - insulationWidthOnBuilding, Linear.mm);
@@ -45,7 +45,7 @@ namespace HIT.Printing.Fem.Factories {
             // Same 5 cm edge inset as for middle bearings with edge infills; it only narrows the
             // compression target, not the printed width.
             if (((HitBearingCase5) position.Bearing.GetComponentObject<HitBearingCase5>()).Piece ==
-                BearingPieceType.Middle && position.GeneralStatements.ArrangeInfillsBetweenBearings &&
+                BearingPieceType.OnePiece && position.GeneralStatements.ArrangeInfillsBetweenBearings &&
                 position.GeneralStatements.UseEdgeInfills) {
                 edgeInset.set_Value(Linear.cm, 5);
             }

@@ -1,7 +1,6 @@
 using SellaVia.Measurement;
 using HIT.Contract;
 using HIT.Project;
-using HIT.Project.Contracts;
 using System;
 using System.Collections.Generic;
 using System.Drawing;

@@ -13,7 +13,7 @@ namespace HIT.Printing.Fem.Generators
 			// length.
 			double bottomLength = 1;
 			HitBearingCase3 bearing = (HitBearingCase3)position.Bearing.GetComponentObject<HitBearingCase3>();
-			if(bearing.Piece == BearingPieceType.right)
+			if(bearing.Piece == BearingPieceType.OnePiece)
 			{
 				bottomLength = bearing.get_BearingSideLength(Linear.m);
 
@@ -35,7 +35,7 @@ namespace HIT.Printing.Fem.Generators
 		{
 			double bottomLength = 1;
 			HitBearingCase3 bearing = (HitBearingCase3)position.Bearing.GetComponentObject<HitBearingCase3>();
-			if (bearing.Piece == BearingPieceType.right)
+			if (bearing.Piece == BearingPieceType.OnePiece)
 			{
 				bottomLength = bearing.get_BearingSideLength(Linear.m);
 

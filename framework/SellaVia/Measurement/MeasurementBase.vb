@@ -149,6 +149,11 @@ Namespace Measurement
             Return Create(a.ValueSI - b.ValueSI)
         End Operator
 
+        ''' <summary>The ratio of two quantities of one kind (025 HTElement: force over resistance).</summary>
+        Public Shared Operator /(a As MeasurementBase(Of T, U), b As MeasurementBase(Of T, U)) As Double
+            Return a.ValueSI / b.ValueSI
+        End Operator
+
         ''' <summary>A new quantity of the same value.</summary>
         Public Function Clone() As T
             Return Create(ValueSI)

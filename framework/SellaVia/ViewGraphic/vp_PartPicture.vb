@@ -94,6 +94,11 @@ Namespace ViewGraphic
             If Visible AndAlso Viewport IsNot Nothing Then Viewport.Union(mBounds)
         End Sub
 
+        ''' <summary>Recomputes the bounds after the parts changed (043 places its legend against them).</summary>
+        Protected Sub SetMinMax()
+            UpdateBounds()
+        End Sub
+
         Friend Sub UpdateBounds()
             For Each item In mCollection.OfType(Of vp_PartPicture)()
                 item.UpdateBounds()

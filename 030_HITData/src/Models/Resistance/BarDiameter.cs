@@ -32,10 +32,10 @@ namespace HIT.Data.Models.Resistance
         /// <summary>
         /// Heights join on this row's own Id, not on ElementID.
         /// </summary>
-        [Association(ThisKey = "Id", OtherKey = "ElementID", CanBeNull = true, Relationship = Relationship.OneToMany, IsBackReference = true)]
+        [Association(ThisKey = "Id", OtherKey = "ElementID", CanBeNull = true)]
         public IEnumerable<ElementHeight> Heights { get; set; }
 
-        [Association(ThisKey = "ElementID", OtherKey = "ID", CanBeNull = false, Relationship = Relationship.ManyToOne, BackReferenceName = "Diameters", KeyName = "FK_Diameter_Properties")]
+        [Association(ThisKey = "ElementID", OtherKey = "ID", CanBeNull = false)]
         public Properties Properties { get; set; }
     }
 }

@@ -30,13 +30,13 @@ namespace HIT.Data.Models.Resistance
         /// The fallback and HT tables link through ConcreteId, while Resistance links through
         /// ConcreteID.
         /// </summary>
-        [Association(ThisKey = "ID", OtherKey = "ConcreteId", CanBeNull = true, Relationship = Relationship.OneToMany, IsBackReference = true)]
+        [Association(ThisKey = "ID", OtherKey = "ConcreteId", CanBeNull = true)]
         public IEnumerable<FallbackResistance> FallbackResistances { get; set; }
 
-        [Association(ThisKey = "ID", OtherKey = "ConcreteID", CanBeNull = true, Relationship = Relationship.OneToMany, IsBackReference = true)]
+        [Association(ThisKey = "ID", OtherKey = "ConcreteID", CanBeNull = true)]
         public IEnumerable<Resistance> Resistances { get; set; }
 
-        [Association(ThisKey = "ID", OtherKey = "ConcreteId", CanBeNull = true, Relationship = Relationship.OneToMany, IsBackReference = true)]
+        [Association(ThisKey = "ID", OtherKey = "ConcreteId", CanBeNull = true)]
         public IEnumerable<HT.Resistance> HtResistances { get; set; }
     }
 }

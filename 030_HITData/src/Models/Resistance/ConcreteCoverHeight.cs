@@ -29,7 +29,7 @@ namespace HIT.Data.Models.Resistance
         /// <summary>
         /// HT moments refer to this row through HeightId.
         /// </summary>
-        [Association(ThisKey = "Id", OtherKey = "HeightId", CanBeNull = true, Relationship = Relationship.OneToMany, IsBackReference = true)]
+        [Association(ThisKey = "Id", OtherKey = "HeightId", CanBeNull = true)]
         public IEnumerable<HT.ResistanceMoment> HtMoments { get; set; }
     }
 }

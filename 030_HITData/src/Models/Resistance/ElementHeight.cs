@@ -26,13 +26,13 @@ namespace HIT.Data.Models.Resistance
         /// Lookups and ordering follow Height, then Diameter, then Properties, so this link must
         /// resolve.
         /// </summary>
-        [Association(ThisKey = "ElementID", OtherKey = "Id", CanBeNull = false, Relationship = Relationship.ManyToOne, BackReferenceName = "Heights", KeyName = "FK_Height_Diameter")]
+        [Association(ThisKey = "ElementID", OtherKey = "Id", CanBeNull = false)]
         public BarDiameter Diameter { get; set; }
 
-        [Association(ThisKey = "ID", OtherKey = "ElementId", CanBeNull = true, Relationship = Relationship.OneToMany, IsBackReference = true)]
+        [Association(ThisKey = "ID", OtherKey = "ElementId", CanBeNull = true)]
         public IEnumerable<FallbackResistance> FallbackResistances { get; set; }
 
-        [Association(ThisKey = "ID", OtherKey = "ElementID", CanBeNull = true, Relationship = Relationship.OneToMany, IsBackReference = true)]
+        [Association(ThisKey = "ID", OtherKey = "ElementID", CanBeNull = true)]
         public IEnumerable<Resistance> Resistances { get; set; }
     }
 }

@@ -38,10 +38,10 @@ namespace HIT.Data.Models.Resistance
         public double? V2 { get; set; }
 
 
-        [Association(ThisKey = "ConcreteId", OtherKey = "ID", CanBeNull = false, Relationship = Relationship.ManyToOne, BackReferenceName = "FallbackResistances", KeyName = "FK_Fallback_Concrete")]
+        [Association(ThisKey = "ConcreteId", OtherKey = "ID", CanBeNull = false)]
         public Concrete Concrete { get; set; }
 
-        [Association(ThisKey = "ElementId", OtherKey = "ID", CanBeNull = false, Relationship = Relationship.ManyToOne, BackReferenceName = "FallbackResistances", KeyName = "FK_Fallback_Height")]
+        [Association(ThisKey = "ElementId", OtherKey = "ID", CanBeNull = false)]
         public ElementHeight Height { get; set; }
     }
 }

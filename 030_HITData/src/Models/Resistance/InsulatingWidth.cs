@@ -19,10 +19,10 @@ namespace HIT.Data.Models.Resistance
         /// <summary>
         /// Both element and HT properties link here by name.
         /// </summary>
-        [Association(ThisKey = "Name", OtherKey = "InsulatingWidthName", CanBeNull = true, Relationship = Relationship.OneToMany, IsBackReference = true)]
+        [Association(ThisKey = "Name", OtherKey = "InsulatingWidthName", CanBeNull = true)]
         public IEnumerable<Properties> Properties { get; set; }
 
-        [Association(ThisKey = "Name", OtherKey = "InsulatingWidthName", CanBeNull = true, Relationship = Relationship.OneToMany, IsBackReference = true)]
+        [Association(ThisKey = "Name", OtherKey = "InsulatingWidthName", CanBeNull = true)]
         public IEnumerable<HT.Properties> HtProperties { get; set; }
     }
 }

@@ -20,7 +20,7 @@ namespace HIT.Data.Models.Resistance
         /// <summary>
         /// Properties join on their MainType column, which maps to MainTypeId.
         /// </summary>
-        [Association(ThisKey = "Id", OtherKey = "MainType", CanBeNull = true, Relationship = Relationship.OneToMany, IsBackReference = true)]
+        [Association(ThisKey = "Id", OtherKey = "MainType", CanBeNull = true)]
         public IEnumerable<Properties> Properties { get; set; }
     }
 }

@@ -44,13 +44,13 @@ namespace HIT.Data.Models.Resistance
         /// <summary>
         /// BarDiameter rows refer to this row through their ElementID.
         /// </summary>
-        [Association(ThisKey = "ID", OtherKey = "ElementID", CanBeNull = true, Relationship = Relationship.OneToMany, IsBackReference = true)]
+        [Association(ThisKey = "ID", OtherKey = "ElementID", CanBeNull = true)]
         public IEnumerable<BarDiameter> Diameters { get; set; }
 
-        [Association(ThisKey = "MainTypeId", OtherKey = "Id", CanBeNull = false, Relationship = Relationship.ManyToOne, BackReferenceName = "Properties", KeyName = "FK_Properties_MainType")]
+        [Association(ThisKey = "MainTypeId", OtherKey = "Id", CanBeNull = false)]
         public MainType MainType { get; set; }
 
-        [Association(ThisKey = "InsulatingWidthName", OtherKey = "Name", CanBeNull = false, Relationship = Relationship.ManyToOne, BackReferenceName = "Properties", KeyName = "FK_Properties_InsulatingWidth")]
+        [Association(ThisKey = "InsulatingWidthName", OtherKey = "Name", CanBeNull = false)]
         public InsulatingWidth InsulatingWidth { get; set; }
     }
 }

@@ -33,13 +33,13 @@ namespace HIT.Data.Models.Resistance
         [Column, Nullable]
         public double? V2 { get; set; }
 
-        [Association(ThisKey = "ConcreteID", OtherKey = "ID", CanBeNull = false, Relationship = Relationship.ManyToOne, BackReferenceName = "Resistances", KeyName = "FK_Resistance_Concrete")]
+        [Association(ThisKey = "ConcreteID", OtherKey = "ID", CanBeNull = false)]
         public Concrete Concrete { get; set; }
 
         /// <summary>
         /// Find and OrderDefault reach the element's properties through this link.
         /// </summary>
-        [Association(ThisKey = "ElementID", OtherKey = "ID", CanBeNull = false, Relationship = Relationship.ManyToOne, BackReferenceName = "Resistances", KeyName = "FK_Resistance_Height")]
+        [Association(ThisKey = "ElementID", OtherKey = "ID", CanBeNull = false)]
         public ElementHeight Height { get; set; }
     }
 }

@@ -37,7 +37,7 @@ namespace HIT.Data.Models.Resistance
         /// first. For stored EModul values 30, 33 and 36, asking for the 33 concrete yields 33 and
         /// then 30.
         /// </summary>
-        public static IEnumerable<Concrete> FindConcretesDesc(this ITable<Concrete> table, string concreteName)
+        public static IEnumerable<Concrete> FindConcretesDesc(this IQueryable<Concrete> table, string concreteName)
         {
             var concrete = table.SingleOrDefault(c => c.Name == concreteName);
 

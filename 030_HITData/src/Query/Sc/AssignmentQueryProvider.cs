@@ -1,7 +1,6 @@
 using System;
 using System.Linq;
 using FentaVan.Extensions;
-using FentaVan.Sql.Contracts;
 using HIT.Data.Models.Resistance;
 using HIT.Data.Models.Resistance.SC;
 using LinqToDB;

@@ -2,16 +2,16 @@ Imports HIT.FEM
 Imports SellaVia.Calculation
 Imports SellaVia.FEM
 Imports SellaVia.Measurement
-Imports RENVAREX.Project
+Imports HIT.Project
 Imports FentaVan.Calculation
 
-Namespace Global.RENVAREX.FEM
+Namespace Global.HIT.FEM
 
 ''' <summary>
 ''' The class reuses the DIN case-2 generation and only adds the Swedish snow and train loads and
 ''' the Swedish combination rules.
 ''' </summary>
-<FemGeneration(1, "Case2", "SWE, SWE RENVAREX2")>
+<FemGeneration(1, "Case2", "SWE, SWE HIT2")>
 Public Class Case2GenSWE
     Inherits Case2GenDIN
 
@@ -39,17 +39,17 @@ Public Class Case2GenSWE
 
         ' --------------------------
         ' ------ Schnee Last ------
-        Dim loads As RENVAREX.Project.LoadsCase2To3 = Pos.Loads.GetComponent(Of RENVAREX.Project.LoadsCase2To3)()
-        Dim snowload As RENVAREX.Project.SnowLoad = Pos.Loads.GetComponent(Of RENVAREX.Project.SnowLoad)()
-        Dim TrainLoad As RENVAREX.Project.LoadTrain = Pos.Loads.GetComponent(Of RENVAREX.Project.LoadTrain)
-        Dim SlabGeo As RENVAREX.Project.Case2SlabGeometrie = Pos.Geometry.GetComponent(Of RENVAREX.Project.Case2SlabGeometrie)
+        Dim loads As HIT.Project.LoadsCase2To3 = Pos.Loads.GetComponent(Of HIT.Project.LoadsCase2To3)()
+        Dim snowload As HIT.Project.SnowLoad = Pos.Loads.GetComponent(Of HIT.Project.SnowLoad)()
+        Dim TrainLoad As HIT.Project.LoadTrain = Pos.Loads.GetComponent(Of HIT.Project.LoadTrain)
+        Dim SlabGeo As HIT.Project.Case2SlabGeometrie = Pos.Geometry.GetComponent(Of HIT.Project.Case2SlabGeometrie)
         ' Refreshes maxLF after the base cases are in, so the new numbers follow them instead of
         ' reusing one of them.
         FEM.SetMaxLoadCaseNumber()
         ' Snow takes the first free number and the train the one after it. For example, if the
         ' base leaves cases 1 to 3, snow is case 4 and the train is case 5.
         Dim MaxLoadFall As Integer = FEM.maxLF + 1
-        Dim PSFSWE As RENVAREX.Project.PartialSafetyFactor_SWE = Pos.Loads.GetComponent(Of RENVAREX.Project.PartialSafetyFactor_SWE)()
+        Dim PSFSWE As HIT.Project.PartialSafetyFactor_SWE = Pos.Loads.GetComponent(Of HIT.Project.PartialSafetyFactor_SWE)()
 
         ' The area load is the characteristic snow load scaled by MueSnow. For example, MueSnow
         ' 0.8 and s0 2.5 kN/m² give 2.0 kN/m².
@@ -64,9 +64,9 @@ Public Class Case2GenSWE
     ''' moment mR is present and on FEM.maxLF. For any other count no rule is added.
     ''' </summary>
     Public Overrides Sub CombiGen()
-        Dim psf As RENVAREX.Project.PartialSafetyFactor_SWE = Pos.Loads.GetComponent(Of RENVAREX.Project.PartialSafetyFactor_SWE)()
-        Dim loads As RENVAREX.Project.LoadsCase2To3 = Pos.Loads.GetComponent(Of RENVAREX.Project.LoadsCase2To3)()
-        Dim snowload As RENVAREX.Project.SnowLoad = Pos.Loads.GetComponent(Of RENVAREX.Project.SnowLoad)()
+        Dim psf As HIT.Project.PartialSafetyFactor_SWE = Pos.Loads.GetComponent(Of HIT.Project.PartialSafetyFactor_SWE)()
+        Dim loads As HIT.Project.LoadsCase2To3 = Pos.Loads.GetComponent(Of HIT.Project.LoadsCase2To3)()
+        Dim snowload As HIT.Project.SnowLoad = Pos.Loads.GetComponent(Of HIT.Project.SnowLoad)()
 
         Dim LastkombineationsRegel As LoadCombinationObjectTree
         ' Every rule below is appended to this list; nothing here removes entries already in it.

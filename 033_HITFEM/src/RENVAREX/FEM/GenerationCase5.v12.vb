@@ -8,12 +8,12 @@ Imports SellaVia.ExtensionMethods
 Imports SellaVia.FEM
 Imports SellaVia.Math
 Imports SellaVia.Measurement
-Imports RENVAREX.Project
-Namespace Global.RENVAREX.FEM
+Imports HIT.Project
+Namespace Global.HIT.FEM
 ''' <summary>
 '''  Generierung für Schneelast EC
 ''' </summary>
-<FemGeneration(1, "Case5","SWE, SWE RENVAREX2")>
+<FemGeneration(1, "Case5","SWE, SWE HIT2")>
 Public Class Case5GenSWE
     Inherits Case5GenDIN
 #Region "Constructor"
@@ -56,27 +56,27 @@ Public Class Case5GenSWE
         ' PartialSafetyFactor_SWE rather than from SnowLoad. For example, MueSnow 0.8 and s0 2.0
         ' give 1.6. No check on s0 is made here, so a zero value still reaches SetLAreaLoad and
         ' still takes the number i.
-        SetLAreaLoad(i, (Me.Pos.Loads.GetComponent(Of PartialSafetyFactor_SWE)).MueSnow * snow.s0, "Schneelast")
+        SetLAreaLoad(i, DirectCast(Me.Pos.Loads.GetComponent(Of PartialSafetyFactor_SWE)(), PartialSafetyFactor_SWE).MueSnow * snow.s0(Distributedload.kN_m2), "Schneelast")
         '-----------------------------------
         'Lasten in Y-Richtung
         'Lasten Volk in Y- Richtung
         Dim geometrie As Case2SlabGeometrie = Me.Pos.Geometry.GetComponent(Of Case2SlabGeometrie)
-        ' Node nK - ny2 + 1 is the reference node for the far end of the X span. For example, with
-        ' nK = 30 and ny2 = 5 it is node 26, and lengthST is X(26) - X(1). Knoten is indexed from
+        ' Node nK - nKy + 1 is the reference node for the far end of the X span. For example, with
+        ' nK = 30 and nKy = 5 it is node 26, and lengthST is X(26) - X(1). Knoten is indexed from
         ' 1 to nK here, so node 1 is the first node and node nK the last.
-        Dim lengthST As Double = Me.FEM.Knoten(Me.FEM.nK - geometrie.Cells.ny2 + 1).X - Me.FEM.Knoten(1).X
+        Dim lengthST As Double = Me.FEM.Knoten(Me.FEM.nK - Me.FEM.nKy + 1).X - Me.FEM.Knoten(1).X
         ' The X-direction line is case i + 1. It starts at the X of node 1, uses the offset a and
         ' intensity q from the LoadTrain component, and runs for lengthST. Both line loads share
         ' the same False flag and the labels "Lastzug" and "LT".
-        SetFreeLineLoad(i + 1, "X", Me.FEM.Knoten(1).X, PolydossierLoad.a, lengthST, PolydossierLoad.q, False, "Lastzug", "LT")
-        Dim slabarea As Case2SlabArea = Me.Pos.Geometry.GetComponent(Of Case2SlabArea)()
+        SetFreeLineLoad(i + 1, "X", Me.FEM.Knoten(1).X, PolydossierLoad.a(Linear.m), lengthST, PolydossierLoad.q(Lineload.kN_m), False, "Lastzug", "LT")
+        Dim slabarea As Case2SlabGeometrie = Me.Pos.Geometry.GetComponent(Of Case2SlabGeometrie)()
         ' lengthST2 is the Y extent from the reference node to the last node. With the numbers
         ' above it is Y(30) - Y(26), so Y(26) = 0 and Y(30) = 8 give 8.
-        Dim lengthST2 As Double = Me.FEM.Knoten(Me.FEM.nK).Y - Me.FEM.Knoten(Me.FEM.nK - geometrie.Cells.ny2 + 1).Y
+        Dim lengthST2 As Double = Me.FEM.Knoten(Me.FEM.nK).Y - Me.FEM.Knoten(Me.FEM.nK - Me.FEM.nKy + 1).Y
         ' The Y-direction line is case i + 2. Its position is lengthST - a, measured back from the
         ' X span: with lengthST 12 and a 2 it sits at 10. It starts at the Y of the reference
         ' node, runs lengthST2 and carries the same q as the X line.
-        SetFreeLineLoad(i + 2, "Y", lengthST - PolydossierLoad.a, Me.FEM.Knoten(Me.FEM.nK - geometrie.Cells.ny2 + 1).Y, lengthST2, PolydossierLoad.q, False, "Lastzug", "LT")
+        SetFreeLineLoad(i + 2, "Y", lengthST - PolydossierLoad.a(Linear.m), Me.FEM.Knoten(Me.FEM.nK - Me.FEM.nKy + 1).Y, lengthST2, PolydossierLoad.q(Lineload.kN_m), False, "Lastzug", "LT")
 
     End Sub
 
@@ -112,7 +112,7 @@ Public Class Case5GenSWE
 
         ' True selects the partial-area rule sets. False falls through to the full-area sets at
         ' the outer Else.
-        If Pos.Loads.GetComponent(Of Case5AreaLoadingSectioning)().IsPartialAreaLoading Then
+        If DirectCast(Pos.Loads.GetComponent(Of Case5AreaLoadingSectioning)(), Case5AreaLoadingSectioning).IsPartialAreaLoading Then
             'TEILFLÄCHENBELASTUNG
             If NotEquals0(Loads.mR(LineMoment.kNm_m)) Then
                 'GZT exklusive Momentenkompensation
@@ -135,7 +135,7 @@ Public Class Case5GenSWE
                     ''GZT M1 Tabelle 2.6 Querlaststreifen
                     iLastGenerator = New FentaVan.Calculation.LoadCombination()
                     ' The 8-case layout is L1 permanent as General with sw.g, L2 to L5 Live with
-                    ' sw.p, L6 the snow case with sw.Psi(snow.s0), and L7 and L8 the two
+                    ' sw.p, L6 the snow case with sw.Psi(snow.s0(Distributedload.kN_m2)), and L7 and L8 the two
                     ' load-train lines as Traffic with sw.p. A new LoadCombination is created for
                     ' every rule so that the terms of one rule never carry into the next.
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(1, ELoadCaseType.General, sw.g))
@@ -143,7 +143,7 @@ Public Class Case5GenSWE
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(3, ELoadCaseType.Live, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(4, ELoadCaseType.Live, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(5, ELoadCaseType.Live, sw.p))
-                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(6, ELoadCaseType.Live, sw.Psi(snow.s0)))
+                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(6, ELoadCaseType.Live, sw.Psi(snow.s0(Distributedload.kN_m2))))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(7, ELoadCaseType.Traffic, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(8, ELoadCaseType.Traffic, sw.p))
                     ' The expression must name the same cases with the same factors as the term
@@ -152,7 +152,7 @@ Public Class Case5GenSWE
                     ' sw.g, 1 = sw.p, 2 = sw.p, 3 = Psi, 4 = sw.p. {1} covers L2 to L4, {2} covers
                     ' L5, {3} covers L6, and {4} is the single factor for the bracketed pair L7
                     ' and L8.
-                    loadCombi = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*L2?{1}*L3?{1}*L4?{2}*L5?{3}*L6+{4}*(L7|L8)", sw.g.ToString(nf), sw.p.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0()).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
+                    loadCombi = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*L2?{1}*L3?{1}*L4?{2}*L5?{3}*L6+{4}*(L7|L8)", sw.g.ToString(nf), sw.p.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0(Distributedload.kN_m2)).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
                     ' Rules are appended in the order characteristic, characteristic with unit
                     ' permanent factor, quasi-permanent and infrequent. The same order is kept in
                     ' every branch of both methods.
@@ -179,12 +179,12 @@ Public Class Case5GenSWE
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(3, ELoadCaseType.Live, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(4, ELoadCaseType.Live, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(5, ELoadCaseType.Live, sw.p))
-                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(6, ELoadCaseType.Live, sw.Psi(snow.s0)))
+                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(6, ELoadCaseType.Live, sw.Psi(snow.s0(Distributedload.kN_m2))))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(7, ELoadCaseType.Traffic, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(8, ELoadCaseType.Traffic, sw.p))
                     ' 1.0 is passed through ToString(nf) like every other factor, so the permanent
                     ' factor text is written the same way as the rest.
-                    loadCombi = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*L2?{1}*L3?{1}*L4?{2}*L5?{3}*L6+{4}*(L7|L8)", 1.0.ToString(nf), sw.p.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0()).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
+                    loadCombi = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*L2?{1}*L3?{1}*L4?{2}*L5?{3}*L6+{4}*(L7|L8)", 1.0.ToString(nf), sw.p.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0(Distributedload.kN_m2)).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
                     bList.CombinationRules.Add(loadCombi)
 
                     'DLS 3 QPerm
@@ -271,12 +271,12 @@ Public Class Case5GenSWE
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(4, ELoadCaseType.Live, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(5, ELoadCaseType.Live, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(6, ELoadCaseType.Live, sw.p))
-                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(7, ELoadCaseType.Live, sw.Psi(snow.s0)))
+                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(7, ELoadCaseType.Live, sw.Psi(snow.s0(Distributedload.kN_m2))))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(8, ELoadCaseType.Traffic, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(9, ELoadCaseType.Traffic, sw.p))
                     ' {2} is used for both L5 and L6, and both resolve to the third argument,
                     ' sw.p. {3} puts Psi on L7 and {4} covers L8 and L9 together.
-                    loadCombi = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*L2?{1}*L3?{1}*L4?{2}*L5?{2}*L6?{3}*L7+{4}*(L8|L9)", sw.g.ToString(nf), sw.p.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0()).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
+                    loadCombi = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*L2?{1}*L3?{1}*L4?{2}*L5?{2}*L6?{3}*L7+{4}*(L8|L9)", sw.g.ToString(nf), sw.p.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0(Distributedload.kN_m2)).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
                     bList.CombinationRules.Add(loadCombi)
 
                     'DLS 2 Charakteristisch
@@ -300,12 +300,12 @@ Public Class Case5GenSWE
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(4, ELoadCaseType.Live, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(5, ELoadCaseType.Live, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(6, ELoadCaseType.Live, sw.p))
-                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(7, ELoadCaseType.Live, sw.Psi(snow.s0)))
+                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(7, ELoadCaseType.Live, sw.Psi(snow.s0(Distributedload.kN_m2))))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(8, ELoadCaseType.Traffic, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(9, ELoadCaseType.Traffic, sw.p))
                     ' Same placeholder pattern as the first 9-case expression, with argument 0
                     ' replaced by 1.0.
-                    loadCombi = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*L2?{1}*L3?{1}*L4?{2}*L5?{2}*L6?{3}*L7+{4}*(L8|L9)", 1.0.ToString(nf), sw.p.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0()).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
+                    loadCombi = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*L2?{1}*L3?{1}*L4?{2}*L5?{2}*L6?{3}*L7+{4}*(L8|L9)", 1.0.ToString(nf), sw.p.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0(Distributedload.kN_m2)).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
                     bList.CombinationRules.Add(loadCombi)
 
                     'DLS 3 QPerm
@@ -391,12 +391,12 @@ Public Class Case5GenSWE
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(1, ELoadCaseType.General, sw.g))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(2, ELoadCaseType.Live, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(3, ELoadCaseType.Live, sw.p))
-                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(4, ELoadCaseType.Live, sw.Psi(snow.s0)))
+                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(4, ELoadCaseType.Live, sw.Psi(snow.s0(Distributedload.kN_m2))))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(5, ELoadCaseType.Traffic, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(6, ELoadCaseType.Traffic, sw.p))
                     ' Here each of L2, L3 and L4 has its own placeholder. {1} and {2} both carry
                     ' sw.p, {3} is Psi and {4} is the Traffic factor.
-                    loadCombi = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*L2?{2}*L3?{3}*L4+{4}*(L5|L6)", sw.g.ToString(nf), sw.p.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0()).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
+                    loadCombi = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*L2?{2}*L3?{3}*L4+{4}*(L5|L6)", sw.g.ToString(nf), sw.p.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0(Distributedload.kN_m2)).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
                     bList.CombinationRules.Add(loadCombi)
 
                     'DLS 2 Häufig
@@ -415,11 +415,11 @@ Public Class Case5GenSWE
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(1, ELoadCaseType.General, 1.0))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(2, ELoadCaseType.Live, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(3, ELoadCaseType.Live, sw.p))
-                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(4, ELoadCaseType.Live, sw.Psi(snow.s0)))
+                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(4, ELoadCaseType.Live, sw.Psi(snow.s0(Distributedload.kN_m2))))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(5, ELoadCaseType.Traffic, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(6, ELoadCaseType.Traffic, sw.p))
                     ' Same argument order as the first 6-case expression, with 1.0 in position 0.
-                    loadCombi = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*L2?{2}*L3?{3}*L4+{4}*(L5|L6)", 1.0.ToString(nf), sw.p.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0()).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
+                    loadCombi = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*L2?{2}*L3?{3}*L4+{4}*(L5|L6)", 1.0.ToString(nf), sw.p.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0(Distributedload.kN_m2)).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
                     bList.CombinationRules.Add(loadCombi)
 
                     'DLS 3 QPerm
@@ -490,12 +490,12 @@ Public Class Case5GenSWE
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(2, ELoadCaseType.Live, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(3, ELoadCaseType.Live, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(4, ELoadCaseType.Live, sw.p))
-                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(5, ELoadCaseType.Live, sw.Psi(snow.s0)))
+                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(5, ELoadCaseType.Live, sw.Psi(snow.s0(Distributedload.kN_m2))))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(6, ELoadCaseType.Traffic, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(7, ELoadCaseType.Traffic, sw.p))
                     ' This expression takes four arguments instead of five. {1} covers L2 to L4,
                     ' {2} is Psi on L5 and {3} is sw.p on L6 and L7.
-                    loadCombi = New LoadCombinationObjectTree(String.Format("{0:0.00}*L1?{1}*L2?{1}*L3?{1}*L4?{2}*L5+{3}*(L6|L7)", sw.g.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0()).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
+                    loadCombi = New LoadCombinationObjectTree(String.Format("{0:0.00}*L1?{1}*L2?{1}*L3?{1}*L4?{2}*L5+{3}*(L6|L7)", sw.g.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0(Distributedload.kN_m2)).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
                     bList.CombinationRules.Add(loadCombi)
 
                     'DLS 2 Häufig
@@ -514,12 +514,12 @@ Public Class Case5GenSWE
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(2, ELoadCaseType.Live, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(3, ELoadCaseType.Live, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(4, ELoadCaseType.Live, sw.p))
-                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(5, ELoadCaseType.Live, sw.Psi(snow.s0)))
+                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(5, ELoadCaseType.Live, sw.Psi(snow.s0(Distributedload.kN_m2))))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(6, ELoadCaseType.Traffic, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(7, ELoadCaseType.Traffic, sw.p))
                     ' The arguments are 1.0, sw.p, Psi and sw.p, mapped as in the first 7-case
                     ' expression.
-                    loadCombi = New LoadCombinationObjectTree(String.Format("{0:0.00}*L1?{1}*L2?{1}*L3?{1}*L4?{2}*L5+{3}*(L6|L7)", 1.0.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0()).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
+                    loadCombi = New LoadCombinationObjectTree(String.Format("{0:0.00}*L1?{1}*L2?{1}*L3?{1}*L4?{2}*L5+{3}*(L6|L7)", 1.0.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0(Distributedload.kN_m2)).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
                     bList.CombinationRules.Add(loadCombi)
                     'DLS 3 QPerm
                     '------------------------------------------------
@@ -601,12 +601,12 @@ Public Class Case5GenSWE
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(1, ELoadCaseType.General, sw.g))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(2, ELoadCaseType.Live, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(3, ELoadCaseType.Live, sw.p))
-                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(4, ELoadCaseType.Live, sw.Psi(snow.s0)))
+                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(4, ELoadCaseType.Live, sw.Psi(snow.s0(Distributedload.kN_m2))))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(5, ELoadCaseType.Traffic, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(6, ELoadCaseType.Traffic, sw.p))
                     ' The arguments are sw.g, sw.p, sw.p, Psi and sw.p, one per placeholder {0} to
                     ' {4}, for L1, L2, L3, L4 and the Traffic pair.
-                    loadCombi = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*L2?{2}*L3?{3}*L4+{4}*(L5|L6)", sw.g.ToString(nf), sw.p.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0()).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
+                    loadCombi = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*L2?{2}*L3?{3}*L4+{4}*(L5|L6)", sw.g.ToString(nf), sw.p.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0(Distributedload.kN_m2)).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
                     bList.CombinationRules.Add(loadCombi)
 
                     'DLS 2 Charakteristisch
@@ -625,11 +625,11 @@ Public Class Case5GenSWE
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(1, ELoadCaseType.General, 1.0))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(2, ELoadCaseType.Live, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(3, ELoadCaseType.Live, sw.p))
-                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(4, ELoadCaseType.Live, sw.Psi(snow.s0)))
+                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(4, ELoadCaseType.Live, sw.Psi(snow.s0(Distributedload.kN_m2))))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(5, ELoadCaseType.Traffic, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(6, ELoadCaseType.Traffic, sw.p))
                     ' Same argument order as above, with 1.0 in position 0.
-                    loadCombi = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*L2?{2}*L3?{3}*L4+{4}*(L5|L6)", 1.0.ToString(nf), sw.p.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0()).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
+                    loadCombi = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*L2?{2}*L3?{3}*L4+{4}*(L5|L6)", 1.0.ToString(nf), sw.p.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0(Distributedload.kN_m2)).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
                     bList.CombinationRules.Add(loadCombi)
 
                     'DLS 3 QPerm
@@ -701,12 +701,12 @@ Public Class Case5GenSWE
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(2, ELoadCaseType.Live, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(3, ELoadCaseType.Live, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(4, ELoadCaseType.Live, sw.p))
-                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(5, ELoadCaseType.Live, sw.Psi(snow.s0)))
+                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(5, ELoadCaseType.Live, sw.Psi(snow.s0(Distributedload.kN_m2))))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(6, ELoadCaseType.Traffic, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(7, ELoadCaseType.Traffic, sw.p))
                     ' {1} covers L2 and L3, and {2} covers L4 through the second sw.p argument.
                     ' {3} is Psi on L5 and {4} is shared by L6 and L7.
-                    loadCombi = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*L2?{1}*L3?{2}*L4?{3}*L5+{4}*(L6|L7)", sw.g.ToString(nf), sw.p.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0()).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
+                    loadCombi = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*L2?{1}*L3?{2}*L4?{3}*L5+{4}*(L6|L7)", sw.g.ToString(nf), sw.p.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0(Distributedload.kN_m2)).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
                     bList.CombinationRules.Add(loadCombi)
 
                     'DLS 2 Charakteristisch
@@ -726,11 +726,11 @@ Public Class Case5GenSWE
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(2, ELoadCaseType.Live, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(3, ELoadCaseType.Live, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(4, ELoadCaseType.Live, sw.p))
-                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(5, ELoadCaseType.Live, sw.Psi(snow.s0)))
+                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(5, ELoadCaseType.Live, sw.Psi(snow.s0(Distributedload.kN_m2))))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(6, ELoadCaseType.Traffic, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(7, ELoadCaseType.Traffic, sw.p))
                     ' Same placeholder mapping as the first 7-case expression in this branch.
-                    loadCombi = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*L2?{1}*L3?{2}*L4?{3}*L5+{4}*(L6|L7)", 1.0.ToString(nf), sw.p.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0()).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
+                    loadCombi = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*L2?{1}*L3?{2}*L4?{3}*L5+{4}*(L6|L7)", 1.0.ToString(nf), sw.p.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0(Distributedload.kN_m2)).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
                     bList.CombinationRules.Add(loadCombi)
 
                     'DLS 3 QPerm
@@ -807,12 +807,12 @@ Public Class Case5GenSWE
                     ' L3 snow with Psi, and L4 and L5 Traffic.
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(1, ELoadCaseType.General, sw.g))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(2, ELoadCaseType.Live, sw.p))
-                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(3, ELoadCaseType.Live, sw.Psi(snow.s0)))
+                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(3, ELoadCaseType.Live, sw.Psi(snow.s0(Distributedload.kN_m2))))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(4, ELoadCaseType.Traffic, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(5, ELoadCaseType.Traffic, sw.p))
                     ' The four arguments sw.g, sw.p, Psi and sw.p map one to one onto L1, L2, L3
                     ' and the pair L4 and L5.
-                    loadCombi = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*L2?{2}*L3+{3}*(L4|L5)", sw.g.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0()).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
+                    loadCombi = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*L2?{2}*L3+{3}*(L4|L5)", sw.g.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0(Distributedload.kN_m2)).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
                     bList.CombinationRules.Add(loadCombi)
 
                     'DLS 2 Charakteristisch
@@ -830,11 +830,11 @@ Public Class Case5GenSWE
                     ' The second 5-case rule has 1.0 on L1 and otherwise the same terms.
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(1, ELoadCaseType.General, 1.0))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(2, ELoadCaseType.Live, sw.p))
-                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(3, ELoadCaseType.Live, sw.Psi(snow.s0)))
+                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(3, ELoadCaseType.Live, sw.Psi(snow.s0(Distributedload.kN_m2))))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(4, ELoadCaseType.Traffic, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(5, ELoadCaseType.Traffic, sw.p))
                     ' Same mapping as the first 5-case expression, with 1.0 in position 0.
-                    loadCombi = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*L2?{2}*L3+{3}*(L4|L5)", 1.0.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0()).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
+                    loadCombi = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*L2?{2}*L3+{3}*(L4|L5)", 1.0.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0(Distributedload.kN_m2)).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
                     bList.CombinationRules.Add(loadCombi)
 
                     'DLS 3 QPerm
@@ -904,11 +904,11 @@ Public Class Case5GenSWE
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(1, ELoadCaseType.General, sw.g))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(2, ELoadCaseType.Live, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(3, ELoadCaseType.Live, sw.p))
-                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(4, ELoadCaseType.Live, sw.Psi(snow.s0)))
+                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(4, ELoadCaseType.Live, sw.Psi(snow.s0(Distributedload.kN_m2))))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(5, ELoadCaseType.Traffic, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(6, ELoadCaseType.Traffic, sw.p))
                     ' {1} covers L2 and L3, {2} is Psi on L4, and {3} is shared by L5 and L6.
-                    loadCombi = New LoadCombinationObjectTree(String.Format("{0:0.00}*L1?{1}*L2?{1}*L3?{2}*L4+{3}*(L5|L6)", sw.g.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0()).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
+                    loadCombi = New LoadCombinationObjectTree(String.Format("{0:0.00}*L1?{1}*L2?{1}*L3?{2}*L4+{3}*(L5|L6)", sw.g.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0(Distributedload.kN_m2)).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
                     bList.CombinationRules.Add(loadCombi)
 
                     'DLS 2 Charakteristisch
@@ -927,11 +927,11 @@ Public Class Case5GenSWE
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(1, ELoadCaseType.General, 1.0))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(2, ELoadCaseType.Live, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(3, ELoadCaseType.Live, sw.p))
-                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(4, ELoadCaseType.Live, sw.Psi(snow.s0)))
+                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(4, ELoadCaseType.Live, sw.Psi(snow.s0(Distributedload.kN_m2))))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(5, ELoadCaseType.Traffic, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(6, ELoadCaseType.Traffic, sw.p))
                     ' Same four-argument mapping, with 1.0 in position 0.
-                    loadCombi = New LoadCombinationObjectTree(String.Format("{0:0.00}*L1?{1}*L2?{1}*L3?{2}*L4+{3}*(L5|L6)", 1.0.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0()).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
+                    loadCombi = New LoadCombinationObjectTree(String.Format("{0:0.00}*L1?{1}*L2?{1}*L3?{2}*L4+{3}*(L5|L6)", 1.0.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0(Distributedload.kN_m2)).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
                     bList.CombinationRules.Add(loadCombi)
 
                     'DLS 3 QPerm
@@ -997,7 +997,7 @@ Public Class Case5GenSWE
 
         ' Partial-area loading selects the first half. The full-area rule sets start at the outer
         ' Else.
-        If Pos.Loads.GetComponent(Of Case5AreaLoadingSectioning)().IsPartialAreaLoading Then
+        If DirectCast(Pos.Loads.GetComponent(Of Case5AreaLoadingSectioning)(), Case5AreaLoadingSectioning).IsPartialAreaLoading Then
             'TEILFLÄCHENBELASTUNG
             If NotEquals0(Loads.mR(LineMoment.kNm_m)) Then
                 'GZT exklusive Momentenkompensation
@@ -1026,12 +1026,12 @@ Public Class Case5GenSWE
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(2, ELoadCaseType.Live, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(3, ELoadCaseType.Live, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(4, ELoadCaseType.Live, sw.p))
-                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(5, ELoadCaseType.Live, sw.Psi(snow.s0)))
+                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(5, ELoadCaseType.Live, sw.Psi(snow.s0(Distributedload.kN_m2))))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(6, ELoadCaseType.Traffic, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(7, ELoadCaseType.Traffic, sw.p))
                     ' {1} covers L2 to L3 and {2} covers L4 through the second sw.p. {3} is Psi on
                     ' L5 and {4} is shared by L6 and L7.
-                    loadCombi = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*L2?{1}*L3?{2}*L4?{3}*L5+{4}*(L6|L7)", sw.g.ToString(nf), sw.p.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0()).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
+                    loadCombi = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*L2?{1}*L3?{2}*L4?{3}*L5+{4}*(L6|L7)", sw.g.ToString(nf), sw.p.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0(Distributedload.kN_m2)).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
                     bList.CombinationRules.Add(loadCombi)
 
                     'DLS 2 Charakteristisch
@@ -1052,11 +1052,11 @@ Public Class Case5GenSWE
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(2, ELoadCaseType.Live, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(3, ELoadCaseType.Live, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(4, ELoadCaseType.Live, sw.p))
-                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(5, ELoadCaseType.Live, sw.Psi(snow.s0)))
+                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(5, ELoadCaseType.Live, sw.Psi(snow.s0(Distributedload.kN_m2))))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(6, ELoadCaseType.Traffic, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(7, ELoadCaseType.Traffic, sw.p))
                     ' Same mapping as the first expression of this branch.
-                    loadCombi = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*L2?{1}*L3?{2}*L4?{3}*L5+{4}*(L6|L7)", 1.0.ToString(nf), sw.p.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0()).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
+                    loadCombi = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*L2?{1}*L3?{2}*L4?{3}*L5+{4}*(L6|L7)", 1.0.ToString(nf), sw.p.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0(Distributedload.kN_m2)).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
                     bList.CombinationRules.Add(loadCombi)
 
                     'DLS 3 QPerm
@@ -1137,12 +1137,12 @@ Public Class Case5GenSWE
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(3, ELoadCaseType.Live, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(4, ELoadCaseType.Live, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(5, ELoadCaseType.Live, sw.p))
-                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(6, ELoadCaseType.Live, sw.Psi(snow.s0)))
+                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(6, ELoadCaseType.Live, sw.Psi(snow.s0(Distributedload.kN_m2))))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(7, ELoadCaseType.Traffic, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(8, ELoadCaseType.Traffic, sw.p))
                     ' {1} covers L2 and L3 and {2} covers L4 and L5, both resolving to sw.p. {3}
                     ' is Psi on L6 and {4} is shared by L7 and L8.
-                    loadCombi = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*L2?{1}*L3?{2}*L4?{2}*L5?{3}*L6+{4}*(L7|L8)", sw.g.ToString(nf), sw.p.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0()).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
+                    loadCombi = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*L2?{1}*L3?{2}*L4?{2}*L5?{3}*L6+{4}*(L7|L8)", sw.g.ToString(nf), sw.p.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0(Distributedload.kN_m2)).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
                     bList.CombinationRules.Add(loadCombi)
 
                     'DLS 2 Charakteristisch
@@ -1164,11 +1164,11 @@ Public Class Case5GenSWE
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(3, ELoadCaseType.Live, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(4, ELoadCaseType.Live, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(5, ELoadCaseType.Live, sw.p))
-                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(6, ELoadCaseType.Live, sw.Psi(snow.s0)))
+                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(6, ELoadCaseType.Live, sw.Psi(snow.s0(Distributedload.kN_m2))))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(7, ELoadCaseType.Traffic, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(8, ELoadCaseType.Traffic, sw.p))
                     ' Same mapping, with 1.0 in position 0.
-                    loadCombi = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*L2?{1}*L3?{2}*L4?{2}*L5?{3}*L6+{4}*(L7|L8)", 1.0.ToString(nf), sw.p.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0()).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
+                    loadCombi = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*L2?{1}*L3?{2}*L4?{2}*L5?{3}*L6+{4}*(L7|L8)", 1.0.ToString(nf), sw.p.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0(Distributedload.kN_m2)).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
                     bList.CombinationRules.Add(loadCombi)
 
                     'DLS 3 QPerm
@@ -1248,11 +1248,11 @@ Public Class Case5GenSWE
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(1, ELoadCaseType.General, sw.g))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(2, ELoadCaseType.Live, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(3, ELoadCaseType.Live, sw.p))
-                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(4, ELoadCaseType.Live, sw.Psi(snow.s0)))
+                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(4, ELoadCaseType.Live, sw.Psi(snow.s0(Distributedload.kN_m2))))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(5, ELoadCaseType.Traffic, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(6, ELoadCaseType.Traffic, sw.p))
                     ' Five arguments, one per placeholder: sw.g, sw.p, sw.p, Psi and sw.p.
-                    loadCombi = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*L2?{2}*L3?{3}*L4+{4}*(L5|L6)", sw.g.ToString(nf), sw.p.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0()).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
+                    loadCombi = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*L2?{2}*L3?{3}*L4+{4}*(L5|L6)", sw.g.ToString(nf), sw.p.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0(Distributedload.kN_m2)).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
                     bList.CombinationRules.Add(loadCombi)
 
                     'DLS 2 Häufig
@@ -1271,11 +1271,11 @@ Public Class Case5GenSWE
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(1, ELoadCaseType.General, 1.0))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(2, ELoadCaseType.Live, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(3, ELoadCaseType.Live, sw.p))
-                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(4, ELoadCaseType.Live, sw.Psi(snow.s0)))
+                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(4, ELoadCaseType.Live, sw.Psi(snow.s0(Distributedload.kN_m2))))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(5, ELoadCaseType.Traffic, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(6, ELoadCaseType.Traffic, sw.p))
                     ' Same mapping as the first 6-case expression, with 1.0 in position 0.
-                    loadCombi = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*L2?{2}*L3?{3}*L4+{4}*(L5|L6)", 1.0.ToString(nf), sw.p.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0()).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
+                    loadCombi = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*L2?{2}*L3?{3}*L4+{4}*(L5|L6)", 1.0.ToString(nf), sw.p.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0(Distributedload.kN_m2)).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
                     bList.CombinationRules.Add(loadCombi)
 
                     'DLS 3 QPerm
@@ -1345,12 +1345,12 @@ Public Class Case5GenSWE
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(2, ELoadCaseType.Live, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(3, ELoadCaseType.Live, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(4, ELoadCaseType.Live, sw.p))
-                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(5, ELoadCaseType.Live, sw.Psi(snow.s0)))
+                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(5, ELoadCaseType.Live, sw.Psi(snow.s0(Distributedload.kN_m2))))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(6, ELoadCaseType.Traffic, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(7, ELoadCaseType.Traffic, sw.p))
                     ' {1} covers L2 and L3, {2} covers L4, {3} is Psi on L5 and {4} is the Traffic
                     ' factor.
-                    loadCombi = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*L2?{1}*L3?{2}*L4?{3}*L5+{4}*(L6|L7)", sw.g.ToString(nf), sw.p.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0()).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
+                    loadCombi = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*L2?{1}*L3?{2}*L4?{3}*L5+{4}*(L6|L7)", sw.g.ToString(nf), sw.p.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0(Distributedload.kN_m2)).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
                     bList.CombinationRules.Add(loadCombi)
 
                     'DLS 2 Charakteristisch
@@ -1370,11 +1370,11 @@ Public Class Case5GenSWE
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(2, ELoadCaseType.Live, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(3, ELoadCaseType.Live, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(4, ELoadCaseType.Live, sw.p))
-                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(5, ELoadCaseType.Live, sw.Psi(snow.s0)))
+                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(5, ELoadCaseType.Live, sw.Psi(snow.s0(Distributedload.kN_m2))))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(6, ELoadCaseType.Traffic, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(7, ELoadCaseType.Traffic, sw.p))
                     ' Same mapping as the first 7-case expression.
-                    loadCombi = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*L2?{1}*L3?{2}*L4?{3}*L5+{4}*(L6|L7)", 1.0.ToString(nf), sw.p.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0()).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
+                    loadCombi = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*L2?{1}*L3?{2}*L4?{3}*L5+{4}*(L6|L7)", 1.0.ToString(nf), sw.p.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0(Distributedload.kN_m2)).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
                     bList.CombinationRules.Add(loadCombi)
 
                     'DLS 3 QPerm
@@ -1454,11 +1454,11 @@ Public Class Case5GenSWE
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(1, ELoadCaseType.General, sw.g))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(2, ELoadCaseType.Live, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(3, ELoadCaseType.Live, sw.p))
-                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(4, ELoadCaseType.Live, sw.Psi(snow.s0)))
+                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(4, ELoadCaseType.Live, sw.Psi(snow.s0(Distributedload.kN_m2))))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(5, ELoadCaseType.Traffic, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(6, ELoadCaseType.Traffic, sw.p))
                     ' One argument per placeholder: sw.g, sw.p, sw.p, Psi and sw.p.
-                    loadCombi = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*L2?{2}*L3?{3}*L4+{4}*(L5|L6)", sw.g.ToString(nf), sw.p.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0()).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
+                    loadCombi = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*L2?{2}*L3?{3}*L4+{4}*(L5|L6)", sw.g.ToString(nf), sw.p.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0(Distributedload.kN_m2)).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
                     bList.CombinationRules.Add(loadCombi)
 
                     'DLS 2 Charakteristisch
@@ -1477,11 +1477,11 @@ Public Class Case5GenSWE
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(1, ELoadCaseType.General, 1.0))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(2, ELoadCaseType.Live, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(3, ELoadCaseType.Live, sw.p))
-                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(4, ELoadCaseType.Live, sw.Psi(snow.s0)))
+                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(4, ELoadCaseType.Live, sw.Psi(snow.s0(Distributedload.kN_m2))))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(5, ELoadCaseType.Traffic, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(6, ELoadCaseType.Traffic, sw.p))
                     ' Same mapping, with 1.0 in position 0.
-                    loadCombi = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*L2?{2}*L3?{3}*L4+{4}*(L5|L6)", 1.0.ToString(nf), sw.p.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0()).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
+                    loadCombi = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*L2?{2}*L3?{3}*L4+{4}*(L5|L6)", 1.0.ToString(nf), sw.p.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0(Distributedload.kN_m2)).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
                     bList.CombinationRules.Add(loadCombi)
 
                     'DLS 3 QPerm
@@ -1552,12 +1552,12 @@ Public Class Case5GenSWE
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(2, ELoadCaseType.Live, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(3, ELoadCaseType.Live, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(4, ELoadCaseType.Live, sw.p))
-                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(5, ELoadCaseType.Live, sw.Psi(snow.s0)))
+                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(5, ELoadCaseType.Live, sw.Psi(snow.s0(Distributedload.kN_m2))))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(6, ELoadCaseType.Traffic, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(7, ELoadCaseType.Traffic, sw.p))
                     ' {1} is used for L2 only and {2} covers L3 and L4; both resolve to sw.p. {3}
                     ' is Psi on L5.
-                    loadCombi = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*L2?{2}*L3?{2}*L4?{3}*L5+{4}*(L6|L7)", sw.g.ToString(nf), sw.p.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0()).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
+                    loadCombi = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*L2?{2}*L3?{2}*L4?{3}*L5+{4}*(L6|L7)", sw.g.ToString(nf), sw.p.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0(Distributedload.kN_m2)).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
                     bList.CombinationRules.Add(loadCombi)
 
                     'DLS 2 Charakteristisch
@@ -1577,11 +1577,11 @@ Public Class Case5GenSWE
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(2, ELoadCaseType.Live, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(3, ELoadCaseType.Live, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(4, ELoadCaseType.Live, sw.p))
-                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(5, ELoadCaseType.Live, sw.Psi(snow.s0)))
+                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(5, ELoadCaseType.Live, sw.Psi(snow.s0(Distributedload.kN_m2))))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(6, ELoadCaseType.Traffic, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(7, ELoadCaseType.Traffic, sw.p))
                     ' Same mapping as the first expression of this branch.
-                    loadCombi = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*L2?{2}*L3?{2}*L4?{3}*L5+{4}*(L6|L7)", 1.0.ToString(nf), sw.p.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0()).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
+                    loadCombi = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*L2?{2}*L3?{2}*L4?{3}*L5+{4}*(L6|L7)", 1.0.ToString(nf), sw.p.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0(Distributedload.kN_m2)).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
                     bList.CombinationRules.Add(loadCombi)
 
                     'DLS 3 QPerm
@@ -1657,11 +1657,11 @@ Public Class Case5GenSWE
                     ' L5 Traffic.
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(1, ELoadCaseType.General, sw.g))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(2, ELoadCaseType.Live, sw.p))
-                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(3, ELoadCaseType.Live, sw.Psi(snow.s0)))
+                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(3, ELoadCaseType.Live, sw.Psi(snow.s0(Distributedload.kN_m2))))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(4, ELoadCaseType.Traffic, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(5, ELoadCaseType.Traffic, sw.p))
                     ' Four arguments map one to one onto L1, L2, L3 and the Traffic pair.
-                    loadCombi = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*L2?{2}*L3+{3}*(L4|L5)", sw.g.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0()).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
+                    loadCombi = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*L2?{2}*L3+{3}*(L4|L5)", sw.g.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0(Distributedload.kN_m2)).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
                     bList.CombinationRules.Add(loadCombi)
 
                     'DLS 2 Charakteristisch
@@ -1679,11 +1679,11 @@ Public Class Case5GenSWE
                     ' Second rule, with 1.0 on L1.
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(1, ELoadCaseType.General, 1.0))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(2, ELoadCaseType.Live, sw.p))
-                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(3, ELoadCaseType.Live, sw.Psi(snow.s0)))
+                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(3, ELoadCaseType.Live, sw.Psi(snow.s0(Distributedload.kN_m2))))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(4, ELoadCaseType.Traffic, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(5, ELoadCaseType.Traffic, sw.p))
                     ' Same mapping, with 1.0 in position 0.
-                    loadCombi = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*L2?{2}*L3+{3}*(L4|L5)", 1.0.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0()).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
+                    loadCombi = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*L2?{2}*L3+{3}*(L4|L5)", 1.0.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0(Distributedload.kN_m2)).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
                     bList.CombinationRules.Add(loadCombi)
 
                     'DLS 3 QPerm
@@ -1753,11 +1753,11 @@ Public Class Case5GenSWE
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(1, ELoadCaseType.General, sw.g))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(2, ELoadCaseType.Live, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(3, ELoadCaseType.Live, sw.p))
-                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(4, ELoadCaseType.Live, sw.Psi(snow.s0)))
+                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(4, ELoadCaseType.Live, sw.Psi(snow.s0(Distributedload.kN_m2))))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(5, ELoadCaseType.Traffic, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(6, ELoadCaseType.Traffic, sw.p))
                     ' {1} covers L2 and L3, {2} is Psi on L4, and {3} is shared by L5 and L6.
-                    loadCombi = New LoadCombinationObjectTree(String.Format("{0:0.00}*L1?{1}*L2?{1}*L3?{2}*L4+{3}*(L5|L6)", sw.g.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0()).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
+                    loadCombi = New LoadCombinationObjectTree(String.Format("{0:0.00}*L1?{1}*L2?{1}*L3?{2}*L4+{3}*(L5|L6)", sw.g.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0(Distributedload.kN_m2)).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
                     bList.CombinationRules.Add(loadCombi)
 
                     'DLS 2 Charakteristisch
@@ -1776,11 +1776,11 @@ Public Class Case5GenSWE
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(1, ELoadCaseType.General, 1.0))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(2, ELoadCaseType.Live, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(3, ELoadCaseType.Live, sw.p))
-                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(4, ELoadCaseType.Live, sw.Psi(snow.s0)))
+                    iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(4, ELoadCaseType.Live, sw.Psi(snow.s0(Distributedload.kN_m2))))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(5, ELoadCaseType.Traffic, sw.p))
                     iLastGenerator.SubLoadCaseTerms.Add(iLastGenerator.CreateNewLoadCaseTerm(6, ELoadCaseType.Traffic, sw.p))
                     ' Same four-argument mapping, with 1.0 in position 0.
-                    loadCombi = New LoadCombinationObjectTree(String.Format("{0:0.00}*L1?{1}*L2?{1}*L3?{2}*L4+{3}*(L5|L6)", 1.0.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0()).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
+                    loadCombi = New LoadCombinationObjectTree(String.Format("{0:0.00}*L1?{1}*L2?{1}*L3?{2}*L4+{3}*(L5|L6)", 1.0.ToString(nf), sw.p.ToString(nf), sw.Psi(snow.s0(Distributedload.kN_m2)).ToString(nf), sw.p.ToString(nf)), iLastGenerator)
                     bList.CombinationRules.Add(loadCombi)
 
                     'DLS 3 QPerm

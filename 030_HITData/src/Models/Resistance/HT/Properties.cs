@@ -72,15 +72,13 @@ namespace HIT.Data.Models.Resistance.HT
         /// <summary>
         /// ссылка на изоляционный слой
         /// </summary>
-        [Association(ThisKey = "InsulatingWidthName", OtherKey = "Name", CanBeNull = false,
-            Relationship = Relationship.ManyToOne, KeyName = "FK_HtProperties_InsulatingWidth", BackReferenceName = "HtProperties")]
+        [Association(ThisKey = "InsulatingWidthName", OtherKey = "Name", CanBeNull = false)]
         public InsulatingWidth InsulatingWidth { get; set; } 
 
         /// <summary>
         /// ссылка на несущую способность (резервирование)
         /// </summary>
-        [Association(ThisKey = "Id", OtherKey = "PropertiesId", CanBeNull = true, Relationship = Relationship.OneToMany, 
-            IsBackReference = true)]
+        [Association(ThisKey = "Id", OtherKey = "PropertiesId", CanBeNull = true)]
         public IEnumerable<Resistance> Resistances { get; set; }
     }
 }

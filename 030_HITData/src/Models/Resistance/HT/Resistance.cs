@@ -41,29 +41,25 @@ namespace HIT.Data.Models.Resistance.HT
         /// <summary>
         /// Тип конструкции
         /// </summary>
-        [Association(ThisKey = "PropertiesId", OtherKey = "Id", CanBeNull = false, Relationship = Relationship.ManyToOne,
-            KeyName = "FK_HtResistance_Properties", BackReferenceName = "Resistances")]
+        [Association(ThisKey = "PropertiesId", OtherKey = "Id", CanBeNull = false)]
         public Properties Properties { get; set; }
 
         /// <summary>
         /// Тип бетона
         /// </summary>
-        [Association(ThisKey = "ConcreteId", OtherKey = "ID", CanBeNull = false, Relationship = Relationship.ManyToOne,
-            KeyName = "FK_HtResistance_Concrete", BackReferenceName = "HtResistances")]
+        [Association(ThisKey = "ConcreteId", OtherKey = "ID", CanBeNull = false)]
         public Concrete Concrete { get; set; }
 
         /// <summary>
         /// резервирование в горизонтальной части на срез
         /// </summary>
-        [Association(ThisKey = "HorizontalId", OtherKey = "Id", CanBeNull = false, Relationship = Relationship.ManyToOne,
-            KeyName = "FK_HtResistance_Horizontal", BackReferenceName = "Resistances")]
+        [Association(ThisKey = "HorizontalId", OtherKey = "Id", CanBeNull = false)]
         public ResistanceHorizontal Horizontal { get; set; }
 
         /// <summary>
         /// Несущая cпособность при изгибе
         /// </summary>
-        [Association(ThisKey = "Id", OtherKey = "ResistanceId", CanBeNull = true, Relationship = Relationship.OneToMany,
-            IsBackReference = true)]
+        [Association(ThisKey = "Id", OtherKey = "ResistanceId", CanBeNull = true)]
         public IEnumerable<ResistanceMomentAssoziation> MomentGroup { get; set; }
     }
 }

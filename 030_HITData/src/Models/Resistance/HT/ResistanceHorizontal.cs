@@ -35,8 +35,7 @@ namespace HIT.Data.Models.Resistance.HT
         /// <summary>
         /// ссылка на несущую способность (резервирование)
         /// </summary>
-        [Association(ThisKey = "Id", OtherKey = "HorizontalId", CanBeNull = true, Relationship = Relationship.OneToMany,
-            IsBackReference = true)]
+        [Association(ThisKey = "Id", OtherKey = "HorizontalId", CanBeNull = true)]
         public IEnumerable<Resistance> Resistances { get; set; }
     }
 }

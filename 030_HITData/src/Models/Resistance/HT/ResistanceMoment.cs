@@ -39,15 +39,13 @@ namespace HIT.Data.Models.Resistance.HT
         /// <summary>
         /// ссылка на несущую способность (резервирование)
         /// </summary>
-        [Association(ThisKey = "Id", OtherKey = "ResistanceMomentId", CanBeNull = true, Relationship = Relationship.OneToMany,
-            IsBackReference = true)]
+        [Association(ThisKey = "Id", OtherKey = "ResistanceMomentId", CanBeNull = true)]
         public IEnumerable<ResistanceMomentAssoziation> MomentAssoziations { get; set; }
 
         /// <summary>
         /// ссылка на высоту бетонного покрытия
         /// </summary>
-        [Association(ThisKey = "HeightId", OtherKey = "Id", CanBeNull = false, Relationship = Relationship.ManyToOne,
-            KeyName = "FK_HtResistanceMoment_Height", BackReferenceName = "HtMoments")]
+        [Association(ThisKey = "HeightId", OtherKey = "Id", CanBeNull = false)]
         public ConcreteCoverHeight Height { get; set; }
     }
 }

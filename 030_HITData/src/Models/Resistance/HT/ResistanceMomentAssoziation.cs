@@ -35,16 +35,14 @@ namespace HIT.Data.Models.Resistance.HT
         /// Required link to the owning Resistance. This row is one entry of that Resistance's
         /// MomentGroup, so one Resistance can reach many ResistanceMoment rows through this table.
         /// </summary>
-        [Association(ThisKey = "ResistanceId", OtherKey = "Id", CanBeNull = false, Relationship = Relationship.ManyToOne,
-            KeyName = "FK_HtResistanceMomentAssoziation_Resistance", BackReferenceName = "MomentGroup")]
+        [Association(ThisKey = "ResistanceId", OtherKey = "Id", CanBeNull = false)]
         public Resistance Resistance { get; set; }
 
         /// <summary>
         /// Required link to the moment value. One ResistanceMoment can be shared by several
         /// Resistance rows, each through its own association row.
         /// </summary>
-        [Association(ThisKey = "ResistanceMomentId", OtherKey = "Id", CanBeNull = false, Relationship = Relationship.ManyToOne,
-            KeyName = "FK_HtResistanceMomentAssoziation_Moment", BackReferenceName = "MomentAssoziations")]
+        [Association(ThisKey = "ResistanceMomentId", OtherKey = "Id", CanBeNull = false)]
         public ResistanceMoment Moment { get; set; }
     }
 }

@@ -39,7 +39,7 @@ namespace HIT.Data.Models.Resistance.SC
         /// <summary>
         /// Assignments refer to this row through PropertiesId.
         /// </summary>
-        [Association(ThisKey = "Id", OtherKey = "PropertiesId", CanBeNull = true, Relationship = Relationship.OneToMany, IsBackReference = true)]
+        [Association(ThisKey = "Id", OtherKey = "PropertiesId", CanBeNull = true)]
         public IEnumerable<ResistanceAssignment> Resistances { get; set; }
     }
 }

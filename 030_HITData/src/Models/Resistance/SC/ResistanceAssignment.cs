@@ -42,17 +42,17 @@ namespace HIT.Data.Models.Resistance.SC
         public int SectionB4Id { get; set; }
 
 
-        [Association(ThisKey = "PropertiesId", OtherKey = "Id", CanBeNull = false, Relationship = Relationship.ManyToOne, BackReferenceName = "Resistances", KeyName = "FK_ScResistance_Properties")]
+        [Association(ThisKey = "PropertiesId", OtherKey = "Id", CanBeNull = false)]
         public Properties Properties { get; set; }
 
 
-        [Association(ThisKey = "SectionAId", OtherKey = "Id", CanBeNull = false, Relationship = Relationship.ManyToOne, KeyName = "FK_ScResistance_SectionA")]
+        [Association(ThisKey = "SectionAId", OtherKey = "Id", CanBeNull = false)]
         public ResistanceSection SectionA { get; set; }
 
-        [Association(ThisKey = "SectionB1Id", OtherKey = "Id", CanBeNull = false, Relationship = Relationship.ManyToOne, KeyName = "FK_ScResistance_SectionB1")]
+        [Association(ThisKey = "SectionB1Id", OtherKey = "Id", CanBeNull = false)]
         public ResistanceSection SectionB1 { get; set; }
 
-        [Association(ThisKey = "SectionB4Id", OtherKey = "Id", CanBeNull = false, Relationship = Relationship.ManyToOne, KeyName = "FK_ScResistance_SectionB4")]
+        [Association(ThisKey = "SectionB4Id", OtherKey = "Id", CanBeNull = false)]
         public ResistanceSection SectionB4 { get; set; }
     }
 }

@@ -1,6 +1,6 @@
 using LinqToDB.Mapping;
 
-using HIT.Data.Contracts.Resistance;
+using HIT.Contract;
 
 namespace HIT.Data.Models.Resistance.SC
 {

@@ -1,10 +1,10 @@
 using System;
 using System.Linq;
-using RENVAREX.Data.Models.Resistance;
+using HIT.Data.Models.Resistance;
 using LinqToDB;
 
 
-namespace RENVAREX.Data.Query
+namespace HIT.Data.Query
 {
     /// <summary>
     /// Each member builds a composable query over the supplied context, so the context must stay

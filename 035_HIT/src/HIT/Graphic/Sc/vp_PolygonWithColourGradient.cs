@@ -57,7 +57,7 @@ namespace HIT.Graphic.Sc
 			// The gradient runs half the narrower strip width along the normal of the first edge,
 			// so with a width of 20 one colour band is 10 wide and TileFlipX mirrors it back.
 			var dis = System.Math.Min(VectorGeo.Distance(A, D), VectorGeo.Distance(B, C));
-			var normal = (B - A).Normal;
+			Vector2D normal = (B - A).Normal;
 			normal = normal * (dis / 2);
 			normal = normal + MP;
 			var pp = new PointF((float)normal.X, (float)normal.Y);

@@ -1,7 +1,7 @@
 using SellaVia.ViewGraphic;
-using RENVAREX.Data.Graphic.Sc;
+using HIT.Data.Graphic.Sc;
 
-namespace RENVAREX.Graphic.Sc
+namespace HIT.Graphic.Sc
 {
     /// <summary>
     /// This produces a picture of one graphic element inside the given viewport.

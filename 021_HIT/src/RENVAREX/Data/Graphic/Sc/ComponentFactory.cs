@@ -2,14 +2,14 @@ using SellaVia.Math;
 
 using HIT.Contract;
 using HIT.Contract.Sc;
-using RENVAREX.Data.Graphic.Contracts;
+using HIT.Data.Graphic.Sc.Contracts;
 using RENVAREX.Data.Graphic.Sc.Query;
 using RENVAREX.Data.Models.Graphic.Sc;
 
 using System;
 using System.Linq;
 
-namespace RENVAREX.Data.Graphic.Sc
+namespace HIT.Data.Graphic.Sc
 {
     /// <summary>
     /// Builds drawing components for a connector type from database bars plus fixed hardware

@@ -6,7 +6,7 @@ using RENVAREX.Data.Models.Graphic.Sc;
 
 using System;
 
-namespace RENVAREX.Data.Graphic.Sc
+namespace HIT.Data.Graphic.Sc
 {
     /// <summary>
     /// Returns one fixed, positioned component set for drawing without a database, in the left and

@@ -1,7 +1,7 @@
 using HIT.Contract.Sc;
 
 
-namespace RENVAREX.Data.Graphic.Sc
+namespace HIT.Data.Graphic.Sc
 {
     /// <summary>
     /// Beschreibt die Position eines Bauteils eine Darstelung

@@ -1,9 +1,9 @@
 using System;
 using System.Linq;
-using RENVAREX.Data.Models.Resistance.SC;
+using HIT.Data.Models.Resistance.SC;
 using LinqToDB;
 
-namespace RENVAREX.Data.Query.Sc
+namespace HIT.Data.Query.Sc
 {
     /// <summary>
     /// Builds an unexecuted query that runs only when enumerated against the supplied context.

@@ -1,11 +1,11 @@
 using SellaVia.Math;
 using SellaVia.ViewGraphic;
-using RENVAREX.Data.Graphic.Sc;
+using HIT.Data.Graphic.Sc;
 using System;
 using System.Drawing;
 using HIT.Contract.Sc;
 
-namespace RENVAREX.Graphic.Sc.Factories
+namespace HIT.Graphic.Sc.Factories
 {
     /// <summary>
     /// Static factory that builds the top, side and front views of a hex nut as one vp_PartPicture.

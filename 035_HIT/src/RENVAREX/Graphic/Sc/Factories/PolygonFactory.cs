@@ -7,8 +7,9 @@ using SellaVia.Clipping.Gpc;
 using SellaVia.Clipping.Gpc.Wrapper;
 using SellaVia.Math;
 using SellaVia.ViewGraphic;
+using Geo = SellaVia.Math.Geo;
 
-namespace RENVAREX.Graphic.Sc.Factories
+namespace HIT.Graphic.Sc.Factories
 {
     internal static class PolygonFactory
     {

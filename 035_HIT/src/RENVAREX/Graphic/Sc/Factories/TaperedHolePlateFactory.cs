@@ -1,11 +1,11 @@
 using SellaVia.Math;
 using SellaVia.ViewGraphic;
-using RENVAREX.Data.Graphic.Sc;
+using HIT.Data.Graphic.Sc;
 using System;
 using System.Drawing;
 using HIT.Contract.Sc;
 
-namespace RENVAREX.Graphic.Sc.Factories
+namespace HIT.Graphic.Sc.Factories
 {
     internal static class TaperedHolePlateFactory
     {
@@ -63,7 +63,7 @@ namespace RENVAREX.Graphic.Sc.Factories
             // From here on, radiusOfRounding holds the tapered hole radius and no longer the plate
             // corner radius. The right hole reuses this value too.
             radiusOfRounding = data.TaperedHoleDiameter / 2;
-            var polygonTopLeft = new vp_Polygon(ref viewport);
+            var polygonTopLeft = new vp_Polygon(viewport);
             polygonTopLeft.NewPoint(new vp_Point(0, radiusOfRounding));
             // The half circle is drawn with 16 segments, the same count the right hole uses.
             polygonTopLeft.CreateCurve(0, -radiusOfRounding, 180, 2 * 8);
@@ -100,7 +100,7 @@ namespace RENVAREX.Graphic.Sc.Factories
 
 
             //taperhole 1 right
-            var polygonTopRight = new vp_Polygon(ref viewport);
+            var polygonTopRight = new vp_Polygon(viewport);
             polygonTopRight.NewPoint(new vp_Point(0, radiusOfRounding));
             polygonTopRight.CreateCurve(0, -radiusOfRounding, 180, 16);
             polygonTopRight.NewPoint(new vp_Point(data.TaperedHoleLength / Math.Cos(Math.Abs(data.TaperedHoleAngle) / 180 * Math.PI), -radiusOfRounding));

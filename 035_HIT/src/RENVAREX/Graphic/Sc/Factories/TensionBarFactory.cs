@@ -1,11 +1,11 @@
 using SellaVia.Math;
 using SellaVia.ViewGraphic;
-using RENVAREX.Data.Graphic.Sc;
+using HIT.Data.Graphic.Sc;
 using System.Drawing;
 using System.Linq;
 using HIT.Contract.Sc;
 
-namespace RENVAREX.Graphic.Sc.Factories
+namespace HIT.Graphic.Sc.Factories
 {
     internal static class TensionBarFactory
     {
@@ -100,7 +100,7 @@ namespace RENVAREX.Graphic.Sc.Factories
             cutouts.Add(subtrahend);
 
             //clipping
-            var objects = PolygonFactory.CreatePolygonWithClipping(viewport, outlines.First(), cutouts, gradientColour: true);
+            var objects = PolygonFactory.CreatePolygonWithClipping(viewport, outlines.First(), cutouts);
             
             //area
             objects.ForEach(n =>

@@ -7,7 +7,7 @@ using LinqToDB;
 using LinqToDB.Common;
 using LinqToDB.Data;
 using LinqToDB.DataProvider;
-using LinqToDB.DataProvider.Access;
+using LinqToDB.DataProvider.SQLite;
 
 namespace RENVAREX.Data.Graphic.Sc.Query
 {
@@ -18,13 +18,6 @@ namespace RENVAREX.Data.Graphic.Sc.Query
     internal sealed class DatabaseQuery : IElementAssignmentQuery,
                                           IBarQuery
     {
-        static DatabaseQuery()
-        {
-            // Global linq2db switch, set once per process; GetBarByName's LoadWith on Parts needs
-            // it to load the child rows by a second query.
-            Configuration.Linq.AllowMultipleQuery = true;
-        }
-
         public DatabaseQuery(IDataContext context)
         {
             Context = context;
@@ -86,9 +79,9 @@ namespace RENVAREX.Data.Graphic.Sc.Query
                 // Path is built from ProgramProperties.DatabaseDirectory on every call, so each
                 // context opens the file found there at that time.
                 String dbPath = Path.Combine(ProgramProperties.DatabaseDirectory, "Data", "RENVAREX-SC.Graphic.mdb");
-                // Jet 4.0 reads .mdb files and is only available to 32-bit processes.
-                String connectionString = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" + dbPath;
-                IDataProvider dataProvider = new AccessDataProvider();
+                // The file is a SQLite database under the .mdb name (data/ScGraphic.sql).
+                String connectionString = "Data Source=" + dbPath;
+                IDataProvider dataProvider = SQLiteTools.GetDataProvider(SQLiteProvider.System);
                 return new DataContext(dataProvider, connectionString);
             }
 

@@ -40,9 +40,7 @@ namespace RENVAREX.Data.Models.Graphic.Sc
         /// </summary>
         [Association(ThisKey = "Id",
                      OtherKey = "BarId",
-                     CanBeNull = true,
-                     Relationship = Relationship.OneToMany,
-                     IsBackReference = true)]
+                     CanBeNull = true)]
         public List<BarPart> Parts { get; set; }
 
     }

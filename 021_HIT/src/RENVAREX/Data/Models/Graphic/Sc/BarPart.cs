@@ -37,10 +37,7 @@ namespace RENVAREX.Data.Models.Graphic.Sc
 
         [Association(ThisKey = "BarId",
                      OtherKey = "Id",
-                     CanBeNull = false,
-                     Relationship = Relationship.ManyToOne,
-                     KeyName = "FK_Bar_BarPart",
-                     BackReferenceName = "Parts")]
+                     CanBeNull = false)]
         public Bar Bar { get; set; }
     }
 }

@@ -2,7 +2,6 @@ using FentaVan.Sql;
 
 using LinqToDB.Mapping;
 
-using Unique = FentaVan.Sql.UniqueAttribute;
 
 namespace RENVAREX.Data.Models.Graphic.Sc
 {

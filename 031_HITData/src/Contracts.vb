@@ -1,0 +1,129 @@
+Imports HIT.Contract
+Imports HIT.Data.Elements.Poco
+
+' HIT.Data.Contracts: the contracts of the element factories (031) and their 025 implementers, written from their callers.
+Namespace Contracts
+
+    ''' <summary>Creates a new instance on each call (025 ActivatorFactory).</summary>
+    Public Interface ISimpleFactory(Of T)
+        Function Create() As T
+    End Interface
+
+    ''' <summary>The concrete edge failure for a utilisation beta (025 ConcreteEdgeFailureFactory).</summary>
+    Public Interface IConcreteEdgeFailureFactory
+        Function Create(beta As Double) As IConcreteEdgeFailure
+    End Interface
+
+    ''' <summary>The shear bar angle of an element (025 ShearReinforcementAngleProvider).</summary>
+    Public Interface IShearReinforcementAngleProvider
+        Function ShearBarAngle(element As IHit2Element, sbDiameter As Double) As Double
+    End Interface
+
+    ''' <summary>The OD height-offset resistance calculation (025 ResistanceCalculationHeightOffsetOD).</summary>
+    Public Interface IResistanceCalculationHeightOffsetOd
+        ReadOnly Property Beta As Double
+        ReadOnly Property VRd As Double
+        ReadOnly Property VRd_Minus As Double
+        ReadOnly Property MRd As Double
+        ReadOnly Property MRd_Minus As Double
+        ReadOnly Property FcEd As Double
+        ReadOnly Property FcEd_Minus As Double
+        ReadOnly Property FcRd As Double
+        ReadOnly Property FcRd_Minus As Double
+        ReadOnly Property Asreq_1M As Double
+        ReadOnly Property Asreq_1M_Minus As Double
+        ReadOnly Property Asprov_1M As Double
+        Sub CalculationZVX(concrete As String, hpsp As EInsulatingWidth, b As Double, h As Double, nSB As Integer, nCSB As Integer, dsSB As Double, alpha_SB As Double, vEd_kN_m As Double)
+    End Interface
+
+    Public Enum ECustomElementNameOption
+        Original
+        GarmelixVertrieb
+        NameAsProperty
+        OnlyProductName
+    End Enum
+
+    ''' <summary>Which of source and adapter a CustomDataElementFactory asks, and in what order.</summary>
+    Public Enum ECustomElementNameSearchPattern
+        All
+        Inclusive
+        Exclusive
+        Unlimited
+    End Enum
+
+    ''' <summary>The user's custom elements as data elements (025 CustomElementAdapter).</summary>
+    Public Interface ICustomElementAdapter
+        Inherits IHitDataElementFactory
+        Property NameOption As ECustomElementNameOption
+        Property IsEsType As Boolean
+    End Interface
+
+    ''' <summary>A data element factory that merges the catalogue with the custom elements (025 CustomDataElementFactory).</summary>
+    Public Interface ICustomDataElementFactory
+        Inherits IHitDataElementFactory
+        Property SearchPattern As ECustomElementNameSearchPattern
+        ReadOnly Property Source As IHitDataElementFactory
+        ReadOnly Property Adapter As ICustomElementAdapter
+    End Interface
+
+    ''' <summary>A factory of 031 as SelectedElementFactories hands it out: resistance rows in, ranked selectable element out.</summary>
+    Public Interface ISelectedElementFactory
+        Function Create(elements As IEnumerable(Of Hit2Resistance), parameter As Object) As ISelectableHitElement
+        Function Create(elements As IEnumerable(Of IHitElementWithResistance), parameter As Object) As ISelectableHitElement
+    End Interface
+
+    ''' <summary>The base of the per-type factories; T is the type's Parameter.</summary>
+    Public MustInherit Class AbstractSelectedElementFactory(Of T)
+        Implements ISelectedElementFactory
+
+        ' The factories write Data, Fallback, HeightOffset, ... which IHit2Element only reads: they get 025's Hit2Element.
+        Protected ReadOnly m_hit2ElementFactory As Hit2ElementSource
+        Protected ReadOnly m_selectableElementFactory As ISimpleFactory(Of ISelectableHitElement(Of IHit2Element))
+        Protected ReadOnly m_concreteEdgeFailureFactory As IConcreteEdgeFailureFactory
+
+        Protected Sub New(hit2ElementFactory As ISimpleFactory(Of IHit2Element), selectableElementFactory As ISimpleFactory(Of ISelectableHitElement(Of IHit2Element)), concreteEdgeFailureFactory As IConcreteEdgeFailureFactory)
+            m_hit2ElementFactory = New Hit2ElementSource(hit2ElementFactory)
+            m_selectableElementFactory = selectableElementFactory
+            m_concreteEdgeFailureFactory = concreteEdgeFailureFactory
+        End Sub
+
+        Public MustOverride Function Create(elements As IEnumerable(Of Hit2Resistance), parameter As T) As ISelectableHitElement
+        Public MustOverride Function Create(elements As IEnumerable(Of IHitElementWithResistance), parameter As T) As ISelectableHitElement
+        Protected MustOverride Sub SortAndSelect(ByRef SelElement As ISelectableHitElement(Of IHit2Element), parameter As T)
+
+        Private Function CreateElement(elements As IEnumerable(Of Hit2Resistance), parameter As Object) As ISelectableHitElement Implements ISelectedElementFactory.Create
+            Return Create(elements, DirectCast(parameter, T))
+        End Function
+
+        Private Function CreateElement(elements As IEnumerable(Of IHitElementWithResistance), parameter As Object) As ISelectableHitElement Implements ISelectedElementFactory.Create
+            Return Create(elements, DirectCast(parameter, T))
+        End Function
+
+        ''' <summary>With a custom data element factory in the parameter, the listed elements take their data from it.</summary>
+        Protected Sub SupportCustom(selElement As ISelectableHitElement(Of IHit2Element), parameter As T)
+            Dim custom = TryCast(parameter, ICustomDataElementFactoryParameter)?.CustomDataElementFactory
+            If custom Is Nothing Then Return
+            For Each element In selElement.ElementList.OfType(Of Hit2Element)()
+                element.Data = TryCast(custom.GetElement(element.Type), IHit2DataElement)
+            Next
+        End Sub
+
+        Protected Sub SetArticleNumberWeight(element As IHitElement)
+            DBDesignCode_HIT2X_DIN1045_1.SetArticleNumberWeight(element)
+        End Sub
+
+        Protected NotInheritable Class Hit2ElementSource
+            Private ReadOnly m_factory As ISimpleFactory(Of IHit2Element)
+
+            Public Sub New(factory As ISimpleFactory(Of IHit2Element))
+                m_factory = factory
+            End Sub
+
+            Public Function Create() As Hit2Element
+                Return DirectCast(m_factory.Create(), Hit2Element)
+            End Function
+        End Class
+
+    End Class
+
+End Namespace

@@ -1,0 +1,59 @@
+Imports HIT.Contract
+Imports HIT.Data.Elements.Factories
+Imports HIT.Data.Graphic
+Imports HIT.Services
+Imports Moq
+Imports SellaVia.Common
+
+''' <summary>015's IHitGraphicDataBase from the Services config, drawing from HITGraphicElements.mdb.</summary>
+<Collection("HitData")>
+Public Class GraphicDataBaseTests
+
+    Private ReadOnly m_graphicDataBase As IHitGraphicDataBase
+
+    Public Sub New()
+        ProgramProperties.DatabaseDirectory = AppDomain.CurrentDomain.BaseDirectory
+        ' 025's IHitDataBase is not in the build: its stand-in decodes type names with 028's factory, as 025's does.
+        Mock.Get(ApplicationServices.getSingletonService(Of IHitDataBase)()).SetupGet(Function(d) d.DataElementFactory).Returns(New StrictNameHitDataElementFactory())
+        ApplicationServices.getSingletonService(Of IViewController)().Model = ProjectFileTests.NewPosition("G1")
+        m_graphicDataBase = ApplicationServices.getSingletonService(Of IHitGraphicDataBase)()
+    End Sub
+
+    <Fact>
+    Public Sub MvxElementGetsItsTensionBarsAndBracketsFromTheArrangementTables()
+        Dim element As New Mock(Of IHit2Element)()
+        element.SetupGet(Function(e) e.Type).Returns("HIT-HP MVX-0805-20-100-30")
+
+        Dim graphic = m_graphicDataBase.GetGraphicElement(element.Object)
+
+        Dim foam = DirectCast(graphic.Items(0), IPolystyrolFoam)
+        Assert.Equal({1000.0, 80, 200}, {foam.Length, foam.Width, foam.Height})
+        ' HITGraphicElements.sql: 8 bars of 12 mm per metre, 125 mm apart, the first 62.5 mm from the end.
+        Dim bars = graphic.Items.OfType(Of ITensionBarList)().Single()
+        Assert.Equal(8, bars.Count)
+        Assert.Equal({62.5, 125.0}, {bars(0).PlanDelta.dx, bars(1).PlanDelta.dx})
+        Assert.Equal(200 - 30 - 6, bars(0).CutOffset.y)
+        Assert.Equal({665.0, 180, 665}, bars(0).Part.Cast(Of ITensionBarPartLength)().Select(Function(p) p.Length))
+        ' Five brackets 200 mm apart, the first 100 mm from the end, every second one mirrored.
+        Dim brackets = graphic.Items.OfType(Of IDSLs)().Single().DLSList
+        Assert.Equal({100.0, 200, 200, 200, 200}, brackets.Select(Function(b) b.dxPoint.dx))
+        Assert.Equal({False, True, False, True, False}, brackets.Select(Function(b) b.Mirrored))
+        Assert.All(brackets, Sub(b) Assert.Equal(123.6, b.length))
+    End Sub
+
+    <Fact>
+    Public Sub HtTypeNameIsDecodedIntoItsFoamBody()
+        Dim graphic = m_graphicDataBase.GetGraphicElement("HIT-SP HT4-16-035")
+
+        Assert.IsType(Of HTGraphicElement)(graphic)
+        Assert.Equal("HIT-SP HT4-16-035", graphic.BaseInfo.Type)
+        Assert.Equal("HT", graphic.BaseInfo.Element.MainType)
+        Dim foam = DirectCast(graphic.Items(0), IPolystyrolFoam)
+        Assert.Equal({150.0, 120, 160}, {foam.Length, foam.Width, foam.Height})
+    End Sub
+
+    <Fact>
+    Public Sub UnknownTypeNameGivesNoGraphic()
+        Assert.Null(m_graphicDataBase.GetGraphicElement("HIT-HP XY-0805-20-100-30"))
+    End Sub
+End Class
