@@ -109,6 +109,7 @@ End Interface
 
 ''' <summary>The static forces an element or laying section is designed for.</summary>
 Public Interface IStaticForces
+    Function Clone() As Object
 End Interface
 
 Public Interface IHit2StaticForcesLine

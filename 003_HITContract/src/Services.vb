@@ -32,7 +32,7 @@ Public Interface ICalculationStatus
     ReadOnly Property HasNoLoadsResulting As Boolean
 End Interface
 
-''' <summary>Calculates the current position in the background.</summary>
+''' <summary>Calculates the current position: FEM model, solution and element selection.</summary>
 Public Interface ICalculation
     Inherits IService
 
@@ -46,6 +46,8 @@ Public Interface ICalculation
 
     Sub Start()
     Sub Cancel()
+    ''' <summary>Drops the results and raises Cleared.</summary>
+    Sub Clear()
 
 End Interface
 

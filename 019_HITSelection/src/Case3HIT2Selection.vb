@@ -6,7 +6,6 @@ Imports SellaVia.FEM
 Imports System.Drawing
 Imports System.Text.RegularExpressions
 Imports HIT.Contract
-Imports SellaVia
 
 ''' <summary>
 ''' Lays the bearing lines of a slab supported on three sides: an x line at y = L, a left y line
@@ -192,12 +191,12 @@ Public Class Case3HIT2Selection
         ' Temporarily relaxes the project-wide cutting setting to WeakAllowed for this section
         ' only. The view is disabled while the model setting is changed and is restored to its
         ' prior state afterwards.
-        If (Pos.GeneralStatements.UsableElements.ElementsCuttingWasteOptimization = HIT.Project.EElementsCuttingWasteOptimization.CombinationOnBearingline AndAlso Pos.GeneralStatements.UsableElements.CustomFitAtLoggiaSides = True) Then
+        If (Pos.GeneralStatements.UsableElements.ElementsCuttingWasteOptimization = HIT.Project.EElementsCuttingWasteOptimization.Endless AndAlso Pos.GeneralStatements.UsableElements.CustomFitAtLoggiaSides = True) Then
             Dim bEnable As Boolean = iView.Enabled
             iView.Enabled = False
-            Pos.GeneralStatements.UsableElements.ElementsCuttingWasteOptimization = HIT.Project.EElementsCuttingWasteOptimization.WeakAllowed
+            Pos.GeneralStatements.UsableElements.ElementsCuttingWasteOptimization = HIT.Project.EElementsCuttingWasteOptimization.CustomFit
             ls.Start()
-            Pos.GeneralStatements.UsableElements.ElementsCuttingWasteOptimization = HIT.Project.EElementsCuttingWasteOptimization.CombinationOnBearingline
+            Pos.GeneralStatements.UsableElements.ElementsCuttingWasteOptimization = HIT.Project.EElementsCuttingWasteOptimization.Endless
             iView.Enabled = bEnable
         Else
             ls.Start()
@@ -278,12 +277,12 @@ Public Class Case3HIT2Selection
         ls2.SubLayingSectionList(0).LayingStrategyList.Add(iStrat)
 
 
-        If (Pos.GeneralStatements.UsableElements.ElementsCuttingWasteOptimization = HIT.Project.EElementsCuttingWasteOptimization.CombinationOnBearingline AndAlso Pos.GeneralStatements.UsableElements.CustomFitAtLoggiaSides = True) Then
+        If (Pos.GeneralStatements.UsableElements.ElementsCuttingWasteOptimization = HIT.Project.EElementsCuttingWasteOptimization.Endless AndAlso Pos.GeneralStatements.UsableElements.CustomFitAtLoggiaSides = True) Then
             Dim bEnable As Boolean = iView.Enabled
             iView.Enabled = False
-            Pos.GeneralStatements.UsableElements.ElementsCuttingWasteOptimization = HIT.Project.EElementsCuttingWasteOptimization.WeakAllowed
+            Pos.GeneralStatements.UsableElements.ElementsCuttingWasteOptimization = HIT.Project.EElementsCuttingWasteOptimization.CustomFit
             ls2.Start()
-            Pos.GeneralStatements.UsableElements.ElementsCuttingWasteOptimization = HIT.Project.EElementsCuttingWasteOptimization.CombinationOnBearingline
+            Pos.GeneralStatements.UsableElements.ElementsCuttingWasteOptimization = HIT.Project.EElementsCuttingWasteOptimization.Endless
             iView.Enabled = bEnable
         Else
             ls2.Start()

@@ -332,7 +332,7 @@ Public Class Case5HIT2Selection
                 ' an empty list throws InvalidOperationException.
                 Dim potentialWith = CornerRect.Location.X - PlWidth - Xsections.Last.EndPoint.X
                 Dim potentialHeigth = Ysections.Min(Function(section) section.EndPoint.Y) - CornerRect.Location.Y
-                Dim minEdgeLength = CSng(Math.Max(INFILL_MIN_LENGTH, InfillCornerLength))
+                Dim minEdgeLength = CSng(System.Math.Max(INFILL_MIN_LENGTH, InfillCornerLength))
                 ' Both free lengths must be at least max(40, InfillCornerLength), which is 50
                 ' here. Example: corner x 2500, pl 80 and last x end 2300 give 120.
                 If potentialWith >= minEdgeLength AndAlso potentialHeigth >= minEdgeLength Then
@@ -350,9 +350,9 @@ Public Class Case5HIT2Selection
                 ' y section starts within 40 of the corner plus pl, y holds back pl instead.
                 ' In that case x keeps its pl only when the last x section ends no more than
                 ' 40 from that point.
-                If Math.Abs(Ysections.First.StartPoint.Y - (CornerRect.Location.Y + PlWidth)) < INFILL_MIN_LENGTH Then
+                If System.Math.Abs(Ysections.First.StartPoint.Y - (CornerRect.Location.Y + PlWidth)) < INFILL_MIN_LENGTH Then
                     YIntend = PlWidth
-                    If Math.Abs(Xsections.Last.EndPoint.X - (CornerRect.Location.X + PlWidth)) > INFILL_MIN_LENGTH Then
+                    If System.Math.Abs(Xsections.Last.EndPoint.X - (CornerRect.Location.X + PlWidth)) > INFILL_MIN_LENGTH Then
                         XIntend = 0
                     End If
                 End If

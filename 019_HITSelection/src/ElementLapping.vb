@@ -75,7 +75,7 @@ Public Class ElementLapping
             Dim bearingCase5 As HitBearingCase5 = DirectCast(pos.Bearing.GetComponent(Of HitBearingBase)(), HitBearingCase5)
             ' For the left piece of a Case5 split, the overlap check is skipped and the result
             ' is True.
-            If bearingCase5.Piece = BearingPieceType.PieceLeft Then
+            If bearingCase5.Piece = BearingPieceType.Multipiece Then
                 Return True
             End If
         End If

@@ -298,7 +298,7 @@ Public Class SCForces
     ''' Binary deserialisation does not run the constructor; the clone's fields come from the
     ''' stream.
     ''' </summary>
-    Public Function Clone() As Object Implements ICloneable.Clone
+    Public Function Clone() As Object Implements ICloneable.Clone, IStaticForces.Clone
         Dim ms As MemoryStream = New MemoryStream()
         Dim bf = New BinaryFormatter()
         bf.Serialize(ms, Me)

@@ -1,5 +1,4 @@
 Imports FentaVan.Extensions
-Imports SellaVia
 Imports SellaVia.Common
 Imports SellaVia.FEM
 Imports SellaVia.Measurement
@@ -46,11 +45,11 @@ Public Class FemHIT1AbsMaxMVLayingSectionStrategy
         m_SupportReaction = New FemMaximumPerSupport()
         m_FEBearing.SupportReactionEvaluationStategy = m_SupportReaction
 
-        Dim vz As CombinationValue = m_FEBearing.CombinationValueList("Vz_m").ExFromGroup(combiGroupIndex)
+        Dim vz As FemNoteValues = m_FEBearing.CombinationValueList("Vz_m").ExFromGroup(combiGroupIndex)
         m_SupportReaction.Evaluated(vz)
         v = m_SupportReaction.Result
 
-        Dim mom As CombinationValue = m_FEBearing.CombinationValueList("M_m").ExFromGroup(combiGroupIndex)
+        Dim mom As FemNoteValues = m_FEBearing.CombinationValueList("M_m").ExFromGroup(combiGroupIndex)
         m_SupportReaction.Evaluated(mom)
         m = m_SupportReaction.Result
     End Sub

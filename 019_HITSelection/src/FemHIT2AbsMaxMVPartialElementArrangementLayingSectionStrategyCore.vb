@@ -5,7 +5,6 @@ Imports SellaVia.Math
 Imports System.Xml.Serialization
 Imports SellaVia.FEM
 Imports HIT.Data.Graphic.Contracts
-Imports SellaVia
 Imports FentaVan.Extensions
 
 Public Class FemHIT2AbsMaxMVPartialElementArrangementLayingSectionStrategyCore

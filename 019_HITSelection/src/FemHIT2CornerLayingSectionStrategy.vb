@@ -4,7 +4,6 @@ Imports HIT.Contract
 Imports HIT.Project
 Imports SellaVia.FEM
 Imports SellaVia.Measurement.Linear
-Imports SellaVia
 Imports FentaVan.Extensions
 
 ''' <summary>
@@ -92,9 +91,9 @@ Public Class FemHIT2CornerLayingSectionStrategy
         ' enveloped over 1 m only on the 1000 path, matching the leading element size used
         ' here.
         If _GeoFemSync.Geo.length > 999 Then
-            cutElements = Me._cuttingStrategy.GetElementList(1000, EElementsCuttingWasteOptimization.Auto, True, False, False, False, Direction)
+            cutElements = Me._cuttingStrategy.GetElementList(1000, EElementsCuttingWasteOptimization.Endless, True, False, False, False, Direction)
         Else
-            cutElements = Me._cuttingStrategy.GetElementList(500, EElementsCuttingWasteOptimization.Auto, False, True, False, False, Direction)
+            cutElements = Me._cuttingStrategy.GetElementList(500, EElementsCuttingWasteOptimization.Endless, False, True, False, False, Direction)
         End If
         If Not cutElements Is Nothing Then
             Dim factor As Double = 1.0
@@ -166,7 +165,7 @@ Public Class FemHIT2CornerLayingSectionStrategy
                 ' Without waste optimisation the laid length can overrun the support. If the
                 ' overrun exceeds 1.0, the last element's end is cut back to the support
                 ' length. Example: support 2400, laid 2500, last xEnd becomes 2400.
-                If m_Pos.GeneralStatements.UsableElements.ElementsCuttingWasteOptimization = EElementsCuttingWasteOptimization.None AndAlso pos - _GeoFemSync.Geo.length > 1.0 Then
+                If m_Pos.GeneralStatements.UsableElements.ElementsCuttingWasteOptimization = EElementsCuttingWasteOptimization.CustomFit AndAlso pos - _GeoFemSync.Geo.length > 1.0 Then
                     m_ElementList(elementIndex).xEnd = _GeoFemSync.Geo.length
                 End If
             End If

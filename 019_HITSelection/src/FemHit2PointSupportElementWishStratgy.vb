@@ -302,7 +302,7 @@ Public Class FemHit2PointSupportStratgy
                 totalLengthHIT += _ElementList(ielm).Element.Length
                 _ElementList(ielm).xEnd = totalLengthHIT
             Next
-            If _Pos.GeneralStatements.UsableElements.ElementsCuttingWasteOptimization = EElementsCuttingWasteOptimization.CuttingWasteOptimization Then
+            If _Pos.GeneralStatements.UsableElements.ElementsCuttingWasteOptimization = EElementsCuttingWasteOptimization.CustomFit Then
                 ' When the overrun exceeds 1, only the last xEnd is clipped to the section length.
                 ' Example: section 2480 with pieces summing to 2500 gives a last xEnd of 2480.
                 If totalLengthHIT - _GeoFemSync.Geo.length > 1 Then

@@ -38,6 +38,7 @@ Imports SellaVia.Math
 #End Region
 
 #Region "IHITSelectionStrategy"
+        Protected MustOverride Sub CreateElementList()
         Public Overrides Function GetElementList() As List(Of ISelectableHitElement)
             CreateElementList()
             Return _ElementList

@@ -226,7 +226,7 @@ Public Class HIT2CuttingOptimizationStrategy
         listVarII = Nothing
         listVarIII = Nothing
         ' 1st: get a list with the minimum number of beams and infills
-        If ElementsCuttingWasteOptimization = EElementsCuttingWasteOptimization.kCuttingWaste Then
+        If ElementsCuttingWasteOptimization = EElementsCuttingWasteOptimization.CustomFit Then
             ' Cutting-waste mode uses only 1000 elements and ignores the size flags. A remainder
             ' over 1 adds one more element, to be cut; for example, X = 2300 gives n100 = 3.
             n100 = Math.Floor(Math.Round(X) / 1000)
@@ -454,7 +454,7 @@ Public Class HIT2CuttingOptimizationStrategy
         End If
         ' The view controller's model must be a HitPosition.
         Dim bearingBase As HitBearingBase = CType(CType(_viewController.Model, HitPosition).Bearing.GetComponent(Of HitBearingBase)(), HitBearingBase)
-        If bearingBase IsNot Nothing AndAlso bearingBase.Piece = BearingPieceType.kIntermediate Then
+        If bearingBase IsNot Nothing AndAlso bearingBase.Piece = BearingPieceType.Multipiece Then
             Return True
         End If
         If _valtionService Is Nothing Then _valtionService = m_serviceContainer.GetService(Of IValidatingController)()

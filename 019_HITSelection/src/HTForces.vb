@@ -38,7 +38,7 @@ Public Class HTForces
     ''' Deep copy by binary round trip, so the three force objects of the clone are independent
     ''' of these.
     ''' </summary>
-    Public Function Clone() As Object Implements ICloneable.Clone
+    Public Function Clone() As Object Implements ICloneable.Clone, IStaticForces.Clone
         Dim m_stream As MemoryStream = New MemoryStream()
         Dim m_binary As BinaryFormatter = New BinaryFormatter()
         m_binary.Serialize(m_stream, Me)

@@ -199,7 +199,7 @@ Public Class FemHIT2AbsMaxMVLayingSectionStrategy
 
             ' With this cutting option, an overrun of more than 1 past the section length is
             ' absorbed by clipping the last placed piece's end.
-            If m_Pos.GeneralStatements.UsableElements.ElementsCuttingWasteOptimization = EElementsCuttingWasteOptimization.Strings400_1915 Then
+            If m_Pos.GeneralStatements.UsableElements.ElementsCuttingWasteOptimization = EElementsCuttingWasteOptimization.CustomFit Then
                 If (X - _GeoFemSync.Geo.length) > 1 Then
                     m_ElementList(k).xEnd = _GeoFemSync.Geo.length
                 End If

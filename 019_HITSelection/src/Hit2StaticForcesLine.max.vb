@@ -14,7 +14,7 @@ Public Class Hit2StaticForcesLine
     ''' <summary>
     ''' Cloned das Objekt
     ''' </summary>
-    Public Function Clone() As Object
+    Public Function Clone() As Object Implements IStaticForces.Clone
         ' This is a deep copy: the clone gets its own measurement objects, so setting Value on
         ' it leaves the original unchanged.
         Dim m As New MemoryStream()

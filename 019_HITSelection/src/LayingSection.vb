@@ -560,15 +560,15 @@ Public Class LayingSection
 
             ' Sorting covers all Hit2 alternatives, including "FK" ones whose percentage is
             ' not set above.
-            Case Project.ElementSorting.PERCENTPRICENEXPENSIVE
+            Case Project.ElementSorting.Price
                 sortedElementList = (From n In element.ElementList.OfType(Of IHit2Element)()
                                      Order By n.Costs.PercentExpensive).ToList
 
-            Case Project.ElementSorting.PERCENTDELTALAMDA
+            Case Project.ElementSorting.BuildingPhysics
                 sortedElementList = (From n In element.ElementList.OfType(Of IHit2Element)()
                                      Order By n.BuildingPhysics.PercentDifference).ToList()
 
-            Case Project.ElementSorting.DEFAULT
+            Case Project.ElementSorting.Without
                 'reset the default sort 
                 sortedElementList = (From n In element.ElementList.OfType(Of IHit2Element)()
                                      Order By n.DefaultSortIndex).ToList()
@@ -588,7 +588,7 @@ Public Class LayingSection
 
                 ' Default order restores the recorded default selection. Every other mode
                 ' selects the first item after sorting.
-                Case Project.ElementSorting.DEFAULT
+                Case Project.ElementSorting.Without
                     'set default item if the user request sort by default
                     'otherwise let the default sort proc take care of the element element
                     element.Element = element.ElementList.Item(element.DefaultSelecedIndex)

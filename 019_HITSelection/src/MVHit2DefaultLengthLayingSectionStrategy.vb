@@ -224,7 +224,7 @@ Public Class MVHit2DefaultLengthLayingSectionStrategy
             ' When cutting to special length and the laid length exceeds slabGeo by more than 1
             ' mm, the last element ends at slabGeo instead. For example, slabGeo 2300 laid to 2500
             ' gives a last xEnd of 2300, with xStart unchanged.
-            If (_Pos.GeneralStatements.UsableElements.ElementsCuttingWasteOptimization = EElementsCuttingWasteOptimization.CutToSpecialLenght AndAlso startPoint - slabGeo > 1) Then
+            If (_Pos.GeneralStatements.UsableElements.ElementsCuttingWasteOptimization = EElementsCuttingWasteOptimization.CustomFit AndAlso startPoint - slabGeo > 1) Then
                 _ElementList(nextStartIndex).xEnd = slabGeo
             End If
         End If

@@ -15,7 +15,7 @@ Public Class TAForces
     ''' <summary>
     ''' Deep copy returned as Object. It carries the same Name.
     ''' </summary>
-    Public Function Clone() As Object Implements ICloneable.Clone
+    Public Function Clone() As Object Implements ICloneable.Clone, IStaticForces.Clone
         Dim TempClone As Object
         Dim memStrm As MemoryStream = New MemoryStream()
         Dim binFormatter As BinaryFormatter = New BinaryFormatter()

@@ -186,7 +186,7 @@ Friend Class DBDesignCode
         Dim dbFileInfo As IO.FileInfo = Nothing
         ' The lookup database is always HIT.mdb in the Data folder, whatever the instance
         ' connection string is. Using disposes the connection even when the query throws.
-        Using conn As System.Data.OleDb.OleDbConnection = CreateJetConnection(IO.Path.Combine(ProgramProperties.DatabaseDirectory, "Data", "HIT.mdb"))
+        Using conn As JetOleDb.OleDbConnection = CreateJetConnection(IO.Path.Combine(ProgramProperties.DatabaseDirectory, "Data", "HIT.mdb"))
             conn.Open()
             ' The data file name from the query is resolved against the same Data folder. The
             ' shared method does not depend on any instance state.
@@ -196,7 +196,7 @@ Friend Class DBDesignCode
         Return dbFileInfo
     End Function
 
-    Protected Function GetService(Of T)() As T
+    Protected Function GetService(Of T As Class)() As T
         Return Me.m_serviceProvider.GetService(Of T)()
     End Function
 
@@ -245,9 +245,9 @@ Friend Class DBDesignCode
                 ' Slab types other than Ceiling and Panel fall through to the empty string
                 ' below.
                 Select Case Position.GeneralStatements.SlabType
-                    Case Project.SlabType.Ceiling
+                    Case Project.SlabType.CastInSituSlab
                         Return "BX"
-                    Case Project.SlabType.Panel
+                    Case Project.SlabType.PrefabricatedSlab
                         Return "BF"
                 End Select
             Else

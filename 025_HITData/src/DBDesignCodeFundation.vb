@@ -508,7 +508,7 @@ Friend Class DBDesignCodeFundation
         Return MyBase.GetLk(slabThickness, cv)
     End Function
 
-    Protected Function ElementHeightOffsetType(ByVal hot As Contract.HeightOffsetType) As Contract.HeightOffsetType
+    Protected Friend Shared Function ElementHeightOffsetType(ByVal hot As Contract.HeightOffsetType) As Contract.HeightOffsetType
         Select Case hot
             ' Both is reduced to Bottom for the element. Every other value passes through
             ' unchanged.

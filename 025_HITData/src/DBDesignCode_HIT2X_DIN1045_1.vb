@@ -153,7 +153,7 @@ Friend Class DBDesignCode_HIT2X_DIN1045_1
         ' The search always queries the 1000 rows. A result is offered only for lengths of 1000,
         ' 500 or 250, within 0.001. This check runs after the query, so an unsupported length
         ' still costs a database call.
-        If (Math.Abs(parameter.l - 1000) > 0.001) And (Math.Abs(parameter.l - 500) > 0.001) And (Math.Abs(parameter.l - 250) > 0.001) Then
+        If (System.Math.Abs(parameter.l - 1000) > 0.001) And (System.Math.Abs(parameter.l - 500) > 0.001) And (System.Math.Abs(parameter.l - 250) > 0.001) Then
             Return Nothing
         End If
         Return SelectedElementFactories.GetFactory("MVX").Create(resistances, parameter)
@@ -168,7 +168,7 @@ Friend Class DBDesignCode_HIT2X_DIN1045_1
             Return Nothing
         End If
 
-        If (Math.Abs(parameter.l - 1000) > 0.001) And (Math.Abs(parameter.l - 500) > 0.001) And (Math.Abs(parameter.l - 250) > 0.001) Then
+        If (System.Math.Abs(parameter.l - 1000) > 0.001) And (System.Math.Abs(parameter.l - 500) > 0.001) And (System.Math.Abs(parameter.l - 250) > 0.001) Then
             Return Nothing
         End If
 
@@ -190,7 +190,7 @@ Friend Class DBDesignCode_HIT2X_DIN1045_1
             Return Nothing
         End If
 
-        If (Math.Abs(parameter.l - 1000) > 0.001) And (Math.Abs(parameter.l - 500) > 0.001) And (Math.Abs(parameter.l - 250) > 0.001) Then
+        If (System.Math.Abs(parameter.l - 1000) > 0.001) And (System.Math.Abs(parameter.l - 500) > 0.001) And (System.Math.Abs(parameter.l - 250) > 0.001) Then
             Return Nothing
         End If
         Return SelectedElementFactories.GetFactory("MVXL").Create(resistances, parameter)
@@ -237,7 +237,7 @@ Friend Class DBDesignCode_HIT2X_DIN1045_1
         Dim l As Integer = 1000
         ' Only a length of 333 (within 0.001) is looked up with its own rows. Every other length
         ' is looked up with the 1000 rows.
-        If Math.Abs(parameter.l - 333) < 0.001 Then
+        If System.Math.Abs(parameter.l - 333) < 0.001 Then
             l = 333
         End If
 
@@ -245,7 +245,7 @@ Friend Class DBDesignCode_HIT2X_DIN1045_1
         If resistances Is Nothing OrElse resistances.Count = 0 Then
             Return Nothing
         End If
-        If (Math.Abs(parameter.l - 1000) > 0.001) And (Math.Abs(parameter.l - 500) > 0.001) And (Math.Abs(parameter.l - 250) > 0.001) Then
+        If (System.Math.Abs(parameter.l - 1000) > 0.001) And (System.Math.Abs(parameter.l - 500) > 0.001) And (System.Math.Abs(parameter.l - 250) > 0.001) Then
             Return Nothing
         End If
         Return SelectedElementFactories.GetFactory("ZVX").Create(resistances, parameter)
@@ -259,7 +259,7 @@ Friend Class DBDesignCode_HIT2X_DIN1045_1
         End If
 
         Dim l As Integer = 1000
-        If Math.Abs(parameter.l - 333) < 0.001 Then
+        If System.Math.Abs(parameter.l - 333) < 0.001 Then
             l = 333
         End If
 
@@ -316,7 +316,7 @@ Friend Class DBDesignCode_HIT2X_DIN1045_1
 
     Protected Function SearchZdxElement(parameter As Zdx.Parameter) As ISelectableHitElement
         Dim l As Integer = 1000
-        If Math.Abs(parameter.l - 333) < 0.001 Then
+        If System.Math.Abs(parameter.l - 333) < 0.001 Then
             l = 333
         End If
 
@@ -326,7 +326,7 @@ Friend Class DBDesignCode_HIT2X_DIN1045_1
             Return Nothing
         End If
 
-        If (Math.Abs(parameter.l - 1000) > 0.001) And (Math.Abs(parameter.l - 500) > 0.001) And (Math.Abs(parameter.l - 250) > 0.001) Then
+        If (System.Math.Abs(parameter.l - 1000) > 0.001) And (System.Math.Abs(parameter.l - 500) > 0.001) And (System.Math.Abs(parameter.l - 250) > 0.001) Then
             Return Nothing
         End If
 
@@ -336,7 +336,7 @@ Friend Class DBDesignCode_HIT2X_DIN1045_1
     Protected Overridable Function GetHit2ElementZDXLegacy(parameter As Zdx.Parameter) As ISelectableHitElement
 
         Dim l As Integer = 1000
-        If Math.Abs(parameter.l - 333) < 0.001 Then
+        If System.Math.Abs(parameter.l - 333) < 0.001 Then
             l = 333
         End If
 
@@ -382,7 +382,7 @@ Friend Class DBDesignCode_HIT2X_DIN1045_1
         If resistances Is Nothing OrElse resistances.Count = 0 Then
             Return Nothing
         End If
-        If (Math.Abs(parameter.l - 1000) > 0.001) And (Math.Abs(parameter.l - 500) > 0.001) And (Math.Abs(parameter.l - 250) > 0.001) Then
+        If (System.Math.Abs(parameter.l - 1000) > 0.001) And (System.Math.Abs(parameter.l - 500) > 0.001) And (System.Math.Abs(parameter.l - 250) > 0.001) Then
             Return Nothing
         End If
         Return SelectedElementFactories.GetFactory("DD").Create(resistances, parameter)
@@ -422,7 +422,7 @@ Friend Class DBDesignCode_HIT2X_DIN1045_1
 
     Protected Function SearchDdlElement(parameter As Ddl.Parameter) As ISelectableHitElement
         Dim l As Integer = 1000
-        If Math.Abs(parameter.l - 333) < 0.001 Then
+        If System.Math.Abs(parameter.l - 333) < 0.001 Then
             l = 333
         End If
 
@@ -432,7 +432,7 @@ Friend Class DBDesignCode_HIT2X_DIN1045_1
             Return Nothing
         End If
 
-        If (Math.Abs(parameter.l - 1000) > 0.001) And (Math.Abs(parameter.l - 500) > 0.001) And (Math.Abs(parameter.l - 250) > 0.001) Then
+        If (System.Math.Abs(parameter.l - 1000) > 0.001) And (System.Math.Abs(parameter.l - 500) > 0.001) And (System.Math.Abs(parameter.l - 250) > 0.001) Then
             Return Nothing
         End If
 
@@ -441,7 +441,7 @@ Friend Class DBDesignCode_HIT2X_DIN1045_1
 
     Protected Overridable Function GetHit2ElementDDLLegacy(parameter As Ddl.Parameter) As ISelectableHitElement
         Dim l As Integer = 1000
-        If Math.Abs(parameter.l - 333) < 0.001 Then
+        If System.Math.Abs(parameter.l - 333) < 0.001 Then
             l = 333
         End If
 
@@ -480,7 +480,7 @@ Friend Class DBDesignCode_HIT2X_DIN1045_1
 
     Protected Function SearchDvlElement(parameter As Dvl.Parameter) As ISelectableHitElement
         Dim l As Integer = 1000
-        If Math.Abs(parameter.l - 333) < 0.001 Then
+        If System.Math.Abs(parameter.l - 333) < 0.001 Then
             l = 333
         End If
 
@@ -490,7 +490,7 @@ Friend Class DBDesignCode_HIT2X_DIN1045_1
             Return Nothing
         End If
 
-        If (Math.Abs(parameter.l - 1000) > 0.001) And (Math.Abs(parameter.l - 500) > 0.001) And (Math.Abs(parameter.l - 250) > 0.001) Then
+        If (System.Math.Abs(parameter.l - 1000) > 0.001) And (System.Math.Abs(parameter.l - 500) > 0.001) And (System.Math.Abs(parameter.l - 250) > 0.001) Then
             Return Nothing
         End If
 
@@ -500,7 +500,7 @@ Friend Class DBDesignCode_HIT2X_DIN1045_1
     Protected Overridable Function GetHit2ElementDVLLegacy(parameter As Dvl.Parameter) As ISelectableHitElement
 
         Dim l As Integer = 1000
-        If Math.Abs(parameter.l - 333) < 0.001 Then
+        If System.Math.Abs(parameter.l - 333) < 0.001 Then
             l = 333
         End If
 
@@ -925,26 +925,26 @@ Friend Class DBDesignCode_HIT2X_DIN1045_1
                     Return mvList
 
                     'a2_11（2018） 
-                ElseIf Math.Abs(line.maxM.ValueSI) < 0.0001 And Math.Abs(line.minM.ValueSI) < 0.0001 And line.maxV.ValueSI >= 0 And line.assM_maxV.ValueSI <= 0 And line.minV.ValueSI >= 0 And line.assM_minV.ValueSI <= 0 Then
+                ElseIf System.Math.Abs(line.maxM.ValueSI) < 0.0001 And System.Math.Abs(line.minM.ValueSI) < 0.0001 And line.maxV.ValueSI >= 0 And line.assM_maxV.ValueSI <= 0 And line.minV.ValueSI >= 0 And line.assM_minV.ValueSI <= 0 Then
                     Dim m As Double = 0
                     ' A pure shear joint is sized for zero moment and the larger of the two
                     ' shears.
-                    Dim v = Math.Max(line.maxV.Value(Measurement.Lineload.kN_m), line.minV.Value(Measurement.Lineload.kN_m)) * dataArgs.LoadFactor
+                    Dim v = System.Math.Max(line.maxV.Value(Measurement.Lineload.kN_m), line.minV.Value(Measurement.Lineload.kN_m)) * dataArgs.LoadFactor
 
                     Return GetHit2ElementZVX(dataArgs.length, dataArgs.h, dataArgs.InsulatingWidth, m, v, line, dataArgs.LoadFactor, dataArgs.nomC, CInt(dataArgs.cv - dataArgs.nomC), elementConditions)
 
                     'a2_11_B (2018)
-                ElseIf Math.Abs(line.maxM.ValueSI) < 0.0001 And Math.Abs(line.minM.ValueSI) < 0.0001 And line.minV.ValueSI <= 0 Then
+                ElseIf System.Math.Abs(line.maxM.ValueSI) < 0.0001 And System.Math.Abs(line.minM.ValueSI) < 0.0001 And line.minV.ValueSI <= 0 Then
                     Dim maxV As Double = line.maxV.Value(Measurement.Lineload.kN_m) * dataArgs.LoadFactor
                     Dim minV As Double = line.minV.Value(Measurement.Lineload.kN_m) * dataArgs.LoadFactor
 
                     Return GetHit2ElementZDX(dataArgs.length, dataArgs.h, dataArgs.InsulatingWidth, maxV, minV, line, dataArgs.LoadFactor, dataArgs.nomC, CInt(dataArgs.cv - dataArgs.nomC), elementConditions)
 
-                ElseIf Math.Sign(line.maxM.ValueSI) <> Math.Sign(line.minM.ValueSI) OrElse Not (Math.Abs(line.maxM.ValueSI) < 0.0001 And Math.Abs(line.minM.ValueSI) < 0.0001) And (line.maxM.ValueSI >= 0 And line.minM.ValueSI >= 0) Then
-                    Dim maxM = Math.Abs(line.maxM.Value(Measurement.LineMoment.kNm_m) * dataArgs.LoadFactor) '繞度不需要 
-                    Dim minM = Math.Abs(line.minM.Value(Measurement.LineMoment.kNm_m) * dataArgs.LoadFactor) '繞度不需要 
-                    Dim maxV = Math.Abs(line.maxV.Value(Measurement.Lineload.kN_m) * dataArgs.LoadFactor) '繞度不需要 
-                    Dim minV = Math.Abs(line.minV.Value(Measurement.Lineload.kN_m) * dataArgs.LoadFactor) '繞度不需要 
+                ElseIf System.Math.Sign(line.maxM.ValueSI) <> System.Math.Sign(line.minM.ValueSI) OrElse Not (System.Math.Abs(line.maxM.ValueSI) < 0.0001 And System.Math.Abs(line.minM.ValueSI) < 0.0001) And (line.maxM.ValueSI >= 0 And line.minM.ValueSI >= 0) Then
+                    Dim maxM = System.Math.Abs(line.maxM.Value(Measurement.LineMoment.kNm_m) * dataArgs.LoadFactor) '繞度不需要 
+                    Dim minM = System.Math.Abs(line.minM.Value(Measurement.LineMoment.kNm_m) * dataArgs.LoadFactor) '繞度不需要 
+                    Dim maxV = System.Math.Abs(line.maxV.Value(Measurement.Lineload.kN_m) * dataArgs.LoadFactor) '繞度不需要 
+                    Dim minV = System.Math.Abs(line.minV.Value(Measurement.Lineload.kN_m) * dataArgs.LoadFactor) '繞度不需要 
 
 
                     Dim ddList = GetHit2ElementDD(dataArgs.length, dataArgs.h, dataArgs.InsulatingWidth, maxM, minM, maxV, minV, line, dataArgs.LoadFactor, dataArgs.nomC, CInt(dataArgs.cv - dataArgs.nomC))
@@ -1251,7 +1251,7 @@ Friend Class DBDesignCode_HIT2X_DIN1045_1
         Dim camber As Double = CDbl(dt.Rows(0)("Camber"))
 
         'change lk from m in cm
-        Return camber * lk * 10 * Math.Abs(med / (0.524 * element.allow_Mminus))
+        Return camber * lk * 10 * System.Math.Abs(med / (0.524 * element.allow_Mminus))
     End Function
 
     ''' <summary>
@@ -1298,9 +1298,9 @@ Friend Class DBDesignCode_HIT2X_DIN1045_1
         'For NL users
         Dim l = slabThickness - cv - m_coverThickness
 
-        ' l = slabThickness - cv - 0.6, and the result is 35 * 0.4 * l = 14 * l. Math.Round rounds
+        ' l = slabThickness - cv - 0.6, and the result is 35 * 0.4 * l = 14 * l. System.Math.Round rounds
         ' halves to even. Example: 20 and 3 give l 16.4 and 229.6, rounded to 230.
-        Return Math.Round(35 * l * 0.4, 0)
+        Return System.Math.Round(35 * l * 0.4, 0)
     End Function
 
     ''' <summary>

@@ -26,7 +26,7 @@ Public Class Hit2StaticForcesLine
     ''' reachable field type must be serializable, or Serialize throws. Callers must cast the
     ''' returned Object.
     ''' </summary>
-    Public Function Clone() As Object
+    Public Function Clone() As Object Implements IStaticForces.Clone
         Dim strm As New MemoryStream()
         Dim formatter As New BinaryFormatter()
         formatter.Serialize(strm, Me)

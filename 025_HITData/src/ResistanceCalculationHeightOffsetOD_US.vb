@@ -23,7 +23,7 @@ Public Class ResistanceCalculationHeightOffsetOD_US
         m_Asprov_1M = 0
         m_Beta = 0
         ' Negative counts are treated as zero.
-        nCSB = Math.Max(nCSB, 0)
+        nCSB = System.Math.Max(nCSB, 0)
         If Not RegularExpressions.Regex.Match(concrete, "\d*").Success Then
             m_Beta = 9999
             Exit Sub
@@ -39,22 +39,22 @@ Public Class ResistanceCalculationHeightOffsetOD_US
         ' Only HPS_P_80 gets its own values, and every other width uses the second value.
         Dim TicknessInsulation As Double = If(hpsp = Contract.EInsulatingWidth.HP, 110, 150)
         Dim TicknessMaterial As Double = If(hpsp = Contract.EInsulatingWidth.HP, 128, 112)
-        Dim bs = Math.Min(nCSB * 137, b)
+        Dim bs = System.Math.Min(nCSB * 137, b)
 
         ' Cross-section of one bar, π/4·d². A diameter of 8 gives about 50.3.
-        Dim Asx As Double = Math.PI / 4 * ((dsTB) ^ 2)
+        Dim Asx As Double = System.Math.PI / 4 * ((dsTB) ^ 2)
 
         Dim MEd_Nmm = Measurement.MeasurementBase(Of Measurement.PointMoment, Measurement.MeasurementUnit(Of Measurement.PointMoment)).Convert(mEd_KNm_m, Measurement.PointMoment.kNm, Measurement.PointMoment.Nmm)
         Dim VEd_N = Measurement.MeasurementBase(Of Measurement.Pointload, Measurement.MeasurementUnit(Of Measurement.Pointload)).Convert(vEd_kN_m, Measurement.Pointload.kN, Measurement.Pointload.N)
 
         m_Asprov_1M = Asx * eM
         Dim aM As Double = h_cv - dsTB / 2
-        ' xu is capped at 83. A negative radicand makes Sqrt return NaN, and Math.Max and Math.Min
+        ' xu is capped at 83. A negative radicand makes Sqrt return NaN, and System.Math.Max and System.Math.Min
         ' pass NaN on. With nCSB = 0, the terms built on eV also end in NaN. Either way the check
         ' at the end turns the result into 9999.
-        Dim xu As Double = Math.Min(83, Math.Max(aM - 15 - Math.Sqrt((aM - 15) ^ 2 - MEd_Nmm / (betaC1_M * eV)), 41.5 - Math.Sqrt((41.5) ^ 2 - VEd_N / (betaC2_V * eV))))
+        Dim xu As Double = System.Math.Min(83, System.Math.Max(aM - 15 - System.Math.Sqrt((aM - 15) ^ 2 - MEd_Nmm / (betaC1_M * eV)), 41.5 - System.Math.Sqrt((41.5) ^ 2 - VEd_N / (betaC2_V * eV))))
         Dim Asmax As Double = 2 * xu * eV * betaC1_M
-        Dim Vmax = Math.Min((eV * 16), Math.Abs(Asmax) * (83 - xu) / TicknessInsulation / 1000)
+        Dim Vmax = System.Math.Min((eV * 16), System.Math.Abs(Asmax) * (83 - xu) / TicknessInsulation / 1000)
         m_VRd = Vmax
         ' Dividing by 1000000 goes back from the N·mm used for MEd to kN·m.
         m_MRd = Asmax * (h_cv - dsTB / 2 - 15 - xu / 2) / 1000000
@@ -67,7 +67,7 @@ Public Class ResistanceCalculationHeightOffsetOD_US
 
         ' Beta is only evaluated when all four results are nonzero. Otherwise it stays 0.
         If Not m_MRd = 0 And Not m_VRd = 0 And Not m_FcRd = 0 And Not m_Asreq_1M = 0 Then
-            m_Beta = Math.Max(m_Beta, m_FcEd / m_FcRd) 'zusammengefasster Nachweis
+            m_Beta = System.Math.Max(m_Beta, m_FcEd / m_FcRd) 'zusammengefasster Nachweis
 
         End If
 
@@ -92,7 +92,7 @@ Public Class ResistanceCalculationHeightOffsetOD_US
         m_FcEd = 0
         m_FcRd = 0
         m_Beta = 0
-        nCSB = Math.Max(nCSB, 0)
+        nCSB = System.Math.Max(nCSB, 0)
         If Not RegularExpressions.Regex.Match(concrete, "\d*").Success Then
             m_Beta = 9999
             Exit Sub
@@ -107,9 +107,9 @@ Public Class ResistanceCalculationHeightOffsetOD_US
         Dim TicknessInsulation As Double = If(hpsp = Contract.EInsulatingWidth.HP, 110, 150)
         Dim TicknessMaterial As Double = If(hpsp = Contract.EInsulatingWidth.HP, 128, 112)
 
-        Dim bs = Math.Min(nCSB * 137, b)
+        Dim bs = System.Math.Min(nCSB * 137, b)
 
-        Dim Asx As Double = Math.PI / 4 * ((dsSB) ^ 2)
+        Dim Asx As Double = System.Math.PI / 4 * ((dsSB) ^ 2)
 
 
         Dim VEd_N = Measurement.MeasurementBase(Of Measurement.Pointload, Measurement.MeasurementUnit(Of Measurement.Pointload)).Convert(vEd_kN_m, Measurement.Pointload.kN, Measurement.Pointload.N)
@@ -117,15 +117,15 @@ Public Class ResistanceCalculationHeightOffsetOD_US
         m_Asprov_1M = Asx * eM
         Dim [aS] = dsSB / 2
         Dim TSR As Double = 16000
-        Dim tan_alpha As Double = Math.Tan(alpha_SB * Math.PI / 180)
-        Dim cos_alpha As Double = Math.Cos(alpha_SB * Math.PI / 180)
+        Dim tan_alpha As Double = System.Math.Tan(alpha_SB * System.Math.PI / 180)
+        Dim cos_alpha As Double = System.Math.Cos(alpha_SB * System.Math.PI / 180)
 
         ' Without nCSB bars, the resistance comes only from the vertical component of the inclined
         ' bars. With d = 8, nSB = 4, b = 1000 and alpha = 45°, this gives about 61.9.
         If nCSB = 0 Then
             Dim fy914 As Double = 435
-            Dim A_sb As Double = Math.PI / 4 * ((dsSB) ^ 2) * fy914 / 1000
-            m_VRd = nSB * A_sb / b * 1000 * Math.Sin(alpha_SB * Math.PI / 180)
+            Dim A_sb As Double = System.Math.PI / 4 * ((dsSB) ^ 2) * fy914 / 1000
+            m_VRd = nSB * A_sb / b * 1000 * System.Math.Sin(alpha_SB * System.Math.PI / 180)
             ' An nSB or alpha of 0 gives m_VRd 0, so a nonzero load yields infinity and beta 9999.
             m_Beta = vEd_kN_m / m_VRd
             If Double.IsNaN(m_VRd) Or Double.IsInfinity(m_Beta) Then
@@ -134,10 +134,10 @@ Public Class ResistanceCalculationHeightOffsetOD_US
             End If
 
         Else
-            Dim AsMax As Double = Math.Min(83, Math.Max(41.5 + TicknessInsulation / 2 * tan_alpha - Math.Sqrt((41.5 + TicknessInsulation / 2 * tan_alpha) ^ 2 - VEd_N / (betaC2_V * eV)), (VEd_N - (eV * TSR)) / (2 * eV * betaC1_M * tan_alpha)))
+            Dim AsMax As Double = System.Math.Min(83, System.Math.Max(41.5 + TicknessInsulation / 2 * tan_alpha - System.Math.Sqrt((41.5 + TicknessInsulation / 2 * tan_alpha) ^ 2 - VEd_N / (betaC2_V * eV)), (VEd_N - (eV * TSR)) / (2 * eV * betaC1_M * tan_alpha)))
             Dim As_Max As Double = 2 * AsMax * eV * betaC1_M
             Dim Asd_Sb As Double = As_Max / cos_alpha
-            Dim VMax As Double = Math.Abs(As_Max) * Math.Max(41.5, 83 - AsMax) / TicknessInsulation / 1000
+            Dim VMax As Double = System.Math.Abs(As_Max) * System.Math.Max(41.5, 83 - AsMax) / TicknessInsulation / 1000
             ' CalculationZV_VRd overwrites m_Asprov_1M, m_Asreq_1M, m_FcEd and m_FcRd as a side
             ' effect. The lines below must come after this call so they hold the values for this
             ' load.
@@ -152,8 +152,8 @@ Public Class ResistanceCalculationHeightOffsetOD_US
             ' Beta is the larger of the steel ratio and the concrete compression ratio.
             If Not m_VRd = 0 And Not m_FcRd = 0 And Not m_Asreq_1M = 0 Then
                 m_Beta = 0
-                m_Beta = Math.Max(m_Beta, m_Asreq_1M / m_Asprov_1M) 'zusammengefasster Nachweis
-                m_Beta = Math.Max(m_Beta, m_FcEd / m_FcRd) 'zusammengefasster Nachweis
+                m_Beta = System.Math.Max(m_Beta, m_Asreq_1M / m_Asprov_1M) 'zusammengefasster Nachweis
+                m_Beta = System.Math.Max(m_Beta, m_FcEd / m_FcRd) 'zusammengefasster Nachweis
 
             End If
 
@@ -182,16 +182,16 @@ Public Class ResistanceCalculationHeightOffsetOD_US
 
         Dim TicknessInsulation As Double = If(hpsp = Contract.EInsulatingWidth.HP, 110, 150)
         Dim TicknessMaterial As Double = If(hpsp = Contract.EInsulatingWidth.HP, 128, 112)
-        Dim bs = Math.Min(nCSB * 137, b)
+        Dim bs = System.Math.Min(nCSB * 137, b)
 
 
-        Dim Asx As Double = Math.PI / 4 * ((dsSB) ^ 2)
+        Dim Asx As Double = System.Math.PI / 4 * ((dsSB) ^ 2)
 
         m_Asprov_1M = Asx * eM
         Dim [aS] = dsSB / 2
         Dim TSR As Double = 16000
-        Dim tan_alpha As Double = Math.Tan(alpha_SB * Math.PI / 180)
-        Dim cos_alpha As Double = Math.Cos(alpha_SB * Math.PI / 180)
+        Dim tan_alpha As Double = System.Math.Tan(alpha_SB * System.Math.PI / 180)
+        Dim cos_alpha As Double = System.Math.Cos(alpha_SB * System.Math.PI / 180)
 
         Dim low As Double = 0
         Dim high As Double = 100000
@@ -202,7 +202,7 @@ Public Class ResistanceCalculationHeightOffsetOD_US
         ' smaller of the two, the load beyond which xu stays capped.
         Dim Vmax0 As Double = (-((41.5 + TicknessInsulation / 2 * tan_alpha - 83) ^ 2) + (41.5 + TicknessInsulation / 2 * tan_alpha) ^ 2) * (betaC2_V * eV)
         Dim Vmax1 = 83 * ((2 * eV) * betaC1_M * tan_alpha) + (eV * TSR)
-        Dim Vmax2 As Double = Math.Min(Vmax0, Vmax1)
+        Dim Vmax2 As Double = System.Math.Min(Vmax0, Vmax1)
 
         ' Step-and-halve search. den starts at 0, so VRd climbs in steps of high while the ratio
         ' stays below 1. On overshoot, high is halved and the step is retried from low. The loop
@@ -221,16 +221,16 @@ Public Class ResistanceCalculationHeightOffsetOD_US
                 VRd = low + high
             End If
 
-            Dim xu As Double = Math.Min(83, Math.Max(41.5 + TicknessInsulation / 2 * tan_alpha - Math.Sqrt((41.5 + TicknessInsulation / 2 * tan_alpha) ^ 2 - VRd / (betaC2_V * eV)), ((VRd - (eV * TSR)) / (2 * eV * betaC1_M * tan_alpha))))
+            Dim xu As Double = System.Math.Min(83, System.Math.Max(41.5 + TicknessInsulation / 2 * tan_alpha - System.Math.Sqrt((41.5 + TicknessInsulation / 2 * tan_alpha) ^ 2 - VRd / (betaC2_V * eV)), ((VRd - (eV * TSR)) / (2 * eV * betaC1_M * tan_alpha))))
             Dim AsMax = 2 * xu * eV * betaC1_M
             Dim FsMax = AsMax / cos_alpha
-            Dim VMax As Double = Math.Abs(AsMax) * Math.Max(41.5, 83 - xu) / TicknessInsulation / 1000
+            Dim VMax As Double = System.Math.Abs(AsMax) * System.Math.Max(41.5, 83 - xu) / TicknessInsulation / 1000
 
             m_FcEd = (1 / 4 * AsMax) + (VMax * 1000) '   \ convert to limit angle before the moment comes
             m_FcRd = TicknessMaterial * ((fc) ^ (1 / 4)) * bs * 1 * (1000 / b) * 0.7
             den = m_FcEd / m_FcRd
 
-        Loop While Math.Abs(den - 1) > 0.00001
+        Loop While System.Math.Abs(den - 1) > 0.00001
         ' The second search restarts from zero with the same scheme, now on the ratio of required
         ' to provided steel.
         low = 0
@@ -252,15 +252,15 @@ Public Class ResistanceCalculationHeightOffsetOD_US
                 VRd2 = low + high
             End If
 
-            Dim xu As Double = Math.Min(83, Math.Max(41.5 + TicknessInsulation / 2 * tan_alpha - Math.Sqrt((41.5 + TicknessInsulation / 2 * tan_alpha) ^ 2 - VRd2 / (betaC2_V * eV)), ((VRd2 - (eV * TSR)) / (2 * eV * betaC1_M * tan_alpha))))
+            Dim xu As Double = System.Math.Min(83, System.Math.Max(41.5 + TicknessInsulation / 2 * tan_alpha - System.Math.Sqrt((41.5 + TicknessInsulation / 2 * tan_alpha) ^ 2 - VRd2 / (betaC2_V * eV)), ((VRd2 - (eV * TSR)) / (2 * eV * betaC1_M * tan_alpha))))
             Dim AsMax = 2 * xu * eV * betaC1_M
             Dim FsMax = AsMax / cos_alpha
             m_Asreq_1M = FsMax / 434.7826086956522
             den = m_Asreq_1M / m_Asprov_1M
 
-        Loop While Math.Abs(den - 1) > 0.00001
+        Loop While System.Math.Abs(den - 1) > 0.00001
         ' The smaller load governs. Dividing by 1000 turns the N used inside into kN.
-        Return Math.Min(VRd, VRd2) / 1000
+        Return System.Math.Min(VRd, VRd2) / 1000
     End Function
 
     ''' <summary>

@@ -87,7 +87,7 @@ Public Module UtilizationHelper
         Dim util = GetMinMaxUtilization(load, allow, loadFactor)
         ' The larger of the two utilizations governs. A load whose direction has a zero bound
         ' reports Double.MaxValue.
-        resistance.UtilM = Math.Max(util.Min.Util, util.Max.Util)
+        resistance.UtilM = System.Math.Max(util.Min.Util, util.Max.Util)
 
     End Sub
 
@@ -100,7 +100,7 @@ Public Module UtilizationHelper
         Dim load = GetShearForces(staticForces)
 
         Dim util = GetMinMaxUtilization(load, allow, loadFactor)
-        resistance.UtilV = Math.Max(util.Min.Util, util.Max.Util)
+        resistance.UtilV = System.Math.Max(util.Min.Util, util.Max.Util)
 
     End Sub
 
@@ -126,7 +126,7 @@ Public Module UtilizationHelper
                 ' load is within + direction. if maximum allowance is not 0 then we can calculate an allowance
                 If max <> 0 Then
                     ' final result must be rounded because we will compare later the tolerance 0.999 < utilization < 1.001
-                    result.Util = Math.Round(Math.Abs(load * loadFactor / max), 4)
+                    result.Util = System.Math.Round(System.Math.Abs(load * loadFactor / max), 4)
                     result.Allow = max
                 End If
 
@@ -135,7 +135,7 @@ Public Module UtilizationHelper
                 If min <> 0 Then
                     ' Abs keeps the result positive when load and min are both negative. For
                     ' example, load -20, min -40 and factor 1.2 give 0.6.
-                    result.Util = Math.Round(Math.Abs(load * loadFactor / min), 4)
+                    result.Util = System.Math.Round(System.Math.Abs(load * loadFactor / min), 4)
                     result.Allow = min
                 End If
 
@@ -144,7 +144,7 @@ Public Module UtilizationHelper
                 result.Util = 0
                 ' With zero load, the bound of larger magnitude is reported. On a tie, max is
                 ' used.
-                If Math.Abs(max) >= Math.Abs(min) Then
+                If System.Math.Abs(max) >= System.Math.Abs(min) Then
                     result.Allow = max
                 Else
                     result.Allow = min

@@ -108,6 +108,26 @@ Namespace Contracts
             Next
         End Sub
 
+        ''' <summary>The element carries a copy of the forces and the load factor; the ratios come from the maximum shear and moment (line: per metre, point: absolute).</summary>
+        Protected Sub SetStaticForces(element As Hit2Element, staticForces As IStaticForces, loadFactor As Double)
+            element.LoadFactor = loadFactor
+            If staticForces Is Nothing Then Return
+            element.StaticForces = DirectCast(staticForces.Clone(), IStaticForces)
+            If TypeOf staticForces Is IHit2StaticForcesLine Then
+                Dim sf = DirectCast(staticForces, IHit2StaticForcesLine)
+                element.Ved_Ratio = sf.maxV.Value(SellaVia.Measurement.Lineload.kN_m)
+                element.Med_Ratio = sf.maxM.Value(SellaVia.Measurement.LineMoment.kNm_m)
+            ElseIf TypeOf staticForces Is IHit2StaticForcesPoint Then
+                Dim sf = DirectCast(staticForces, IHit2StaticForcesPoint)
+                element.Ved_Ratio = sf.maxV.Value(SellaVia.Measurement.Pointload.kN)
+                element.Med_Ratio = sf.maxM.Value(SellaVia.Measurement.PointMoment.kNm)
+            End If
+        End Sub
+
+        Protected Shared Function ElementHeightOffsetType(hot As HeightOffsetType) As HeightOffsetType
+            Return DBDesignCodeFundation.ElementHeightOffsetType(hot)
+        End Function
+
         Protected Sub SetArticleNumberWeight(element As IHitElement)
             DBDesignCode_HIT2X_DIN1045_1.SetArticleNumberWeight(element)
         End Sub

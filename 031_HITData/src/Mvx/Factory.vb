@@ -33,7 +33,7 @@ Namespace Mvx
 
             For i As Integer = 0 To elements.Count - 1
                 resistance = elements.ElementAt(i)
-                Dim hit2Element As IHit2Element = m_hit2ElementFactory.Create
+                Dim hit2Element As Hit2Element = m_hit2ElementFactory.Create
                 Dim M1 As Double = resistance.M1
                 Dim M2 As Double = resistance.M2
                 Dim V1 As Double = resistance.V1
@@ -153,7 +153,7 @@ Namespace Mvx
 
                     Dim insulatingWidthText As String = parameter.insulatingWidth.ToString()
                     Dim Inc_ESText As String = String.Empty
-                    If parameter.SlabType = SlabType.RE Then
+                    If parameter.SlabType = SlabType.PrefabricatedSlab Then
                         Inc_ESText = "-ES"
                     End If
 
@@ -197,7 +197,7 @@ Namespace Mvx
             Dim selElements As ISelectableHitElement(Of HIT.Contract.IHit2Element) = m_selectableElementFactory.Create
 
             For Each elementWithResistance As IHitElementWithResistance In elements
-                Dim hit2Element As IHit2Element = m_hit2ElementFactory.Create()
+                Dim hit2Element As Hit2Element = m_hit2ElementFactory.Create()
                 Dim M1 As Double = elementWithResistance.M1
                 Dim M2 As Double = elementWithResistance.M2
                 Dim V1 As Double = elementWithResistance.V1
@@ -286,7 +286,7 @@ Namespace Mvx
 
                     Dim insulatingWidthText As String = parameter.insulatingWidth.ToString()
                     Dim Inc_ESText As String = String.Empty
-                    If parameter.SlabType = SlabType.RE Then
+                    If parameter.SlabType = SlabType.PrefabricatedSlab Then
                         Inc_ESText = "-ES"
                     End If
 
@@ -315,7 +315,7 @@ Namespace Mvx
         ''' Builds the type code. Example: HP, TB 8, CSB 6, h 200, l 1000, nomC 30, increment 0 and
         ''' no offset give "HIT-HP MVX-0806-20-100-30". The counts are zero-padded to two digits.
         ''' </summary>
-        Protected Sub SetTypeMvx(ByVal Element As IHit2Element, ByVal ElementTBperMeter As Double, ByVal ElementTB As Double, ByVal ElementCSB As Double, ByVal HPSPType As String, ByVal ESType As String, ByVal parameter As Parameter)
+        Protected Sub SetTypeMvx(ByVal Element As Hit2Element, ByVal ElementTBperMeter As Double, ByVal ElementTB As Double, ByVal ElementCSB As Double, ByVal HPSPType As String, ByVal ESType As String, ByVal parameter As Parameter)
             If parameter.BearingProperties IsNot Nothing AndAlso parameter.BearingProperties.HightOffsetType <> HeightOffsetType.None Then
                 Element.HeightOffset = parameter.BearingProperties.HightOffsetType
                 ' At or below 12 TB the offset type and width go into the code. Above 12 they are

@@ -32,7 +32,7 @@ Friend NotInheritable Class Factory
 
         For i As Integer = 0 To elements.Count - 1 Step 1
             Dim iElement = elements.ElementAt(i)
-            Dim Element As IHit2Element = Me.m_hit2ElementFactory.Create
+            Dim Element As Hit2Element = Me.m_hit2ElementFactory.Create
 
             Dim V_Min As Double = iElement.V1
             Dim V_Max As Double = iElement.V2
@@ -149,7 +149,7 @@ Friend NotInheritable Class Factory
 
 
         For Each iElement In elements
-            Dim Element As IHit2Element = Me.m_hit2ElementFactory.Create
+            Dim Element As Hit2Element = Me.m_hit2ElementFactory.Create
 
             Dim V_Min As Double = iElement.V1
             Dim V_Max As Double = iElement.V2

@@ -29,7 +29,7 @@ Namespace Zvx
             For i = 0 To elements.Count - 1
                 Dim hit2Resistance = elements.ElementAt(i)
 
-                Dim hit2Element As IHit2Element = m_hit2ElementFactory.Create
+                Dim hit2Element As Hit2Element = m_hit2ElementFactory.Create
                 Dim v1Resistance = hit2Resistance.V1
                 Dim v2Resistance = hit2Resistance.V2
 
@@ -180,7 +180,7 @@ Namespace Zvx
 
             For Each element As IHitElementWithResistance In elements
 
-                Dim hit2Element As IHit2Element = m_hit2ElementFactory.Create
+                Dim hit2Element As Hit2Element = m_hit2ElementFactory.Create
                 Dim v1Resistance = element.V1
                 Dim v2Resistance = element.V2
 

@@ -11,20 +11,20 @@ Public Class frmTabWindow
     ''' The constructor fetches this service again after InitializeComponent, and only that call
     ''' subscribes to WorkPlaceChanged.
     ''' </summary>
-    Dim _WorkPlaceManager As IWorkPlace = CType(RENVAREX.Services.ApplicationServices.GetInstance.GetService(GetType(IViewController)), IWorkPlace)
+    Dim _WorkPlaceManager As IWorkPlace = CType(HIT.Services.ApplicationServices.GetInstance.GetService(GetType(IViewController)), IWorkPlace)
     Public Sub New()
 
         ' 此调用是设计器所必需的。
         InitializeComponent()
 
         ' 在 InitializeComponent() 调用之后添加任何初始化。
-        _WorkPlaceManager = CType(RENVAREX.Services.ApplicationServices.GetInstance.GetService(GetType(IViewController)), IWorkPlace)
+        _WorkPlaceManager = CType(HIT.Services.ApplicationServices.GetInstance.GetService(GetType(IViewController)), IWorkPlace)
         ' Without the workplace service, tabs never switch automatically.
         If _WorkPlaceManager IsNot Nothing Then
             AddHandler _WorkPlaceManager.WorkPlaceChanged, AddressOf WorkPlace_WorkPlaceChanged
         End If
 
-        Dim app As IGraphicService = CType(RENVAREX.Services.ApplicationServices.GetInstance().GetService(GetType(IGraphicService)), IGraphicService)
+        Dim app As IGraphicService = CType(HIT.Services.ApplicationServices.GetInstance().GetService(GetType(IGraphicService)), IGraphicService)
 
         ' If the graphic service is missing, Graphic stays Nothing and Load docks no windows.
         If app IsNot Nothing Then
