@@ -77,6 +77,9 @@ Public Interface IGraphicService
 
     ReadOnly Property GraphicWindows As IGraphicWindows
 
+    ''' <summary>The detail picture (plan and cut) of a joint element in viewport.</summary>
+    Function GetElementDetailGrapic(element As IGraphicElement, viewport As SellaVia.ViewGraphic.vp_Viewport) As SellaVia.ViewGraphic.vp_PartPicture
+
 End Interface
 
 Public Interface IDockingService

@@ -6,40 +6,31 @@ Public Enum CheckBoxState
 End Enum
 
 ''' <summary>
-''' A tree whose nodes carry a three-state tick, shown as the node's state image. Ticking a node
-''' ticks or clears all its children; a parent is ticked when all its children are, cleared when
-''' none is, and indeterminate otherwise.
+''' A tree with check boxes whose nodes carry a three-state tick. Ticking a node ticks or clears
+''' all its children; a parent is ticked when all its children are, cleared when none is, and
+''' indeterminate otherwise (shown with an empty box and grey text).
 ''' </summary>
 Public Class TriStateTreeView
     Inherits TreeView
 
+    Private ReadOnly mStates As New Dictionary(Of TreeNode, CheckBoxState)
+    Private mUpdating As Boolean
+
     Public Sub New()
-        Dim images As New ImageList With {.ImageSize = New Size(16, 16)}
-        For Each state As CheckBoxState In {CheckBoxState.Unchecked, CheckBoxState.Checked, CheckBoxState.Indeterminate}
-            Dim box As New Bitmap(16, 16)
-            Using g = Graphics.FromImage(box)
-                g.FillRectangle(Brushes.White, 2, 2, 12, 12)
-                g.DrawRectangle(Pens.Black, 2, 2, 12, 12)
-                If state = CheckBoxState.Checked Then
-                    g.DrawLines(New Pen(Color.Black, 2), {New Point(4, 8), New Point(7, 11), New Point(12, 4)})
-                ElseIf state = CheckBoxState.Indeterminate Then
-                    g.FillRectangle(Brushes.Gray, 5, 5, 7, 7)
-                End If
-            End Using
-            images.Images.Add(box)
-        Next
-        StateImageList = images
+        CheckBoxes = True
     End Sub
 
     ''' <summary>Adds a new node of type T with the text, image and tick to <paramref name="nodes"/>.</summary>
     Public Function AddTreeNode(Of T As {TreeNode, New})(nodes As TreeNodeCollection, text As String, imageIndex As Integer, state As CheckBoxState) As T
-        Dim node As New T With {.Text = text, .ImageIndex = imageIndex, .SelectedImageIndex = imageIndex, .StateImageIndex = state}
+        Dim node As New T With {.Text = text, .ImageIndex = imageIndex, .SelectedImageIndex = imageIndex}
         nodes.Add(node)
+        SetState(node, state)
         Return node
     End Function
 
     Public Function GetTreeNodeState(node As TreeNode) As CheckBoxState
-        Return CType(System.Math.Max(node.StateImageIndex, 0), CheckBoxState)
+        Dim state As CheckBoxState
+        Return If(mStates.TryGetValue(node, state), state, CheckBoxState.Unchecked)
     End Function
 
     ''' <summary>Sets the tick of the node and all its children, then brings its parents in line.</summary>
@@ -48,30 +39,33 @@ Public Class TriStateTreeView
         Dim parent As TreeNode = node.Parent
         While parent IsNot Nothing
             Dim states = parent.Nodes.Cast(Of TreeNode)().Select(Function(n) GetTreeNodeState(n)).Distinct().ToList()
-            parent.StateImageIndex = If(states.Count = 1, states(0), CheckBoxState.Indeterminate)
+            SetState(parent, If(states.Count = 1, states(0), CheckBoxState.Indeterminate))
             parent = parent.Parent
         End While
     End Sub
 
     Private Sub SetChildren(node As TreeNode, state As CheckBoxState)
-        node.StateImageIndex = state
+        SetState(node, state)
         For Each child As TreeNode In node.Nodes
             SetChildren(child, state)
         Next
     End Sub
 
-    Private Sub Toggle(node As TreeNode)
-        SetTreeNodeAndChildrenState(node, If(GetTreeNodeState(node) = CheckBoxState.Checked, CheckBoxState.Unchecked, CheckBoxState.Checked))
+    Private Sub SetState(node As TreeNode, state As CheckBoxState)
+        mStates(node) = state
+        mUpdating = True
+        Try
+            node.Checked = (state = CheckBoxState.Checked)
+        Finally
+            mUpdating = False
+        End Try
+        node.ForeColor = If(state = CheckBoxState.Indeterminate, SystemColors.GrayText, Color.Empty)
     End Sub
 
-    Protected Overrides Sub OnNodeMouseClick(e As TreeNodeMouseClickEventArgs)
-        MyBase.OnNodeMouseClick(e)
-        If HitTest(e.Location).Location = TreeViewHitTestLocations.StateImage Then Toggle(e.Node)
-    End Sub
-
-    Protected Overrides Sub OnKeyDown(e As KeyEventArgs)
-        MyBase.OnKeyDown(e)
-        If e.KeyCode = Keys.Space AndAlso SelectedNode IsNot Nothing Then Toggle(SelectedNode)
+    ''' <summary>A tick by the user applies to the node's children and parents.</summary>
+    Protected Overrides Sub OnAfterCheck(e As TreeViewEventArgs)
+        MyBase.OnAfterCheck(e)
+        If Not mUpdating Then SetTreeNodeAndChildrenState(e.Node, If(e.Node.Checked, CheckBoxState.Checked, CheckBoxState.Unchecked))
     End Sub
 
 End Class

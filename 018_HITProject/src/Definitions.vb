@@ -43,6 +43,13 @@ End Enum
 Public Enum BearingPieceType
     OnePiece = 0
     Multipiece = 1
+    ' The names 034 (HIT.Graphic) reads.
+    twoPiecesLinear = Multipiece
+    V = 100
+    H = 101
+    steel = 102
+    HitBearingPaper = 103
+    BXECK = 104
 End Enum
 
 ''' <summary>

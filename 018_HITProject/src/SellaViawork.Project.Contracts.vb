@@ -24,6 +24,7 @@ Public Interface ITransportAnchorPart
 
     Property Width(unit As Measurement.MeasurementUnit(Of Measurement.Linear)) As Double
     Property Margin(unit As Measurement.MeasurementUnit(Of Measurement.Linear)) As Double
+    Property Name As String
 
 End Interface
 ''' <summary>

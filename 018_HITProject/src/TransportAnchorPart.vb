@@ -59,7 +59,7 @@ Public Class TransportAnchorPart
         End Set
     End Property
 
-    Public Overloads Property Name As String
+    Public Overloads Property Name As String Implements ITransportAnchorPart.Name
         Get
             Return _name
         End Get

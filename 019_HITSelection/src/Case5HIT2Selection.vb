@@ -436,7 +436,7 @@ Public Class Case5HIT2Selection
 
 
         Dim ctrl = ServiceContainerExtensions.GetService(Of IViewController)(Me.aq)
-        Dim geometry = DirectCast(ctrl.Model, HitPosition).Geometry.GetComponent(Of Case5SlabGeometrie)()
+        Dim geometry = DirectCast(ctrl.Model, HitPosition).Geometry.GetComponentObject(Of Case5SlabGeometrie)()
 
         If Me.m_TAStrategyIsSuccessful Then
 
@@ -516,7 +516,7 @@ Public Class Case5HIT2Selection
     Protected Overrides Sub CreateTALayingSectionsY()
 
         Dim ctrl = ServiceContainerExtensions.GetService(Of IViewController)(Me.aq)
-        Dim geometry = DirectCast(ctrl.Model, HitPosition).Geometry.GetComponent(Of Case5SlabGeometrie)()
+        Dim geometry = DirectCast(ctrl.Model, HitPosition).Geometry.GetComponentObject(Of Case5SlabGeometrie)()
 
         If Me.m_TAStrategyIsSuccessful Then
             If Not Me.m_TAElementsY Is Nothing Then

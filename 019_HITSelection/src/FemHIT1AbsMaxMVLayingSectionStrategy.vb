@@ -61,7 +61,7 @@ Public Class FemHIT1AbsMaxMVLayingSectionStrategy
         Dim vc As IViewController = ServiceContainerExtensions.GetService(Of IViewController)(m_serviceContainer)
         m_Pos = CType(vc.Model, HitPosition)
 
-        Dim hHIT As Double = m_Pos.Geometry.GetComponent(Of hHitGeometry).hHIT(Linear.cm)
+        Dim hHIT As Double = m_Pos.Geometry.GetComponentObject(Of hHitGeometry).hHIT(Linear.cm)
         Dim f90 As String = String.Empty
         If m_Pos.GeneralStatements.FireProtection = FireProtectionType.F90 Then
             f90 = "F90"

@@ -505,7 +505,7 @@ Public Class FemHIT2AbsMaxMVPartialElementArrangementLayingSectionStrategyCore
         ' first gains, e.g. 1200 made 1500 leaves 1400 - 300 = 1100; a remainder of 0.1 or
         ' less is dropped and left to the delta step.
         If (isLeftFreeEdge And geoPartsLists.Count > 1 Or geoPartsLists.Count > 2) Then
-            tmp = MathPlus.RoundUpCommonFactor(geoPartsLists(0), 500)
+            tmp = MathPlus.RoundUpCommonFactor(Of Double)(geoPartsLists(0), 500)
             Dim newTmp As Double = geoPartsLists(1) - (tmp - geoPartsLists(0)) 's. nicht genau
             geoPartsLists.RemoveAt(0)
             geoPartsLists.RemoveAt(0)
@@ -517,7 +517,7 @@ Public Class FemHIT2AbsMaxMVPartialElementArrangementLayingSectionStrategyCore
         ' change.
         If (isRightFreeEdge And geoPartsLists.Count > 1 Or geoPartsLists.Count > 2) Then
             id = geoPartsLists.Count - 1
-            tmp = MathPlus.RoundUpCommonFactor(geoPartsLists(id), 500)
+            tmp = MathPlus.RoundUpCommonFactor(Of Double)(geoPartsLists(id), 500)
             Dim newTmp As Double = geoPartsLists(id - 1) - (tmp - geoPartsLists(id)) 's. nicht genau
             geoPartsLists.RemoveAt(id)
             geoPartsLists.RemoveAt(id - 1)

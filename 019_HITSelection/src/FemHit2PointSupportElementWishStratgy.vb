@@ -153,7 +153,7 @@ Public Class FemHit2PointSupportStratgy
         Dim nh As Integer
 
         _Pos = DirectCast(view.Model, HitPosition)
-        geoHIT = CType(_Pos.Geometry.GetComponent(GetType(hHitGeometry)), hHitGeometry).hHIT
+        geoHIT = CType(_Pos.Geometry.GetComponentObject(Of hHitGeometry)(), hHitGeometry).hHIT(SellaVia.Measurement.Linear.mm)
         hitType2 = String.Empty
         Select Case _Pos.GeneralStatements.FireProtection
             Case EFireProtection.pMin30
@@ -165,11 +165,11 @@ Public Class FemHit2PointSupportStratgy
             Case EFireProtection.pMin120, EFireProtection.pMin150
                 hitType2 = ""
         End Select
-        Dim geoC2 As Case2SlabGeometrie = _Pos.Geometry.GetComponent(GetType(Case2SlabGeometrie))
-        Dim geoNose As NoseGeometry = _Pos.Geometry.GetComponent(GetType(NoseGeometry))
+        Dim geoC2 As Case2SlabGeometrie = _Pos.Geometry.GetComponentObject(Of Case2SlabGeometrie)()
+        Dim geoNose As NoseGeometry = _Pos.Geometry.GetComponentObject(Of NoseGeometry)()
         nh = 0
         If Not geoNose Is Nothing Then
-            nh = geoNose.nh
+            nh = geoNose.nh(SellaVia.Measurement.Linear.mm)
         End If
 
         ' Must run first: it sets _MCombi0/_VCombi0, which feed all three argument sets.

@@ -25,7 +25,7 @@ Public Class HTLayingSectionStrategy_Case2
         Dim Pos As HitPosition = DirectCast(ServiceContainerExtensions.GetService(Of IViewController)(m_serviceContainer), IController).Model
 
         ' HIT-Dicke
-        Dim thickness As Double = Pos.Geometry.GetComponent(Of hHitGeometry).hHIT(Linear.mm)
+        Dim thickness As Double = Pos.Geometry.GetComponentObject(Of hHitGeometry).hHIT(Linear.mm)
 
         ' Ermittleung des zu verwendenden Elements
         Dim args As New HIT2DataArguments(thickness, 0, Pos.GeneralStatements.InsulatingWidth, 1, BearingProperties, _
@@ -53,7 +53,7 @@ Public Class HTLayingSectionStrategy_Case2
             staticforess.MSd.Value(PointMoment.kNm) = Pos.SpecialElements.HTElements.LiftingMoments(PointMoment.kNm) / lCount
             m_staticForce = staticforess
 
-            args.StaticForces = staticforess
+            args.set_StaticForces = staticforess
             element = dataprovider.GetSelectableElement(args)
 
             If Not element Is Nothing AndAlso Not element.Element Is Nothing Then
@@ -93,7 +93,7 @@ Public Class HTLayingSectionStrategy_Case2
         Dim Pos As HitPosition = DirectCast(ServiceContainerExtensions.GetService(Of IViewController)(m_serviceContainer), IController).Model
 
         ' HIT-Dicke
-        Dim thickness As Double = Pos.Geometry.GetComponent(Of hHitGeometry).hHIT(Linear.mm)
+        Dim thickness As Double = Pos.Geometry.GetComponentObject(Of hHitGeometry).hHIT(Linear.mm)
 
         ' Ermittleung des zu verwendenden Elements
         Dim args As New HIT2DataArguments(thickness, 0, Pos.GeneralStatements.InsulatingWidth, 1, BearingProperties, _
@@ -107,7 +107,7 @@ Public Class HTLayingSectionStrategy_Case2
         staticforess.MSd.Value(PointMoment.kNm) = Pos.SpecialElements.HTElements.LiftingMoments(PointMoment.kNm) / numberRows
         m_staticForce = staticforess
 
-        args.StaticForces = staticforess
+        args.set_StaticForces = staticforess
         Dim dataprovider As IHitDataBase = ServiceContainerExtensions.GetService(Of IHitDataBase)(m_serviceContainer)
         Dim element As ISelectableHitElement = dataprovider.GetSelectableElement(args)
         m_Elements = New List(Of ISelectableHitElement)

@@ -50,7 +50,7 @@ Public Class HTLayingSectionStrategy_Case4
         Dim Pos As HitPosition = DirectCast(ServiceContainerExtensions.GetService(Of IViewController)(m_serviceContainer), IController).Model
 
         ' HIT-Dicke
-        Dim thickness As Double = Pos.Geometry.GetComponent(Of hHitGeometry).hHIT(Linear.mm)
+        Dim thickness As Double = Pos.Geometry.GetComponentObject(Of hHitGeometry).hHIT(Linear.mm)
 
         ' Ermittleung des zu verwendenden Elements
         Dim args As New HIT2DataArguments(thickness, 0, Pos.GeneralStatements.InsulatingWidth, 1, BearingProperties, _
@@ -85,7 +85,7 @@ Public Class HTLayingSectionStrategy_Case4
             staticforess.MSd.Value(PointMoment.kNm) = Pos.SpecialElements.HTElements.LiftingMoments(PointMoment.kNm) / lCount
             m_staticForce = staticforess
 
-            args.StaticForces = staticforess
+            args.set_StaticForces = staticforess
             element = dataprovider.GetSelectableElement(args)
 
             ' Elements are added only in the attempt that finds one, and that attempt also
@@ -134,7 +134,7 @@ Public Class HTLayingSectionStrategy_Case4
         Dim Pos As HitPosition = DirectCast(ServiceContainerExtensions.GetService(Of IViewController)(m_serviceContainer), IController).Model
 
         ' HIT-Dicke
-        Dim thickness As Double = Pos.Geometry.GetComponent(Of hHitGeometry).hHIT(Linear.mm)
+        Dim thickness As Double = Pos.Geometry.GetComponentObject(Of hHitGeometry).hHIT(Linear.mm)
 
         ' Ermittleung des zu verwendenden Elements
         Dim args As New HIT2DataArguments(thickness, 0, Pos.GeneralStatements.InsulatingWidth, 1, BearingProperties, _
@@ -163,7 +163,7 @@ Public Class HTLayingSectionStrategy_Case4
             staticforess.MSd.Value(PointMoment.kNm) = Pos.SpecialElements.HTElements.LiftingMomentsY(PointMoment.kNm) / lCount
             m_staticForce = staticforess
 
-            args.StaticForces = staticforess
+            args.set_StaticForces = staticforess
             element = dataprovider.GetSelectableElement(args)
 
             If Not element Is Nothing AndAlso Not element.Element Is Nothing Then
@@ -220,7 +220,7 @@ Public Class HTLayingSectionStrategy_Case4
         Dim Pos As HitPosition = DirectCast(ServiceContainerExtensions.GetService(Of IViewController)(m_serviceContainer), IController).Model
 
         ' HIT-Dicke
-        Dim thickness As Double = Pos.Geometry.GetComponent(Of hHitGeometry).hHIT(Linear.mm)
+        Dim thickness As Double = Pos.Geometry.GetComponentObject(Of hHitGeometry).hHIT(Linear.mm)
 
         ' Ermittleung des zu verwendenden Elements
         Dim args As New HIT2DataArguments(thickness, 0, Pos.GeneralStatements.InsulatingWidth, 1, BearingProperties, _
@@ -233,7 +233,7 @@ Public Class HTLayingSectionStrategy_Case4
         staticforess.MSd.Value(PointMoment.kNm) = Pos.SpecialElements.HTElements.LiftingMoments(PointMoment.kNm) / numberRows
         m_staticForce = staticforess
 
-        args.StaticForces = staticforess
+        args.set_StaticForces = staticforess
         Dim dataprovider As IHitDataBase = ServiceContainerExtensions.GetService(Of IHitDataBase)(m_serviceContainer)
         Dim element As ISelectableHitElement = dataprovider.GetSelectableElement(args)
         ' The local list shadows the field; the field is set explicitly below.
@@ -271,7 +271,7 @@ Public Class HTLayingSectionStrategy_Case4
         Dim Pos As HitPosition = DirectCast(ServiceContainerExtensions.GetService(Of IViewController)(m_serviceContainer), IController).Model
 
         ' HIT-Dicke
-        Dim thickness As Double = Pos.Geometry.GetComponent(Of hHitGeometry).hHIT(Linear.mm)
+        Dim thickness As Double = Pos.Geometry.GetComponentObject(Of hHitGeometry).hHIT(Linear.mm)
 
         ' Ermittleung des zu verwendenden Elements
         Dim args As New HIT2DataArguments(thickness, 0, Pos.GeneralStatements.InsulatingWidth, 1, BearingProperties, _
@@ -284,7 +284,7 @@ Public Class HTLayingSectionStrategy_Case4
         staticforess.MSd.Value(PointMoment.kNm) = Pos.SpecialElements.HTElements.LiftingMomentsY(PointMoment.kNm) / numberRows
         m_staticForce = staticforess
 
-        args.StaticForces = staticforess
+        args.set_StaticForces = staticforess
         Dim dataprovider As IHitDataBase = ServiceContainerExtensions.GetService(Of IHitDataBase)(m_serviceContainer)
         Dim element As ISelectableHitElement = dataprovider.GetSelectableElement(args)
         Dim m_Elements As New List(Of ISelectableHitElement)

@@ -79,7 +79,7 @@ Public Class HitSelection : Implements IHitSelection
         _cuttingStrategy = New HIT2CuttingOptimizationStrategy(container)
         ' Registers this instance as an IView with the controller, which then supplies
         ' ModelPropertyChanged.
-        CType(ServiceContainerExtensions.GetService(Of IViewController)(Me.m_serviceContainer), IController).Attach(Of IView)(Me)
+        CType(ServiceContainerExtensions.GetService(Of IViewController)(Me.m_serviceContainer), IController).Attach(Me)
     End Sub
 
     Public Sub Clear() Implements IHitSelection.Clear
@@ -117,7 +117,7 @@ Public Class HitSelection : Implements IHitSelection
         _HitOverlap.Check(_LayingSectionList)
 
         'Sortieren, die ganze die Verlegeabschnitte, ensprechend der Richtungen
-        _LayingSectionList.ForEach(Sub(n) n.Sort())
+        _LayingSectionList.ForEach(Sub(n) DirectCast(n, LayingSection).Sort())
 
         'Selection Element besser kann angenommen werden nur das erste Element für Alle Verlegeabschnitt ausgesucht wird 
         'Wenn die Regel geändert werden,kann später noch verändern
@@ -545,7 +545,7 @@ Public Class HitSelection : Implements IHitSelection
                 End If
                 ' Only the sorting is redone. The selection command, the position numbers and
                 ' the status are not refreshed here.
-                _LayingSectionList.ForEach(Sub(n) n.Sort())
+                _LayingSectionList.ForEach(Sub(n) DirectCast(n, LayingSection).Sort())
 
         End Select
     End Sub

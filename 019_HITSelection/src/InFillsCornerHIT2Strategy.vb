@@ -62,9 +62,9 @@ Public Class InFillsCornerHIT2Strategy
         m_Pos = DirectCast(viewcontroller, IController).Model
 
         ' 1. Schritt Ermitteln, welche Verlegetechniken benötigt werden Teilstrecken
-        Dim thickness As Double = m_Pos.Geometry.GetComponent(Of hHitGeometry).hHIT(Linear.mm)
+        Dim thickness As Double = m_Pos.Geometry.GetComponentObject(Of hHitGeometry).hHIT(Linear.mm)
         Dim position As String = String.Empty
-        Dim protection As FireProtection = m_Pos.GeneralStatements.FireProtection
+        Dim protection As FireProtectionType = m_Pos.GeneralStatements.FireProtection
 
         Dim slab As Case2SlabGeometrie = m_Pos.Geometry.GetComponent(Of Case2SlabGeometrie)
 

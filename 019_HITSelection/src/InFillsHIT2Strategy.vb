@@ -21,7 +21,7 @@ Public Class InFillsHIT2Strategy
 
 #Region " Constructors "
     Public Sub New(ByVal serviceContainer As IServiceProvider, ByVal infillsLength As Double)
-        m_serviceContainer = (ThrowIfNull(serviceContainer, "serviceContainer"))
+        m_serviceContainer = (serviceContainer.ThrowIfNull("serviceContainer"))
         m_infillsLength = infillsLength
     End Sub
 #End Region

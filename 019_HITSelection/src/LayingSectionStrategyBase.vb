@@ -13,7 +13,7 @@ Public MustInherit Class LayingSectionStrategyBase
     Public Sub New(ByVal serviceContainer As IServiceProvider)
         ' Guarded so a null provider is caught at construction rather than at the first GetService
         ' call.
-        m_serviceContainer = (ThrowIfNull(serviceContainer, "serviceContainer"))
+        m_serviceContainer = (serviceContainer.ThrowIfNull("serviceContainer"))
     End Sub
 #End Region
 

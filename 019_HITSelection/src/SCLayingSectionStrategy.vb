@@ -53,19 +53,19 @@ Public Class SCLayingSectionStrategy
         Dim Pos As HitPosition
         Dim GeoHITmm As Double
         Pos = DirectCast(view.Model, HitPosition)
-        GeoHITmm = CType(Pos.Geometry.GetComponent(GetType(hHitGeometry)), hHitGeometry).hHIT
+        GeoHITmm = CType(Pos.Geometry.GetComponentObject(Of hHitGeometry)(), hHitGeometry).hHIT(Linear.mm)
         Dim hit2DataArge As New HIT2DataArguments(GeoHITmm, 0, Pos.GeneralStatements.InsulatingWidth, 1, BearingProperties, Pos.GeneralStatements.MaximumUtilization, Direction, False)
         Dim m_SCStaticForces1 As New SCForces
         ' m_staticForce is the same object later passed to the database, so StaticForces reports
         ' the forces the selection used.
         m_staticForce = m_SCStaticForces1
-        With CType(Pos.Loads.GetComponent(GetType(LoadsSc)), LoadsSc)
+        With CType(Pos.Loads.GetComponent(Of LoadsSc)(), LoadsSc)
             m_SCStaticForces1.Section = .Section
-            m_SCStaticForces1.maxMEd.kNm = .maxMed
-            m_SCStaticForces1.minMEd.kNm = .minMed
-            m_SCStaticForces1.maxVEd.kN = .maxVed
+            m_SCStaticForces1.maxMEd.Value(PointMoment.kNm) = .maxMed(PointMoment.kNm)
+            m_SCStaticForces1.minMEd.Value(PointMoment.kNm) = .minMed(PointMoment.kNm)
+            m_SCStaticForces1.maxVEd.Value(Pointload.kN) = .maxVed(Pointload.kN)
         End With
-        hit2DataArge.StaticForces = m_SCStaticForces1
+        hit2DataArge.set_StaticForces = m_SCStaticForces1
         Dim HT_1000 = contDB.GetSelectableElement(hit2DataArge)
         m_Elements = New List(Of ISelectableHitElement)
         If Not HT_1000 Is Nothing Then

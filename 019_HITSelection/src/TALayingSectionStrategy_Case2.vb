@@ -18,10 +18,10 @@ Public Class TALayingSectionStrategy_Case2
         Dim controller = m_serviceContainer.GetService(Of SellaVia.Common.IViewController)()
         Dim locPosition = CType(controller.Model, HitPosition)
 
-        Dim lhit = (locPosition.Geometry.GetComponent(Of HIT.Project.hHitGeometry)).hHIT(SellaVia.Measurement.Linear.mm)
+        Dim lhit = (locPosition.Geometry.GetComponentObject(Of HIT.Project.hHitGeometry)).hHIT(SellaVia.Measurement.Linear.mm)
         Dim Arg = New HIT2DataArguments(lhit, 0.0, locPosition.GeneralStatements.InsulatingWidth, 1.0,
                                        BearingProperties, locPosition.GeneralStatements.MaximumUtilization,
-                                       Direction)
+                                       Direction, False)
         Dim NumberAnchors = locPosition.SpecialElements.TransportAnchors.XTransportAnchorParts.Count
         Dim db As IHitDataBase = m_serviceContainer.GetService(Of IHitDataBase)()
         m_Elements = New List(Of ISelectableHitElement)
@@ -31,7 +31,7 @@ Public Class TALayingSectionStrategy_Case2
             Dim forces_current As New TAForces
             m_staticForce = forces_current
             forces_current.Name = locPosition.SpecialElements.TransportAnchors.XTransportAnchorParts(j).Name
-            Arg.StaticForces = forces_current
+            Arg.set_StaticForces = forces_current
             Dim cur_element As ISelectableHitElement = db.GetSelectableElement(Arg)
             ' An anchor with no element from the database is skipped, and its margin is not
             ' added to later positions.

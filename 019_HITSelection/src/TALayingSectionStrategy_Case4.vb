@@ -32,7 +32,7 @@ Public Class TALayingSectionStrategy_Case4
         m_IsSuccessfulX = False
         Dim view = m_serviceContainer.GetService(Of IViewController)()
         Dim Pos = DirectCast(view.Model, HitPosition)
-        Dim geoHITmm = CType(Pos.Geometry.GetComponent(GetType(hHitGeometry)), hHitGeometry).hHIT(Linear.mm)
+        Dim geoHITmm = CType(Pos.Geometry.GetComponentObject(Of hHitGeometry)(), hHitGeometry).hHIT(Linear.mm)
         Dim hit2DataArge = New HIT2DataArguments(geoHITmm, 0, Pos.GeneralStatements.InsulatingWidth, 1,
             Me.BearingProperties, Pos.GeneralStatements.MaximumUtilization, Direction, False)
 
@@ -47,7 +47,7 @@ Public Class TALayingSectionStrategy_Case4
             m_staticForce = TransportBearingStaticForces
             TransportBearingStaticForces.Name = Pos.SpecialElements.TransportAnchors.XTransportAnchorParts(i).Name
             ' The arguments are reused across parts; only StaticForces changes per lookup.
-            hit2DataArge.StaticForces = TransportBearingStaticForces
+            hit2DataArge.set_StaticForces = TransportBearingStaticForces
             Dim retHt = contDB.GetSelectableElement(hit2DataArge)
             If retHt IsNot Nothing Then
                 If retHt.Element IsNot Nothing Then
@@ -74,7 +74,7 @@ Public Class TALayingSectionStrategy_Case4
         m_IsSuccessfulY = False
         Dim view As SellaVia.Common.IViewController = m_serviceContainer.GetService(Of IViewController)()
         Dim Pos As HitPosition = DirectCast(view.Model, HitPosition)
-        Dim geoHITmm As Double = CType(Pos.Geometry.GetComponent(GetType(hHitGeometry)), hHitGeometry).hHIT(Linear.mm)
+        Dim geoHITmm As Double = CType(Pos.Geometry.GetComponentObject(Of hHitGeometry)(), hHitGeometry).hHIT(Linear.mm)
         Dim hit2DataArge As HIT2DataArguments = New HIT2DataArguments(geoHITmm, 0, Pos.GeneralStatements.InsulatingWidth, 1,
             Me.BearingProperties, Pos.GeneralStatements.MaximumUtilization, Direction, False)
 
@@ -86,7 +86,7 @@ Public Class TALayingSectionStrategy_Case4
             Dim TransportBearingStaticForces As TAForces = New TAForces()
             m_staticForce = TransportBearingStaticForces
             TransportBearingStaticForces.Name = Pos.SpecialElements.TransportAnchors.YTransportAnchorParts(i).Name
-            hit2DataArge.StaticForces = TransportBearingStaticForces
+            hit2DataArge.set_StaticForces = TransportBearingStaticForces
             Dim retHt = contDB.GetSelectableElement(hit2DataArge)
             If Not (retHt Is Nothing) Then
                 If Not (retHt.Element Is Nothing) Then

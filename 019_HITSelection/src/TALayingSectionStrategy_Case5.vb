@@ -17,10 +17,10 @@ Public Class TALayingSectionStrategy_Case5
         Dim controller = m_serviceContainer.GetService(Of SellaVia.Common.IViewController)()
         Dim locPosition = CType(controller.Model, HitPosition)
         Dim locSlab = CType(locPosition.Geometry.GetComponent(Of HIT.Project.Case5SlabGeometrie), Case5SlabGeometrie)
-        Dim lhit = (locPosition.Geometry.GetComponent(Of HIT.Project.hHitGeometry)).hHIT(SellaVia.Measurement.Linear.mm)
+        Dim lhit = (locPosition.Geometry.GetComponentObject(Of HIT.Project.hHitGeometry)).hHIT(SellaVia.Measurement.Linear.mm)
         Dim Arg = New HIT2DataArguments(lhit, 0.0, locPosition.GeneralStatements.InsulatingWidth, 1.0,
                                        BearingProperties, locPosition.GeneralStatements.MaximumUtilization,
-                                       Direction)
+                                       Direction, False)
 
         Dim NumberAnchors = locPosition.SpecialElements.TransportAnchors.YTransportAnchorParts.Count
         Dim db As IHitDataBase = m_serviceContainer.GetService(Of IHitDataBase)()
@@ -33,7 +33,7 @@ Public Class TALayingSectionStrategy_Case5
             ' m_staticForce ends up holding the last Y anchor's forces.
             m_staticForce = forces_current
             forces_current.Name = locPosition.SpecialElements.TransportAnchors.YTransportAnchorParts(j).Name
-            Arg.StaticForces = forces_current
+            Arg.set_StaticForces = forces_current
             Dim cur_element As ISelectableHitElement = db.GetSelectableElement(Arg)
             ' A missing element skips the anchor, and its margin is not added to later
             ' positions.

@@ -183,9 +183,10 @@ Public Class HitDataBase
                     _DBase = Me.m_dbFactory.GetConnection(_DesignCode)
                 End If
 
-                d.Position = DirectCast(_ViewController.Model, HitPosition)
             End If
         End If
+        ' The provider in use (a new one too) gets the current position, which its searches read.
+        If TypeOf _DBase Is DBDesignCode Then DirectCast(_DBase, DBDesignCode).Position = DirectCast(_ViewController.Model, HitPosition)
 
         ' Nothing after Dispose, so the checksum provider is not updated once disposed.
         If Me.m_checksumProvider IsNot Nothing Then

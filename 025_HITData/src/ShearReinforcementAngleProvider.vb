@@ -19,7 +19,7 @@ Friend Class ShearReinforcementAngleProvider
     ''' </summary>
     Private m_NumberFormatInfo_deDE As NumberFormatInfo = CultureInfo.GetCultureInfo("de-DE").NumberFormat
 
-    Private m_connection As OleDb.OleDbConnection = Nothing
+    Private m_connection As JetOleDb.OleDbConnection = Nothing
 
     Private m_angles As DataTable
     Private m_BarVariant As DataTable
@@ -29,7 +29,7 @@ Friend Class ShearReinforcementAngleProvider
     Public Sub New()
         Dim databaseName As String = "HITGraphicElements.mdb"
         Dim connectionString As String = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & Path.Combine(ProgramProperties.DatabaseDirectory, "Data", databaseName) & ";Jet OLEDB:Database Password=<database-password>;"
-        m_connection = New OleDb.OleDbConnection(connectionString)
+        m_connection = New JetOleDb.OleDbConnection(connectionString)
         Init()
     End Sub
 
@@ -80,29 +80,29 @@ Friend Class ShearReinforcementAngleProvider
     Private Sub Init()
         m_connection.Open()
 
-        Dim cmd_getAngles As New OleDb.OleDbCommand("SELECT TAB_HIT_MAIN_TYPES.Name AS MainType, SHAngle.hCv, SHAngle.SBDiameter, TAB_JOINT_WIDTH.Name AS JointWidth, SHAngle.Angle FROM (TAB_ELEMENT_HCV_SHEARREINFORCEMENT_ANGLE AS SHAngle INNER JOIN TAB_HIT_MAIN_TYPES ON SHAngle.MainType = TAB_HIT_MAIN_TYPES.ID) INNER JOIN TAB_JOINT_WIDTH ON SHAngle.JointWidth = TAB_JOINT_WIDTH.ID ORDER By TAB_HIT_MAIN_TYPES.ID;", m_connection)
+        Dim cmd_getAngles As New JetOleDb.OleDbCommand("SELECT TAB_HIT_MAIN_TYPES.Name AS MainType, SHAngle.hCv, SHAngle.SBDiameter, TAB_JOINT_WIDTH.Name AS JointWidth, SHAngle.Angle FROM (TAB_ELEMENT_HCV_SHEARREINFORCEMENT_ANGLE AS SHAngle INNER JOIN TAB_HIT_MAIN_TYPES ON SHAngle.MainType = TAB_HIT_MAIN_TYPES.ID) INNER JOIN TAB_JOINT_WIDTH ON SHAngle.JointWidth = TAB_JOINT_WIDTH.ID ORDER By TAB_HIT_MAIN_TYPES.ID;", m_connection)
         cmd_getAngles.CommandType = CommandType.Text
         m_angles = execute(cmd_getAngles)
 
-        Dim cmd_getBarVariant As New OleDb.OleDbCommand("SELECT TAB_HIT_MAIN_TYPES.Name AS MainType, TAB_JOINT_WIDTH.Name AS JointWidth, SHXVariant.ElementHeight, SHXVariant.BarDiameter, SHXVariant.Variant FROM (TAB_SHEARREINFORCEMENT_XVARIANT AS SHXVariant INNER JOIN TAB_HIT_MAIN_TYPES ON SHXVariant.MainType = TAB_HIT_MAIN_TYPES.ID) INNER JOIN TAB_JOINT_WIDTH ON SHXVariant.JointWidth = TAB_JOINT_WIDTH.ID ORDER By TAB_HIT_MAIN_TYPES.ID;", m_connection)
+        Dim cmd_getBarVariant As New JetOleDb.OleDbCommand("SELECT TAB_HIT_MAIN_TYPES.Name AS MainType, TAB_JOINT_WIDTH.Name AS JointWidth, SHXVariant.ElementHeight, SHXVariant.BarDiameter, SHXVariant.Variant FROM (TAB_SHEARREINFORCEMENT_XVARIANT AS SHXVariant INNER JOIN TAB_HIT_MAIN_TYPES ON SHXVariant.MainType = TAB_HIT_MAIN_TYPES.ID) INNER JOIN TAB_JOINT_WIDTH ON SHXVariant.JointWidth = TAB_JOINT_WIDTH.ID ORDER By TAB_HIT_MAIN_TYPES.ID;", m_connection)
         cmd_getBarVariant.CommandType = CommandType.Text
         m_BarVariant = execute(cmd_getBarVariant)
 
-        Dim cmd_getBarNames As New OleDb.OleDbCommand("SELECT Name, Diameter FROM TAB_SHEAR_REINFORCEMENTS Order By ID;", m_connection)
+        Dim cmd_getBarNames As New JetOleDb.OleDbCommand("SELECT Name, Diameter FROM TAB_SHEAR_REINFORCEMENTS Order By ID;", m_connection)
         cmd_getBarNames.CommandType = CommandType.Text
         m_ShearbarNames = execute(cmd_getBarNames)
 
         ' Only bars with LengthRotation above 5 are loaded, so any other bar gives no row and
         ' a result of 0.
-        Dim cmd_getBarAngles As New OleDb.OleDbCommand("SELECT TAB_SHEAR_REINFORCEMENTS.Name AS ShearReinforcementName, LengthRotation FROM TAB_SHEAR_PARTS_XTYPES INNER JOIN TAB_SHEAR_REINFORCEMENTS ON TAB_SHEAR_PARTS_XTYPES.ShearReinforcementID = TAB_SHEAR_REINFORCEMENTS.ID WHERE LengthRotation >5 ORDER By TAB_SHEAR_REINFORCEMENTS.ID;", m_connection)
+        Dim cmd_getBarAngles As New JetOleDb.OleDbCommand("SELECT TAB_SHEAR_REINFORCEMENTS.Name AS ShearReinforcementName, LengthRotation FROM TAB_SHEAR_PARTS_XTYPES INNER JOIN TAB_SHEAR_REINFORCEMENTS ON TAB_SHEAR_PARTS_XTYPES.ShearReinforcementID = TAB_SHEAR_REINFORCEMENTS.ID WHERE LengthRotation >5 ORDER By TAB_SHEAR_REINFORCEMENTS.ID;", m_connection)
         cmd_getBarAngles.CommandType = CommandType.Text
         m_ShearbarAngles = execute(cmd_getBarAngles)
 
         m_connection.Close()
     End Sub
 
-    Private Function execute(ByRef command As OleDb.OleDbCommand) As DataTable
-        Dim oleAdapter As OleDb.OleDbDataAdapter = New OleDb.OleDbDataAdapter(command)
+    Private Function execute(ByRef command As JetOleDb.OleDbCommand) As DataTable
+        Dim oleAdapter As JetOleDb.OleDbDataAdapter = New JetOleDb.OleDbDataAdapter(command)
         Dim result As DataSet = New DataSet()
         ' Each call fills a new DataSet, so reusing the table name for every query does not
         ' clash.

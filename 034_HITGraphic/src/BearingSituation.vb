@@ -277,9 +277,9 @@ Public Class BearingSituation
             ' left edge.
             Select Case prop
                 Case "B", "b", "X", "x"
-                    referenz = .tx
+                    referenz = .tx(Linear.m)
                 Case "L", "l", "Y", "y"
-                    referenz = .ty
+                    referenz = .ty(Linear.m)
             End Select
 
             ' Two 0.25 stubs above and below the wall, at distance referenz from its left edge;
@@ -311,7 +311,7 @@ Public Class BearingSituation
                 SetBounds()
                 ' The final position depends on the slab length B, so it must follow SetBounds and
                 ' the rebuilt parts.
-                MoveTo(DirectCast(geoData, Case2SlabGeometrie).B + xMove, yMove)
+                MoveTo(DirectCast(geoData, Case2SlabGeometrie).B(Linear.m) + xMove, yMove)
             End If
 
         End If
@@ -328,9 +328,9 @@ Public Class BearingSituation
                 If TypeOf geoData Is Case5SlabGeometrie Then
                     Dim case5geo As Case5SlabGeometrie = geoData
                     If prop.Equals("L") Then
-                        Dim kLy = case5geo.Lky
+                        Dim kLy = case5geo.Lky(Linear.m)
                     Else
-                        Dim kLx = case5geo.Lkx
+                        Dim kLx = case5geo.Lkx(Linear.m)
                     End If
 
                 End If
@@ -342,10 +342,10 @@ Public Class BearingSituation
                 If supportType = Project.SupportType.RoundPillar Then
                     Select Case prop
                         Case "B", "b", "X", "x"
-                            referenz = .tx
+                            referenz = .tx(Linear.m)
                             referenzProp = "tx"
                         Case "L", "l", "Y", "y"
-                            referenz = .ty
+                            referenz = .ty(Linear.m)
                             referenzProp = "ty"
                     End Select
                 End If
@@ -384,9 +384,9 @@ Public Class BearingSituation
         Add(hitDummy)
 
         ' 0.08 wide, starting hHit.v above the slab base, with height hHit.hHIT.
-        hitDummy.SetPoint(0, 0, hHit.v)
+        hitDummy.SetPoint(0, 0, hHit.v(Linear.m))
         hitDummy.SetPointDelta(1, elementWidth, 0)
-        hitDummy.SetPointDelta(2, 0, hHit.hHIT)
+        hitDummy.SetPointDelta(2, 0, hHit.hHIT(Linear.m))
         hitDummy.SetPointDelta(3, -elementWidth, 0)
 
         MoveTo(pt.X, pt.Y)

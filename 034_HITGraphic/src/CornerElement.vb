@@ -84,7 +84,7 @@ Public Class CornerElement
         End If
     End Sub
 
-    Public Overloads Property Tag As Object
+    Public Overloads Property Tag As Object Implements IGraphicHitElement.Tag
         Get
             Return MyBase.Tag
         End Get

@@ -92,7 +92,7 @@ Public Class ExtraLineLoadCut
         ' Init must store the position and the load list before drawing, because the label
         ' index reads the list and getX reads the geometry from the position.
         pos = position
-        list = position.Loads.GetComponent(Of LoadsCase4To6).ExtraLineLoadList
+        list = CType(position.Loads.GetComponent(Of LoadsCase4To6), LoadsCase4To6).ExtraLineLoadList
         CreateNewGraphic()
     End Sub
 

@@ -423,7 +423,7 @@ Public Class FEMGraphic
             If TypeOf (loadlist(i)) Is AreaFemLoad Then
                 'Lasten auf eine Fläche
                 Dim load As AreaFemLoad = DirectCast(loadlist(i), AreaFemLoad)
-                Dim loadGraph As DistributedLoad = _Slab.Loads.GetNewDistributeLoad
+                Dim loadGraph As FEMLoads.DistributedLoad = _Slab.Loads.GetNewDistributeLoad
                 ' Only the label is converted from kN/m² to the user's unit. The graphic gets
                 ' the raw PF and scales it against FEM.AbsMaxLoadValue, so all loads share one
                 ' height scale.
@@ -439,7 +439,7 @@ Public Class FEMGraphic
             ElseIf TypeOf (loadlist(i)) Is LineFemLoad Then
                 'Lasten auf eine Linie
                 Dim load As LineFemLoad = DirectCast(loadlist(i), LineFemLoad)
-                Dim loadGraph As LineLoad = _Slab.Loads.GetNewLineLoad
+                Dim loadGraph As FEMLoads.LineLoad = _Slab.Loads.GetNewLineLoad
                 ' A line load whose mtx and mty are both below 0.0001 in magnitude is drawn as
                 ' a force line. Otherwise it is drawn as a line moment.
                 If Math.Abs(load.mtx) < 0.0001 And Math.Abs(load.mty) < 0.0001 Then
@@ -473,7 +473,7 @@ Public Class FEMGraphic
             ElseIf TypeOf (loadlist(i)) Is FreeLineFemLoad Then
                 'Freie Linienlast
                 Dim load As FreeLineFemLoad = DirectCast(loadlist(i), FreeLineFemLoad)
-                Dim loadGraph As LineLoad = _Slab.Loads.GetNewLineLoad
+                Dim loadGraph As FEMLoads.LineLoad = _Slab.Loads.GetNewLineLoad
                 'Linienlast
                 loadGraph.LineColor = Color.DarkBlue
                 loadGraph.SetLineWidth(2, 0.4)
@@ -490,7 +490,7 @@ Public Class FEMGraphic
             ElseIf TypeOf (loadlist(i)) Is PolygonFemLoad Then
                 'Lasten auf eine freie Fläche
                 Dim load As PolygonFemLoad = DirectCast(loadlist(i), PolygonFemLoad)
-                Dim loadGraph As DistributedLoad = _Slab.Loads.GetNewDistributeLoad
+                Dim loadGraph As FEMLoads.DistributedLoad = _Slab.Loads.GetNewDistributeLoad
                 Dim text As String = String.Format("{0} {1}",
                                                    _MeasurementController.AppMeasureUnit. _
                                                    ValueToStringWithFormat(MeasurementBase(Of Distributedload, MeasurementUnit(Of Distributedload)). _

@@ -609,12 +609,12 @@ Public Class GeoPlan
     Private Sub ModifyAdditionalSupports()
         Select Case _Pos.Geometry.GeometryCase
             Case "Case4"
-                With _Pos.Bearing.GetComponent(Of HitBearingCase4)()
+                With _Pos.Bearing.GetComponentObject(Of HitBearingCase4)()
                     _PointSupport(0).Visible = .CornerPointSupport
                 End With
 
             Case "Case5"
-                With _Pos.Bearing.GetComponent(Of HitBearingCase5)()
+                With _Pos.Bearing.GetComponentObject(Of HitBearingCase5)()
                     _PointSupport(0).Visible = .CornerPointSupport
                     _PointSupport(1).Visible = .LeftPointSupport
                     _PointSupport(2).Visible = .RightPointSupport
@@ -623,7 +623,7 @@ Public Class GeoPlan
             ' Point supports and the line support are mutually exclusive: one bearing flag
             ' drives both.
             Case "Case6"
-                With _Pos.Bearing.GetComponent(Of HitBearingCase6)()
+                With _Pos.Bearing.GetComponentObject(Of HitBearingCase6)()
                     _PointSupport(0).Visible = .PointSupport
                     _PointSupport(1).Visible = .PointSupport
                     _LineSupport.Visible = Not .PointSupport

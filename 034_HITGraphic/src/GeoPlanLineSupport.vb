@@ -127,13 +127,13 @@ Public Class GeoPlanLineSupport
                 Bearing = New LineBearing(Viewport)
                 Add(Bearing)
                 lprev = l0
-                l0 += .x0
+                l0 += .x0(Linear.m)
                 ' ypos is reset from the slab edge for every part, so the += below moves only this
                 ' part's dimension lines one _BearingAreaHeight outward and never piles up across
                 ' parts. After the loop it still holds that outer offset, which the closing line
                 ' uses.
-                ypos = geo2.L + _InsulationWidth
-                Bearing.SetValue(l0, ypos, l0 + .l, ypos, _BearingAreaHeight, .Support)
+                ypos = geo2.L(Linear.m) + _InsulationWidth
+                Bearing.SetValue(l0, ypos, l0 + .l(Linear.m), ypos, _BearingAreaHeight, .Support)
                 'dimensional line for selction
                 DimensionLine = New BearingDimensionLine(Viewport)
                 Add(DimensionLine)
@@ -172,7 +172,7 @@ Public Class GeoPlanLineSupport
                 Add(DimensionLine)
                 ' The length line spans the part itself, l0 to l0 + l, on the same outer offset as
                 ' the gap line.
-                DimensionLine.SetValue(l0 + .l, ypos, l0, ypos, "")
+                DimensionLine.SetValue(l0 + .l(Linear.m), ypos, l0, ypos, "")
 
 
                 If .Errors IsNot Nothing Then
@@ -198,7 +198,7 @@ Public Class GeoPlanLineSupport
                         prevMaxError = .Errors.GetResonsibleRightMax
                     End If
                 End If
-                l0 += .l
+                l0 += .l(Linear.m)
 
             End With
         Next
@@ -223,7 +223,7 @@ Public Class GeoPlanLineSupport
 
             End If
 
-            DimensionLine.SetValue(geo2.B, ypos, l0, ypos, "")
+            DimensionLine.SetValue(geo2.B(Linear.m), ypos, l0, ypos, "")
 
         End If
         setColorAndBinding()
@@ -251,9 +251,9 @@ Public Class GeoPlanLineSupport
                 Bearing = New LineBearing(Viewport)
                 Add(Bearing)
                 yprev = y0
-                y0 = y0 + b.XBearingParts(i).x0
-                xpos = geo2.L + _InsulationWidth
-                Bearing.SetValue(y0, xpos, y0 + b.XBearingParts(i).l, xpos, _BearingAreaHeight, b.XBearingParts(i).Support)
+                y0 = y0 + b.XBearingParts(i).x0(Linear.m)
+                xpos = geo2.L(Linear.m) + _InsulationWidth
+                Bearing.SetValue(y0, xpos, y0 + b.XBearingParts(i).l(Linear.m), xpos, _BearingAreaHeight, b.XBearingParts(i).Support)
                 'dimensional line for selction
                 DimensionLine = New BearingDimensionLine(Viewport)
                 Add(DimensionLine)
@@ -283,7 +283,7 @@ Public Class GeoPlanLineSupport
 
                 DimensionLine = New BearingDimensionLine(Viewport)
                 Add(DimensionLine)
-                DimensionLine.SetValue(y0 + b.XBearingParts(i).l, xpos, y0, xpos, "")
+                DimensionLine.SetValue(y0 + b.XBearingParts(i).l(Linear.m), xpos, y0, xpos, "")
 
                 If .Errors IsNot Nothing Then
                     DimensionLine.HasErrors = b.XBearingParts(i).Errors.IsLengthError
@@ -303,7 +303,7 @@ Public Class GeoPlanLineSupport
                     End If
                 End If
 
-                y0 += b.XBearingParts(i).l
+                y0 += b.XBearingParts(i).l(Linear.m)
             End With
         Next
 
@@ -320,7 +320,7 @@ Public Class GeoPlanLineSupport
                 DimensionLine.ErrorMessageFormat = My.Resources.TheMaximumValueForThisBearingMarginEqualsX
             End If
 
-            DimensionLine.SetValue(geo2.B, xpos, y0, xpos, "")
+            DimensionLine.SetValue(geo2.B(Linear.m), xpos, y0, xpos, "")
         End If
 
         ' Reset before the Y pass so an error on the last X part cannot mark the first Y gap.
@@ -335,12 +335,12 @@ Public Class GeoPlanLineSupport
                 Bearing = New LineBearing(Viewport)
                 Add(Bearing)
                 xprev = x0
-                x0 = x0 + b.YBearingParts(i).x0
+                x0 = x0 + b.YBearingParts(i).x0(Linear.m)
                 ' y0 is reused here as the x coordinate of the left edge, outside the slab. It is
                 ' reset for every part so the -= below does not accumulate, and after the loop it
                 ' holds the dimension offset used by the closing line.
                 y0 = -_InsulationWidth
-                Bearing.SetValue(y0, x0, y0, x0 + b.YBearingParts(i).l, _BearingAreaHeight, b.YBearingParts(i).Support)
+                Bearing.SetValue(y0, x0, y0, x0 + b.YBearingParts(i).l(Linear.m), _BearingAreaHeight, b.YBearingParts(i).Support)
                 'dimensional line for selction
                 DimensionLine = New BearingDimensionLine(Viewport)
                 Add(DimensionLine)
@@ -370,7 +370,7 @@ Public Class GeoPlanLineSupport
 
                 DimensionLine = New BearingDimensionLine(Viewport)
                 Add(DimensionLine)
-                DimensionLine.SetValue(y0, x0 + b.YBearingParts(i).l, y0, x0, "")
+                DimensionLine.SetValue(y0, x0 + b.YBearingParts(i).l(Linear.m), y0, x0, "")
 
                 If .Errors IsNot Nothing Then
                     DimensionLine.HasErrors = b.YBearingParts(i).Errors.IsLengthError
@@ -391,13 +391,13 @@ Public Class GeoPlanLineSupport
                     End If
                 End If
 
-                x0 = x0 + b.YBearingParts(i).l
+                x0 = x0 + b.YBearingParts(i).l(Linear.m)
 
                 ' Each Y bearing is drawn on both side edges: a clone is mirrored about the
                 ' vertical through B/2. Dimension lines stay on the left edge only.
                 Bearing = Bearing.Clone
                 Add(Bearing)
-                Bearing.Mirror(New vp_Point(geo2.B / 2, 0), 90)
+                Bearing.Mirror(New vp_Point(geo2.B(Linear.m) / 2, 0), 90)
 
             End With
         Next
@@ -417,7 +417,7 @@ Public Class GeoPlanLineSupport
 
             ' Closes the left edge from the last part's end up to L, at the x left in y0 by the
             ' loop.
-            DimensionLine.SetValue(y0, geo2.L, y0, x0, "")
+            DimensionLine.SetValue(y0, geo2.L(Linear.m), y0, x0, "")
         End If
         setColorAndBinding()
     End Sub
@@ -443,9 +443,9 @@ Public Class GeoPlanLineSupport
                 Bearing = New LineBearing(Viewport)
                 Add(Bearing)
                 yprev = y0
-                y0 = y0 + b.XBearingParts(i).x0
-                xpos = geo4.L + _InsulationWidth
-                Bearing.SetValue(y0, xpos, y0 + b.XBearingParts(i).l, xpos, _BearingAreaHeight, b.XBearingParts(i).Support)
+                y0 = y0 + b.XBearingParts(i).x0(Linear.m)
+                xpos = geo4.L(Linear.m) + _InsulationWidth
+                Bearing.SetValue(y0, xpos, y0 + b.XBearingParts(i).l(Linear.m), xpos, _BearingAreaHeight, b.XBearingParts(i).Support)
                 'dimensional line for selction
                 DimensionLine = New BearingDimensionLine(Viewport)
                 Add(DimensionLine)
@@ -475,7 +475,7 @@ Public Class GeoPlanLineSupport
 
                 DimensionLine = New BearingDimensionLine(Viewport)
                 Add(DimensionLine)
-                DimensionLine.SetValue(y0 + b.XBearingParts(i).l, xpos, y0, xpos, "")
+                DimensionLine.SetValue(y0 + b.XBearingParts(i).l(Linear.m), xpos, y0, xpos, "")
 
                 If .Errors IsNot Nothing Then
                     DimensionLine.HasErrors = b.XBearingParts(i).Errors.IsLengthError
@@ -495,7 +495,7 @@ Public Class GeoPlanLineSupport
                     End If
                 End If
 
-                y0 = y0 + b.XBearingParts(i).l
+                y0 = y0 + b.XBearingParts(i).l(Linear.m)
             End With
         Next
 
@@ -512,7 +512,7 @@ Public Class GeoPlanLineSupport
                 DimensionLine.ErrorMessageFormat = My.Resources.TheMaximumValueForThisBearingMarginEqualsX
             End If
 
-            DimensionLine.SetValue(geo4.B, xpos, y0, xpos, "")
+            DimensionLine.SetValue(geo4.B(Linear.m), xpos, y0, xpos, "")
         End If
 
         xpos = 0.0
@@ -526,9 +526,9 @@ Public Class GeoPlanLineSupport
                 Bearing = New LineBearing(Viewport)
                 Add(Bearing)
                 xprev = x0
-                x0 = x0 + b.YBearingParts(i).x0
+                x0 = x0 + b.YBearingParts(i).x0(Linear.m)
                 y0 = -_InsulationWidth
-                Bearing.SetValue(y0, x0, y0, x0 + b.YBearingParts(i).l, _BearingAreaHeight, b.YBearingParts(i).Support)
+                Bearing.SetValue(y0, x0, y0, x0 + b.YBearingParts(i).l(Linear.m), _BearingAreaHeight, b.YBearingParts(i).Support)
                 'dimensional line for selction
                 DimensionLine = New BearingDimensionLine(Viewport)
                 Add(DimensionLine)
@@ -558,7 +558,7 @@ Public Class GeoPlanLineSupport
 
                 DimensionLine = New BearingDimensionLine(Viewport)
                 Add(DimensionLine)
-                DimensionLine.SetValue(y0, x0 + b.YBearingParts(i).l, y0, x0, "")
+                DimensionLine.SetValue(y0, x0 + b.YBearingParts(i).l(Linear.m), y0, x0, "")
 
                 If .Errors IsNot Nothing Then
                     DimensionLine.HasErrors = b.YBearingParts(i).Errors.IsLengthError
@@ -578,7 +578,7 @@ Public Class GeoPlanLineSupport
                     End If
                 End If
 
-                x0 = x0 + b.YBearingParts(i).l
+                x0 = x0 + b.YBearingParts(i).l(Linear.m)
 
             End With
         Next
@@ -596,7 +596,7 @@ Public Class GeoPlanLineSupport
                 DimensionLine.ErrorMessageFormat = My.Resources.TheMaximumValueForThisBearingMarginEqualsX
             End If
 
-            DimensionLine.SetValue(y0, geo4.L, y0, x0, "")
+            DimensionLine.SetValue(y0, geo4.L(Linear.m), y0, x0, "")
         End If
         setColorAndBinding()
     End Sub
@@ -622,9 +622,9 @@ Public Class GeoPlanLineSupport
                 Bearing = New LineBearing(Viewport)
                 Add(Bearing)
                 yprev = y0
-                y0 = y0 + b.XBearingParts(i).x0
-                xpos = geo5.Lky + _InsulationWidth
-                Bearing.SetValue(y0, xpos, y0 + b.XBearingParts(i).l, xpos, _BearingAreaHeight, b.XBearingParts(i).Support)
+                y0 = y0 + b.XBearingParts(i).x0(Linear.m)
+                xpos = geo5.Lky(Linear.m) + _InsulationWidth
+                Bearing.SetValue(y0, xpos, y0 + b.XBearingParts(i).l(Linear.m), xpos, _BearingAreaHeight, b.XBearingParts(i).Support)
                 'dimensional line for selction
                 DimensionLine = New BearingDimensionLine(Viewport)
                 Add(DimensionLine)
@@ -654,7 +654,7 @@ Public Class GeoPlanLineSupport
 
                 DimensionLine = New BearingDimensionLine(Viewport)
                 Add(DimensionLine)
-                DimensionLine.SetValue(y0 + b.XBearingParts(i).l, xpos, y0, xpos, "")
+                DimensionLine.SetValue(y0 + b.XBearingParts(i).l(Linear.m), xpos, y0, xpos, "")
 
                 If .Errors IsNot Nothing Then
                     DimensionLine.HasErrors = b.XBearingParts(i).Errors.IsLengthError
@@ -674,7 +674,7 @@ Public Class GeoPlanLineSupport
                     End If
                 End If
 
-                y0 = y0 + b.XBearingParts(i).l
+                y0 = y0 + b.XBearingParts(i).l(Linear.m)
             End With
         Next
 
@@ -695,13 +695,13 @@ Public Class GeoPlanLineSupport
             ' In Case5 the X edge ends at B - Lkx - _InsulationWidth rather than at B. That is the
             ' same x the Y parts run along below. Example: B 4.0, Lkx 1.0 and insulation 0.08 give
             ' 2.92.
-            DimensionLine.SetValue(geo5.B - geo5.Lkx - _InsulationWidth, xpos, y0, xpos, "")
+            DimensionLine.SetValue(geo5.B(Linear.m) - geo5.Lkx(Linear.m) - _InsulationWidth, xpos, y0, xpos, "")
         End If
 
 
         ' Y parts are counted from the inner corner Lky + _InsulationWidth, not from 0, so the
         ' first gap line is measured from there.
-        xpos = geo5.Lky + _InsulationWidth
+        xpos = geo5.Lky(Linear.m) + _InsulationWidth
         prevError = False
         prevMaxError = Nothing
 
@@ -712,11 +712,11 @@ Public Class GeoPlanLineSupport
                 Bearing = New LineBearing(Viewport)
                 Add(Bearing)
                 xprev = x0
-                x0 = x0 + b.YBearingParts(i).x0
+                x0 = x0 + b.YBearingParts(i).x0(Linear.m)
                 ' y0 is the x of the Y edge inside the Lkx notch; it is reset per part like the
                 ' other layouts.
-                y0 = geo5.B - geo5.Lkx - _InsulationWidth
-                Bearing.SetValue(y0, x0, y0, x0 + b.YBearingParts(i).l, _BearingAreaHeight, b.YBearingParts(i).Support)
+                y0 = geo5.B(Linear.m) - geo5.Lkx(Linear.m) - _InsulationWidth
+                Bearing.SetValue(y0, x0, y0, x0 + b.YBearingParts(i).l(Linear.m), _BearingAreaHeight, b.YBearingParts(i).Support)
                 'dimensional line for selction
                 DimensionLine = New BearingDimensionLine(Viewport)
                 Add(DimensionLine)
@@ -746,7 +746,7 @@ Public Class GeoPlanLineSupport
 
                 DimensionLine = New BearingDimensionLine(Viewport)
                 Add(DimensionLine)
-                DimensionLine.SetValue(y0, x0 + b.YBearingParts(i).l, y0, x0, "")
+                DimensionLine.SetValue(y0, x0 + b.YBearingParts(i).l(Linear.m), y0, x0, "")
 
                 If .Errors IsNot Nothing Then
                     DimensionLine.HasErrors = b.YBearingParts(i).Errors.IsLengthError
@@ -766,7 +766,7 @@ Public Class GeoPlanLineSupport
                     End If
                 End If
 
-                x0 = x0 + b.YBearingParts(i).l
+                x0 = x0 + b.YBearingParts(i).l(Linear.m)
 
             End With
         Next
@@ -785,7 +785,7 @@ Public Class GeoPlanLineSupport
                 DimensionLine.ErrorMessageFormat = My.Resources.TheMaximumValueForThisBearingMarginEqualsX
             End If
 
-            DimensionLine.SetValue(y0, geo5.L, y0, x0, "")
+            DimensionLine.SetValue(y0, geo5.L(Linear.m), y0, x0, "")
         End If
         setColorAndBinding()
     End Sub
@@ -810,9 +810,9 @@ Public Class GeoPlanLineSupport
                 Bearing = New LineBearing(Viewport)
                 Add(Bearing)
                 yprev = y0
-                y0 = y0 + b.XBearingParts(i).x0
-                xpos = geo6.L + _InsulationWidth
-                Bearing.SetValue(y0, xpos, y0 + b.XBearingParts(i).l, xpos, _BearingAreaHeight, b.XBearingParts(i).Support)
+                y0 = y0 + b.XBearingParts(i).x0(Linear.m)
+                xpos = geo6.L(Linear.m) + _InsulationWidth
+                Bearing.SetValue(y0, xpos, y0 + b.XBearingParts(i).l(Linear.m), xpos, _BearingAreaHeight, b.XBearingParts(i).Support)
                 'dimensional line for selction
                 DimensionLine = New BearingDimensionLine(Viewport)
                 Add(DimensionLine)
@@ -842,7 +842,7 @@ Public Class GeoPlanLineSupport
 
                 DimensionLine = New BearingDimensionLine(Viewport)
                 Add(DimensionLine)
-                DimensionLine.SetValue(y0 + b.XBearingParts(i).l, xpos, y0, xpos, "")
+                DimensionLine.SetValue(y0 + b.XBearingParts(i).l(Linear.m), xpos, y0, xpos, "")
 
                 If .Errors IsNot Nothing Then
                     DimensionLine.HasErrors = b.XBearingParts(i).Errors.IsLengthError
@@ -862,7 +862,7 @@ Public Class GeoPlanLineSupport
                     End If
                 End If
 
-                y0 = y0 + b.XBearingParts(i).l
+                y0 = y0 + b.XBearingParts(i).l(Linear.m)
             End With
         Next
 
@@ -879,7 +879,7 @@ Public Class GeoPlanLineSupport
                 DimensionLine.ErrorMessageFormat = My.Resources.TheMaximumValueForThisBearingMarginEqualsX
             End If
 
-            DimensionLine.SetValue(geo6.B, xpos, y0, xpos, "")
+            DimensionLine.SetValue(geo6.B(Linear.m), xpos, y0, xpos, "")
         End If
         setColorAndBinding()
     End Sub
@@ -893,8 +893,8 @@ Public Class GeoPlanLineSupport
             If _Bearing.Piece = BearingPieceType.OnePiece Then
 
                 ' Negative notches are treated as zero.
-                Dim notchStart As Double = Math.Max(_Bearing.NotchStart, 0.0)
-                Dim notchEnd As Double = Math.Max(_Bearing.NotchEnd, 0.0)
+                Dim notchStart As Double = Math.Max(_Bearing.NotchStart(Linear.m), 0.0)
+                Dim notchEnd As Double = Math.Max(_Bearing.NotchEnd(Linear.m), 0.0)
                 Dim NotchEndLabel As String = ""
                 Dim NotchStartLabel As String = ""
                 Dim OnePieceLabel As String = ""
@@ -902,11 +902,11 @@ Public Class GeoPlanLineSupport
                 Select Case _Pos.Geometry.GeometryCase
                     Case "Case2", "Case6"
                         Dim geo2 As Case2SlabGeometrie = _Pos.Geometry.GetComponent(Of CaseSlabGeomerie)
-                        If (notchStart + notchEnd < geo2.B) Then
+                        If (notchStart + notchEnd < geo2.B(Linear.m)) Then
 
                             Dim Bearing As LineBearing = New LineBearing(Viewport)
                             Add(Bearing)
-                            Bearing.SetValue(notchStart, geo2.L + _InsulationWidth, geo2.B - notchEnd, geo2.L + _InsulationWidth, _BearingAreaHeight, _Bearing.OnePieceSupport)
+                            Bearing.SetValue(notchStart, geo2.L(Linear.m) + _InsulationWidth, geo2.B(Linear.m) - notchEnd, geo2.L(Linear.m) + _InsulationWidth, _BearingAreaHeight, _Bearing.OnePieceSupport)
 
                             ' Without notches the bearing spans the full width and no dimension
                             ' lines are added. One-piece dimension lines lie on the bearing line
@@ -915,66 +915,66 @@ Public Class GeoPlanLineSupport
                             If (notchStart + notchEnd <> 0.0) Then
                                 Dim DimensionLine As BearingDimensionLine = New BearingDimensionLine(Viewport)
                                 Add(DimensionLine)
-                                DimensionLine.SetValue(notchStart, geo2.L + _InsulationWidth, 0.0, geo2.L + _InsulationWidth, NotchStartLabel)
+                                DimensionLine.SetValue(notchStart, geo2.L(Linear.m) + _InsulationWidth, 0.0, geo2.L(Linear.m) + _InsulationWidth, NotchStartLabel)
                                 DimensionLine = New BearingDimensionLine(Viewport)
                                 Add(DimensionLine)
-                                DimensionLine.SetValue(geo2.B - notchEnd, geo2.L + _InsulationWidth, notchStart, geo2.L + _InsulationWidth, NotchEndLabel)
+                                DimensionLine.SetValue(geo2.B(Linear.m) - notchEnd, geo2.L(Linear.m) + _InsulationWidth, notchStart, geo2.L(Linear.m) + _InsulationWidth, NotchEndLabel)
                                 DimensionLine = New BearingDimensionLine(Viewport)
                                 Add(DimensionLine)
-                                DimensionLine.SetValue(geo2.B, geo2.L + _InsulationWidth, geo2.B - notchEnd, geo2.L + _InsulationWidth, OnePieceLabel)
+                                DimensionLine.SetValue(geo2.B(Linear.m), geo2.L(Linear.m) + _InsulationWidth, geo2.B(Linear.m) - notchEnd, geo2.L(Linear.m) + _InsulationWidth, OnePieceLabel)
                             End If
                         End If
                     Case "Case3"
                         Dim geo3 As Case3SlabGeometrie = _Pos.Geometry.GetComponent(Of CaseSlabGeomerie)
-                        If (notchStart + notchEnd < geo3.B) Then
+                        If (notchStart + notchEnd < geo3.B(Linear.m)) Then
                             Dim Bearing As LineBearing = New LineBearing(Viewport)
                             Add(Bearing)
-                            Bearing.SetValue(notchStart, geo3.L + _InsulationWidth, geo3.B - notchEnd, geo3.L + _InsulationWidth, _BearingAreaHeight, _Bearing.OnePieceSupport)
+                            Bearing.SetValue(notchStart, geo3.L(Linear.m) + _InsulationWidth, geo3.B(Linear.m) - notchEnd, geo3.L(Linear.m) + _InsulationWidth, _BearingAreaHeight, _Bearing.OnePieceSupport)
                             If (notchStart + notchEnd <> 0.0) Then
                                 Dim DimensionLine As BearingDimensionLine = New BearingDimensionLine(Viewport)
                                 Add(DimensionLine)
-                                DimensionLine.SetValue(notchStart, geo3.L + _InsulationWidth, 0.0, geo3.L + _InsulationWidth, NotchStartLabel)
+                                DimensionLine.SetValue(notchStart, geo3.L(Linear.m) + _InsulationWidth, 0.0, geo3.L(Linear.m) + _InsulationWidth, NotchStartLabel)
                                 DimensionLine = New BearingDimensionLine(Viewport)
                                 Add(DimensionLine)
-                                DimensionLine.SetValue(geo3.B - notchEnd, geo3.L + _InsulationWidth, notchStart, geo3.L + _InsulationWidth, NotchEndLabel)
+                                DimensionLine.SetValue(geo3.B(Linear.m) - notchEnd, geo3.L(Linear.m) + _InsulationWidth, notchStart, geo3.L(Linear.m) + _InsulationWidth, NotchEndLabel)
                                 DimensionLine = New BearingDimensionLine(Viewport)
                                 Add(DimensionLine)
-                                DimensionLine.SetValue(geo3.B, geo3.L + _InsulationWidth, geo3.B - notchEnd, geo3.L + _InsulationWidth, OnePieceLabel)
+                                DimensionLine.SetValue(geo3.B(Linear.m), geo3.L(Linear.m) + _InsulationWidth, geo3.B(Linear.m) - notchEnd, geo3.L(Linear.m) + _InsulationWidth, OnePieceLabel)
                             End If
                         End If
                     Case "Case4"
                         Dim geo4 As Case4SlabGeometrie = _Pos.Geometry.GetComponent(Of CaseSlabGeomerie)
                         ' notchEnd trims only the far end of the top edge; notchStart applies to
                         ' the left edge below. Each edge is drawn or skipped on its own test.
-                        If (notchEnd < geo4.B) Then
+                        If (notchEnd < geo4.B(Linear.m)) Then
                             Dim Bearing As LineBearing = New LineBearing(Viewport)
                             Add(Bearing)
 
                             'one piece bearing is only allowed for cantilever length, therefore pull it to the left geometry corner
-                            Bearing.SetValue(0.0, geo4.L + _InsulationWidth, geo4.B - notchEnd, geo4.L + _InsulationWidth, _BearingAreaHeight, _Bearing.OnePieceSupport)
+                            Bearing.SetValue(0.0, geo4.L(Linear.m) + _InsulationWidth, geo4.B(Linear.m) - notchEnd, geo4.L(Linear.m) + _InsulationWidth, _BearingAreaHeight, _Bearing.OnePieceSupport)
                             If (notchEnd <> 0.0) Then
                                 Dim DimensionLine As BearingDimensionLine = New BearingDimensionLine(Viewport)
                                 Add(DimensionLine)
-                                DimensionLine.SetValue(geo4.B - notchEnd, geo4.L + _InsulationWidth, 0.0, geo4.L + _InsulationWidth, NotchEndLabel)
+                                DimensionLine.SetValue(geo4.B(Linear.m) - notchEnd, geo4.L(Linear.m) + _InsulationWidth, 0.0, geo4.L(Linear.m) + _InsulationWidth, NotchEndLabel)
                                 DimensionLine = New BearingDimensionLine(Viewport)
                                 Add(DimensionLine)
-                                DimensionLine.SetValue(geo4.B, geo4.L + _InsulationWidth, geo4.B - notchEnd, geo4.L + _InsulationWidth, OnePieceLabel)
+                                DimensionLine.SetValue(geo4.B(Linear.m), geo4.L(Linear.m) + _InsulationWidth, geo4.B(Linear.m) - notchEnd, geo4.L(Linear.m) + _InsulationWidth, OnePieceLabel)
                             End If
                         End If
 
                         ' The left-edge bearing runs from notchStart up to L at x =
                         ' -_InsulationWidth.
-                        If (notchStart < geo4.L) Then
+                        If (notchStart < geo4.L(Linear.m)) Then
                             Dim Bearing As LineBearing = New LineBearing(Viewport)
                             Add(Bearing)
-                            Bearing.SetValue(-_InsulationWidth, notchStart, -_InsulationWidth, geo4.L, _BearingAreaHeight, _Bearing.OnePieceSupport)
+                            Bearing.SetValue(-_InsulationWidth, notchStart, -_InsulationWidth, geo4.L(Linear.m), _BearingAreaHeight, _Bearing.OnePieceSupport)
                             If (notchStart <> 0.0) Then
                                 Dim DimensionLine As BearingDimensionLine = New BearingDimensionLine(Viewport)
                                 Add(DimensionLine)
                                 DimensionLine.SetValue(-_InsulationWidth, notchStart, -_InsulationWidth, 0.0, NotchStartLabel)
                                 DimensionLine = New BearingDimensionLine(Viewport)
                                 Add(DimensionLine)
-                                DimensionLine.SetValue(-_InsulationWidth, geo4.L, -_InsulationWidth, notchStart, NotchEndLabel)
+                                DimensionLine.SetValue(-_InsulationWidth, geo4.L(Linear.m), -_InsulationWidth, notchStart, NotchEndLabel)
                             End If
                         End If
 
@@ -983,29 +983,29 @@ Public Class GeoPlanLineSupport
                         ' In Case5, notchStart trims the start of the X edge and notchEnd the far
                         ' end of the Y edge. The dimension lines are added even when a notch is
                         ' zero.
-                        If (notchStart < geo5.B - geo5.Lkx) Then
+                        If (notchStart < geo5.B(Linear.m) - geo5.Lkx(Linear.m)) Then
                             Dim Bearing As LineBearing = New LineBearing(Viewport)
                             Add(Bearing)
-                            Bearing.SetValue(notchStart, geo5.Lky + _InsulationWidth, geo5.B - geo5.Lkx - _InsulationWidth, geo5.Lky + _InsulationWidth, _BearingAreaHeight, _Bearing.OnePieceSupport)
+                            Bearing.SetValue(notchStart, geo5.Lky(Linear.m) + _InsulationWidth, geo5.B(Linear.m) - geo5.Lkx(Linear.m) - _InsulationWidth, geo5.Lky(Linear.m) + _InsulationWidth, _BearingAreaHeight, _Bearing.OnePieceSupport)
                             Dim DimensionLine As BearingDimensionLine = New BearingDimensionLine(Viewport)
                             Add(DimensionLine)
-                            DimensionLine.SetValue(notchStart, geo5.Lky + _InsulationWidth, 0.0, geo5.Lky + _InsulationWidth, NotchStartLabel)
+                            DimensionLine.SetValue(notchStart, geo5.Lky(Linear.m) + _InsulationWidth, 0.0, geo5.Lky(Linear.m) + _InsulationWidth, NotchStartLabel)
                             DimensionLine = New BearingDimensionLine(Viewport)
                             Add(DimensionLine)
-                            DimensionLine.SetValue(geo5.B - geo5.Lkx - _InsulationWidth, geo5.Lky + _InsulationWidth, notchStart, geo5.Lky + _InsulationWidth, NotchEndLabel)
+                            DimensionLine.SetValue(geo5.B(Linear.m) - geo5.Lkx(Linear.m) - _InsulationWidth, geo5.Lky(Linear.m) + _InsulationWidth, notchStart, geo5.Lky(Linear.m) + _InsulationWidth, NotchEndLabel)
                         End If
-                        If (notchEnd < geo5.L - geo5.Lky) Then
+                        If (notchEnd < geo5.L(Linear.m) - geo5.Lky(Linear.m)) Then
                             Dim Bearing As LineBearing = New LineBearing(Viewport)
                             Add(Bearing)
                             ' Runs along the notch edge from the inner corner Lky +
                             ' _InsulationWidth up to L - notchEnd.
-                            Bearing.SetValue(geo5.B - geo5.Lkx - _InsulationWidth, geo5.Lky + _InsulationWidth, geo5.B - geo5.Lkx - _InsulationWidth, geo5.L - notchEnd, _BearingAreaHeight, _Bearing.OnePieceSupport)
+                            Bearing.SetValue(geo5.B(Linear.m) - geo5.Lkx(Linear.m) - _InsulationWidth, geo5.Lky(Linear.m) + _InsulationWidth, geo5.B(Linear.m) - geo5.Lkx(Linear.m) - _InsulationWidth, geo5.L(Linear.m) - notchEnd, _BearingAreaHeight, _Bearing.OnePieceSupport)
                             Dim DimensionLine As BearingDimensionLine = New BearingDimensionLine(Viewport)
                             Add(DimensionLine)
-                            DimensionLine.SetValue(geo5.B - geo5.Lkx - _InsulationWidth, geo5.L - notchEnd, geo5.B - geo5.Lkx - _InsulationWidth, geo5.Lky + _InsulationWidth, NotchEndLabel)
+                            DimensionLine.SetValue(geo5.B(Linear.m) - geo5.Lkx(Linear.m) - _InsulationWidth, geo5.L(Linear.m) - notchEnd, geo5.B(Linear.m) - geo5.Lkx(Linear.m) - _InsulationWidth, geo5.Lky(Linear.m) + _InsulationWidth, NotchEndLabel)
                             DimensionLine = New BearingDimensionLine(Viewport)
                             Add(DimensionLine)
-                            DimensionLine.SetValue(geo5.B - geo5.Lkx - _InsulationWidth, geo5.L, geo5.B - geo5.Lkx - _InsulationWidth, geo5.L - notchEnd, OnePieceLabel)
+                            DimensionLine.SetValue(geo5.B(Linear.m) - geo5.Lkx(Linear.m) - _InsulationWidth, geo5.L(Linear.m), geo5.B(Linear.m) - geo5.Lkx(Linear.m) - _InsulationWidth, geo5.L(Linear.m) - notchEnd, OnePieceLabel)
                         End If
                 End Select
             Else

@@ -182,7 +182,7 @@ Public Class HIT2DEditController
                 _CurrentMeasurementUnitPropertyInfo = _CurrentUnitObject.GetType.GetProperty("l")
             Case "Bearing_dL"
                 _Caption = "delta L ="
-                Dim b = _locPosition.Bearing.GetComponent(Of HitBearingCase3)()
+                Dim b = _locPosition.Bearing.GetComponentObject(Of HitBearingCase3)()
                 For i As Integer = 0 To (b.YBearingParts.Count - 1)
                     Dim hash = b.YBearingParts(i).GetHashCode
                     If hash.Equals(Tag) Then
@@ -197,7 +197,7 @@ Public Class HIT2DEditController
                 _Caption = "L ="
 
                 ' defined correct _CurrentUnitObject undconst. correct _CurrentUnit
-                Dim b = _locPosition.Bearing.GetComponent(Of HitBearingCase3)()
+                Dim b = _locPosition.Bearing.GetComponentObject(Of HitBearingCase3)()
                 For i As Integer = 0 To (b.YBearingParts.Count - 1)
                     Dim hash = b.YBearingParts(i).GetHashCode
                     If hash.Equals(Tag) Then
@@ -211,7 +211,7 @@ Public Class HIT2DEditController
                 _Caption = "b ="
 
                 ' defined correct _CurrentUnitObject undconst. correct _CurrentUnit
-                Dim b = _locPosition.Bearing.GetComponent(Of HitBearingCase3)()
+                Dim b = _locPosition.Bearing.GetComponentObject(Of HitBearingCase3)()
                 ' Positions without a HitBearingCase3 bearing component leave nothing bound.
                 If b Is Nothing Then Exit Sub
                 For i As Integer = 0 To (b.YBearingParts.Count - 1)
@@ -236,7 +236,7 @@ Public Class HIT2DEditController
                 _Caption = "bx ="
 
                 ' defined correct _CurrentUnitObject undconst. correct _CurrentUnit
-                Dim b = _locPosition.Bearing.GetComponent(Of HitBearingCase3)()
+                Dim b = _locPosition.Bearing.GetComponentObject(Of HitBearingCase3)()
                 If b Is Nothing Then Exit Sub
                 For i As Integer = 0 To (b.YBearingParts.Count - 1)
                     Dim hash = b.YBearingParts(i).GetHashCode
@@ -257,7 +257,7 @@ Public Class HIT2DEditController
                 _Caption = "bx ="
 
                 ' defined correct _CurrentUnitObject undconst. correct _CurrentUnit
-                Dim b = _locPosition.Bearing.GetComponent(Of HitBearingBase)()
+                Dim b = _locPosition.Bearing.GetComponentObject(Of HitBearingBase)()
                 For i As Integer = 0 To (b.XBearingParts.Count - 1)
                     Dim hash = b.XBearingParts(i).GetHashCode
                     If hash.Equals(Tag) Then
@@ -308,7 +308,7 @@ Public Class HIT2DEditController
                 _CurrentUnit = _locAppMeasureUnit.LineMomentUnit
             Case "qEx"
                 _Caption = "q ex ="
-                Dim b = _locPosition.Loads.GetComponent(Of LoadsCase4To6)()
+                Dim b As LoadsCase4To6 = _locPosition.Loads.GetComponent(Of LoadsCase4To6)()
                 For i As Integer = 0 To b.ExtraLineLoadList.Count - 1
                     Dim hash = b.ExtraLineLoadList(i).GetHashCode
                     If hash.Equals(Tag) Then

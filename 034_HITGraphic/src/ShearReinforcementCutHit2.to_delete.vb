@@ -242,12 +242,12 @@ Public Class ShearReinforcementCutHit2
                     ' with the start of the list.
                     Dim idx1 As Integer = (idx + 1) Mod (contoureList.Count - 1)
                     If idx <> index And idx1 <> index Then
-                        s = Geo.CutLines(contoureList(idx).Vector.X, contoureList(idx).Vector.Y, contoureList(idx1).Vector.X, contoureList(idx1).Vector.Y,
+                        s = SellaVia.Math.Geo.CutLines(contoureList(idx).Vector.X, contoureList(idx).Vector.Y, contoureList(idx1).Vector.X, contoureList(idx1).Vector.Y,
                                          c1.X, c1.Y, c2.X, c2.Y, True, True)
                         If s IsNot Nothing Then
                             ' A crossing within 0.0001 of the point itself is the point's own
                             ' location and does not hide it.
-                            If Geo.Distance(s, c2) < 0.0001 Then
+                            If SellaVia.Math.Geo.Distance(s, c2) < 0.0001 Then
                                 s = Nothing
                             Else
                                 Exit For
@@ -437,7 +437,7 @@ Public Class ShearReinforcementCutHit2
     ''' degrees.
     ''' </summary>
     Private Sub CreateCurve(vectorList As List(Of MaterialVector2D), IsStainlessSteel As Boolean, x As Double, y As Double, Alfa As Double, nRad As Integer)
-        Dim radius As Double = Geo.Distance(x, y, vectorList(vectorList.Count - 1).Vector.X, vectorList(vectorList.Count - 1).Vector.Y)
+        Dim radius As Double = SellaVia.Math.Geo.Distance(x, y, vectorList(vectorList.Count - 1).Vector.X, vectorList(vectorList.Count - 1).Vector.Y)
         Dim phi As Double = Math.Atan2(vectorList(vectorList.Count - 1).Vector.Y - y, vectorList(vectorList.Count - 1).Vector.X - x) * 180 / Math.PI
         ' Atan2 gives -180 to 180 degrees; this maps the angle into 0 to 360.
         If phi < 0 Then phi += 360

@@ -170,11 +170,11 @@ Public Class ShearReinforcementPlanHit2Legacy
                         ' point i are skipped.
                         Dim second As Integer = (k + 1) Mod (contur.Count - 1)
                         If k = i Or second = i Then Continue For
-                        cutPoint = Geo.CutLines(contur(k).Vector.X, contur(k).Vector.Y, contur(second).Vector.X, contur(second).Vector.Y, PointT.X, PointT.Y, PointS.X, PointS.Y, True, True)
+                        cutPoint = SellaVia.Math.Geo.CutLines(contur(k).Vector.X, contur(k).Vector.Y, contur(second).Vector.X, contur(second).Vector.Y, PointT.X, PointT.Y, PointS.X, PointS.Y, True, True)
                         If cutPoint IsNot Nothing Then
                             ' A hit within 0.0001 of the point itself is no crossing, and the
                             ' search goes on.
-                            If Not Geo.Distance(cutPoint, PointS) < 0.0001 Then Exit For
+                            If Not SellaVia.Math.Geo.Distance(cutPoint, PointS) < 0.0001 Then Exit For
                             cutPoint = Nothing
                         End If
                     Next
@@ -381,7 +381,7 @@ Public Class ShearReinforcementPlanHit2Legacy
     ''' in total. The start point is not repeated, and the list must not be empty.
     ''' </summary>
     Protected Sub CreateCurve(ByVal vectorList As List(Of MaterialVector2D), ByVal IsStainlessSteel As Boolean, ByVal x As Double, ByVal y As Double, ByVal Alfa As Double, ByVal nRad As Integer)
-        Dim r1 As Double = Geo.Distance(x, y, vectorList(vectorList.Count - 1).Vector.X, vectorList(vectorList.Count - 1).Vector.Y)
+        Dim r1 As Double = SellaVia.Math.Geo.Distance(x, y, vectorList(vectorList.Count - 1).Vector.X, vectorList(vectorList.Count - 1).Vector.Y)
         Dim WinkelStartVectorRad As Double = Math.Atan2(vectorList(vectorList.Count - 1).Vector.Y - y, vectorList(vectorList.Count - 1).Vector.X - x)
         Dim WinkelStartVectorgrad As Double = WinkelStartVectorRad * 180 / Math.PI
         ' Atan2 yields -180 to 180; for example, -90 becomes 270.

@@ -55,7 +55,7 @@ Public Module ShearReinforcementPlanFactory
     End Function
 
     Function ContainsOldShearReinforcementList(element As IGraphicElement) As Boolean
-        Dim oldSr = GetSpecificItem(Of Old.IShearReinforcements)(element)
+        Dim oldSr = GetSpecificItem(Of Contract.Old.IShearReinforcements)(element)
 
         Return Not ReferenceEquals(oldSr, Nothing)
     End Function

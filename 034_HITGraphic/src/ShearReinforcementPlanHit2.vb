@@ -218,9 +218,9 @@ Public NotInheritable Class ShearReinforcementPlanHit2
                 For i = 0 To contourPoints.Count - 1
                     Dim i2 As Integer = (i + 1) Mod (contourPoints.Count - 1)
                     If Not (i = j) And Not (i2 = j) Then
-                        P = Geo.CutLines(contourPoints(i).Vector.X, contourPoints(i).Vector.Y, contourPoints(i2).Vector.X, contourPoints(i2).Vector.Y, P1.X, P1.Y, P2.X, P2.Y, True, True)
+                        P = SellaVia.Math.Geo.CutLines(contourPoints(i).Vector.X, contourPoints(i).Vector.Y, contourPoints(i2).Vector.X, contourPoints(i2).Vector.Y, P1.X, P1.Y, P2.X, P2.Y, True, True)
                         If Not (P Is Nothing) Then
-                            If Geo.Distance(P, P2) >= 0.0001 Then Exit For
+                            If SellaVia.Math.Geo.Distance(P, P2) >= 0.0001 Then Exit For
                             P = Nothing
                         End If
                     End If
@@ -376,7 +376,7 @@ Public NotInheritable Class ShearReinforcementPlanHit2
     ''' nRad points are appended and the start point is not added again.
     ''' </summary>
     Private Sub CreateCurve(vectorList As List(Of MaterialVector2D), IsStainlessSteel As Boolean, x As Double, y As Double, Alfa As Double, nRad As Integer)
-        Dim Rad As Double = Geo.Distance(x, y, vectorList(vectorList.Count - 1).Vector.X, vectorList(vectorList.Count - 1).Vector.Y)
+        Dim Rad As Double = SellaVia.Math.Geo.Distance(x, y, vectorList(vectorList.Count - 1).Vector.X, vectorList(vectorList.Count - 1).Vector.Y)
         Dim Ang As Double = Math.Atan2(vectorList(vectorList.Count - 1).Vector.Y - y, vectorList(vectorList.Count - 1).Vector.X - x) * 180 / Math.PI
         ' Atan2 returns -180..180; this shifts the angle into 0..360.
         If Ang < 0 Then Ang += 360

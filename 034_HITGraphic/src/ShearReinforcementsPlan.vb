@@ -134,10 +134,10 @@ Public Class ShearReinforcementsPlan
                         Dim j1 As Integer = (j + 1) Mod (contur.Count - 1)
 
                         If j <> i And j1 <> i Then
-                            minP = Geo.CutLines(contur(j).Vector.X, contur(j).Vector.Y, contur(j1).Vector.X, contur(j1).Vector.Y, top.X, top.Y, bottom.X, bottom.Y, True, True)
+                            minP = SellaVia.Math.Geo.CutLines(contur(j).Vector.X, contur(j).Vector.Y, contur(j1).Vector.X, contur(j1).Vector.Y, top.X, top.Y, bottom.X, bottom.Y, True, True)
 
                             If minP IsNot Nothing Then
-                                If Geo.Distance(minP, bottom) < 0.0001 Then
+                                If SellaVia.Math.Geo.Distance(minP, bottom) < 0.0001 Then
                                     minP = Nothing
                                 Else
                                     Exit For
@@ -331,7 +331,7 @@ Public Class ShearReinforcementsPlan
     ''' 9-degree steps.
     ''' </summary>
     Private Sub CreateCurve(vectorList As List(Of MaterialVector2D), IsStainlessSteel As Boolean, x As Double, y As Double, Alfa As Double, nRad As Integer)
-        Dim r As Double = Geo.Distance(x, y, vectorList(vectorList.Count - 1).Vector.X, vectorList(vectorList.Count - 1).Vector.Y)
+        Dim r As Double = SellaVia.Math.Geo.Distance(x, y, vectorList(vectorList.Count - 1).Vector.X, vectorList(vectorList.Count - 1).Vector.Y)
         Dim phi As Double = Math.Atan2(vectorList(vectorList.Count - 1).Vector.Y - y, vectorList(vectorList.Count - 1).Vector.X - x) * 180 / Math.PI
         ' Atan2 gives -180 to 180 degrees. Shifting to 0 to 360 keeps phi positive.
         If phi < 0 Then phi += 360

@@ -22,7 +22,7 @@ Public Class ShearReinforcementsPlanBase
     Public Overridable Sub Init(shearReinforcements As IShearReinforcementList, poly As HIT.Contract.IPolystyrolFoam)
         ThrowIfNull(poly)
 
-        ThrowIfNull(shearReinforcements, NameOf(shearReinforcements))
+        GuardExtensions.ThrowIfNull(shearReinforcements, NameOf(shearReinforcements))
 
         If shearReinforcements.Count = 0 Then
             Throw New ArgumentException("Querkraftsstabliste darf nicht leer sein.", NameOf(shearReinforcements))

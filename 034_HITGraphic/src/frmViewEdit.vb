@@ -331,7 +331,7 @@ ranOk:
 
 	Private Sub ViewBox_MouseClick(sender As Object, e As MouseEventArgs) Handles ViewBox.MouseClick
 		' The element comes from the last hover and is cleared when the mouse leaves all objects.
-		If e.Button = Windows.Forms.MouseButtons.Left And selectedElement IsNot Nothing Then
+		If e.Button = MouseButtons.Left And selectedElement IsNot Nothing Then
 			Dim window = New frmEditValue()
 			window.Display(ViewBox, ViewBox.PointToScreen(e.Location), selectedElement)
 		End If

@@ -9,9 +9,7 @@ using System.Diagnostics;
 using SellaVia.Measurement;
 using SellaVia.NetGen;
 using SellaVia.Math;
-using SellaVia.Extensions;
 using HIT.Contract;
-using HIT.Project.Extensions;
 
 namespace HIT.Graphics3D
 {

@@ -7,9 +7,7 @@ namespace HIT.Graphics3D
     using System.Data;
 
     using HIT.Contract;
-    using HIT.Project.Data.BuildingElementClass;
     using SellaVia.Math;
-    using HIT.Services.NetGen;
 
     /// <summary>
     /// Slab mesh built from a 2D contour triangulated by _netGen, then extruded symmetrically about

@@ -7,9 +7,6 @@ namespace HIT.Graphics3D
     using System.Windows.Media.Media3D;
     using System.Data;
     using HIT.Contract;
-    using HIT.Project.Data.BuildingElementClass;
-    using HIT.Project.Data;
-    using HIT.Services.NetGen;
     using HIT.Graphics3D.Factories;
     using SellaVia.Math;
 

@@ -11,12 +11,14 @@ namespace HIT.Graphics3D
         /// <summary>
         /// Each side is a separate bit so sides can be combined with bitwise OR; All equals 63.
         /// </summary>
+        None = 0,
         Left = 1,
         Right = 2,
         Front = 4,
         Rear = 8,
         Top = 16,
         Bottom = 32,
+        Back = Rear,
         All = (Top | Bottom | Left | Right | Front | Rear)
     }
 }

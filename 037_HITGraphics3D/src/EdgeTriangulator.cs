@@ -45,27 +45,27 @@ namespace HIT.Graphics3D
             Vector3DCollection topVectors = this.getTopVectors();
             // The profile must be built before the side faces, because left, right, front and rear
             // read its first, last or every point.
-            if (!((this.ClosedSides & ClosedSides.Left) == ClosedSides.None))
+            if (!((this.ClosedSides & EBoxSide.Left) == EBoxSide.None))
             {
                 this.triangulateLeft(topVectors, vertices, normals, indices, textures);
             }
-            if (!((this.ClosedSides & ClosedSides.Right) == ClosedSides.None))
+            if (!((this.ClosedSides & EBoxSide.Right) == EBoxSide.None))
             {
                 this.triangulateRight(topVectors, vertices, normals, indices, textures);
             }
-            if (!((this.ClosedSides & ClosedSides.Front) == ClosedSides.None))
+            if (!((this.ClosedSides & EBoxSide.Front) == EBoxSide.None))
             {
                 this.triangulateFront(topVectors, vertices, normals, indices, textures);
             }
-            if (!((this.ClosedSides & ClosedSides.Rear) == ClosedSides.None))
+            if (!((this.ClosedSides & EBoxSide.Rear) == EBoxSide.None))
             {
                 this.triangulateRear(topVectors, vertices, normals, indices, textures);
             }
-            if (!((this.ClosedSides & ClosedSides.Top) == ClosedSides.None))
+            if (!((this.ClosedSides & EBoxSide.Top) == EBoxSide.None))
             {
                 this.triangulateTop(topVectors, vertices, normals, indices, textures);
             }
-            if (!((this.ClosedSides & ClosedSides.Bottom) == ClosedSides.None))
+            if (!((this.ClosedSides & EBoxSide.Bottom) == EBoxSide.None))
             {
                 // The bottom is one flat rectangle through G, F, E and H and does not follow the
                 // profile.

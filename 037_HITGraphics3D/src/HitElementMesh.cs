@@ -14,6 +14,8 @@ namespace HIT.Graphics3D
         /// when the 3D points are built, so the mesh comes out in the element's own units.
         /// </summary>
         protected const double SCALE = 1.5d;
+        // Heights below this (in m) give no faces.
+        protected const double ZTHRESHOLD = 1e-6;
         #region Dependency Properties
         /// <summary>Represents the <see cref="HitElementMesh"/> 
         /// dependency property.</summary>        

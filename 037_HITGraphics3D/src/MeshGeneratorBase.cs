@@ -7,8 +7,6 @@ using System.Diagnostics;
 using SellaVia.Measurement;
 using SellaVia.NetGen;
 using SellaVia.Math;
-using SellaVia.Extensions;
-using HIT.Project.Extensions;
 
 namespace HIT.Graphics3D
 {

@@ -9,7 +9,6 @@ using System.Diagnostics;
 using SellaVia.Measurement;
 using SellaVia.Math;
 using SellaVia.NetGen;
-using HIT.Project.Extensions;
 
 namespace HIT.Graphics3D
 {

@@ -99,11 +99,11 @@ namespace HIT.Graphics3D
 			for (int i = 0; i < nRad; i++)
 			{
 				PointD point = new PointD(radius, 0);
-				point.DrivePoint_DEG(midPoint, phi * i);
+				Geo.DrivePoint_DEG(point, midPoint, phi * i);
 				contourIn.Add(point);
 
 				point = new PointD(r, 0);
-				point.DrivePoint_DEG(midPoint, phi * i);
+				Geo.DrivePoint_DEG(point, midPoint, phi * i);
 				contourOut.Add(point);
 			}
 
@@ -169,7 +169,7 @@ namespace HIT.Graphics3D
 			{
 				// Drawn slightly inside the wrench-size circle.
 				PointD point = new PointD(r - 0.01, 0);
-				point.DrivePoint_DEG(midPoint, 240 + phi * i);
+				Geo.DrivePoint_DEG(point, midPoint, 240 + phi * i);
 				contourOutSegment.Add(point);
 			}
 		}

@@ -14,7 +14,6 @@ using SellaVia.Data;
 using HIT.Contract;
 using HIT.Data.Graphic;
 using HIT.Data.Graphic.Sc;
-using HIT.Data.Graphic.Contracts;
 using HIT.Contract.Sc;
 
 namespace HIT.Graphics3D
@@ -102,8 +101,8 @@ namespace HIT.Graphics3D
             // this.
             int n = 6;
             //绘制下部圆筒部分圆柱体
-            double r0 = Convert(Values.BarDiameter / 2, Linear.mm, LinearUnit);
-            double r = Convert(Values.Length - Values.HeadDepth, Linear.mm, LinearUnit);
+            double r0 = MeasurementBase<Linear, MeasurementUnit<Linear>>.Convert(Values.BarDiameter / 2, Linear.mm, LinearUnit);
+            double r = MeasurementBase<Linear, MeasurementUnit<Linear>>.Convert(Values.Length - Values.HeadDepth, Linear.mm, LinearUnit);
             // The bottom cap is drawn only for a positive bar radius.
             if ((r0 - 0) > 0)
             {
@@ -145,14 +144,14 @@ namespace HIT.Graphics3D
                 double z1 = r0 * Math.Sin(rad * Math.Min(i + n, 360));
                 var p00 = new Point3D(x0, centerY, z0);
                 var p10 = new Point3D(x1, centerY, z1);
-                var p11 = new Point3D(x1, centerY + Convert(Values.Length - Values.HeadDepth, Linear.mm, LinearUnit), z1);
-                var p01 = new Point3D(x0, centerY + Convert(Values.Length - Values.HeadDepth, Linear.mm, LinearUnit), z0);
+                var p11 = new Point3D(x1, centerY + MeasurementBase<Linear, MeasurementUnit<Linear>>.Convert(Values.Length - Values.HeadDepth, Linear.mm, LinearUnit), z1);
+                var p01 = new Point3D(x0, centerY + MeasurementBase<Linear, MeasurementUnit<Linear>>.Convert(Values.Length - Values.HeadDepth, Linear.mm, LinearUnit), z0);
                 createRectangle(p00, p10, p11, p01, true, vertices, normals, indices, textures);
             }
 
             //绘制上部喷锚部分圆柱体
-            centerY += Convert(Values.Length - Values.HeadDepth, Linear.mm, LinearUnit);
-            r0 = Convert(Values.BarDiameter / 2, Linear.mm, LinearUnit);
+            centerY += MeasurementBase<Linear, MeasurementUnit<Linear>>.Convert(Values.Length - Values.HeadDepth, Linear.mm, LinearUnit);
+            r0 = MeasurementBase<Linear, MeasurementUnit<Linear>>.Convert(Values.BarDiameter / 2, Linear.mm, LinearUnit);
             // r = 0 makes the upper cap a full disc, drawn as a triangle fan.
             r = 0;
             if ((r0 - r) > 0)

@@ -1,4 +1,3 @@
-using SellaVia.Data.MeshExtrusion;
 using SellaVia.Measurement;
 
 using HIT.Contract;
@@ -147,13 +146,13 @@ namespace HIT.Graphics3D {
                 }
                 // The offset is applied after all points are built, so arc centres are worked out
                 // in unshifted coordinates.
-                Geo.Translate(Point, offsetX, offsetY);
+                Geo.Translate(Point, offsetX, offsetY, 0);
                 if (bar.Mirrored) {
                     // Reflects the path across the horizontal line y = mirrorAxisDistance, using
                     // two points on that line. The next line then shifts the path back down by the
                     // same distance.
                     Geo.Mirror2D(Point, new Point3D(0, mirrorAxisDistance, 0), new Point3D(100, mirrorAxisDistance, 0));
-                    Geo.Translate(Point, 0, -mirrorAxisDistance);
+                    Geo.Translate(Point, 0, -mirrorAxisDistance, 0);
                 }
                 else {
                     System.Drawing.RectangleF rect = Geo.GetBounds2D(Point);

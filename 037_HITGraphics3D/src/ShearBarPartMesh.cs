@@ -12,7 +12,6 @@ using SellaVia.Data;
 using HIT.Contract;
 using HIT.Data.Graphic.Sc;
 using HIT.Graphics3D.Factories;
-using HIT.Data.Graphic.Contracts;
 
 namespace HIT.Graphics3D
 {
@@ -89,7 +88,7 @@ namespace HIT.Graphics3D
             indices.Clear();
             textures.Clear();
             // Diameter is in mm; halving it gives the tube radius in the display unit.
-            double dia = Convert(diameter, Linear.mm, LinearUnit) / 2;
+            double dia = MeasurementBase<Linear, MeasurementUnit<Linear>>.Convert(diameter, Linear.mm, LinearUnit) / 2;
 
             // Segment p runs from point p to point p+1, so endIndex must not exceed Count - 1.
             for (int p = startIndex; p < endIndex; p++)

@@ -149,7 +149,7 @@ namespace HIT.Graphics3D
         /// This is a plain field, not a dependency property, so setting it raises no
         /// PropertyChanged callback. The contour picks it up only the next time SetContour runs.
         /// </summary>
-        private OpeningType _openingType = OpeningType.None;
+        private OpeningType _openingType = OpeningType.NULL;
 
         public OpeningType OpeningType
         {
@@ -209,7 +209,7 @@ namespace HIT.Graphics3D
             double hitDepth = Graphic3DManager.GetHITElementDepth();
 
             //平板ｺﾝﾄｸﾘｰﾄ
-            if (this.OpeningType == OpeningType.None)
+            if (this.OpeningType == OpeningType.NULL)
             {    
                 // Example: Width 4, Depth 2, hitDepth 0.2 gives (-2,-2.1), (2,-2.1), (2,-0.1),
                 // (-2,-0.1).

@@ -1,8 +1,6 @@
 using HIT.Contract;
-using SellaVia.Data.IO;
 using SellaVia.Measurement;
 using SellaVia.Services;
-using SellaVia.Services.DataServices;
 using System;
 using System.Collections.Generic;
 using System.Text;

@@ -56,8 +56,8 @@ namespace HIT.Graphics3D
             // greatest-length diameter.
             bar.GetBounds(ref length, ref diameter);
             diameter = bar.GetGreatestLengthDiameter();
-            Length = MeasurementUnit<Linear>.Convert(length, Linear.mm, LinearUnit);
-            Diameter = MeasurementUnit<Linear>.Convert(diameter, Linear.mm, LinearUnit);
+            Length = MeasurementBase<Linear, MeasurementUnit<Linear>>.Convert(length, Linear.mm, LinearUnit);
+            Diameter = MeasurementBase<Linear, MeasurementUnit<Linear>>.Convert(diameter, Linear.mm, LinearUnit);
             // Setting Parts last means the length and diameter are already set when the parts are
             // built.
             Parts = bar.Part;
@@ -215,8 +215,8 @@ namespace HIT.Graphics3D
         /// </summary>
         private void AddShearStudPart(List<Point3D> polyLinePoints, ITensionBarPartShearStud studPart)//加入锚板考虑段的点
         {
-            double l1 = MeasurementUnit<Linear>.Convert(studPart.l1, Linear.mm, LinearUnit);
-            double l2 = MeasurementUnit<Linear>.Convert(studPart.l2, Linear.mm, LinearUnit);
+            double l1 = MeasurementBase<Linear, MeasurementUnit<Linear>>.Convert(studPart.l1, Linear.mm, LinearUnit);
+            double l2 = MeasurementBase<Linear, MeasurementUnit<Linear>>.Convert(studPart.l2, Linear.mm, LinearUnit);
             double angle = studPart.Rotation * Math.PI / 180;
 
             Point3D lastPoint = polyLinePoints[polyLinePoints.Count - 1];
@@ -263,7 +263,7 @@ namespace HIT.Graphics3D
         private void AddLengthPart(List<Point3D> polyLinePoints, ITensionBarPartLength lengthPart)
         {
             //构造三者构造的点增加到list里/
-            double length = MeasurementUnit<Linear>.Convert(lengthPart.Length, Linear.mm, LinearUnit);
+            double length = MeasurementBase<Linear, MeasurementUnit<Linear>>.Convert(lengthPart.Length, Linear.mm, LinearUnit);
             double angle = lengthPart.Rotation * Math.PI / 180;
 
             Point3D lastPoint = polyLinePoints[polyLinePoints.Count - 1];

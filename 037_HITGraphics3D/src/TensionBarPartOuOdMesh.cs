@@ -78,10 +78,10 @@ namespace HIT.Graphics3D
             indices.Clear();
             textures.Clear();
 
-            double radius = Measurement.Convert(diameter, Linear.mm, LinearUnit) / 2;
+            double radius = MeasurementBase<Linear, MeasurementUnit<Linear>>.Convert(diameter, Linear.mm, LinearUnit) / 2;
             // When both diameters are equal, the first radius is reused and the second conversion
             // is skipped.
-            double radius2 = diameter2 != diameter ? Measurement.Convert(diameter2, Linear.mm, LinearUnit) / 2 : radius;
+            double radius2 = diameter2 != diameter ? MeasurementBase<Linear, MeasurementUnit<Linear>>.Convert(diameter2, Linear.mm, LinearUnit) / 2 : radius;
 
             // Each polyline segment from startIndex to endIndex becomes one cylinder. The
             // neighbouring points, or null at the polyline ends, shape the joint rings.

@@ -104,8 +104,8 @@ namespace HIT.Graphics3D
 
             // The diameter and length are in mm and are converted to the display unit.
             // InnerRadius1 and InnerRadius2 are used unconverted.
-            double R_out = Measurement.Convert(((IScReinforcmentBarPart)part).Diameter / 2, Linear.mm, LinearUnit);
-            double Length_Part = Measurement.Convert(part.Length, Linear.mm, LinearUnit);
+            double R_out = MeasurementBase<Linear, MeasurementUnit<Linear>>.Convert(((IScReinforcmentBarPart)part).Diameter / 2, Linear.mm, LinearUnit);
+            double Length_Part = MeasurementBase<Linear, MeasurementUnit<Linear>>.Convert(part.Length, Linear.mm, LinearUnit);
             double R_in = InnerRadius1;
             //槽孔
             if (R_out - R_in > 0)

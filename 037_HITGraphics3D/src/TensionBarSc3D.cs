@@ -44,8 +44,8 @@ namespace HIT.Graphics3D
             diameter = bar.BarParts.Max(n=>n.Diameter);
             // length stays 0 here, so Length is 0 and the layout in AddParts starts at y equal to
             // 0.
-            Length =MeasurementUnit<Linear>.Convert(length, Linear.mm, LinearUnit);
-            Diameter = MeasurementUnit<Linear>.Convert(diameter, Linear.mm, LinearUnit);
+            Length =MeasurementBase<Linear, MeasurementUnit<Linear>>.Convert(length, Linear.mm, LinearUnit);
+            Diameter = MeasurementBase<Linear, MeasurementUnit<Linear>>.Convert(diameter, Linear.mm, LinearUnit);
             Parts = bar.BarParts;
         }
 
@@ -268,7 +268,7 @@ namespace HIT.Graphics3D
             // bar.
             if (part is IScReinforcementBarPartStraight)
             {
-                return MeasurementUnit<Linear>.Convert(((IScReinforcementBarPartStraight)part).Length, Linear.mm, LinearUnit);
+                return MeasurementBase<Linear, MeasurementUnit<Linear>>.Convert(((IScReinforcementBarPartStraight)part).Length, Linear.mm, LinearUnit);
             }
             return 0d;
         }
@@ -282,7 +282,7 @@ namespace HIT.Graphics3D
         {
             if (part is IScReinforcementBarPartStraight)
             {
-                return MeasurementUnit<Linear>.Convert(((IScReinforcementBarPartStraight)part).Diameter / 2, Linear.mm, LinearUnit);
+                return MeasurementBase<Linear, MeasurementUnit<Linear>>.Convert(((IScReinforcementBarPartStraight)part).Diameter / 2, Linear.mm, LinearUnit);
             }
             return 0d;
         }

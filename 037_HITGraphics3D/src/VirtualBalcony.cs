@@ -48,15 +48,15 @@ namespace HIT.Graphics3D
             // one. Case 5 has its own type. Every other case, including the 1.x cases, gives 0.
             switch (this.Position.Geometry.GeometryCase)
             {
-                case Case6SlabGeometrie.ID:
-                case Case3SlabGeometrie.ID:
-                case Case4SlabGeometrie.ID:
-                case Case2SlabGeometrie.ID:
-                    var c2Geometry = this.Position.Geometry.GetComponent<Case2SlabGeometrie>();
-                    return c2Geometry.B.Value(Linear.m);
-                case Case5SlabGeometrie.ID:
-                    var c5Geometry = this.Position.Geometry.GetComponent<Case5SlabGeometrie>();
-                    return c5Geometry.B.Value(Linear.m);
+                case "Case6":
+                case "Case3":
+                case "Case4":
+                case "Case2":
+                    var c2Geometry = this.Position.Geometry.GetComponentObject<Case2SlabGeometrie>();
+                    return c2Geometry[Linear.m];
+                case "Case5":
+                    var c5Geometry = this.Position.Geometry.GetComponentObject<Case5SlabGeometrie>();
+                    return ((Case2SlabGeometrie)c5Geometry)[Linear.m];
                 default:
                     return 0.0;
             }
@@ -64,25 +64,25 @@ namespace HIT.Graphics3D
 
         private double GetY()
         {
-            var heightOffsetGeometry = this.Position.Geometry.GetComponent<hHitGeometry>();
+            var heightOffsetGeometry = this.Position.Geometry.GetComponentObject<hHitGeometry>();
             // A geometry without a height component gives 0 instead of failing.
             if (heightOffsetGeometry == null) return 0;
-            return heightOffsetGeometry.h.Value(Linear.m);
+            return heightOffsetGeometry.get_h(Linear.m);
         }
 
         private double GetZ()
         {
             switch (this.Position.Geometry.GeometryCase)
             {
-                case Case6SlabGeometrie.ID:
-                case Case3SlabGeometrie.ID:
-                case Case4SlabGeometrie.ID:
-                case Case2SlabGeometrie.ID:
-                    var c2Geometry = this.Position.Geometry.GetComponent<Case2SlabGeometrie>();
-                    return c2Geometry.L.Value(Linear.m);
-                case Case5SlabGeometrie.ID:
-                    var c5Geometry = this.Position.Geometry.GetComponent<Case5SlabGeometrie>();
-                    return c5Geometry.L.Value(Linear.m);
+                case "Case6":
+                case "Case3":
+                case "Case4":
+                case "Case2":
+                    var c2Geometry = this.Position.Geometry.GetComponentObject<Case2SlabGeometrie>();
+                    return c2Geometry.get_L(Linear.m);
+                case "Case5":
+                    var c5Geometry = this.Position.Geometry.GetComponentObject<Case5SlabGeometrie>();
+                    return c5Geometry.get_L(Linear.m);
                 default:
                     return 0.0;
             }
@@ -96,17 +96,17 @@ namespace HIT.Graphics3D
         {
             switch (this.Position.Geometry.GeometryCase)
             {
-                case Case6SlabGeometrie.ID:
-                case Case2SlabGeometrie.ID:
-                case Case1_1SlabGeometrie.ID:
-                case Case1_2SlabGeometrie.ID:
-                case Case1_3SlabGeometrie.ID:
-                case Case3SlabGeometrie.ID:
-                case Case4SlabGeometrie.ID:
+                case "Case6":
+                case "Case2":
+                case "Case1_1":
+                case "Case1_2":
+                case "Case1_3":
+                case "Case3":
+                case "Case4":
                     return 0;
-                case Case5SlabGeometrie.ID:
-                    var geoC5 = this.Position.Geometry.GetComponent<Case5SlabGeometrie>();
-                    return geoC5.B.Value(Linear.m) - geoC5.Lkx.Value(Linear.m);
+                case "Case5":
+                    var geoC5 = this.Position.Geometry.GetComponentObject<Case5SlabGeometrie>();
+                    return ((Case2SlabGeometrie)geoC5)[Linear.m] - geoC5[Linear.m];
                 default:
                     return 0.0;
             }
@@ -120,17 +120,17 @@ namespace HIT.Graphics3D
         {
             switch (this.Position.Geometry.GeometryCase)
             {
-                case Case6SlabGeometrie.ID:
-                case Case2SlabGeometrie.ID:
-                case Case1_1SlabGeometrie.ID:
-                case Case1_2SlabGeometrie.ID:
-                case Case1_3SlabGeometrie.ID:
-                case Case3SlabGeometrie.ID:
-                case Case4SlabGeometrie.ID:
+                case "Case6":
+                case "Case2":
+                case "Case1_1":
+                case "Case1_2":
+                case "Case1_3":
+                case "Case3":
+                case "Case4":
                     return 0;
-                case Case5SlabGeometrie.ID:
-                    var geoC5 = this.Position.Geometry.GetComponent<Case5SlabGeometrie>();
-                    return geoC5.L.Value(Linear.m) - geoC5.Lky.Value(Linear.m);
+                case "Case5":
+                    var geoC5 = this.Position.Geometry.GetComponentObject<Case5SlabGeometrie>();
+                    return geoC5.get_L(Linear.m) - geoC5.get_Lky(Linear.m);
                 default:
                     return 0.0;
             }

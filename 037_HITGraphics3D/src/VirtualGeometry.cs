@@ -1,8 +1,6 @@
 using SellaVia.Measurement;
 using HIT.Contract;
 using HIT.Project;
-using FentaVan.Geometry;
-using FentaVan.House;
 using System;
 using System.Windows.Media.Media3D;
 
@@ -62,17 +60,17 @@ namespace HIT.Graphics3D
                 // InvalidOperationException.
                 switch (Position.Geometry.GeometryCase)
                 {
-                    case Case2SlabGeometrie.ID:
+                    case "Case2":
                         // The bearing must hold the component type matching its geometry case.
-                        return Position.Bearing.GetComponent<HitBearingCase2>().Piece.Equals(BearingPieceType.Standard);
-                    case Case3SlabGeometrie.ID:
-                        return Position.Bearing.GetComponent<HitBearingCase3>().Piece.Equals(BearingPieceType.Standard);
-                    case Case4SlabGeometrie.ID:
-                        return Position.Bearing.GetComponent<HitBearingCase4>().Piece.Equals(BearingPieceType.Standard);
-                    case Case5SlabGeometrie.ID:
-                        return Position.Bearing.GetComponent<HitBearingCase5>().Piece.Equals(BearingPieceType.Standard);
-                    case Case6SlabGeometrie.ID:
-                        return Position.Bearing.GetComponent<HitBearingCase6>().Piece.Equals(BearingPieceType.Standard);
+                        return Position.Bearing.GetComponentObject<HitBearingCase2>().Piece.Equals(BearingPieceType.OnePiece);
+                    case "Case3":
+                        return Position.Bearing.GetComponentObject<HitBearingCase3>().Piece.Equals(BearingPieceType.OnePiece);
+                    case "Case4":
+                        return Position.Bearing.GetComponentObject<HitBearingCase4>().Piece.Equals(BearingPieceType.OnePiece);
+                    case "Case5":
+                        return Position.Bearing.GetComponentObject<HitBearingCase5>().Piece.Equals(BearingPieceType.OnePiece);
+                    case "Case6":
+                        return Position.Bearing.GetComponentObject<HitBearingCase6>().Piece.Equals(BearingPieceType.OnePiece);
                     default:
                         throw new InvalidOperationException("ungültiger Fall");
                 }
@@ -89,16 +87,16 @@ namespace HIT.Graphics3D
                 // The X offset exists for cases 2 to 6. Other cases throw.
                 switch (Position.Geometry.GeometryCase)
                 {
-                    case Case2SlabGeometrie.ID:
-                        return Position.Bearing.GetComponent<HitBearingCase2>().HeightOffsetParallelToX.OffsetType;
-                    case Case3SlabGeometrie.ID:
-                        return Position.Bearing.GetComponent<HitBearingCase3>().HeightOffsetParallelToX.OffsetType;
-                    case Case4SlabGeometrie.ID:
-                        return Position.Bearing.GetComponent<HitBearingCase4>().HeightOffsetParallelToX.OffsetType;
-                    case Case5SlabGeometrie.ID:
-                        return Position.Bearing.GetComponent<HitBearingCase5>().HeightOffsetParallelToX.OffsetType;
-                    case Case6SlabGeometrie.ID:
-                        return Position.Bearing.GetComponent<HitBearingCase6>().HeightOffsetParallelToX.OffsetType;
+                    case "Case2":
+                        return Position.Bearing.GetComponentObject<HitBearingCase2>().HeightOffsetParallelToX.OffsetType;
+                    case "Case3":
+                        return Position.Bearing.GetComponentObject<HitBearingCase3>().HeightOffsetParallelToX.OffsetType;
+                    case "Case4":
+                        return Position.Bearing.GetComponentObject<HitBearingCase4>().HeightOffsetParallelToX.OffsetType;
+                    case "Case5":
+                        return Position.Bearing.GetComponentObject<HitBearingCase5>().HeightOffsetParallelToX.OffsetType;
+                    case "Case6":
+                        return Position.Bearing.GetComponentObject<HitBearingCase6>().HeightOffsetParallelToX.OffsetType;
                     default:
                         throw new InvalidOperationException("ungültiger Fall");
                 }
@@ -115,16 +113,16 @@ namespace HIT.Graphics3D
                 // Width of the X offset, converted into Unit. Other cases throw.
                 switch (Position.Geometry.GeometryCase)
                 {
-                    case Case2SlabGeometrie.ID:
-                        return Position.Bearing.GetComponent<HitBearingCase2>().HeightOffsetParallelToX.Width.Value(Unit);
-                    case Case3SlabGeometrie.ID:
-                        return Position.Bearing.GetComponent<HitBearingCase3>().HeightOffsetParallelToX.Width.Value(Unit);
-                    case Case4SlabGeometrie.ID:
-                        return Position.Bearing.GetComponent<HitBearingCase4>().HeightOffsetParallelToX.Width.Value(Unit);
-                    case Case5SlabGeometrie.ID:
-                        return Position.Bearing.GetComponent<HitBearingCase5>().HeightOffsetParallelToX.Width.Value(Unit);
-                    case Case6SlabGeometrie.ID:
-                        return Position.Bearing.GetComponent<HitBearingCase6>().HeightOffsetParallelToX.Width.Value(Unit);
+                    case "Case2":
+                        return Position.Bearing.GetComponentObject<HitBearingCase2>().HeightOffsetParallelToX[Unit];
+                    case "Case3":
+                        return Position.Bearing.GetComponentObject<HitBearingCase3>().HeightOffsetParallelToX[Unit];
+                    case "Case4":
+                        return Position.Bearing.GetComponentObject<HitBearingCase4>().HeightOffsetParallelToX[Unit];
+                    case "Case5":
+                        return Position.Bearing.GetComponentObject<HitBearingCase5>().HeightOffsetParallelToX[Unit];
+                    case "Case6":
+                        return Position.Bearing.GetComponentObject<HitBearingCase6>().HeightOffsetParallelToX[Unit];
                     default:
                         throw new InvalidOperationException("ungültiger Fall");
                 }
@@ -142,12 +140,12 @@ namespace HIT.Graphics3D
                 // callers must check the case first.
                 switch (Position.Geometry.GeometryCase)
                 {
-                    case Case3SlabGeometrie.ID:
-                        return Position.Bearing.GetComponent<HitBearingCase3>().HeightOffsetParallelToY.OffsetType;
-                    case Case4SlabGeometrie.ID:
-                        return Position.Bearing.GetComponent<HitBearingCase4>().HeightOffsetParallelToY.OffsetType;
-                    case Case5SlabGeometrie.ID:
-                        return Position.Bearing.GetComponent<HitBearingCase5>().HeightOffsetParallelToY.OffsetType;
+                    case "Case3":
+                        return Position.Bearing.GetComponentObject<HitBearingCase3>().HeightOffsetParallelToY.OffsetType;
+                    case "Case4":
+                        return Position.Bearing.GetComponentObject<HitBearingCase4>().HeightOffsetParallelToY.OffsetType;
+                    case "Case5":
+                        return Position.Bearing.GetComponentObject<HitBearingCase5>().HeightOffsetParallelToY.OffsetType;
                     default:
                         throw new InvalidOperationException("ungültiger Fall");
                 }
@@ -164,12 +162,12 @@ namespace HIT.Graphics3D
                 // Same case set as ConsistentHeightOffsetYType. The width is converted into Unit.
                 switch (Position.Geometry.GeometryCase)
                 {
-                    case Case3SlabGeometrie.ID:
-                        return Position.Bearing.GetComponent<HitBearingCase3>().HeightOffsetParallelToY.Width.Value(Unit);
-                    case Case4SlabGeometrie.ID:
-                        return Position.Bearing.GetComponent<HitBearingCase4>().HeightOffsetParallelToY.Width.Value(Unit);
-                    case Case5SlabGeometrie.ID:
-                        return Position.Bearing.GetComponent<HitBearingCase5>().HeightOffsetParallelToY.Width.Value(Unit);
+                    case "Case3":
+                        return Position.Bearing.GetComponentObject<HitBearingCase3>().HeightOffsetParallelToY[Unit];
+                    case "Case4":
+                        return Position.Bearing.GetComponentObject<HitBearingCase4>().HeightOffsetParallelToY[Unit];
+                    case "Case5":
+                        return Position.Bearing.GetComponentObject<HitBearingCase5>().HeightOffsetParallelToY[Unit];
                     default:
                         throw new InvalidOperationException("ungültiger Fall");
                 }
@@ -187,16 +185,16 @@ namespace HIT.Graphics3D
                 // Cases 2 to 6 have X bearing parts. Anything else throws.
                 switch (Position.Geometry.GeometryCase)
                 {
-                    case Case2SlabGeometrie.ID:
-                        return Position.Bearing.GetComponent<HitBearingCase2>().XBearingParts;
-                    case Case3SlabGeometrie.ID:
-                        return Position.Bearing.GetComponent<HitBearingCase3>().XBearingParts;
-                    case Case4SlabGeometrie.ID:
-                        return Position.Bearing.GetComponent<HitBearingCase4>().XBearingParts;
-                    case Case5SlabGeometrie.ID:
-                        return Position.Bearing.GetComponent<HitBearingCase5>().XBearingParts;
-                    case Case6SlabGeometrie.ID:
-                        return Position.Bearing.GetComponent<HitBearingCase6>().XBearingParts;
+                    case "Case2":
+                        return Position.Bearing.GetComponentObject<HitBearingCase2>().XBearingParts;
+                    case "Case3":
+                        return Position.Bearing.GetComponentObject<HitBearingCase3>().XBearingParts;
+                    case "Case4":
+                        return Position.Bearing.GetComponentObject<HitBearingCase4>().XBearingParts;
+                    case "Case5":
+                        return Position.Bearing.GetComponentObject<HitBearingCase5>().XBearingParts;
+                    case "Case6":
+                        return Position.Bearing.GetComponentObject<HitBearingCase6>().XBearingParts;
                     default:
                         throw new InvalidOperationException("ungültiger Fall");
                 }
@@ -214,12 +212,12 @@ namespace HIT.Graphics3D
                 // Y bearing parts exist only for cases 3, 4 and 5. Cases 2 and 6 throw.
                 switch (Position.Geometry.GeometryCase)
                 {
-                    case Case3SlabGeometrie.ID:
-                        return Position.Bearing.GetComponent<HitBearingCase3>().YBearingParts;
-                    case Case4SlabGeometrie.ID:
-                        return Position.Bearing.GetComponent<HitBearingCase4>().YBearingParts;
-                    case Case5SlabGeometrie.ID:
-                        return Position.Bearing.GetComponent<HitBearingCase5>().YBearingParts;
+                    case "Case3":
+                        return Position.Bearing.GetComponentObject<HitBearingCase3>().YBearingParts;
+                    case "Case4":
+                        return Position.Bearing.GetComponentObject<HitBearingCase4>().YBearingParts;
+                    case "Case5":
+                        return Position.Bearing.GetComponentObject<HitBearingCase5>().YBearingParts;
                     default:
                         throw new InvalidOperationException("ungültiger Fall");
                 }
@@ -235,10 +233,10 @@ namespace HIT.Graphics3D
             get
             {
                 // A missing height component gives 0 instead of an exception.
-                var heightOffsetGeometry = Position.Geometry.GetComponent<hHitGeometry>();
+                var heightOffsetGeometry = Position.Geometry.GetComponentObject<hHitGeometry>();
                 if (heightOffsetGeometry == null)
                     return 0;
-                return heightOffsetGeometry.h.Value(Unit);
+                return heightOffsetGeometry.get_h(Unit);
             }
         }
 
@@ -250,7 +248,7 @@ namespace HIT.Graphics3D
         {
             // Always reads Case2SlabGeometrie, whatever the case, so the geometry must hold that
             // component.
-            get { return Position.Geometry.GetComponent<Case2SlabGeometrie>().B.Value(Unit); }
+            get { return Position.Geometry.GetComponentObject<Case2SlabGeometrie>()[Unit]; }
         }
 
         /// <summary>
@@ -260,25 +258,25 @@ namespace HIT.Graphics3D
         public Double SlabDepth
         {
             // Also reads Case2SlabGeometrie, with the same requirement as SlabWidth.
-            get { return Position.Geometry.GetComponent<Case2SlabGeometrie>().L.Value(Unit); }
+            get { return Position.Geometry.GetComponentObject<Case2SlabGeometrie>().get_L(Unit); }
         }
 
         public Double SlabLk_Case3
         {
             // Valid only when the geometry holds a Case3SlabGeometrie component.
-            get { return Position.Geometry.GetComponent<Case3SlabGeometrie>().Lk.Value(Unit); }
+            get { return Position.Geometry.GetComponentObject<Case3SlabGeometrie>()[Unit]; }
         }
 
         public Double SlabLkx_Case5
         {
             // Valid only when the geometry holds a Case5SlabGeometrie component.
-            get { return Position.Geometry.GetComponent<Case5SlabGeometrie>().Lkx.Value(Unit); }
+            get { return Position.Geometry.GetComponentObject<Case5SlabGeometrie>()[Unit]; }
         }
 
         public Double SlabLky_Case5
         {
             // Valid only when the geometry holds a Case5SlabGeometrie component.
-            get { return Position.Geometry.GetComponent<Case5SlabGeometrie>().Lky.Value(Unit); }
+            get { return Position.Geometry.GetComponentObject<Case5SlabGeometrie>().get_Lky(Unit); }
         }
 
         /// <summary>
@@ -308,7 +306,7 @@ namespace HIT.Graphics3D
         public Double HeightOffset
         {
             // The fixed 100 mm is converted into Unit, which gives 0.1 in metres.
-            get { return m_heightOffset.Value(Unit); }
+            get { return m_heightOffset.get_Value(Unit); }
 
         }
         readonly Linear m_heightOffset = Linear.Create(100d, Linear.mm);

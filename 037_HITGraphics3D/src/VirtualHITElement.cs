@@ -2,7 +2,7 @@ using SellaVia.Measurement;
 using HIT.Contract;
 using HIT.Data;
 using HIT.Data.Graphic;
-using HIT.Data.Graphic.Contracts;
+using HIT.Project;
 using HIT.Services;
 
 namespace HIT.Graphics3D
@@ -103,50 +103,50 @@ namespace HIT.Graphics3D
             switch (this.Position.Geometry.GeometryCase)
             {
                 // The 1.x cases centre on half the section's X span instead of on the slab width.
-                case Case1_1SlabGeometrie.ID:
-                case Case1_2SlabGeometrie.ID:
-                case Case1_3SlabGeometrie.ID:
+                case "Case1_1":
+                case "Case1_2":
+                case "Case1_3":
                     return -((_layingSection.EndPoint.X - _layingSection.StartPoint.X) / 2.0 / 1000f) + (_layingSection.StartPoint.X / 1000f) + _selectableHitElement.xStart / 1000D;
-                case Case6SlabGeometrie.ID:
-                case Case2SlabGeometrie.ID:
-                    var spg = this.Position.Geometry.GetComponent<Case2SlabGeometrie>();
-                    return -(spg.B.Value(Linear.m) / 2.0) + (_layingSection.StartPoint.X / 1000f) + _selectableHitElement.xStart / 1000D;
-                case Case3SlabGeometrie.ID:
-                    var c3Geometry = this.Position.Geometry.GetComponent<Case3SlabGeometrie>();
+                case "Case6":
+                case "Case2":
+                    var spg = this.Position.Geometry.GetComponentObject<Case2SlabGeometrie>();
+                    return -(spg[Linear.m] / 2.0) + (_layingSection.StartPoint.X / 1000f) + _selectableHitElement.xStart / 1000D;
+                case "Case3":
+                    var c3Geometry = this.Position.Geometry.GetComponentObject<Case3SlabGeometrie>();
                     switch (_layingSection.Direction.ToLower())
                     {
                         case "x":
-                            return -(c3Geometry.B.Value(Linear.m) / 2.0) + (_layingSection.StartPoint.X / 1000f) + _selectableHitElement.xStart / 1000D;
+                            return -(((Case2SlabGeometrie)c3Geometry)[Linear.m] / 2.0) + (_layingSection.StartPoint.X / 1000f) + _selectableHitElement.xStart / 1000D;
                         // Corner sections start at the section start and ignore the element
                         // offset.
                         case "eck":
-                            return -(c3Geometry.B.Value(Linear.m) / 2.0) + (_layingSection.StartPoint.X / 1000f);
+                            return -(((Case2SlabGeometrie)c3Geometry)[Linear.m] / 2.0) + (_layingSection.StartPoint.X / 1000f);
                         default:
                             // Sections that are neither "x" nor "eck" centre the element depth on
                             // the section start.
-                            return -(c3Geometry.B.Value(Linear.m) / 2.0) + (_layingSection.StartPoint.X / 1000f) - Z / 2;
+                            return -(((Case2SlabGeometrie)c3Geometry)[Linear.m] / 2.0) + (_layingSection.StartPoint.X / 1000f) - Z / 2;
                     }
-                case Case4SlabGeometrie.ID:
-                    var c4Geometry = this.Position.Geometry.GetComponent<Case4SlabGeometrie>();
+                case "Case4":
+                    var c4Geometry = this.Position.Geometry.GetComponentObject<Case4SlabGeometrie>();
                     switch (_layingSection.Direction.ToLower())
                     {
                         case "x":
-                            return -(c4Geometry.B.Value(Linear.m) / 2.0) + (_layingSection.StartPoint.X / 1000f) + _selectableHitElement.xStart / 1000D;
+                            return -(c4Geometry[Linear.m] / 2.0) + (_layingSection.StartPoint.X / 1000f) + _selectableHitElement.xStart / 1000D;
                         case "eck":
-                            return -(c4Geometry.B.Value(Linear.m) / 2.0) + (_layingSection.StartPoint.X / 1000f);
+                            return -(c4Geometry[Linear.m] / 2.0) + (_layingSection.StartPoint.X / 1000f);
                         default:
-                            return -(c4Geometry.B.Value(Linear.m) / 2.0) + (_layingSection.StartPoint.X / 1000f) - Z / 2;
+                            return -(c4Geometry[Linear.m] / 2.0) + (_layingSection.StartPoint.X / 1000f) - Z / 2;
                     }
-                case Case5SlabGeometrie.ID:
-                    var c5Geometry = this.Position.Geometry.GetComponent<Case5SlabGeometrie>();
+                case "Case5":
+                    var c5Geometry = this.Position.Geometry.GetComponentObject<Case5SlabGeometrie>();
                     // Here Direction is compared by exact case, so only "x" and "ECK" match. Any
                     // other spelling falls to the last branch.
                     if (_layingSection.Direction == "x" || (_layingSection.Direction == "ECK" && _edge != 2))
-                        return -(c5Geometry.B.Value(Linear.m) / 2.0) + (_layingSection.StartPoint.X / 1000f) + _selectableHitElement.xStart / 1000D;
+                        return -(((Case2SlabGeometrie)c5Geometry)[Linear.m] / 2.0) + (_layingSection.StartPoint.X / 1000f) + _selectableHitElement.xStart / 1000D;
                     else if (_layingSection.Direction == "ECK" && _edge == 2)
-                        return -(c5Geometry.B.Value(Linear.m) / 2.0) + (_layingSection.StartPoint.X / 1000f) + _selectableHitElement.xEnd / 1000D - Z / 2;
+                        return -(((Case2SlabGeometrie)c5Geometry)[Linear.m] / 2.0) + (_layingSection.StartPoint.X / 1000f) + _selectableHitElement.xEnd / 1000D - Z / 2;
                     else
-                        return -(c5Geometry.B.Value(Linear.m) / 2.0) + (_layingSection.StartPoint.X / 1000f) - Z / 2;
+                        return -(((Case2SlabGeometrie)c5Geometry)[Linear.m] / 2.0) + (_layingSection.StartPoint.X / 1000f) - Z / 2;
                 default:
                     return 0.0;
 
@@ -158,36 +158,36 @@ namespace HIT.Graphics3D
             switch (this.Position.Geometry.GeometryCase)
             {
                 // Cases 3 and 4 put "x" sections at 0. Other sections are measured back from L.
-                case Case3SlabGeometrie.ID:
-                    var c3Geometry = this.Position.Geometry.GetComponent<Case3SlabGeometrie>();
+                case "Case3":
+                    var c3Geometry = this.Position.Geometry.GetComponentObject<Case3SlabGeometrie>();
                     if (_layingSection.Direction == "x")
                         return 0;
                     else
-                        return c3Geometry.L.Value(Linear.m) - (_layingSection.StartPoint.Y / 1000f) - _selectableHitElement.xStart / 1000D + Z / 2;
-                case Case4SlabGeometrie.ID:
-                    var c4Geometry = this.Position.Geometry.GetComponent<Case4SlabGeometrie>();
+                        return c3Geometry.get_L(Linear.m) - (_layingSection.StartPoint.Y / 1000f) - _selectableHitElement.xStart / 1000D + Z / 2;
+                case "Case4":
+                    var c4Geometry = this.Position.Geometry.GetComponentObject<Case4SlabGeometrie>();
                     if (_layingSection.Direction == "x")
                         return 0;
                     else
-                        return c4Geometry.L.Value(Linear.m) - (_layingSection.StartPoint.Y / 1000f) - _selectableHitElement.xStart / 1000D + Z / 2;
-                case Case5SlabGeometrie.ID:
-                    var c5Geometry = this.Position.Geometry.GetComponent<Case5SlabGeometrie>();
+                        return c4Geometry.get_L(Linear.m) - (_layingSection.StartPoint.Y / 1000f) - _selectableHitElement.xStart / 1000D + Z / 2;
+                case "Case5":
+                    var c5Geometry = this.Position.Geometry.GetComponentObject<Case5SlabGeometrie>();
                     switch (_layingSection.Direction.ToLower())
                     {
                         // Case 5 measures from half of L, so the origin lies at the slab centre.
                         case "x":
-                            return c5Geometry.L.Value(Linear.m) / 2.0 - (_layingSection.StartPoint.Y / 1000f) - Z / 2;
+                            return c5Geometry.get_L(Linear.m) / 2.0 - (_layingSection.StartPoint.Y / 1000f) - Z / 2;
                         case "eck":
                             // Two-corner elements sit at the section start. Edge 2 is shifted by
                             // the full depth, and other corners by half the depth.
                             if (_selectableHitElement.Element is IHit2CornerElement)
-                                return c5Geometry.L.Value(Linear.m) / 2.0 - (_layingSection.StartPoint.Y / 1000f);
+                                return c5Geometry.get_L(Linear.m) / 2.0 - (_layingSection.StartPoint.Y / 1000f);
                             else if (_edge == 2)
-                                return c5Geometry.L.Value(Linear.m) / 2.0 - (_layingSection.StartPoint.Y / 1000f) - Z;
+                                return c5Geometry.get_L(Linear.m) / 2.0 - (_layingSection.StartPoint.Y / 1000f) - Z;
                             else
-                                return c5Geometry.L.Value(Linear.m) / 2.0 - (_layingSection.StartPoint.Y / 1000f) - Z / 2;
+                                return c5Geometry.get_L(Linear.m) / 2.0 - (_layingSection.StartPoint.Y / 1000f) - Z / 2;
                         default:
-                            return c5Geometry.L.Value(Linear.m) / 2.0 - (_layingSection.StartPoint.Y / 1000f) - _selectableHitElement.xStart / 1000D;
+                            return c5Geometry.get_L(Linear.m) / 2.0 - (_layingSection.StartPoint.Y / 1000f) - _selectableHitElement.xStart / 1000D;
                     }
                 // Cases 2 and 6, the 1.x cases and unknown cases all give 0.
                 default:

@@ -26,13 +26,13 @@ namespace HIT.Graphics3D
         {
             switch (this.Position.Geometry.GeometryCase)
             {
-                case Case6SlabGeometrie.ID:
+                case "Case6":
                     if (((HitBearingCase6)this.Position.Bearing.GetComponent<HitBearingCase6>()).PointSupport)
                         return DIAMETER;
                     else
-                        return this.Position.Geometry.GetComponent<Case2SlabGeometrie>().B.Value(Linear.m);
-                case Case4SlabGeometrie.ID:
-                case Case5SlabGeometrie.ID:
+                        return this.Position.Geometry.GetComponentObject<Case2SlabGeometrie>()[Linear.m];
+                case "Case4":
+                case "Case5":
                     return DIAMETER;
                 default:
                     return 0.0;
@@ -56,9 +56,9 @@ namespace HIT.Graphics3D
         {
             switch (this.Position.Geometry.GeometryCase)
             {
-                case Case6SlabGeometrie.ID:
-                    var c6Geometry = this.Position.Geometry.GetComponent<Case6SlabGeometrie>();
-                    return c6Geometry.LSt.Value(Linear.m);
+                case "Case6":
+                    var c6Geometry = this.Position.Geometry.GetComponentObject<Case6SlabGeometrie>();
+                    return c6Geometry[Linear.m];
                 default:
                     return 0.0;
             }

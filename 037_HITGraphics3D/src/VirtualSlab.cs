@@ -2,9 +2,7 @@ using HIT.Contract;
 using HIT.Contract.Sc;
 using HIT.Project;
 using SellaVia.Common;
-using SellaVia.Data.IO;
 using SellaVia.Measurement;
-using SellaVia.Services.DataServices;
 using System.Windows;
 
 namespace HIT.Graphics3D
@@ -112,7 +110,7 @@ namespace HIT.Graphics3D
                 // Löcher am Front im Rechteck
                 case "Case6":
                 case "Case2":
-                    result = (this.Position.Geometry.GetComponent<Case2SlabGeometrie>()).get_B(Linear.m);
+                    result = this.Position.Geometry.GetComponentObject<Case2SlabGeometrie>()[Linear.m];
                     break;
 
                 // Löcher am Front im Rechteck
@@ -129,9 +127,9 @@ namespace HIT.Graphics3D
                 case "Case5":
                     // Case5 width is the slab width minus the cut-out length Lkx minus one element
                     // depth, so it depends on GetHITElementDepth being in metres too.
-                    Case5SlabGeometrie ick = this.Position.Geometry.GetComponent<Case5SlabGeometrie>();
-                    result = (ick).get_B(Linear.m)
-                        - (ick as Case5SlabGeometrie).get_Lkx(Linear.m)
+                    Case5SlabGeometrie ick = this.Position.Geometry.GetComponentObject<Case5SlabGeometrie>();
+                    result = ((Case2SlabGeometrie)ick)[Linear.m]
+                        - (ick as Case5SlabGeometrie)[Linear.m]
                         - Graphic3DManager.GetHITElementDepth();
                     break;
 
@@ -151,7 +149,7 @@ namespace HIT.Graphics3D
         {
             double result = 0;
 
-            hHitGeometry hit3D = this.Position.Geometry.GetComponent<hHitGeometry>();
+            hHitGeometry hit3D = this.Position.Geometry.GetComponentObject<hHitGeometry>();
 
             if (hit3D == null)
             {
@@ -305,13 +303,13 @@ namespace HIT.Graphics3D
                 case "Case3":
                     // Case3 adds two element depths, one on each side of the opening; Case4 adds
                     // only one.
-                    result = (this.Position.Geometry.GetComponent<Case3SlabGeometrie>() as Case3SlabGeometrie).get_B(Linear.m) + Graphic3DManager.GetHITElementDepth() * 2;
+                    result = ((Case2SlabGeometrie)(this.Position.Geometry.GetComponentObject<Case3SlabGeometrie>() as Case3SlabGeometrie))[Linear.m] + Graphic3DManager.GetHITElementDepth() * 2;
                     break;
 
 
                 // Balkon die Tiefe = 2h+tk und die Breite Tk
                 case "Case4":
-                    result = (this.Position.Geometry.GetComponent<Case4SlabGeometrie>() as Case4SlabGeometrie).get_B(Linear.m) + Graphic3DManager.GetHITElementDepth();
+                    result = (this.Position.Geometry.GetComponentObject<Case4SlabGeometrie>() as Case4SlabGeometrie)[Linear.m] + Graphic3DManager.GetHITElementDepth();
                     break;
                    
                 default:
@@ -340,15 +338,15 @@ namespace HIT.Graphics3D
 
                 // Loch im Front Rechteck die Tiefe = DEFAULTDEPTH und die Breite = nx+ck
                 case "Case3":
-                    Case3SlabGeometrie icd = this.Position.Geometry.GetComponent<Case3SlabGeometrie>();
+                    Case3SlabGeometrie icd = this.Position.Geometry.GetComponentObject<Case3SlabGeometrie>();
                     // Opening depth is slab length minus Lk plus one element depth, so an Lk
                     // larger than L plus that depth gives a negative depth.
-                    result = (icd as Case3SlabGeometrie).get_L(Linear.m) - (icd as Case3SlabGeometrie).get_Lk(Linear.m) + Graphic3DManager.GetHITElementDepth();
+                    result = (icd as Case3SlabGeometrie).get_L(Linear.m) - (icd as Case3SlabGeometrie)[Linear.m] + Graphic3DManager.GetHITElementDepth();
                     break;
 
                 // Balkon die Tiefe = 2h+tk und die Breite Tk+05
                 case "Case4":
-                    result = (this.Position.Geometry.GetComponent<Case4SlabGeometrie>() as Case4SlabGeometrie).get_L(Linear.m) + Graphic3DManager.GetHITElementDepth();
+                    result = (this.Position.Geometry.GetComponentObject<Case4SlabGeometrie>() as Case4SlabGeometrie).get_L(Linear.m) + Graphic3DManager.GetHITElementDepth();
                     break;
 
                 default:
@@ -414,7 +412,7 @@ namespace HIT.Graphics3D
             {
                 SellaVia.Common.IComponentDesc icd = this.Position.Geometry.GetComponent<Case5SlabGeometrie>();
 
-                result = (icd as Case5SlabGeometrie).get_Lkx(Linear.m);
+                result = (icd as Case5SlabGeometrie)[Linear.m];
             }
             return result;
         }

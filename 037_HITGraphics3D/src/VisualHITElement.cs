@@ -518,9 +518,9 @@ namespace HIT.Graphics3D
         {
             Center.OffsetX = _virtualHitElement.StartPointX;
             Center.OffsetZ = _virtualHitElement.StartPointY;
-            var h = _virtualHitElement.Position.Geometry.GetComponent<hHitGeometry>().get_h(Linear.m);
-            var hHit = _virtualHitElement.Position.Geometry.GetComponent<hHitGeometry>().get_hHIT(Linear.m);
-            var v = _virtualHitElement.Position.Geometry.GetComponent<hHitGeometry>().get_v(Linear.m);
+            var h = _virtualHitElement.Position.Geometry.GetComponentObject<hHitGeometry>().get_h(Linear.m);
+            var hHit = _virtualHitElement.Position.Geometry.GetComponentObject<hHitGeometry>()[Linear.m];
+            var v = _virtualHitElement.Position.Geometry.GetComponentObject<hHitGeometry>().get_v(Linear.m);
             // Lifts the element to v less half the height difference. For example, with v 0.2, h
             // 0.2 and hHit 0.16: 0.2 - 0.02 = 0.18 m.
             Center.OffsetY = v - (h - hHit) / 2;

@@ -56,7 +56,7 @@ namespace HIT.Graphics3D
                 IDataElementService dataElementService = ApplicationServices.getSingletonService<IDataElementService>();
                 IViewController _viewControl = ApplicationServices.getSingletonService<IViewController>();
 
-                LogWriter.Write(ELogType.ERROR, ex, dataElementService.Root.GetDataXML((HitPosition)_viewControl.Model));
+                LogWriter.Write(ELogType.Error, ex, dataElementService.Root.GetDataXML((HitPosition)_viewControl.Model));
             }
         }
 
@@ -75,7 +75,7 @@ namespace HIT.Graphics3D
                 IDataElementService dataElementService = ApplicationServices.getSingletonService<IDataElementService>();
                 IViewController _viewControl = ApplicationServices.getSingletonService<IViewController>();
 
-                LogWriter.Write(ELogType.ERROR, ex, dataElementService.Root.GetDataXML((HitPosition)_viewControl.Model));
+                LogWriter.Write(ELogType.Error, ex, dataElementService.Root.GetDataXML((HitPosition)_viewControl.Model));
             }
         }
         #endregion Methods

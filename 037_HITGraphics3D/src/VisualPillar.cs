@@ -44,7 +44,7 @@ namespace HIT.Graphics3D
 
             // The mesh type is fixed at construction; changing the type later needs a new
             // instance.
-            if(_type == PillarType.Round)
+            if(_type == PillarType.RoundPillar)
             {
                 _cylinderMesh = new Petzold.Media3D.CylinderMesh();
                 _geometryModel.Geometry = _cylinderMesh.Geometry;
@@ -67,7 +67,7 @@ namespace HIT.Graphics3D
         {
             _virtualPillar.Refresh();
 
-            if(_type == PillarType.Round)
+            if(_type == PillarType.RoundPillar)
                 SetRoundPillar();
             else
                 SetSquaredPillar();

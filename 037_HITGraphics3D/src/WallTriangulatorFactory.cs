@@ -157,7 +157,7 @@ namespace HIT.Graphics3D
                     // The depth is the largest offset width among the non-Center parts. The
                     // enclosing check guarantees at least one such part exists, so Max never sees
                     // an empty sequence.
-                    var depth = geometry.BearingPartsX.Where(p => p.HeightOffsetType != HeightOffsetType.Center).Max(p => p.HeightOffsetWidth(geometry.Unit));
+                    var depth = geometry.BearingPartsX.Where(p => p.HeightOffsetType != HeightOffsetType.Center).Max(p => p.get_HeightOffsetWidth(geometry.Unit));
                     Vector3D? sizeupdown = null;
                     Point3D? centerupdown = null;
                     EBoxSide? sidesupdown = null;
@@ -430,8 +430,8 @@ namespace HIT.Graphics3D
                 // The depth comes from the largest non-Center part width only when some part is
                 // offset. Otherwise it is WallDepth. The guard keeps Max from running on an empty
                 // sequence.
-                var bearingXDepth = xTopBearing | xBottomBearing ? geometry.BearingPartsX.Where(p => p.HeightOffsetType != HeightOffsetType.Center).Max(p => p.HeightOffsetWidth(geometry.Unit)) : geometry.WallDepth;
-                var bearingYDepth = yTopBearing | yBottomBearing ? geometry.BearingPartsY.Where(p => p.HeightOffsetType != HeightOffsetType.Center).Max(p => p.HeightOffsetWidth(geometry.Unit)) : geometry.WallDepth;
+                var bearingXDepth = xTopBearing | xBottomBearing ? geometry.BearingPartsX.Where(p => p.HeightOffsetType != HeightOffsetType.Center).Max(p => p.get_HeightOffsetWidth(geometry.Unit)) : geometry.WallDepth;
+                var bearingYDepth = yTopBearing | yBottomBearing ? geometry.BearingPartsY.Where(p => p.HeightOffsetType != HeightOffsetType.Center).Max(p => p.get_HeightOffsetWidth(geometry.Unit)) : geometry.WallDepth;
 
                 // bearings not covered here:
                 tbSize = new Vector3D(geometry.HitElementDepth, geometry.SlabHeight, bearingXDepth);
@@ -725,8 +725,8 @@ namespace HIT.Graphics3D
 
                 // These use the same depth derivation as Case 3. The guard keeps Max from running
                 // on an empty sequence.
-                var bearingXDepth = xTopBearing | xBottomBearing ? geometry.BearingPartsX.Where(p => p.HeightOffsetType != HeightOffsetType.Center).Max(p => p.HeightOffsetWidth(geometry.Unit)) : geometry.WallDepth;
-                var bearingYDepth = yTopBearing | yBottomBearing ? geometry.BearingPartsY.Where(p => p.HeightOffsetType != HeightOffsetType.Center).Max(p => p.HeightOffsetWidth(geometry.Unit)) : geometry.WallDepth;
+                var bearingXDepth = xTopBearing | xBottomBearing ? geometry.BearingPartsX.Where(p => p.HeightOffsetType != HeightOffsetType.Center).Max(p => p.get_HeightOffsetWidth(geometry.Unit)) : geometry.WallDepth;
+                var bearingYDepth = yTopBearing | yBottomBearing ? geometry.BearingPartsY.Where(p => p.HeightOffsetType != HeightOffsetType.Center).Max(p => p.get_HeightOffsetWidth(geometry.Unit)) : geometry.WallDepth;
 
                 // bearings not covered here:
                 var pxBearing = new Vector3D(geometry.HitElementDepth, geometry.SlabHeight, bearingXDepth);
@@ -954,8 +954,8 @@ namespace HIT.Graphics3D
 
                 // These use the same depth derivation as the other cases. The guard keeps Max from
                 // running on an empty sequence.
-                var depthX = topXBearing | bottomXBearing ? geometry.BearingPartsX.Where(p => p.HeightOffsetType != HeightOffsetType.Center).Max(p => p.HeightOffsetWidth(geometry.Unit)) : geometry.WallDepth;
-                var depthY = topYBearing | bottomYBearing ? geometry.BearingPartsY.Where(p => p.HeightOffsetType != HeightOffsetType.Center).Max(p => p.HeightOffsetWidth(geometry.Unit)) : geometry.WallDepth;
+                var depthX = topXBearing | bottomXBearing ? geometry.BearingPartsX.Where(p => p.HeightOffsetType != HeightOffsetType.Center).Max(p => p.get_HeightOffsetWidth(geometry.Unit)) : geometry.WallDepth;
+                var depthY = topYBearing | bottomYBearing ? geometry.BearingPartsY.Where(p => p.HeightOffsetType != HeightOffsetType.Center).Max(p => p.get_HeightOffsetWidth(geometry.Unit)) : geometry.WallDepth;
 
                 if (topXBearing | bottomXBearing)
                 {

@@ -1,8 +1,6 @@
-using FentaVan.House;
 using System.Collections.Generic;
 using System.Windows.Media.Media3D;
 using SellaVia.Measurement;
-using FentaVan.Slab;
 using FentaVan;
 using FentaVan.Extensions;
 

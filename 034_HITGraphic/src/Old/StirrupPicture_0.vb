@@ -269,11 +269,11 @@ Namespace Old
         Public Sub New(shearReinforcements As IShearReinforcements, poly As IPolystyrolFoam, viewPort As vp_Viewport)
             Dim mirror As Boolean = False
 
-            For Each slist As IShearReinforcementList In shearReinforcements.ShearList
+            For Each slist As Contract.Old.IShearReinforcementList In shearReinforcements.ShearList
                 For j As Integer = 0 To slist.ShearList.Count - 1
                     ' The first pass only records whether any entry in any list is mirrored. That
                     ' decides whether the second pass below is needed.
-                    If DirectCast(slist.ShearList(j), IShearReinforcement).mirrored Then
+                    If DirectCast(slist.ShearList(j), Contract.Old.IShearReinforcement).mirrored Then
                         mirror = True
                         Exit For
                     End If
@@ -284,7 +284,7 @@ Namespace Old
 
             Viewport = viewPort
             If shearReinforcements.ShearList.Count <> 0 Then
-                Dim sList As IShearReinforcementList = shearReinforcements.ShearList(0)
+                Dim sList As Contract.Old.IShearReinforcementList = shearReinforcements.ShearList(0)
                 ' Only the first list is drawn in the section view.
                 For a As Integer = 0 To sList.ShearList.Count - 1
                     Dim shearStandard As IShearReinforcementStandard = sList.ShearList(a)
@@ -326,7 +326,7 @@ Namespace Old
 
                     ' Only mirrored entries at odd positions are flipped about pRef and lifted by
                     ' height. Clearing mirror records that a mirrored stirrup is already shown.
-                    If DirectCast(shearStandard, IShearReinforcement).mirrored AndAlso (a Mod 2) = 1 Then
+                    If DirectCast(shearStandard, Contract.Old.IShearReinforcement).mirrored AndAlso (a Mod 2) = 1 Then
                         shear.Mirror(pRef, 0)
                         shear.Move(0, shearStandard.height)
                         mirror = False
@@ -335,10 +335,10 @@ Namespace Old
                 ' If no mirrored stirrup was drawn from the first list, the first mirrored entry
                 ' found in any list is drawn once, then both loops stop.
                 If mirror Then
-                    For Each mirroredList As IShearReinforcementList In shearReinforcements.ShearList
+                    For Each mirroredList As Contract.Old.IShearReinforcementList In shearReinforcements.ShearList
                         For j As Integer = 0 To mirroredList.ShearList.Count - 1
                             Dim shearStandard As IShearReinforcementStandard = mirroredList.ShearList(j)
-                            If DirectCast(shearStandard, IShearReinforcement).mirrored Then
+                            If DirectCast(shearStandard, Contract.Old.IShearReinforcement).mirrored Then
                                 mirror = False
                                 Dim shear As ShearReinforcement = GetShearReinforcementObject(mirroredList)
                                 Dim pRef As New vp_Point(-shearStandard.l1 - shearStandard.lm / 2,
@@ -363,7 +363,7 @@ Namespace Old
                                     shear.Move((1 - Math.Abs(Math.Cos((shearStandard.Alfa1 * Math.PI) / 180))) * shearStandard.l1, 0)
                                 End If
 
-                                If DirectCast(shearStandard, IShearReinforcement).mirrored Then
+                                If DirectCast(shearStandard, Contract.Old.IShearReinforcement).mirrored Then
                                     shear.Mirror(pRef, 0)
                                     shear.Move(0, shearStandard.height)
                                     mirror = False
@@ -379,11 +379,11 @@ Namespace Old
             End If
         End Sub
 
-        Private Function GetShearReinforcementObject(shearReinforcementList As IShearReinforcementList) As ShearReinforcement
+        Private Function GetShearReinforcementObject(shearReinforcementList As Contract.Old.IShearReinforcementList) As ShearReinforcement
 
             ' The first entry's BarType picks the drawing class for every stirrup in the list.
             ' BarType 1 selects the HIT1 variant; any other value selects the generic one.
-            Dim barType As Integer = DirectCast(shearReinforcementList.ShearList(0), IShearReinforcement).BarType
+            Dim barType As Integer = DirectCast(shearReinforcementList.ShearList(0), Contract.Old.IShearReinforcement).BarType
 
             Select Case barType
                 Case 1
@@ -399,7 +399,7 @@ Namespace Old
     Public Class TensionBarsCut
         Inherits TensionBarCutBase
 
-        Public Sub New(tensionBars As ITensionBars, baseInfo As IBaseInfo, poly As IPolystyrolFoam, viewPort As vp_Viewport)
+        Public Sub New(tensionBars As Contract.Old.ITensionBars, baseInfo As IBaseInfo, poly As IPolystyrolFoam, viewPort As vp_Viewport)
             Viewport = viewPort
 
             ' At least one bar is expected. The bar is centred on x = 0 and its axis is placed at
@@ -430,7 +430,7 @@ Namespace Old
         Private leftBar As vp_Rectangle
         Private rightBar As vp_Rectangle
 
-        Public Sub New(tensionBar As ITensionBar, viewPort As vp_Viewport)
+        Public Sub New(tensionBar As Contract.Old.ITensionBar, viewPort As vp_Viewport)
             MyBase.New()
             Viewport = viewPort
             ' endLength is the sleeve length, and the bars stop short of it on both sides.
@@ -527,7 +527,7 @@ Namespace Old
         Public Sub New(shearReinforcements As IShearReinforcements, poly As IPolystyrolFoam, viewPort As vp_Viewport)
             Viewport = viewPort
             Dim x As Double = 0.0
-            For Each shearList As IShearReinforcementList In shearReinforcements.ShearList
+            For Each shearList As Contract.Old.IShearReinforcementList In shearReinforcements.ShearList
                 ' x accumulates, so each list's dx is measured from the previous list rather than
                 ' from the origin.
                 x = x + shearList.dxPoint.dx
@@ -559,7 +559,7 @@ Namespace Old
             As ShearReinforcementPlan
 
             ' Unlike the section view, each stirrup's own BarType picks its class here.
-            Dim barType As Integer = DirectCast(shearReinforcementStandard, IShearReinforcement).BarType
+            Dim barType As Integer = DirectCast(shearReinforcementStandard, Contract.Old.IShearReinforcement).BarType
 
             Select Case barType
                 Case 1

@@ -99,6 +99,23 @@ Namespace FEM
             selection.Verify(Sub(s) s.Clear(), Times.Once())
         End Sub
 
+        ''' <summary>A cancel while the solver runs (from a handler, as 001 does on closing) ends the run in Cleared, not Calculated.</summary>
+        <Fact>
+        Public Sub CancelledRunEndsClearedWithoutSelection()
+            Dim selection = SelectionWithStatus(True)
+            Dim calculation = CalculationOf(ProjectFileTests.NewPosition("C5"), selection.Object)
+            Dim events As New List(Of String)
+            AddHandler calculation.ProgressChanged, Sub() calculation.Cancel()
+            AddHandler calculation.Calculated, Sub() events.Add("Calculated")
+            AddHandler calculation.Cleared, Sub() events.Add("Cleared busy=" & calculation.IsBusy)
+
+            calculation.Start()
+
+            Assert.Equal({"Cleared busy=False"}, events)
+            Assert.False(calculation.Status.OK)
+            selection.Verify(Sub(s) s.Start(), Times.Never())
+        End Sub
+
     End Class
 
 End Namespace

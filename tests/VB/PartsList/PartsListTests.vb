@@ -81,7 +81,10 @@ Public Class PartsListTests
         Using page = ShowSelectionPage()
             Dim tree = DirectCast(page.Controls("TreeView1"), TriStateTreeView)
             Dim root = tree.Nodes(0)
-            tree.SetTreeNodeAndChildrenState(root.Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = "Haus B"), CheckBoxState.Unchecked)
+            Dim component = root.Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = "Haus B")
+            ' As the user's click on the component's box does.
+            component.Checked = False
+            Assert.Equal(CheckBoxState.Unchecked, tree.GetTreeNodeState(component.Nodes(0)))
             Assert.Equal(CheckBoxState.Indeterminate, tree.GetTreeNodeState(root))
 
             page.BeforeIndexChanged(page, EventArgs.Empty)

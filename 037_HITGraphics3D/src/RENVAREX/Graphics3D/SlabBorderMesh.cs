@@ -4,10 +4,8 @@ using System.Windows.Media;
 using System.Windows.Media.Media3D;
 using SellaVia.Math;
 using Petzold.Media3D;
-using RENVAREX.Graphics3D.GraphicVisitor;
-using RENVAREX.Graphics3D._3DViewerControl._3DControl._3DComponent;
 
-namespace RENVAREX.Graphics3D
+namespace HIT.Graphics3D
 {
     internal class SlabBorderMesh : MeshGeneratorBase
     {

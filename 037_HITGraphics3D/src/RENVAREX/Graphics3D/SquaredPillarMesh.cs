@@ -2,16 +2,10 @@ using System;
 using System.Windows;
 using System.Windows.Media;
 using System.Windows.Media.Media3D;
-using RENVAREX.Graphics3D._3DViewerControl._3DControl.ChaosGrids;
-using RENVAREX.Graphics3D._3DViewerControl._3DControl._3DComponent;
-using RENVAREX.Graphics3D._3DViewerControl._3DControl._3DGraphics;
-using RENVAREX.Algoristhm.Contract;
-using RENVAREX.Graphics3D.GraphicVisitor;
-using RENVAREX.Interface.Models.ZeroDModel;
 using SellaVia.Math;
 using System.Collections.Generic;
 
-namespace RENVAREX.Graphics3D
+namespace HIT.Graphics3D
 {
     /// <summary>
     /// Pillar whose outline is triangulated by _netGen, then extruded between y = 0 and y = Height
@@ -84,7 +78,7 @@ namespace RENVAREX.Graphics3D
         protected override void SetContour(DependencyPropertyChangedEventArgs e)
         {
             List<PointD> contour = new List<PointD>();
-            Graphic3DManager.GetRENVAREXElementDepth();
+            Graphic3DManager.GetHITElementDepth();
             // Outline is a Width by Height rectangle in the x–z plane, from z = -Height to 0;
             // Depth is not used in it.
             contour.Add(new PointD( 0,    -Height*SCALE));

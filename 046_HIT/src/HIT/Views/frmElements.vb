@@ -16,7 +16,7 @@ Public Class frmElements
   Private Const priceTextLength As Integer = 10
   Private Const LambdaTextLength As Integer = 10
   Private m_LanguageService As ILanguageService
-  Private m_ElementSorting As ElementSorting = ElementSorting.pricePerformanceEfficiency
+  Private m_ElementSorting As ElementSorting = ElementSorting.PriceAndBuildingPhysics
   Private m_ComboBox_SelectedIndexChanged_Frozen As Boolean = False
   Private m_DefaultmaxElementCount As Integer = 10
   Private m_maxElementCountsPerElement As List(Of Integer) = New List(Of Integer)
@@ -80,9 +80,48 @@ Public Class frmElements
     RefreshResultDataGridView()
   End Sub
 
+  ''' <summary>
+  ''' One row per element of each laying section, sections in order (ComboBox_SelectedIndexChanged
+  ''' counts the rows that way); the type cell offers the alternatives of the element.
+  ''' </summary>
+  Private Sub RefreshResultDataGridView()
+    If (_HitSelection Is Nothing) OrElse (_HitSelection.LayingSelectionList Is Nothing) Then
+      Return
+    End If
+    ResultDataGridView.Columns("etaVmax").Visible = GetFallbackVisible()
+    ResultDataGridView.Rows.Clear()
+    For sectionIndex As Integer = 0 To _HitSelection.LayingSelectionList.Count - 1
+      Dim section As ILayingSection = _HitSelection.LayingSelectionList(sectionIndex)
+      For elementIndex As Integer = 0 To section.ElementList.Count - 1
+        ' One limit per grid row, kept through refreshes until the next calculation.
+        If m_maxElementCountsPerElement.Count < ResultDataGridView.Rows.Count + 1 Then
+          m_maxElementCountsPerElement.Add(m_DefaultmaxElementCount)
+        End If
+        Dim rowIndex As Integer = addRow(section, elementIndex, m_maxElementCountsPerElement(ResultDataGridView.Rows.Count))
+        Dim element As IHitElement = section.ElementList(elementIndex).Element
+        Dim items As IList = DirectCast(DirectCast(ResultDataGridView("HitType", rowIndex), DataGridViewComboBoxCell).DataSource, BindingSource).List
+        isEditing = True
+        ResultDataGridView("Direction", rowIndex).Value = section.Direction
+        ResultDataGridView("LayingSection", rowIndex).Value = ChrW(sectionIndex + AscW("A")).ToString()
+        ResultDataGridView("Position", rowIndex).Value = getPosition(section, element)
+        ' The entry of the chosen element: its type fills the first characters of the item text.
+        ResultDataGridView("HitType", rowIndex).Value = items.Cast(Of String)().FirstOrDefault(Function(item) item.Substring(0, Math.Min(item.Length, elementTypeTextLength)).Trim() = element.Type)
+        ResultDataGridView("etaM", rowIndex).Value = element.utiliz_M
+        ResultDataGridView("etaV", rowIndex).Value = element.utiliz_V
+        If TypeOf element Is IHit2Element AndAlso DirectCast(element, IHit2Element).Fallback IsNot Nothing Then
+          ResultDataGridView("etaVmax", rowIndex).Value = DirectCast(element, IHit2Element).Fallback.UtilV
+        Else
+          ResultDataGridView("etaVmax", rowIndex).Value = "-"
+        End If
+        ResultDataGridView("Weigth", rowIndex).Value = element.Weight
+        isEditing = False
+      Next
+    Next
+  End Sub
+
   Private Function ElementText(element As IHit2Element) As String
     Dim result As String
-    If m_ElementSorting = ElementSorting.pricePerformanceEfficiency Then
+    If m_ElementSorting = ElementSorting.PriceAndBuildingPhysics Then
       ' The item text is the type padded to 35 characters, then the percentage right-aligned in 10
       ' characters, so the combo columns line up in a fixed-width view.
       result = element.Type.PadRight(elementTypeTextLength) & String.Format("{0} % W/(m K)", element.BuildingPhysics.PercentDifference.ToString("0").PadLeft(10))
@@ -165,7 +204,7 @@ Public Class frmElements
 
   Private Function sort(hit2 As IEnumerable(Of IHit2Element), database As IHitDataBase, maxElementCount As Integer, specialSortOrder As ESpecialSortOrder) As IEnumerable(Of String)
     Dim result As IEnumerable(Of String)
-    If m_ElementSorting = ElementSorting.pricePerformanceEfficiency Then
+    If m_ElementSorting = ElementSorting.PriceAndBuildingPhysics Then
       result = sortPriceAndBuildingPhysics(hit2, specialSortOrder, maxElementCount)
     Else
       result = sortWithoutPriceBuildingPhysics(hit2, database)
@@ -182,7 +221,7 @@ Public Class frmElements
       Function(element As IHit2Element)
         Dim index As Integer
         Select Case m_ElementSorting
-          Case ElementSorting.mainType
+          Case ElementSorting.Without
             Select Case element.MainType
               Case "MVX"
                 index = 0

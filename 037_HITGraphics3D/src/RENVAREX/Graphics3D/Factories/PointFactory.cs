@@ -4,7 +4,7 @@ using SellaVia.Math;
 using System.Windows.Media.Media3D;
 using System.Windows;
 
-namespace RENVAREX.Graphics3D.Factories
+namespace HIT.Graphics3D.Factories
 {
     /// <summary>
     /// Point generators for profile paths, contours and cylinder rings.

@@ -4,9 +4,9 @@ using System.Collections.Specialized;
 using System.Windows;
 using System.Windows.Media;
 using System.Windows.Media.Media3D;
-using RENVAREX.Graphics3D.Factories;
+using HIT.Graphics3D.Factories;
 
-namespace RENVAREX.Graphics3D.Mesh
+namespace HIT.Graphics3D.Mesh
 {
 	/// <summary>
 	/// Mesh that emits each box triangulator's own geometry followed by an edge strip on every side
@@ -19,11 +19,11 @@ namespace RENVAREX.Graphics3D.Mesh
 		/// and styles must use the registered name.
 		/// </summary>
 		public static readonly DependencyProperty TriangulatorsProperty = 
-			Register<IEnumerable<BoxTriangulator>, TriangulatorMesh>("Values", default(IEnumerable<BoxTriangulator>),
+			AHITObject.Register<IEnumerable<BoxTriangulator>, TriangulatorMesh>("Values", default(IEnumerable<BoxTriangulator>),
 				OnTriangulatorsPropertyChanged);
 
 		public static readonly DependencyProperty EdgeHeightProperty =
-			Register<double, TriangulatorMesh>("EdgeHeight", 0.05, PropertyChanged);
+			AHITObject.Register<double, TriangulatorMesh>("EdgeHeight", 0.05, PropertyChanged);
 
 		/// <summary>
 		/// Returns true when the side applies; geometry and transform are only non-null in that

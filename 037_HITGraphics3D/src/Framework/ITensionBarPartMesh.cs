@@ -1,0 +1,7 @@
+namespace HIT.Graphics3D
+{
+    /// <summary>The mesh of one part of a tension bar (TensionBarPartMesh, TensionBarPartScMesh).</summary>
+    internal interface ITensionBarPartMesh : IMesh
+    {
+    }
+}

@@ -1,0 +1,121 @@
+Imports System.ComponentModel.Design
+Imports System.Xml
+Imports HIT.Contract
+Imports HIT.Project
+Imports HIT.Selection
+Imports Moq
+Imports SellaVia.Common
+Imports SellaVia.Services
+
+''' <summary>019: the saved results rebuilt from a position's XML, and the cutting variants a selection offers.</summary>
+Public Class SelectionTests
+
+    Private Shared Function Node(xml As String) As XmlNode
+        Dim doc As New XmlDocument()
+        doc.LoadXml(xml)
+        Return doc.DocumentElement
+    End Function
+
+    ''' <summary>The position's &lt;Results&gt; as 018 writes it, inside the node the factory is handed.</summary>
+    Private Shared Function SavedPosition(results As Results) As XmlNode
+        Return Node("<Position>" & results.GetXMLValues() & "</Position>")
+    End Function
+
+    ''' <summary>The selection service as 007 loads it: created by its factory, then handed the container.</summary>
+    Private Shared Function LoadedSelection(position As HitPosition) As IHitSelection
+        Dim viewController As New Mock(Of IViewController)()
+        viewController.As(Of IController)().SetupGet(Function(c) c.Model).Returns(position)
+        Dim container As New ServiceContainer()
+        container.AddService(GetType(IViewController), viewController.Object)
+        Dim selection = DirectCast(New SelectionFactory().CreateService(), IHitSelection)
+        DirectCast(selection, IDelayLoadService).OnContainerLoadFinished(container)
+        Return selection
+    End Function
+
+    <Fact>
+    Public Sub SavedResultsAreRebuiltFromThePositionXml()
+        Dim results As New Results() With {.Automatic = False}
+        results.PosElementList.Add(New Hit2SumElements(Node("<Position><Type value=""HIT-HP MVX-0807-20-100""/><MainType value=""MVX""/><Count value=""4""/></Position>")))
+        results.LayingSectionList.Add(New SimpleLayingSection(Node(
+            "<LayingSection><xStart value=""0""/><yStart value=""2000""/><xEnde value=""1500""/><yEnde value=""2000""/>" &
+            "<Direction value=""X""/><Length value=""1500""/><ElementList>" &
+            "<Element><xStart value=""0""/><xEnd value=""1000""/><Type value=""HIT-HP MVX-0807-20-100""/></Element>" &
+            "<Element><xStart value=""1000""/><xEnd value=""1500""/><Type value=""HIT-HP MVX-0807-20-50""/></Element>" &
+            "</ElementList></LayingSection>")))
+        Dim saved = SavedPosition(results)
+
+        Dim factory = DirectCast(New HitSelectionObjectFactoryFactory().CreateService(), IHitSelectionObjectFactory)
+        Dim positions = factory.CreatePosElementList(saved)
+        Dim automatic As Boolean = True
+        Dim sections = factory.CreateLayingSectionList(saved, automatic)
+
+        Dim sum = Assert.IsType(Of Hit2SumElements)(Assert.Single(positions))
+        Assert.Equal("HIT-HP MVX-0807-20-100", sum.Type)
+        Assert.Equal(4, sum.Count)
+        Assert.False(automatic)
+        Dim section = Assert.Single(sections)
+        Assert.Equal(New Drawing.PointF(1500, 2000), section.Ende)
+        Assert.Equal(1500, section.Length)
+        Assert.Equal({"HIT-HP MVX-0807-20-100", "HIT-HP MVX-0807-20-50"}, section.ElementList.Select(Function(e) e.Type))
+        Assert.Equal(1000, section.ElementList(1).xStart)
+    End Sub
+
+    <Fact>
+    Public Sub SavedPositionsAreTotalledByTheirKind()
+        ' An HP/SP type is a HIT2 total even where the main type says TA; a TA anchor gets its own
+        ' total; an entry of no known kind keeps its place as Nothing.
+        Dim saved = Node("<Position><Results><PositionsList>" &
+                         "<Position><Type value=""HIT-SP ZVX-0807-20-100""/><MainType value=""TA""/></Position>" &
+                         "<Position><Type value=""TA 2.5""/><MainType value=""TA""/><Count value=""2""/></Position>" &
+                         "<Position><Type value=""BQ 10""/><MainType value=""BQ""/></Position>" &
+                         "</PositionsList></Results></Position>")
+
+        Dim positions = New HitSelectionObjectFactory().CreatePosElementList(saved)
+
+        Assert.Equal(3, positions.Count)
+        Assert.IsType(Of Hit2SumElements)(positions(0))
+        Assert.Equal(2, Assert.IsType(Of TASumElements)(positions(1)).Count)
+        Assert.Null(positions(2))
+    End Sub
+
+    Private Shared Function Position(cutting As EElementsCuttingWasteOptimization) As HitPosition
+        Dim p As New HitPosition()
+        p.GeneralStatements.UsableElements.ElementsCuttingWasteOptimization = cutting
+        Return p
+    End Function
+
+    <Fact>
+    Public Sub AnAreaThatTheStandardLengthsCloseIsCutWithoutInfills()
+        Dim selection = LoadedSelection(Position(EElementsCuttingWasteOptimization.Endless))
+
+        Dim variants = selection.GetHIT2CuttingVariants(2750, "x")
+
+        Dim cut = Assert.Single(variants)
+        Assert.Equal({1000.0, 1000.0, 500.0, 250.0}, cut.Select(Function(c) c.Length))
+        Assert.All(cut, Sub(c) Assert.IsType(Of CutOptElement)(c))
+    End Sub
+
+    <Fact>
+    Public Sub EveryCuttingVariantClosesTheAreaWithInfills()
+        ' 2880 = 1000 + 1000 + 500 + 250 and 130 left for infills, which no variant leaves open.
+        Dim selection = LoadedSelection(Position(EElementsCuttingWasteOptimization.Endless))
+
+        Dim variants = selection.GetHIT2CuttingVariants(2880, "x")
+
+        Assert.Equal(3, variants.Count)
+        For Each cut In variants
+            Assert.Equal(2880, cut.Sum(Function(c) c.Length), 6)
+            Assert.Equal(4, cut.Where(Function(c) c.GetType() Is GetType(CutOptElement)).Count())
+            Assert.All(cut.OfType(Of CutOptInfills)(), Sub(f) Assert.Equal(65, f.Length, 6))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub CustomFitLaysWholeMetresAndOneMoreToCut()
+        Dim selection = LoadedSelection(Position(EElementsCuttingWasteOptimization.CustomFit))
+
+        Dim cut = Assert.Single(selection.GetHIT2CuttingVariants(2300, "x"))
+
+        Assert.Equal({1000.0, 1000.0, 1000.0}, cut.Select(Function(c) c.Length))
+    End Sub
+End Class
