@@ -43,8 +43,7 @@ End Enum
 Public Enum BearingPieceType
     OnePiece = 0
     Multipiece = 1
-    ' The names 034 (HIT.Graphic) reads.
-    twoPiecesLinear = Multipiece
+    ' Further kinds 034 (HIT.Graphic) reads.
     V = 100
     H = 101
     steel = 102

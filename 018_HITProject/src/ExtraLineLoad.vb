@@ -17,13 +17,6 @@ Public Class ExtraLineLoad
     Public Enum DirectionType
         X
         Y
-        ' The names 034 (HIT.Graphic) reads for the two directions (and the two cuts).
-        Longitudinal = X
-        L = X
-        Positiv = X
-        Tranversal = Y
-        T = Y
-        Negativ = Y
     End Enum
 
     Private _Direction As DirectionType = DirectionType.X

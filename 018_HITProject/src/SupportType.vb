@@ -5,9 +5,7 @@ Public Enum SupportType
     Fixed
     Hinged
     Unsupported
-    ' The names 034 (HIT.Graphic) reads: the line-bearing kinds, and the side or shape of a support.
-    FixedBearing = Fixed
-    FreeBearing = Hinged
+    ' Further kinds 034 (HIT.Graphic) reads: an elastic line bearing, and the side or shape of a support.
     ElasticBearing = 100
     left = 101
     right = 102

@@ -1,6 +1,6 @@
 Imports HIT.Contract
 
-Friend NotInheritable Class HtElementFactory
+Public NotInheritable Class HtElementFactory
     Public Function Create(type As Integer, width As EInsulatingWidth, height As Double) As IHTElement
         Dim element As New HTElement()
         element.MainType = "HT"

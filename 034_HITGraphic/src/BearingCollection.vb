@@ -90,7 +90,7 @@ Public Class BearingCollection
                             addItem(pos, bearing.OnePieceSupport, "L")
                         End If
                     End If
-                Case BearingPieceType.twoPiecesLinear
+                Case BearingPieceType.Multipiece
                     If changedProperty.Contains("Bearing") OrElse changedProperty.Contains(".Piece") Then
                         ' Stale situations are removed before missing ones are added. New
                         ' items are appended, and refreshPositions restacks them all by index.
@@ -155,7 +155,7 @@ Public Class BearingCollection
                     Else
                         Return bearing.OnePieceSupport = supporttype
                     End If
-                Case BearingPieceType.twoPiecesLinear
+                Case BearingPieceType.Multipiece
                     Select Case direction
                         Case "L", "l", "X", "x"
                             parts = bearing.XBearingParts

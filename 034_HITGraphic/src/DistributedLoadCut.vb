@@ -247,7 +247,7 @@ Public Class DistributedLoadCut
             ' Edge line load and edge moment exist only for the longitudinal cut or for Case4
             ' and Case5. Otherwise they are set to Nothing so that ModifyGraphic and Move skip
             ' them.
-            If (direction = ExtraLineLoad.DirectionType.Longitudinal) Or (pos.Geometry.GeometryCase = "Case4" Or pos.Geometry.GeometryCase = "Case5") Then
+            If (direction = ExtraLineLoad.DirectionType.X) Or (pos.Geometry.GeometryCase = "Case4" Or pos.Geometry.GeometryCase = "Case5") Then
                 loadBal = New vp_Arrow(Viewport)
                 Add(loadBal)
                 If Not ReferenceEquals(loadColorProxy, Nothing) Then
@@ -260,7 +260,7 @@ Public Class DistributedLoadCut
                 loadBal.LineWidth *= 3
                 ' Near alignment goes with the far-end anchoring chosen in Move for this same
                 ' condition; every other case uses Far.
-                If (direction = ExtraLineLoad.DirectionType.Tranversal) And (pos.Geometry.GeometryCase = "Case4" Or pos.Geometry.GeometryCase = "Case5") Then
+                If (direction = ExtraLineLoad.DirectionType.Y) And (pos.Geometry.GeometryCase = "Case4" Or pos.Geometry.GeometryCase = "Case5") Then
                     loadBal.Text.HorizontalAlignment = StringAlignment.Near
                 Else
                     loadBal.Text.HorizontalAlignment = StringAlignment.Far
@@ -363,7 +363,7 @@ Public Class DistributedLoadCut
                     ' The flag is true in exactly the case where Move anchors the moment at
                     ' the far end.
                     loadM.SetValue(0, -height, 0.1, ID & " = " & Q.ToString(unit),
-                                   ((direction = ExtraLineLoad.DirectionType.Tranversal) And
+                                   ((direction = ExtraLineLoad.DirectionType.Y) And
                                    (pos.Geometry.GeometryCase = "Case4" Or pos.Geometry.GeometryCase = "Case5")))
                     loadM.Text.HorizontalAlignment = StringAlignment.Near
                     SetAllowEditProperies(loadM, "mR", Nothing, Not IsMBControled)
@@ -410,13 +410,13 @@ Public Class DistributedLoadCut
             If TypeOf (Me.geodata) Is Case2SlabGeometrie Then
                 Dim g = CType(Me.geodata, Case2SlabGeometrie)
                 Select Case direction
-                    Case ExtraLineLoad.DirectionType.Tranversal
+                    Case ExtraLineLoad.DirectionType.Y
                         If TypeOf (Me.geodata) Is Case5SlabGeometrie Then
                             retVal = CType(Me.geodata, Case5SlabGeometrie).Lkx(Linear.m)
                         Else
                             retVal = g.B(Linear.m)
                         End If
-                    Case ExtraLineLoad.DirectionType.Longitudinal
+                    Case ExtraLineLoad.DirectionType.X
                         If TypeOf (Me.geodata) Is Case5SlabGeometrie Then
                             retVal = CType(Me.geodata, Case5SlabGeometrie).Lky(Linear.m)
                         Else
@@ -456,7 +456,7 @@ Public Class DistributedLoadCut
                 ' For the transversal cut of Case4 or Case5 it sits at the far end,
                 ' startPoint.X + W.
                 If Not loadBal Is Nothing Then
-                    If (direction = ExtraLineLoad.DirectionType.Tranversal) And
+                    If (direction = ExtraLineLoad.DirectionType.Y) And
                        (pos.Geometry.GeometryCase = "Case4" Or pos.Geometry.GeometryCase = "Case5") Then
 
                         loadBal.MoveTo(startPoint.X + W + x, startPoint.Y + y)
@@ -468,7 +468,7 @@ Public Class DistributedLoadCut
                 ' Same anchoring rule as the edge line load, so arrow and moment always share
                 ' one point.
                 If Not loadM Is Nothing Then
-                    If (direction = ExtraLineLoad.DirectionType.Tranversal) And
+                    If (direction = ExtraLineLoad.DirectionType.Y) And
                        (pos.Geometry.GeometryCase = "Case4" Or pos.Geometry.GeometryCase = "Case5") Then
 
                         loadM.MoveTo(startPoint.X + W + x, startPoint.Y + y)

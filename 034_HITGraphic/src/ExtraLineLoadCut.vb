@@ -248,7 +248,7 @@ Public Class ExtraLineLoadCut
         'xy取决于被外加线荷载所在节点在一般菜单中位置
         'x y z（x向右为正，y向上为正，z指向观察者为正
         If load IsNot Nothing Then
-            If direction = HIT.Project.ExtraLineLoad.DirectionType.L Then
+            If direction = HIT.Project.ExtraLineLoad.DirectionType.X Then
                 Dim extraX As Double = 0
 
                 ' In Case5 the offset is shifted by Lkx − B, e.g. Lkx = 5 m and B = 3 m move
@@ -260,7 +260,7 @@ Public Class ExtraLineLoadCut
                 End Select
 
                 Return load.x(Linear.m) + extraX
-            ElseIf direction = HIT.Project.ExtraLineLoad.DirectionType.T Then
+            ElseIf direction = HIT.Project.ExtraLineLoad.DirectionType.Y Then
                 Return load.y(Linear.m)
             End If
         Else

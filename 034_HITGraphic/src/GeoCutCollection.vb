@@ -44,14 +44,14 @@ Public Class GeoCutCollection
                 xMove = 1.5
                 yMove = 0
             End If
-            Dim geoCut1 = New GeoCut(m_serviceContainer, Viewport, Me, ExtraLineLoad.DirectionType.Positiv, geo.B(Linear.m) + xMove, 0)
+            Dim geoCut1 = New GeoCut(m_serviceContainer, Viewport, Me, ExtraLineLoad.DirectionType.X, geo.B(Linear.m) + xMove, 0)
             Add(geoCut1)
             geoCut1.Init(pos)
 
             If TypeOf geodata Is Case3SlabGeometrie Or TypeOf geodata Is Case4SlabGeometrie Or TypeOf geodata Is Case5SlabGeometrie Then
                 ' This position reads geoCut1.Bounds.Height after geoCut1.Init has run, so the
                 ' order of these calls matters.
-                Dim geoCut2 = New GeoCut(m_serviceContainer, Viewport, Me, ExtraLineLoad.DirectionType.Negativ, geo.B(Linear.m) + xMove, geoCut1.Bounds.Height + yMove)
+                Dim geoCut2 = New GeoCut(m_serviceContainer, Viewport, Me, ExtraLineLoad.DirectionType.Y, geo.B(Linear.m) + xMove, geoCut1.Bounds.Height + yMove)
                 Add(geoCut2)
                 geoCut2.Init(pos)
             End If

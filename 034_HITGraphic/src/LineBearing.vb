@@ -10,7 +10,7 @@ Public Class LineBearing
     Inherits vp_PartPicture
 
 #Region "Attributes"
-    Private _SupportType As SupportType = Project.SupportType.FreeBearing
+    Private _SupportType As SupportType = Project.SupportType.Hinged
 #End Region 'Attributes
 
 #Region "Properties"
@@ -73,7 +73,7 @@ Public Class LineBearing
         Dim angle As Double = System.Math.Atan2(ey - ay, ex - ax) * 180 / System.Math.PI
 
         Select Case _SupportType
-            Case Project.SupportType.FixedBearing
+            Case Project.SupportType.Fixed
                 e = New VP_Line
 
                 Me.Add(e)
@@ -110,7 +110,7 @@ Public Class LineBearing
                 DirectCast(e, VP_LineBase).LineWidth = DirectCast(e, VP_LineBase).LineWidth * 2
 
             ' A free bearing adds no lines, so SetBounds gives empty bounds.
-            Case Project.SupportType.FreeBearing
+            Case Project.SupportType.Hinged
         End Select
 
         ' Rotate about the origin before moving. The lines are built at the origin, so moving
