@@ -12,7 +12,7 @@ Public Class frmBearingWizard
     Protected CurrentSlabLinearUnit As MeasurementUnit(Of Linear) = Nothing
     Protected locAppMeasureUnit As IHitMeasurementService
     Protected ViewController As IViewController = CType(ApplicationServices.GetInstance().GetService(GetType(IViewController)), IViewController)
-    Private _supportTypeDefault As SupportType = SupportType.Einspannung
+    Private _supportTypeDefault As SupportType = SupportType.Fixed
 
     Private Sub frmBearingWizard_Load(sender As Object, e As EventArgs) Handles Me.Load
         mea1Label.Text = String.Format("[{0}]", CurrentSlabLinearUnit.Symbol)
@@ -37,11 +37,11 @@ Public Class frmBearingWizard
         ' bearing's XBearingParts. Or evaluates both sides, so the cast always runs.
         If currentPos.Geometry.GeometryCase <> "Case3" Or CType(currentBearing, HitBearingBase).XBearingParts Is _PartList Then
 
-            SupportTypeImageCombo.Items.Add(New ImageComboItem("", 0, SupportType.Einspannung))
+            SupportTypeImageCombo.Items.Add(New ImageComboItem("", 0, SupportType.Fixed))
 
         End If
 
-        SupportTypeImageCombo.Items.Add(New ImageComboItem("", 1, SupportType.Gelenk))
+        SupportTypeImageCombo.Items.Add(New ImageComboItem("", 1, SupportType.Hinged))
 
         Dim defaultItem as ImageComboItem = Nothing
         
@@ -82,7 +82,7 @@ Public Class frmBearingWizard
     ''' <summary>
     ''' The fields must be set before ShowDialog, because the Load handler reads them.
     ''' </summary>
-    Public Function Display(l0 As Double, PartList As BearingPartList, Optional SupportTypeDefault As SupportType = SupportType.Einspannung) As DialogResult
+    Public Function Display(l0 As Double, PartList As BearingPartList, Optional SupportTypeDefault As SupportType = SupportType.Fixed) As DialogResult
         _l0 = l0
         _PartList = PartList
         _supportTypeDefault = SupportTypeDefault

@@ -37,13 +37,13 @@ Partial Public Class frmBearing
         Y_SupportType.ImageList = m_yBearingSupportTypeImageList
 
         'Füllen der X,Y- Lagertyp Ausklappbox
-        SupportTypeImageCombo.Items.Add(New ImageComboItem("", 0, HIT.Project.SupportType.Active))
-        SupportTypeImageCombo.Items.Add(New ImageComboItem("", 1, HIT.Project.SupportType.Passive))
+        SupportTypeImageCombo.Items.Add(New ImageComboItem("", 0, HIT.Project.SupportType.Fixed))
+        SupportTypeImageCombo.Items.Add(New ImageComboItem("", 1, HIT.Project.SupportType.Hinged))
 
 
         ''Füllen der BearingPiece Type ComboBox
-        BearingPieceTypeComboBox.Items.Add(New ImageComboItem(My.Resources.InputResources.Continuous, 1, HIT.Project.BearingPieceType.Continuous))
-        BearingPieceTypeComboBox.Items.Add(New ImageComboItem(My.Resources.InputResources.DevidedInManyParts, 1, HIT.Project.BearingPieceType.DevidedInManyParts))
+        BearingPieceTypeComboBox.Items.Add(New ImageComboItem(My.Resources.InputResources.Continuous, 1, HIT.Project.BearingPieceType.OnePiece))
+        BearingPieceTypeComboBox.Items.Add(New ImageComboItem(My.Resources.InputResources.DevidedInManyParts, 1, HIT.Project.BearingPieceType.Multipiece))
 
         'Füllen der X- Height offset types
         cbxHeightOffsetTypeX.Items.Add(New ImageComboItem("-", 0, HIT.Contract.HeightOffsetType.None))
@@ -67,7 +67,7 @@ Partial Public Class frmBearing
         Dim supportNames As String() = System.Enum.GetNames(GetType(HIT.Project.SupportType))
         For Each supportName As String In supportNames
             ' Elastic is never offered in the table support type lists.
-            If supportName = HIT.Project.SupportType.Elastic.ToString() Then
+            If supportName = HIT.Project.SupportType.ElasticBearing.ToString() Then
                 Continue For
             End If
             ' The items are enum names, so a cell value written with Support.ToString() matches

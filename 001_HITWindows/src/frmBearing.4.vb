@@ -61,7 +61,7 @@ Partial Public Class frmBearing
                     pnlHeightOffset.Parent = ExtraPanel
                 End If
             End If
-        ElseIf bearing.GetType Is GetType(HitBearingCase2) AndAlso bearing.Piece = BearingPieceType.Continuous Then
+        ElseIf bearing.GetType Is GetType(HitBearingCase2) AndAlso bearing.Piece = BearingPieceType.OnePiece Then
             pnlBearingType.Location = New Point(0, 0)
             pnlBearingType.Width = ExtraPanel.Width
             pnlBearingType.Parent = BearingPanel
@@ -69,18 +69,18 @@ Partial Public Class frmBearing
                 ExtraPanel.Controls(0).Parent = Me
             End If
 
-            If bearing.Piece = BearingPieceType.Continuous AndAlso Not ExtraPanel.Contains(pnlNotchInput) Then
+            If bearing.Piece = BearingPieceType.OnePiece AndAlso Not ExtraPanel.Contains(pnlNotchInput) Then
                 pnlNotchInput.Location = New Point(0, 0)
                 pnlNotchInput.Width = ExtraPanel.ClientSize.Width
                 pnlNotchInput.Parent = ExtraPanel
             End If
-            If ProgramProperties.HeightOffsetAllowed And bearing.Piece = BearingPieceType.Continuous AndAlso Not ExtraPanel.Contains(pnlHeightOffset) Then
+            If ProgramProperties.HeightOffsetAllowed And bearing.Piece = BearingPieceType.OnePiece AndAlso Not ExtraPanel.Contains(pnlHeightOffset) Then
                 pnlHeightOffset.Location = New Point(0, pnlNotchInput.Height)
                 pnlHeightOffset.Width = ExtraPanel.ClientSize.Width
                 pnlHeightOffset.Parent = ExtraPanel
             End If
 
-        ElseIf bearing.GetType Is GetType(HitBearingCase3) AndAlso bearing.Piece = BearingPieceType.Continuous Then
+        ElseIf bearing.GetType Is GetType(HitBearingCase3) AndAlso bearing.Piece = BearingPieceType.OnePiece Then
             pnlBearingType.Location = New Point(0, 0)
             pnlBearingType.Width = ExtraPanel.Width
             pnlBearingType.Parent = BearingPanel
@@ -120,7 +120,7 @@ Partial Public Class frmBearing
             ExtraCase4Panel.Width = ExtraPanel.ClientSize.Width
             ExtraCase4Panel.Parent = ExtraPanel
 
-            If bearing.Piece = BearingPieceType.Continuous AndAlso Not ExtraPanel.Contains(pnlNotchInput) Then
+            If bearing.Piece = BearingPieceType.OnePiece AndAlso Not ExtraPanel.Contains(pnlNotchInput) Then
                 ' Controls(0) is expected to be ExtraCase4Panel here, because any other first
                 ' child was moved out above. The notch panel goes directly below it.
                 pnlNotchInput.Location = New Point(0, ExtraPanel.Controls(0).Height)
@@ -128,13 +128,13 @@ Partial Public Class frmBearing
                 pnlNotchInput.Parent = ExtraPanel
             End If
 
-            If ProgramProperties.HeightOffsetAllowed And bearing.Piece = BearingPieceType.Continuous AndAlso Not ExtraPanel.Contains(pnlHeightOffset) Then
+            If ProgramProperties.HeightOffsetAllowed And bearing.Piece = BearingPieceType.OnePiece AndAlso Not ExtraPanel.Contains(pnlHeightOffset) Then
                 pnlHeightOffset.Location = New Point(0, ExtraPanel.Controls(0).Height + pnlNotchInput.Height)
                 pnlHeightOffset.Width = ExtraPanel.ClientSize.Width
                 pnlHeightOffset.Parent = ExtraPanel
             End If
 
-            If ProgramProperties.HeightOffsetAllowed And bearing.Piece = BearingPieceType.Continuous AndAlso Not ExtraPanel.Contains(pnlHeightOffsetY) Then
+            If ProgramProperties.HeightOffsetAllowed And bearing.Piece = BearingPieceType.OnePiece AndAlso Not ExtraPanel.Contains(pnlHeightOffsetY) Then
                 pnlHeightOffsetY.Location = New Point(0, ExtraPanel.Controls(0).Height + pnlNotchInput.Height + pnlHeightOffset.Height)
                 pnlHeightOffsetY.Width = ExtraPanel.ClientSize.Width
                 pnlHeightOffsetY.Parent = ExtraPanel
@@ -153,7 +153,7 @@ Partial Public Class frmBearing
             ExtraCase5Panel.Width = ExtraPanel.ClientSize.Width
             ExtraCase5Panel.Parent = ExtraPanel
 
-            If bearing.Piece = BearingPieceType.Continuous AndAlso Not ExtraPanel.Contains(pnlNotchInput) Then
+            If bearing.Piece = BearingPieceType.OnePiece AndAlso Not ExtraPanel.Contains(pnlNotchInput) Then
                 pnlNotchInput.Location = New Point(0, ExtraPanel.Controls(0).Height)
                 pnlNotchInput.Width = ExtraPanel.ClientSize.Width
                 pnlNotchInput.Parent = ExtraPanel
@@ -167,14 +167,14 @@ Partial Public Class frmBearing
                 EdgeElementLengthPanel.Parent = ExtraPanel
             End If
 
-            If ProgramProperties.HeightOffsetAllowed And bearing.Piece = BearingPieceType.Continuous AndAlso Not ExtraPanel.Contains(pnlHeightOffset) Then
+            If ProgramProperties.HeightOffsetAllowed And bearing.Piece = BearingPieceType.OnePiece AndAlso Not ExtraPanel.Contains(pnlHeightOffset) Then
                 ' Example: with ExtraCase5Panel 80 high, the notch panel 40 and the edge length
                 ' panel 30, the height offset panel lands at Y = 150.
                 pnlHeightOffset.Location = New Point(0, ExtraPanel.Controls(0).Height + pnlNotchInput.Height + EdgeElementLengthPanel.Height)
                 pnlHeightOffset.Width = ExtraPanel.ClientSize.Width
                 pnlHeightOffset.Parent = ExtraPanel
             End If
-            If ProgramProperties.HeightOffsetAllowed And bearing.Piece = BearingPieceType.Continuous AndAlso Not ExtraPanel.Contains(pnlHeightOffsetY) Then
+            If ProgramProperties.HeightOffsetAllowed And bearing.Piece = BearingPieceType.OnePiece AndAlso Not ExtraPanel.Contains(pnlHeightOffsetY) Then
                 pnlHeightOffsetY.Location = New Point(0, ExtraPanel.Controls(0).Height + pnlNotchInput.Height + EdgeElementLengthPanel.Height + pnlHeightOffset.Height)
                 pnlHeightOffsetY.Width = ExtraPanel.ClientSize.Width
                 pnlHeightOffsetY.Parent = ExtraPanel
@@ -192,13 +192,13 @@ Partial Public Class frmBearing
             ExtraCase6Panel.Width = ExtraPanel.ClientSize.Width
             ExtraCase6Panel.Parent = ExtraPanel
 
-            If bearing.Piece = BearingPieceType.Continuous AndAlso Not ExtraPanel.Contains(pnlNotchInput) Then
+            If bearing.Piece = BearingPieceType.OnePiece AndAlso Not ExtraPanel.Contains(pnlNotchInput) Then
                 pnlNotchInput.Location = New Point(0, ExtraPanel.Controls(0).Height)
                 pnlNotchInput.Width = ExtraPanel.ClientSize.Width
                 pnlNotchInput.Parent = ExtraPanel
             End If
 
-            If ProgramProperties.HeightOffsetAllowed And bearing.Piece = BearingPieceType.Continuous AndAlso Not ExtraPanel.Contains(pnlHeightOffset) Then
+            If ProgramProperties.HeightOffsetAllowed And bearing.Piece = BearingPieceType.OnePiece AndAlso Not ExtraPanel.Contains(pnlHeightOffset) Then
                 pnlHeightOffset.Location = New Point(0, ExtraPanel.Controls(0).Height + pnlNotchInput.Height)
                 pnlHeightOffset.Width = ExtraPanel.ClientSize.Width
                 pnlHeightOffset.Parent = ExtraPanel
@@ -214,12 +214,12 @@ Partial Public Class frmBearing
                 ExtraPanel.Controls(0).Parent = Me
             End If
 
-            If bearing.Piece = BearingPieceType.Continuous AndAlso Not ExtraPanel.Contains(pnlNotchInput) Then
+            If bearing.Piece = BearingPieceType.OnePiece AndAlso Not ExtraPanel.Contains(pnlNotchInput) Then
                 pnlNotchInput.Location = New Point(0, 0)
                 pnlNotchInput.Width = ExtraPanel.ClientSize.Width
                 pnlNotchInput.Parent = ExtraPanel
             End If
-            If ProgramProperties.HeightOffsetAllowed And bearing.Piece = BearingPieceType.Continuous AndAlso Not ExtraPanel.Contains(pnlHeightOffset) Then
+            If ProgramProperties.HeightOffsetAllowed And bearing.Piece = BearingPieceType.OnePiece AndAlso Not ExtraPanel.Contains(pnlHeightOffset) Then
                 pnlHeightOffset.Location = New Point(0, pnlNotchInput.Height)
                 pnlHeightOffset.Width = ExtraPanel.ClientSize.Width
                 pnlHeightOffset.Parent = ExtraPanel
@@ -392,9 +392,9 @@ Partial Public Class frmBearing
         If BearingPieceTypeComboBox.Items.Count = 1 Then
             BearingPieceTypeComboBox.Items.Clear()
             ' "Durchgehendes Lager"
-            BearingPieceTypeComboBox.Items.Add(New ImageComboItem(My.Resources.InputResources.Continuous, CType(BearingPieceType.Continuous, Integer), BearingPieceType.Continuous))
+            BearingPieceTypeComboBox.Items.Add(New ImageComboItem(My.Resources.InputResources.Continuous, CType(BearingPieceType.OnePiece, Integer), BearingPieceType.OnePiece))
             ' Devide in 2 Parts
-            BearingPieceTypeComboBox.Items.Add(New ImageComboItem(My.Resources.InputResources.DevidedInManyParts, CType(BearingPieceType.DevideIn2Parts, Integer), BearingPieceType.DevideIn2Parts))
+            BearingPieceTypeComboBox.Items.Add(New ImageComboItem(My.Resources.InputResources.DevidedInManyParts, CType(BearingPieceType.Multipiece, Integer), BearingPieceType.Multipiece))
         End If
 
     End Sub

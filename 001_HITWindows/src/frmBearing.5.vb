@@ -101,7 +101,7 @@ Partial Public Class frmBearing
         If bearingCase IsNot Nothing Then
             ' IndexOf gives -1 once Free has been removed, and the branches below use that as the
             ' state flag. Removing and reinserting Free therefore each happen at most once.
-            Dim freeSupportIndex As Integer = Y_SupportType.Items.IndexOf(SupportType.Free.ToString())
+            Dim freeSupportIndex As Integer = Y_SupportType.Items.IndexOf(SupportType.Unsupported.ToString())
             ' A pending cell edit is committed first so that it cannot overwrite the Fixed support
             ' written below.
             If hitPos.Geometry.GeometryCase = "Case3" AndAlso bearingCase.Piece = BearingPieceType.OnePiece Then
@@ -144,7 +144,7 @@ Partial Public Class frmBearing
                     ' Free goes back in at index 0, and the image list is rebuilt in full from
                     ' SupportTypeImageList. This keeps Free's image first so that items and images
                     ' line up again.
-                    Y_SupportType.Items.Insert(0, SupportType.Free.ToString())
+                    Y_SupportType.Items.Insert(0, SupportType.Unsupported.ToString())
                     m_yBearingSupportTypeImageList.Images.Clear()
                     For i As Integer = 0 To SupportTypeImageList.Images.Count - 1
                         m_yBearingSupportTypeImageList.Images.Add(SupportTypeImageList.Images.Keys(i), SupportTypeImageList.Images(i))
@@ -152,7 +152,7 @@ Partial Public Class frmBearing
                     For Each row As DataGridViewRow In YBearingDataGridView.Rows
                         Dim ySupportTypeCell As ImageComboBoxCell = DirectCast(row.Cells("Y_SupportType"), ImageComboBoxCell)
                         ' handle view
-                        ySupportTypeCell.Items.Insert(0, SupportType.Free.ToString())
+                        ySupportTypeCell.Items.Insert(0, SupportType.Unsupported.ToString())
                         ' A cell's image list is rebuilt only when it is shorter than the column's
                         ' list, so a cell with extra trailing images keeps them.
                         If ySupportTypeCell.ImageList.Images.Count < m_yBearingSupportTypeImageList.Images.Count Then

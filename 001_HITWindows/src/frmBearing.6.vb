@@ -43,9 +43,9 @@ Partial Public Class frmBearing
             ((hp.Geometry.GeometryCase = "Case3" Or
               hp.Geometry.GeometryCase = "Case4" Or
               hp.Geometry.GeometryCase = "Case6"))) Then
-            Return SupportType.Type_2
+            Return SupportType.Hinged
         Else
-            Return SupportType.Type_1
+            Return SupportType.Fixed
         End If
 
     End Function

@@ -534,7 +534,7 @@ Public Class frmGeoSlabInput : Inherits frmViewBase : Implements IView : Impleme
     ''' Model-wide changes (model, geometry case or design code) refresh everything. Any other
     ''' property refreshes only the matching field.
     ''' </summary>
-    Public Sub ModelPropertyChanged(ByVal sender As Object, ByVal e As System.ComponentModel.PropertyChangedEventArgs)
+    Public Sub ModelPropertyChanged(ByVal sender As Object, ByVal e As System.ComponentModel.PropertyChangedEventArgs) Implements IView.ModelPropertyChanged
         Try
             Select Case e.PropertyName
                 Case "IModel", "Geomentry.GeometryCase", "GeneralStatements.DesignCode"

@@ -25,7 +25,7 @@ Partial Public Class frmInput
     Private mSlabTypeFilter As SlabTypeFilter = SlabTypeFilter.GetInstance
     Private mCuttingTypeFilter As CuttingTypeFilter = CuttingTypeFilter.GetInstance
     Private mElementSortingFilter As ElementSortingFilter = HIT.Project.ElementSortingFilter.GetInstance
-    Private WithEvents _TabCalculationButton As ICalculationButton = Nothing
+    Private WithEvents _TabCalculationButton As Button = Nothing
 
     Private WithEvents specialElementsTabPage As TabPage = Nothing
 

@@ -383,7 +383,7 @@ Partial Public Class frmInput
             ' With no bearing component, the boxes are left exactly as they were. With Piece1 they
             ' are forced on and locked. With any other piece they are unlocked again.
             If bearingCase2 IsNot Nothing Then
-                If bearingCase2.Piece = BearingPieceType.Piece1 Then
+                If bearingCase2.Piece = BearingPieceType.OnePiece Then
 
                     Me.Elements25cmCheckBox.Checked = True
                     Me.ElementsInfillsCheckBox.Checked = True
@@ -419,7 +419,7 @@ Partial Public Class frmInput
             Dim bearingCase2 As HitBearingBase = Me.locPosition.Bearing.GetComponent(Of HitBearingBase)()
 
             If bearingCase2 IsNot Nothing Then
-                If bearingCase2.Piece <> BearingPieceType.Piece1 Then
+                If bearingCase2.Piece <> BearingPieceType.OnePiece Then
                     Dim bearingCase3 As HitBearingCase3 = TryCast(bearingCase2, HitBearingCase3)
 
 
@@ -637,7 +637,7 @@ Partial Public Class frmInput
 
     End Sub
 
-    Public Sub OnPlusServiceChanged(sender As Object, e As PropertyChangedEventArgs) Implements SellaVia.Common.IView.OnPlusServiceChanged
+    Public Sub OnPlusServiceChanged(sender As Object, e As PropertyChangedEventArgs)
 
         Select Case e.PropertyName
             Case "IsUnlock"

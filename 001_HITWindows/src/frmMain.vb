@@ -809,7 +809,7 @@ Public Class frmMain
         End Select
     End Sub
 
-    Public Sub ModelPropertyChanged(ByVal sender As Object, ByVal e As PropertyChangedEventArgs)
+    Public Sub ModelPropertyChanged(ByVal sender As Object, ByVal e As PropertyChangedEventArgs) Implements IView.ModelPropertyChanged
         Try
 
             Select Case e.PropertyName

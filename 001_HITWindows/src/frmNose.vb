@@ -35,7 +35,7 @@ Public Class frmNose : Inherits frmViewBase : Implements SellaVia.Common.IView
     End Sub
 
     ''' <summary>获取横剖面的面板</summary>
-    Public Function GetPanel(Of T)(ByVal CompList As List(Of HIT.Project.IGeoData)) As System.Windows.Forms.Panel Implements SellaVia.Common.IView.GetPanel
+    Public Function GetPanel(Of T)(ByVal CompList As List(Of HIT.Project.IGeoData)) As System.Windows.Forms.Panel
         If CompList Is Nothing Then Return Nothing
         For i As Integer = 0 To CompList.Count - 1
             If TypeOf CompList(i) Is T Then

@@ -146,7 +146,7 @@ Public Class frmPartialSafetyFactors
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     ''' <remarks></remarks>
-    Public Sub ModelPropertyChanged(ByVal sender As Object, ByVal e As System.ComponentModel.PropertyChangedEventArgs)
+    Public Sub ModelPropertyChanged(ByVal sender As Object, ByVal e As System.ComponentModel.PropertyChangedEventArgs) Implements IView.ModelPropertyChanged
         Try
             Select Case e.PropertyName
                 ' Redisplays when the whole model is replaced or the design code changes, since

@@ -795,11 +795,11 @@ Public Class frmSpecialElements
         Dim visibleY As Boolean = False
         ' Single pieces show neither table. Double pieces show the X table, and the Y table only
         ' for HitBearingCase3.
-        If bearingData.Piece = BearingPieceType.Single Then
+        If bearingData.Piece = BearingPieceType.OnePiece Then
             visibleX = False
             visibleY = False
         End If
-        If bearingData.Piece = BearingPieceType.Double Then
+        If bearingData.Piece = BearingPieceType.Multipiece Then
             visibleX = True
             visibleY = TypeOf bearingData Is HitBearingCase3
         End If
@@ -829,7 +829,7 @@ Public Class frmSpecialElements
 
 #End Region
 
-    Public Function GetPanel() As Panel Implements IView.GetPanel
+    Public Function GetPanel() As Panel
         Return If(SpecialElementsPanel Is Nothing, Nothing, SpecialElementsPanel)
     End Function
 

@@ -29,6 +29,8 @@ Public Class NumEdit
            Num_IntegerPlus
            Text
            Varia
+           ' 001's designer files name the real range so.
+           MinToMax = Num_Real
        End Enum ' Range
 
        ''' <summary>The error numbers _Error holds.</summary>
@@ -419,6 +421,15 @@ Public Class NumEdit
            [int]
            text
            varia
+           ' The spellings 001's designer files set: numbers (float), and Void for a field with no restriction.
+           Standard = [float]
+           Simple = [float]
+           [Double] = [float]
+           PositiveDouble = [float]
+           Positive = [float]
+           Linear = [float]
+           N3 = [float]
+           Void = varia
        End Enum
 
        Public Property ValueType As EditType = EditType.float

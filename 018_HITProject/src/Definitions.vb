@@ -43,6 +43,8 @@ End Enum
 Public Enum BearingPieceType
     OnePiece = 0
     Multipiece = 1
+    ' A point bearing, which 001's CalculationCommand leaves unmerged.
+    Point = 2
     ' Further kinds 034 (HIT.Graphic) reads.
     V = 100
     H = 101

@@ -50,7 +50,7 @@ Public Class PagePrintingFem
     ''' The three tables always print in this order, and each one is switched on by its own
     ''' print option.
     ''' </summary>
-    Public Sub ToDraw(g As Graphics, Page As Integer, bearing As FemBearing)
+    Public Overloads Sub ToDraw(g As Graphics, Page As Integer, bearing As FemBearing)
 
         If m_printOptions.LoadCases Then printLoadCaseTable(g, Page, bearing)
         If m_printOptions.LoadCaseCombinations Then printCombinationValues(g, Page, bearing)

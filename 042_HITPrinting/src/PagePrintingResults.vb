@@ -156,8 +156,8 @@ Public Class PagePrintingResults
             Dim oneYBearing As Boolean = False
             ' A one-piece support can make only the x side bearing. A bearing y side comes
             ' only from a multi-part support with at least one BEARING part.
-            If bearing.Piece = Project.BearingPieceType._1 Then
-                If bearing.OnePieceSupport = Project.SupportType.BEARING Then
+            If bearing.Piece = Project.BearingPieceType.OnePiece Then
+                If bearing.OnePieceSupport = Project.SupportType.Hinged Then
                     oneXBearing = True
                 Else
                     oneXBearing = False
@@ -167,13 +167,13 @@ Public Class PagePrintingResults
                 oneXBearing = False
                 oneYBearing = False
                 For i As Integer = 0 To bearing.XBearingParts.Count - 1
-                    If bearing.XBearingParts(i).Support = Project.SupportType.BEARING Then
+                    If bearing.XBearingParts(i).Support = Project.SupportType.Hinged Then
                         oneXBearing = True
                         Exit For
                     End If
                 Next
                 For i As Integer = 0 To bearing.YBearingParts.Count - 1
-                    If bearing.YBearingParts(i).Support = Project.SupportType.BEARING Then
+                    If bearing.YBearingParts(i).Support = Project.SupportType.Hinged Then
                         oneYBearing = True
                         Exit For
                     End If
@@ -224,20 +224,20 @@ Public Class PagePrintingResults
             Dim oneXBearing As Boolean = False
             Dim oneYBearing As Boolean = False
             ' A one-piece BEARING support counts for both sides here, unlike Case3.
-            If bearing.Piece = Project.BearingPieceType._1 Then
-                If bearing.OnePieceSupport = Project.SupportType.BEARING Then
+            If bearing.Piece = Project.BearingPieceType.OnePiece Then
+                If bearing.OnePieceSupport = Project.SupportType.Hinged Then
                     oneXBearing = True
                     oneYBearing = True
                 End If
             Else
                 For i As Integer = 0 To bearing.XBearingParts.Count - 1
-                    If bearing.XBearingParts(i).Support = Project.SupportType.BEARING Then
+                    If bearing.XBearingParts(i).Support = Project.SupportType.Hinged Then
                         oneXBearing = True
                         Exit For
                     End If
                 Next
                 For i As Integer = 0 To bearing.YBearingParts.Count - 1
-                    If bearing.YBearingParts(i).Support = Project.SupportType.BEARING Then
+                    If bearing.YBearingParts(i).Support = Project.SupportType.Hinged Then
                         oneYBearing = True
                         Exit For
                     End If
@@ -291,20 +291,20 @@ Public Class PagePrintingResults
             Dim oneXBearing As Boolean = False
             Dim oneYBearing As Boolean = False
             ' As in Case4, a one-piece BEARING support counts for both sides.
-            If bearing.Piece = Project.BearingPieceType._1 Then
-                If bearing.OnePieceSupport = Project.SupportType.BEARING Then
+            If bearing.Piece = Project.BearingPieceType.OnePiece Then
+                If bearing.OnePieceSupport = Project.SupportType.Hinged Then
                     oneXBearing = True
                     oneYBearing = True
                 End If
             Else
                 For i As Integer = 0 To bearing.XBearingParts.Count - 1
-                    If bearing.XBearingParts(i).Support = Project.SupportType.BEARING Then
+                    If bearing.XBearingParts(i).Support = Project.SupportType.Hinged Then
                         oneXBearing = True
                         Exit For
                     End If
                 Next
                 For i As Integer = 0 To bearing.YBearingParts.Count - 1
-                    If bearing.YBearingParts(i).Support = Project.SupportType.BEARING Then
+                    If bearing.YBearingParts(i).Support = Project.SupportType.Hinged Then
                         oneYBearing = True
                         Exit For
                     End If
@@ -344,8 +344,8 @@ Public Class PagePrintingResults
             Dim bearing As Project.HitBearingCase6 = _Pos.Bearing.GetComponent(Of Project.HitBearingCase6)()
             Dim oneXBearing As Boolean = False
             ' Only the x side is evaluated, and l_x is always B.
-            If bearing.Piece = Project.BearingPieceType._1 Then
-                If bearing.OnePieceSupport = Project.SupportType.BEARING Then
+            If bearing.Piece = Project.BearingPieceType.OnePiece Then
+                If bearing.OnePieceSupport = Project.SupportType.Hinged Then
                     oneXBearing = True
                 Else
                     oneXBearing = False
@@ -353,7 +353,7 @@ Public Class PagePrintingResults
             Else
                 oneXBearing = False
                 For i As Integer = 0 To bearing.XBearingParts.Count - 1
-                    If bearing.XBearingParts(i).Support = Project.SupportType.BEARING Then
+                    If bearing.XBearingParts(i).Support = Project.SupportType.Hinged Then
                         oneXBearing = True
                         Exit For
                     End If
@@ -465,7 +465,7 @@ Public Class PagePrintingResults
                             left = .ClientBound.Left
                             top = .Current.Y
 
-                            Dim Gr As Graphic.IGraphic
+                            Dim Gr As Graphic.GeoGraphic
 
                             Dim IOP As Contract.IOptionsPrinting = Project.StaticServiceLocator.GetService(Of Contract.IOptionsService)().OptionsPrinting
 
@@ -608,7 +608,7 @@ Public Class PagePrintingResults
                     End If
                     ' The multi-part support note applies only to two-part bearings under "DIN
                     ' 1045-1 (2006)" or "BS".
-                    If _Pos.Bearing.GetComponent(Of Project.HitBearingBase)().Piece = Project.BearingPieceType._2 And (_Pos.GeneralStatements.DesignCode = "DIN 1045-1 (2006)" Or _Pos.GeneralStatements.DesignCode = "BS") Then
+                    If _Pos.Bearing.GetComponent(Of Project.HitBearingBase)().Piece = Project.BearingPieceType.Multipiece And (_Pos.GeneralStatements.DesignCode = "DIN 1045-1 (2006)" Or _Pos.GeneralStatements.DesignCode = "BS") Then
                         .OutTextRow(False)
                         printString(g, "{0}", My.Resources.PagePrintingResultsRes.TheChosenSystemWithAMultiPartLineSupportDividedIntoManyParts)
                     End If
@@ -837,7 +837,7 @@ Public Class PagePrintingResults
             ' An -SK type with a height offset gets the offset note in place of the
             ' special-construction note.
             If sumElement.Type.Contains("-SK") Then
-                If TypeOf sumElement Is Contract.IHit2Element AndAlso CType(sumElement, Contract.IHit2Element).HeightOffset <> Contract.HeightOffsetType.[Nothing] Then
+                If TypeOf sumElement Is Contract.IHit2Element AndAlso CType(sumElement, Contract.IHit2Element).HeightOffset <> Contract.HeightOffsetType.None Then
                     .OutTextMultiRowf(g, tabStop, My.Resources.PagePrintingResultsRes.HeightOffsetSKInfo)
                 Else
                     .OutTextMultiRowf(g, tabStop, My.Resources.PagePrintingResultsRes.ThisHITElementMustBeManufacturedAsSpecialConstructionPleaseContactOurTechnicalSupport)
@@ -852,7 +852,7 @@ Public Class PagePrintingResults
                 .OutTextMultiRowf(g, tabStop, My.Resources.PagePrintingResultsRes.ElementsWithAnchorHeadRequireAdditionalSiteReinforcement)
             End If
             ' Es ist nicht abschätzbar welches Scherfeld zu wählen ist.
-            If TypeOf sumElement Is Contract.IHit2Element AndAlso CType(sumElement, Contract.IHit2Element).HeightOffset <> Contract.HeightOffsetType.[Nothing] Then
+            If TypeOf sumElement Is Contract.IHit2Element AndAlso CType(sumElement, Contract.IHit2Element).HeightOffset <> Contract.HeightOffsetType.None Then
                 ' The edge-failure note prints only for a VersaBar offset on MVX, MVXL, ZVX or
                 ' ZDX with a concrete-edge result. A Rectangular offset prints the connection
                 ' note only for MVX types without -SK.
@@ -1356,8 +1356,8 @@ Public Class PagePrintingResults
             If _PrintOptions.Graphic = (_PrintOptions.Graphic Or Contract.Print.PrintGraphics.Elements_ReactionForce) Then
                 ' Moments are drawn before shear forces, and each call opens its own page when
                 ' Row is past 1.
-                DrawReactionGraphics(g, Page, Graphic.FemReactionController.ReactionType.Moments)
-                DrawReactionGraphics(g, Page, Graphic.FemReactionController.ReactionType.ShearForces)
+                DrawReactionGraphics(g, Page, Graphic.FemReactionController.ReactionType.M)
+                DrawReactionGraphics(g, Page, Graphic.FemReactionController.ReactionType.Vz)
             End If
 
             If _PrintOptions.Graphic = (_PrintOptions.Graphic Or Contract.Print.PrintGraphics.Elements_Fem) Then
@@ -1424,8 +1424,8 @@ Public Class PagePrintingResults
                         Gr.InitPrinting("Loads")
 
                         Gr.Picture.Viewport.ColorBlackWhite = _PrintOptions.ColorBlackWhite
-                        Gr.ReactionAdapter.Selection = Graphic.FemReactionController.SelectionType.None
-                        Gr.ReactionAdapter.Representation = Graphic.FemReactionController.RepresentationType.CalculatedValue
+                        Gr.ReactionAdapter.Selection = Graphic.FemReactionController.SelectionType.LoadCases
+                        Gr.ReactionAdapter.Representation = Graphic.FemReactionController.RepresentationType.NodeLoad
                         For y As Integer = 1 To r
                             For x As Integer = 1 To c
                                 i += 1
@@ -1508,7 +1508,7 @@ Public Class PagePrintingResults
 
                         Gr.Picture.Viewport.ColorBlackWhite = _PrintOptions.ColorBlackWhite
                         Gr.ReactionAdapter.Selection = Graphic.FemReactionController.SelectionType.Extreme
-                        Gr.ReactionAdapter.Representation = Graphic.FemReactionController.RepresentationType.CalculatedValue
+                        Gr.ReactionAdapter.Representation = Graphic.FemReactionController.RepresentationType.NodeLoad
                         For y As Integer = 1 To r
                             For x As Integer = 1 To c
                                 grafic.X = .ClientBound.X + (x - 1) * grafic.Width
@@ -1529,19 +1529,19 @@ Public Class PagePrintingResults
                                 Gr.Picture.Reset()
                                 Gr.Picture.Print(g)
 
-                                If reactionType = Graphic.FemReactionController.ReactionType.Moments And y = 1 Then
+                                If reactionType = Graphic.FemReactionController.ReactionType.M And y = 1 Then
                                     ' Schreibe Label
                                     g.DrawString($"min M - {My.Resources.PagePrintingResultsRes.MinMoments} - [{CType(locAppMeasureUnit, Project.IHitMeasurement).LineMomentUnit.Symbol}]", Gr.Picture.Viewport.Font, Brushes.Black, grafic.X, grafic.Y + grafic.Height - g.MeasureString("A", Gr.Picture.Viewport.Font).Height)
                                 End If
-                                If reactionType = Graphic.FemReactionController.ReactionType.Moments And y = 2 Then
+                                If reactionType = Graphic.FemReactionController.ReactionType.M And y = 2 Then
                                     ' Schreibe Label
                                     g.DrawString($"max M - {My.Resources.PagePrintingResultsRes.MaxMoments} - [{CType(locAppMeasureUnit, Project.IHitMeasurement).LineMomentUnit.Symbol}]", Gr.Picture.Viewport.Font, Brushes.Black, grafic.X, grafic.Y + grafic.Height - g.MeasureString("A", Gr.Picture.Viewport.Font).Height)
                                 End If
-                                If reactionType = Graphic.FemReactionController.ReactionType.ShearForces And y = 1 Then
+                                If reactionType = Graphic.FemReactionController.ReactionType.Vz And y = 1 Then
                                     ' Schreibe Label
                                     g.DrawString($"min Vz - {My.Resources.PagePrintingResultsRes.MinShearForces} - [{CType(locAppMeasureUnit, Project.IHitMeasurement).LineloadUnit.Symbol}]", Gr.Picture.Viewport.Font, Brushes.Black, grafic.X, grafic.Y + grafic.Height - g.MeasureString("A", Gr.Picture.Viewport.Font).Height)
                                 End If
-                                If reactionType = Graphic.FemReactionController.ReactionType.ShearForces And y = 2 Then
+                                If reactionType = Graphic.FemReactionController.ReactionType.Vz And y = 2 Then
                                     ' Schreibe Label
                                     g.DrawString($"max Vz - {My.Resources.PagePrintingResultsRes.MaxShearForces} - [{CType(locAppMeasureUnit, Project.IHitMeasurement).LineloadUnit.Symbol}]", Gr.Picture.Viewport.Font, Brushes.Black, grafic.X, grafic.Y + grafic.Height - g.MeasureString("A", Gr.Picture.Viewport.Font).Height)
                                 End If
@@ -1574,7 +1574,7 @@ Public Class PagePrintingResults
 
                     Dim IOP As Contract.IOptionsPrinting = Project.StaticServiceLocator.GetService(Of Contract.IOptionsService)().OptionsPrinting
 
-                    Dim Gr As Graphic.IGraphic
+                    Dim Gr As Graphic.GeoGraphic
                     Gr = New Graphic.GeoGraphic(ServiceContainer.GetService(Of Graphic.GraphicService)().GetNewGraphicContainer())
 
                     Gr.Picture.Viewport.OptimizedForFax = _PrintOptions.OptimizedForFax

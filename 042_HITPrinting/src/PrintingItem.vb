@@ -19,7 +19,7 @@ Imports System.Reflection
 Imports HIT.Project
 
 Public Class PrintingItem
-    Implements IPrintingItem
+    Implements IPrintingItem, IMergedPrintingItem
 #Region "privat member"
 
     ''' <summary>
@@ -153,7 +153,7 @@ Public Class PrintingItem
     ''' the constructor. OnBeginPrint creates a new subject for every case except FullPrint, so the
     ''' subject built here only lives until printing starts.
     ''' </summary>
-    Public Sub Init(position As IPosition, subject As EPrintSubject, options As IPrintOption, pageFrame As PageFrame)
+    Public Sub Init(position As IPosition, subject As EPrintSubject, options As IPrintOption, pageFrame As PageFrame) Implements IMergedPrintingItem.Init
         '' Wiederverwendung des pageFrame
         Me.Position = position
         m_pageFrame = pageFrame
@@ -194,7 +194,7 @@ Public Class PrintingItem
     ''' <summary>
     ''' Drucken der aktuell ausgewählten Seite
     ''' </summary>
-    Public Sub Print(sender As Object, e As PrintPageEventArgs)
+    Public Sub Print(sender As Object, e As PrintPageEventArgs) Implements IMergedPrintingItem.Print
         ' Novus: 18935: Die Druckerrange ermittelt aktuelle Seite 
         '         die the Individually printable Pages überschreibt,
         '         Bei Bereitch wird die Aktuelle Seite genutzt
@@ -271,7 +271,7 @@ Public Class PrintingItem
             frm.Zoom = m_PreviewZoom
             frm.ShowDialog()
             ' The zoom is written back, as a percent, only when it changed by more than 0.001.
-            If Math.Abs(m_PreviewZoom - frm.Zoom) > 0.001 Then
+            If System.Math.Abs(m_PreviewZoom - frm.Zoom) > 0.001 Then
                 m_PreviewZoom = frm.Zoom
                 setting.SetValue("PrintPreView", "Zoom", (m_PreviewZoom * 100.0).ToString())
             End If
@@ -353,7 +353,7 @@ Public Class PrintingItem
         m_pageFrame.Data_Project = DirectCast(serviceContainer.GetService(Of IDataElementService).Root.Project, SellaVia.IStructureProject)
         ' OnBeginPrint clears and sets PrintObjectText again, so this value only holds until
         ' printing starts.
-        PrintObjectText = position.Name
+        PrintObjectText = DirectCast(position, HIT.Project.HitPosition).Name
 
 
         ' In both MBFX modes all result sections are forced on and the margins are fixed. These
@@ -411,7 +411,7 @@ Public Class PrintingItem
 
         Select Case Me.PrintAction
             Case EPrintSubject.Results
-                Me.PrintObjectText = Me.Position.Name
+                Me.PrintObjectText = DirectCast(Me.Position, HIT.Project.HitPosition).Name
                 m_printSubject = New PagePrintingResults(m_printer, m_pageFrame, m_serviceContainer, m_printOption)
 
                 ' '' if calculation is not ok or validation has errors
@@ -447,7 +447,7 @@ Public Class PrintingItem
         ' set to 1 and grows as pages are drawn. The side notation always comes from the result
         ' options, also for parts lists and FEM.
         If m_printDocument.PrinterSettings.PrintRange = PrintRange.SomePages Then
-            m_pageFrame.Page = Math.Max(1, m_printDocument.PrinterSettings.FromPage)
+            m_pageFrame.Page = System.Math.Max(1, m_printDocument.PrinterSettings.FromPage)
         End If
 
         ' Liefert die Seitenbezeichnung

@@ -196,7 +196,7 @@ Public Class SpecificPrinting_HIT_SC
         PrintIsMedVedRatioSuccess(g, Page)
     End Sub
 
-    Protected Sub PrintLoadsHit2(g As System.Drawing.Graphics, Page As Integer, loads As LoadsSc)
+    Protected Overloads Sub PrintLoadsHit2(g As System.Drawing.Graphics, Page As Integer, loads As LoadsSc)
         With PageFrame
 
             Dim txt1 As String = String.Format("{0}</BOT/{1}/>", "min M", "Ed")

@@ -58,7 +58,7 @@ Public Class SpecificPrinting_HIT2_CZ_Old
             Dim Addstring As String = String.Empty
             Select Case Pos.Geometry.GeometryCase
                 Case "Case2", "Case3", "Case5", "Case6"
-                    If Pos.Loads.GetComponent(Of HIT.Project.LoadsCase4To6)().gBalSurrounding Then
+                    If CType(Pos.Loads.GetComponent(Of HIT.Project.LoadsCase4To6)(), HIT.Project.LoadsCase4To6).gBalSurrounding Then
                         Addstring = String.Format(" ({0})", My.Resources.SpecificPrintingRes.Circulating)
                     End If
             End Select
@@ -161,7 +161,7 @@ Public Class SpecificPrinting_HIT2_CZ_Old
                     ' load has a permanent part g above NullTolerance. The comparison is in
                     ' kN/m whatever unit is displayed, so NullTolerance is read in kN/m.
                     For i As Integer = 0 To LoadCase4_6.ExtraLineLoadList.Count - 1
-                        If Math.Abs(LoadCase4_6.ExtraLineLoadList.Item(i).g(Lineload.kN_m)) > NullTolerance Then
+                        If System.Math.Abs(LoadCase4_6.ExtraLineLoadList.Item(i).g(Lineload.kN_m)) > NullTolerance Then
                             curLoadCaseName = curLoadCaseName & "+" & My.Resources.SpecificPrintingRes.AdditionalLineLoads
                             Exit For
                         End If
@@ -175,14 +175,14 @@ Public Class SpecificPrinting_HIT2_CZ_Old
                     ' The edge-moment case is listed when the edge moment is non-zero or when
                     ' any extra line load exists, even if every extra load value is zero. The
                     ' Or operator evaluates both sides.
-                    If Math.Abs(LoadCase4_6.mR(LineMoment.kNm_m)) > NullTolerance _
+                    If System.Math.Abs(LoadCase4_6.mR(LineMoment.kNm_m)) > NullTolerance _
                         Or LoadCase4_6.ExtraLineLoadList.Count > 0 Then
                         .OutTextRow(g, String.Format("{0}5 = {1}", LoadCaseName, My.Resources.SpecificPrintingRes.EdgeMoment))
                         ' The additional-line-load live case is listed only inside the
                         ' edge-moment branch, and only once. It needs at least one extra load
                         ' whose variable part p exceeds NullTolerance in kN/m.
                         For i As Integer = 0 To LoadCase4_6.ExtraLineLoadList.Count - 1
-                            If Math.Abs(LoadCase4_6.ExtraLineLoadList.Item(i).p(Lineload.kN_m)) > NullTolerance Then
+                            If System.Math.Abs(LoadCase4_6.ExtraLineLoadList.Item(i).p(Lineload.kN_m)) > NullTolerance Then
                                 .OutTextRow(g, String.Format("{0}6 = {1}", LoadCaseName, My.Resources.SpecificPrintingRes.AdditionalLineLoads))
                                 Exit For
                             End If
@@ -198,7 +198,7 @@ Public Class SpecificPrinting_HIT2_CZ_Old
                     Dim curLoadCaseName As String = String.Format("{0}1 = {1}", LoadCaseName, My.Resources.SpecificPrintingRes.DeadLoadOfSlab)
 
                     For i As Integer = 0 To LoadCase4_6.ExtraLineLoadList.Count - 1
-                        If Math.Abs(LoadCase4_6.ExtraLineLoadList.Item(i).g(Lineload.kN_m)) > NullTolerance Then
+                        If System.Math.Abs(LoadCase4_6.ExtraLineLoadList.Item(i).g(Lineload.kN_m)) > NullTolerance Then
                             curLoadCaseName = curLoadCaseName & "+" & My.Resources.SpecificPrintingRes.AdditionalLineLoads
                             Exit For
                         End If
@@ -210,11 +210,11 @@ Public Class SpecificPrinting_HIT2_CZ_Old
                     .OutTextRow(g, String.Format("{0}4 = {1}", LoadCaseName, My.Resources.SpecificPrintingRes.DistributedLiveLoad))
                     .OutTextRow(g, String.Format("{0}5 = {1}", LoadCaseName, My.Resources.SpecificPrintingRes.DistributedLiveLoad))
 
-                    If Math.Abs(LoadCase4_6.mR(LineMoment.kNm_m)) > NullTolerance _
+                    If System.Math.Abs(LoadCase4_6.mR(LineMoment.kNm_m)) > NullTolerance _
                         Or LoadCase4_6.ExtraLineLoadList.Count > 0 Then
                         .OutTextRow(g, String.Format("{0}6 = {1}", LoadCaseName, My.Resources.SpecificPrintingRes.EdgeMoment))
                         For i As Integer = 0 To LoadCase4_6.ExtraLineLoadList.Count - 1
-                            If Math.Abs(LoadCase4_6.ExtraLineLoadList.Item(i).p(Lineload.kN_m)) > NullTolerance Then
+                            If System.Math.Abs(LoadCase4_6.ExtraLineLoadList.Item(i).p(Lineload.kN_m)) > NullTolerance Then
                                 .OutTextRow(g, String.Format("{0}7 = {1}", LoadCaseName, My.Resources.SpecificPrintingRes.AdditionalLineLoads))
                                 Exit For
                             End If
@@ -228,7 +228,7 @@ Public Class SpecificPrinting_HIT2_CZ_Old
                     Dim curLoadCaseName As String = String.Format("{0}1 = {1}", LoadCaseName, My.Resources.SpecificPrintingRes.DeadLoadOfSlab)
 
                     For i As Integer = 0 To LoadCase4_6.ExtraLineLoadList.Count - 1
-                        If Math.Abs(LoadCase4_6.ExtraLineLoadList.Item(i).g(Lineload.kN_m)) > NullTolerance Then
+                        If System.Math.Abs(LoadCase4_6.ExtraLineLoadList.Item(i).g(Lineload.kN_m)) > NullTolerance Then
                             curLoadCaseName = curLoadCaseName & "+" & My.Resources.SpecificPrintingRes.AdditionalLineLoads
                             Exit For
                         End If
@@ -240,11 +240,11 @@ Public Class SpecificPrinting_HIT2_CZ_Old
                     .OutTextRow(g, String.Format("{0}4 = {1}", LoadCaseName, My.Resources.SpecificPrintingRes.DistributedLiveLoad))
                     .OutTextRow(g, String.Format("{0}5 = {1}", LoadCaseName, My.Resources.SpecificPrintingRes.DistributedLiveLoad))
 
-                    If Math.Abs(LoadCase4_6.mR(LineMoment.kNm_m)) > NullTolerance _
+                    If System.Math.Abs(LoadCase4_6.mR(LineMoment.kNm_m)) > NullTolerance _
                         Or LoadCase4_6.ExtraLineLoadList.Count > 0 Then
                         .OutTextRow(g, String.Format("{0}6 = {1}", LoadCaseName, My.Resources.SpecificPrintingRes.EdgeMoment))
                         For i As Integer = 0 To LoadCase4_6.ExtraLineLoadList.Count - 1
-                            If Math.Abs(LoadCase4_6.ExtraLineLoadList.Item(i).p(Lineload.kN_m)) > NullTolerance Then
+                            If System.Math.Abs(LoadCase4_6.ExtraLineLoadList.Item(i).p(Lineload.kN_m)) > NullTolerance Then
                                 .OutTextRow(g, String.Format("{0}7 = {1}", LoadCaseName, My.Resources.SpecificPrintingRes.AdditionalLineLoads))
                                 Exit For
                             End If
@@ -261,7 +261,7 @@ Public Class SpecificPrinting_HIT2_CZ_Old
                     Dim curLoadCase As Integer
 
                     For i As Integer = 0 To LoadCase4_6.ExtraLineLoadList.Count - 1
-                        If Math.Abs(LoadCase4_6.ExtraLineLoadList.Item(i).g(Lineload.kN_m)) > NullTolerance Then
+                        If System.Math.Abs(LoadCase4_6.ExtraLineLoadList.Item(i).g(Lineload.kN_m)) > NullTolerance Then
                             curLoadCaseName = curLoadCaseName & "+" & My.Resources.SpecificPrintingRes.AdditionalLineLoads
                             Exit For
                         End If
@@ -286,7 +286,7 @@ Public Class SpecificPrinting_HIT2_CZ_Old
                     Dim maxLoadIndex As Integer = FiniteElemente.GetInstance.maxLF
 
                     'Randmoment handling
-                    If Math.Abs(LoadCase4_6.mR(locAppMeasureUnit.LineMomentUnit)) > 0.0001 Then
+                    If System.Math.Abs(LoadCase4_6.mR(locAppMeasureUnit.LineMomentUnit)) > 0.0001 Then
                         maxLoadIndex = maxLoadIndex - 1
                     End If
 
@@ -300,7 +300,7 @@ Public Class SpecificPrinting_HIT2_CZ_Old
                         curLoadCase = curLoadCase + 1
                     End If
 
-                    If Math.Abs(LoadCase4_6.mR(LineMoment.kNm_m)) > NullTolerance _
+                    If System.Math.Abs(LoadCase4_6.mR(LineMoment.kNm_m)) > NullTolerance _
                             Or LoadCase4_6.ExtraLineLoadList.Count > 0 Then
                         ' Printed with the current counter, so its number is 6 or 7 depending
                         ' on whether the third live-load row was printed above.
@@ -308,7 +308,7 @@ Public Class SpecificPrinting_HIT2_CZ_Old
                         curLoadCase = curLoadCase + 1
 
                         For i As Integer = 0 To LoadCase4_6.ExtraLineLoadList.Count - 1
-                            If Math.Abs(LoadCase4_6.ExtraLineLoadList.Item(i).p(Lineload.kN_m)) > NullTolerance Then
+                            If System.Math.Abs(LoadCase4_6.ExtraLineLoadList.Item(i).p(Lineload.kN_m)) > NullTolerance Then
                                 ' The counter is not advanced after this row because it is
                                 ' always the last row in Case5.
                                 .OutTextRow(g, String.Format("{0}{2} = {1}", LoadCaseName, My.Resources.SpecificPrintingRes.AdditionalLineLoads, curLoadCase))
@@ -325,7 +325,7 @@ Public Class SpecificPrinting_HIT2_CZ_Old
                     Dim curLoadCaseName As String = String.Format("{0}1 = {1}", LoadCaseName, My.Resources.SpecificPrintingRes.DeadLoadOfSlab)
 
                     For i As Integer = 0 To LoadCase4_6.ExtraLineLoadList.Count - 1
-                        If Math.Abs(LoadCase4_6.ExtraLineLoadList.Item(i).g(Lineload.kN_m)) > NullTolerance Then
+                        If System.Math.Abs(LoadCase4_6.ExtraLineLoadList.Item(i).g(Lineload.kN_m)) > NullTolerance Then
                             curLoadCaseName = curLoadCaseName & "+" & My.Resources.SpecificPrintingRes.AdditionalLineLoads
                             Exit For
                         End If
@@ -339,11 +339,11 @@ Public Class SpecificPrinting_HIT2_CZ_Old
                     .OutTextRow(g, String.Format("{0}6 = {1}", LoadCaseName, My.Resources.SpecificPrintingRes.DistributedLiveLoad))
                     .OutTextRow(g, String.Format("{0}7 = {1}", LoadCaseName, My.Resources.SpecificPrintingRes.DistributedLiveLoad))
 
-                    If Math.Abs(LoadCase4_6.mR(LineMoment.kNm_m)) > NullTolerance _
+                    If System.Math.Abs(LoadCase4_6.mR(LineMoment.kNm_m)) > NullTolerance _
                         Or LoadCase4_6.ExtraLineLoadList.Count > 0 Then
                         .OutTextRow(g, String.Format("{0}8 = {1}", LoadCaseName, My.Resources.SpecificPrintingRes.EdgeMoment))
                         For i As Integer = 0 To LoadCase4_6.ExtraLineLoadList.Count - 1
-                            If Math.Abs(LoadCase4_6.ExtraLineLoadList.Item(i).p(Lineload.kN_m)) > NullTolerance Then
+                            If System.Math.Abs(LoadCase4_6.ExtraLineLoadList.Item(i).p(Lineload.kN_m)) > NullTolerance Then
                                 .OutTextRow(g, String.Format("{0}9 = {1}", LoadCaseName, My.Resources.SpecificPrintingRes.AdditionalLineLoads))
                                 Exit For
                             End If

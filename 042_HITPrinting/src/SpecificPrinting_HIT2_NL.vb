@@ -42,7 +42,7 @@ Public Class SpecificPrinting_HIT2_NL
                 ' fl keeps the signed minimum unless the maximum is larger in magnitude, in which
                 ' case the absolute maximum is used. For example, Min -4 and Max 3 give -4, while
                 ' Min -2 and Max 5 give 5.
-                If Math.Abs(fl) < Math.Abs(comb.ExtremValue.Max) Then fl = Math.Abs(comb.ExtremValue.Max)
+                If System.Math.Abs(fl) < System.Math.Abs(comb.ExtremValue.Max) Then fl = System.Math.Abs(comb.ExtremValue.Max)
                 ' The slab value is converted from metres, while the HIT precamber above is
                 ' converted from millimetres. Both are shown in the main linear unit.
                 p.OutTextRowf(g, String.Format("{1} ({5})</TAB/{0}/>{2} = {3} {4}", _TabStop, My.Resources.SpecificPrintingRes.DueToSlab, String.Format("{0} </bot/{1}/>", TVName.getName("ü"), My.Resources.SpecificPrintingRes.Slab), Global.SellaVia.Measurement.Linear.Convert(fl, Global.SellaVia.Measurement.Linear.m, locAppMeasureUnit.MainLinearUnit).ToString(locAppMeasureUnit.Format(locAppMeasureUnit.MainLinearUnit)), locAppMeasureUnit.MainLinearUnit.Symbol, Global.SellaVia.FEM.FemBearingList.GetInstance.CombinationRules(6).Formular))
@@ -230,17 +230,17 @@ Public Class SpecificPrinting_HIT2_NL
                 'Verlegte Stabtraglage
                 row1 = String.Format("{0}: {1}", My.Resources.SpecificPrintingRes.CountOfCSB, CStr(value.CSBCount))
                 ' The count is clamped at zero, so a CSBCount of 0 prints "0 CSB" instead of -1.
-                row2 = String.Format("{0}: {1}", My.Resources.SpecificPrintingRes.PayloadsReduction, String.Format("{0} CSB", CStr(Math.Max(0, value.CSBCount - 1))))
+                row2 = String.Format("{0}: {1}", My.Resources.SpecificPrintingRes.PayloadsReduction, String.Format("{0} CSB", CStr(System.Math.Max(0, value.CSBCount - 1))))
                 .OutTextRowf(g, String.Format("</TAB[{0}]/>- {2}</TAB[{1}]/>{3}", tab1, tab2, row1, row2))
             Else
                 'Verlegte Stabtraglage
                 row1 = String.Format("{0} (+): {1}", My.Resources.SpecificPrintingRes.CountOfCSB, CStr(value.CSB_p))
-                row2 = String.Format("{0}: {1}", My.Resources.SpecificPrintingRes.PayloadsReduction, String.Format("{0} CSB (+)", CStr(Math.Max(0, value.CSB_p - 1))))
+                row2 = String.Format("{0}: {1}", My.Resources.SpecificPrintingRes.PayloadsReduction, String.Format("{0} CSB (+)", CStr(System.Math.Max(0, value.CSB_p - 1))))
                 .OutTextRowf(g, String.Format("</TAB[{0}]/>- {2}</TAB[{1}]/>{3}", tab1, tab2, row1, row2))
 
                 'Verlegte Stabtraglage
                 row1 = String.Format("{0} (-): {1}", My.Resources.SpecificPrintingRes.CountOfCSB, CStr(value.CSB_n))
-                row2 = String.Format("{0}: {1}", My.Resources.SpecificPrintingRes.PayloadsReduction, String.Format("{0} CSB (-)", CStr(Math.Max(0, value.CSB_n - 1))))
+                row2 = String.Format("{0}: {1}", My.Resources.SpecificPrintingRes.PayloadsReduction, String.Format("{0} CSB (-)", CStr(System.Math.Max(0, value.CSB_n - 1))))
                 .OutTextRowf(g, String.Format("</TAB[{0}]/>- {2}</TAB[{1}]/>{3}", tab1, tab2, row1, row2))
             End If
 
@@ -260,13 +260,13 @@ Public Class SpecificPrinting_HIT2_NL
             ' the symbol marker replaces "<" if the action exceeds it by at most about 3 %. For
             ' example, VRd 100.0 and VEd 103.0 give a ratio of 1.03 and the marker; VEd 104.0
             ' gives 1.04 and stays "<".
-            If Math.Round(CType(value.VRd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) > Math.Round(CType(value.VEd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) Then
+            If System.Math.Round(CType(value.VRd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) > System.Math.Round(CType(value.VEd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) Then
                 op = ">"
-            ElseIf Math.Round(CType(value.VRd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) < Math.Round(CType(value.VEd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) Then
+            ElseIf System.Math.Round(CType(value.VRd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) < System.Math.Round(CType(value.VEd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) Then
                 op = "<"
                 ' The ratio is Double division, so a rounded VRd of zero gives Infinity instead of
                 ' an exception. Infinity is above the threshold, so "<" is kept.
-                If Math.Round(CType(value.VEd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) / Math.Round(CType(value.VRd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) <= 1.0301 Then
+                If System.Math.Round(CType(value.VEd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) / System.Math.Round(CType(value.VRd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) <= 1.0301 Then
                     op = "</SYM/#187/>"
                 End If
             Else
@@ -298,17 +298,17 @@ Public Class SpecificPrinting_HIT2_NL
             If value.CSB_n = 0 Then
                 'Verlegte Stabtraglage
                 row1 = String.Format("{0}: {1}", My.Resources.SpecificPrintingRes.CountOfCSB, CStr(value.CSBCount))
-                row2 = String.Format("{0}: {1}", My.Resources.SpecificPrintingRes.PayloadsReduction, String.Format("{0} CSB", CStr(Math.Max(0, value.CSBCount - 1))))
+                row2 = String.Format("{0}: {1}", My.Resources.SpecificPrintingRes.PayloadsReduction, String.Format("{0} CSB", CStr(System.Math.Max(0, value.CSBCount - 1))))
                 .OutTextRowf(g, String.Format("</TAB[{0}]/>- {2}</TAB[{1}]/>{3}", tab1, tab2, row1, row2))
             Else
                 'Verlegte Stabtraglage
                 row1 = String.Format("{0} (+): {1}", My.Resources.SpecificPrintingRes.CountOfCSB, CStr(value.CSB_p))
-                row2 = String.Format("{0}: {1}", My.Resources.SpecificPrintingRes.PayloadsReduction, String.Format("{0} CSB (+)", CStr(Math.Max(0, value.CSB_p - 1))))
+                row2 = String.Format("{0}: {1}", My.Resources.SpecificPrintingRes.PayloadsReduction, String.Format("{0} CSB (+)", CStr(System.Math.Max(0, value.CSB_p - 1))))
                 .OutTextRowf(g, String.Format("</TAB[{0}]/>- {2}</TAB[{1}]/>{3}", tab1, tab2, row1, row2))
 
                 'Verlegte Stabtraglage
                 row1 = String.Format("{0} (-): {1}", My.Resources.SpecificPrintingRes.CountOfCSB, CStr(value.CSB_n))
-                row2 = String.Format("{0}: {1}", My.Resources.SpecificPrintingRes.PayloadsReduction, String.Format("{0} CSB (-)", CStr(Math.Max(0, value.CSB_n - 1))))
+                row2 = String.Format("{0}: {1}", My.Resources.SpecificPrintingRes.PayloadsReduction, String.Format("{0} CSB (-)", CStr(System.Math.Max(0, value.CSB_n - 1))))
                 .OutTextRowf(g, String.Format("</TAB[{0}]/>- {2}</TAB[{1}]/>{3}", tab1, tab2, row1, row2))
             End If
 
@@ -323,11 +323,11 @@ Public Class SpecificPrinting_HIT2_NL
             .OutTextRow(False)
             .OutTextRowf(g, String.Format("{0}: m</BOT/R,d,red/> = m</BOT/E,k/> = {1}/m", My.Resources.SpecificPrintingRes.defined, CType(value.MRd, Global.SellaVia.Measurement.PointMoment).ToString(Global.SellaVia.Measurement.PointMoment.kNm, "#0.0")))
             Dim op As String = ">"
-            If Math.Round(CType(value.VRd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) > Math.Round(CType(value.VEd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) Then
+            If System.Math.Round(CType(value.VRd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) > System.Math.Round(CType(value.VEd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) Then
                 op = ">"
-            ElseIf Math.Round(CType(value.VRd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) < Math.Round(CType(value.VEd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) Then
+            ElseIf System.Math.Round(CType(value.VRd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) < System.Math.Round(CType(value.VEd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) Then
                 op = "<"
-                If Math.Round(CType(value.VEd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) / Math.Round(CType(value.VRd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) <= 1.0301 Then
+                If System.Math.Round(CType(value.VEd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) / System.Math.Round(CType(value.VRd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) <= 1.0301 Then
                     op = "</SYM/#187/>"
                 End If
             Else
@@ -342,11 +342,11 @@ Public Class SpecificPrinting_HIT2_NL
             ' direction, and the printed line wraps both in bars to match. For example, VRd_n -40
             ' and VEd_n -42 compare as 40 < 42; the ratio 1.05 exceeds the threshold and keeps
             ' "<".
-            If Math.Round(Math.Abs(CType(value.VRd_n, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN)), 3) > Math.Round(Math.Abs(CType(value.VEd_n, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN)), 3) Then
+            If System.Math.Round(System.Math.Abs(CType(value.VRd_n, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN)), 3) > System.Math.Round(System.Math.Abs(CType(value.VEd_n, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN)), 3) Then
                 op = ">"
-            ElseIf Math.Round(Math.Abs(CType(value.VRd_n, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN)), 3) < Math.Round(Math.Abs(CType(value.VEd_n, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN)), 3) Then
+            ElseIf System.Math.Round(System.Math.Abs(CType(value.VRd_n, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN)), 3) < System.Math.Round(System.Math.Abs(CType(value.VEd_n, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN)), 3) Then
                 op = "<"
-                If Math.Round(Math.Abs(CType(value.VEd_n, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN)), 3) / Math.Round(Math.Abs(CType(value.VRd_n, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN)), 3) <= 1.0301 Then
+                If System.Math.Round(System.Math.Abs(CType(value.VEd_n, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN)), 3) / System.Math.Round(System.Math.Abs(CType(value.VRd_n, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN)), 3) <= 1.0301 Then
                     op = "</SYM/#187/>"
                 End If
             Else
@@ -373,17 +373,17 @@ Public Class SpecificPrinting_HIT2_NL
             If value.CSB_n = 0 Then
                 'Verlegte Stabtraglage
                 row1 = String.Format("{0}: {1}", My.Resources.SpecificPrintingRes.CountOfCSB, CStr(value.CSBCount))
-                row2 = String.Format("{0}: {1}", My.Resources.SpecificPrintingRes.PayloadsReduction, String.Format("{0} CSB", CStr(Math.Max(0, value.CSBCount - 1))))
+                row2 = String.Format("{0}: {1}", My.Resources.SpecificPrintingRes.PayloadsReduction, String.Format("{0} CSB", CStr(System.Math.Max(0, value.CSBCount - 1))))
                 .OutTextRowf(g, String.Format("</TAB[{0}]/>- {2}</TAB[{1}]/>{3}", tab1, tab2, row1, row2))
             Else
                 'Verlegte Stabtraglage
                 row1 = String.Format("{0} (+): {1}", My.Resources.SpecificPrintingRes.CountOfCSB, CStr(value.CSB_p))
-                row2 = String.Format("{0}: {1}", My.Resources.SpecificPrintingRes.PayloadsReduction, String.Format("{0} CSB (+)", CStr(Math.Max(0, value.CSB_p - 1))))
+                row2 = String.Format("{0}: {1}", My.Resources.SpecificPrintingRes.PayloadsReduction, String.Format("{0} CSB (+)", CStr(System.Math.Max(0, value.CSB_p - 1))))
                 .OutTextRowf(g, String.Format("</TAB[{0}]/>- {2}</TAB[{1}]/>{3}", tab1, tab2, row1, row2))
 
                 'Verlegte Stabtraglage
                 row1 = String.Format("{0} (-): {1}", My.Resources.SpecificPrintingRes.CountOfCSB, CStr(value.CSB_n))
-                row2 = String.Format("{0}: {1}", My.Resources.SpecificPrintingRes.PayloadsReduction, String.Format("{0} CSB (-)", CStr(Math.Max(0, value.CSB_n - 1))))
+                row2 = String.Format("{0}: {1}", My.Resources.SpecificPrintingRes.PayloadsReduction, String.Format("{0} CSB (-)", CStr(System.Math.Max(0, value.CSB_n - 1))))
                 .OutTextRowf(g, String.Format("</TAB[{0}]/>- {2}</TAB[{1}]/>{3}", tab1, tab2, row1, row2))
             End If
 
@@ -393,11 +393,11 @@ Public Class SpecificPrinting_HIT2_NL
 
             .OutTextRow(False)
             Dim op As String = ">"
-            If Math.Round(CType(value.VRd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) > Math.Round(CType(value.VEd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) Then
+            If System.Math.Round(CType(value.VRd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) > System.Math.Round(CType(value.VEd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) Then
                 op = ">"
-            ElseIf Math.Round(CType(value.VRd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) < Math.Round(CType(value.VEd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) Then
+            ElseIf System.Math.Round(CType(value.VRd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) < System.Math.Round(CType(value.VEd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) Then
                 op = "<"
-                If Math.Round(CType(value.VEd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) / Math.Round(CType(value.VRd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) <= 1.0301 Then
+                If System.Math.Round(CType(value.VEd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) / System.Math.Round(CType(value.VRd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) <= 1.0301 Then
                     op = "</SYM/#187/>"
                 End If
             Else
@@ -425,17 +425,17 @@ Public Class SpecificPrinting_HIT2_NL
             If value.CSB_n = 0 Then
                 'Verlegte Stabtraglage
                 row1 = String.Format("{0}: {1}", My.Resources.SpecificPrintingRes.CountOfCSB, CStr(value.CSBCount))
-                row2 = String.Format("{0}: {1}", My.Resources.SpecificPrintingRes.PayloadsReduction, String.Format("{0} CSB", CStr(Math.Max(0, value.CSBCount - 1))))
+                row2 = String.Format("{0}: {1}", My.Resources.SpecificPrintingRes.PayloadsReduction, String.Format("{0} CSB", CStr(System.Math.Max(0, value.CSBCount - 1))))
                 .OutTextRowf(g, String.Format("</TAB[{0}]/>- {2}</TAB[{1}]/>{3}", tab1, tab2, row1, row2))
             Else
                 'Verlegte Stabtraglage
                 row1 = String.Format("{0} (+): {1}", My.Resources.SpecificPrintingRes.CountOfCSB, CStr(value.CSB_p))
-                row2 = String.Format("{0}: {1}", My.Resources.SpecificPrintingRes.PayloadsReduction, String.Format("{0} CSB (+)", CStr(Math.Max(0, value.CSB_p - 1))))
+                row2 = String.Format("{0}: {1}", My.Resources.SpecificPrintingRes.PayloadsReduction, String.Format("{0} CSB (+)", CStr(System.Math.Max(0, value.CSB_p - 1))))
                 .OutTextRowf(g, String.Format("</TAB[{0}]/>- {2}</TAB[{1}]/>{3}", tab1, tab2, row1, row2))
 
                 'Verlegte Stabtraglage
                 row1 = String.Format("{0} (-): {1}", My.Resources.SpecificPrintingRes.CountOfCSB, CStr(value.CSB_n))
-                row2 = String.Format("{0}: {1}", My.Resources.SpecificPrintingRes.PayloadsReduction, String.Format("{0} CSB (-)", CStr(Math.Max(0, value.CSB_n - 1))))
+                row2 = String.Format("{0}: {1}", My.Resources.SpecificPrintingRes.PayloadsReduction, String.Format("{0} CSB (-)", CStr(System.Math.Max(0, value.CSB_n - 1))))
                 .OutTextRowf(g, String.Format("</TAB[{0}]/>- {2}</TAB[{1}]/>{3}", tab1, tab2, row1, row2))
             End If
 
@@ -447,11 +447,11 @@ Public Class SpecificPrinting_HIT2_NL
 
             .OutTextRow(False)
             Dim op As String = ">"
-            If Math.Round(CType(value.VRd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) > Math.Round(CType(value.VEd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) Then
+            If System.Math.Round(CType(value.VRd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) > System.Math.Round(CType(value.VEd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) Then
                 op = ">"
-            ElseIf Math.Round(CType(value.VRd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) < Math.Round(CType(value.VEd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) Then
+            ElseIf System.Math.Round(CType(value.VRd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) < System.Math.Round(CType(value.VEd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) Then
                 op = "<"
-                If Math.Round(CType(value.VEd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) / Math.Round(CType(value.VRd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) <= 1.0301 Then
+                If System.Math.Round(CType(value.VEd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) / System.Math.Round(CType(value.VRd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) <= 1.0301 Then
                     op = "</SYM/#187/>"
                 End If
             Else
@@ -460,11 +460,11 @@ Public Class SpecificPrinting_HIT2_NL
             .OutTextRowf(g, String.Format("max v</BOT/R,d,red/> = {0}/m {2} {1}/m = max v</BOT/E,k/>", CType(value.VRd, Global.SellaVia.Measurement.Pointload).ToString(Global.SellaVia.Measurement.Pointload.kN, "#0.0"), CType(value.VEd, Global.SellaVia.Measurement.Pointload).ToString(Global.SellaVia.Measurement.Pointload.kN, "#0.0"), op))
 
             op = ">"
-            If Math.Round(Math.Abs(CType(value.VRd_n, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN)), 3) > Math.Round(Math.Abs(CType(value.VEd_n, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN)), 3) Then
+            If System.Math.Round(System.Math.Abs(CType(value.VRd_n, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN)), 3) > System.Math.Round(System.Math.Abs(CType(value.VEd_n, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN)), 3) Then
                 op = ">"
-            ElseIf Math.Round(Math.Abs(CType(value.VRd_n, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN)), 3) < Math.Round(Math.Abs(CType(value.VEd_n, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN)), 3) Then
+            ElseIf System.Math.Round(System.Math.Abs(CType(value.VRd_n, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN)), 3) < System.Math.Round(System.Math.Abs(CType(value.VEd_n, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN)), 3) Then
                 op = "<"
-                If Math.Round(Math.Abs(CType(value.VEd_n, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN)), 3) / Math.Round(Math.Abs(CType(value.VRd_n, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN)), 3) <= 1.0301 Then
+                If System.Math.Round(System.Math.Abs(CType(value.VEd_n, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN)), 3) / System.Math.Round(System.Math.Abs(CType(value.VRd_n, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN)), 3) <= 1.0301 Then
                     op = "</SYM/#187/>"
                 End If
             Else
@@ -508,11 +508,11 @@ Public Class SpecificPrinting_HIT2_NL
             .OutTextRow(False)
             Dim op As String = ">"
             ' The moments follow the same rounding and threshold rules as the shear checks.
-            If Math.Round(CType(value.MRd, Global.SellaVia.Measurement.PointMoment).Value(Global.SellaVia.Measurement.PointMoment.kNm), 3) > Math.Round(CType(value.MEd, Global.SellaVia.Measurement.PointMoment).Value(Global.SellaVia.Measurement.PointMoment.kNm), 3) Then
+            If System.Math.Round(CType(value.MRd, Global.SellaVia.Measurement.PointMoment).Value(Global.SellaVia.Measurement.PointMoment.kNm), 3) > System.Math.Round(CType(value.MEd, Global.SellaVia.Measurement.PointMoment).Value(Global.SellaVia.Measurement.PointMoment.kNm), 3) Then
                 op = ">"
-            ElseIf Math.Round(CType(value.MRd, Global.SellaVia.Measurement.PointMoment).Value(Global.SellaVia.Measurement.PointMoment.kNm), 3) < Math.Round(CType(value.MEd, Global.SellaVia.Measurement.PointMoment).Value(Global.SellaVia.Measurement.PointMoment.kNm), 3) Then
+            ElseIf System.Math.Round(CType(value.MRd, Global.SellaVia.Measurement.PointMoment).Value(Global.SellaVia.Measurement.PointMoment.kNm), 3) < System.Math.Round(CType(value.MEd, Global.SellaVia.Measurement.PointMoment).Value(Global.SellaVia.Measurement.PointMoment.kNm), 3) Then
                 op = "<"
-                If Math.Round(CType(value.MEd, Global.SellaVia.Measurement.PointMoment).Value(Global.SellaVia.Measurement.PointMoment.kNm), 3) / Math.Round(CType(value.MRd, Global.SellaVia.Measurement.PointMoment).Value(Global.SellaVia.Measurement.PointMoment.kNm), 3) <= 1.0301 Then
+                If System.Math.Round(CType(value.MEd, Global.SellaVia.Measurement.PointMoment).Value(Global.SellaVia.Measurement.PointMoment.kNm), 3) / System.Math.Round(CType(value.MRd, Global.SellaVia.Measurement.PointMoment).Value(Global.SellaVia.Measurement.PointMoment.kNm), 3) <= 1.0301 Then
                     op = "</SYM/#187/>"
                 End If
             Else
@@ -523,11 +523,11 @@ Public Class SpecificPrinting_HIT2_NL
             op = ">"
             ' The minimum moments are compared by absolute value, matching the bars in the printed
             ' line.
-            If Math.Round(Math.Abs(CType(value.MRd_n, Global.SellaVia.Measurement.PointMoment).Value(Global.SellaVia.Measurement.PointMoment.kNm)), 3) > Math.Round(Math.Abs(CType(value.MEd_n, Global.SellaVia.Measurement.PointMoment).Value(Global.SellaVia.Measurement.PointMoment.kNm)), 3) Then
+            If System.Math.Round(System.Math.Abs(CType(value.MRd_n, Global.SellaVia.Measurement.PointMoment).Value(Global.SellaVia.Measurement.PointMoment.kNm)), 3) > System.Math.Round(System.Math.Abs(CType(value.MEd_n, Global.SellaVia.Measurement.PointMoment).Value(Global.SellaVia.Measurement.PointMoment.kNm)), 3) Then
                 op = ">"
-            ElseIf Math.Round(Math.Abs(CType(value.MRd_n, Global.SellaVia.Measurement.PointMoment).Value(Global.SellaVia.Measurement.PointMoment.kNm)), 3) < Math.Round(Math.Abs(CType(value.MEd_n, Global.SellaVia.Measurement.PointMoment).Value(Global.SellaVia.Measurement.PointMoment.kNm)), 3) Then
+            ElseIf System.Math.Round(System.Math.Abs(CType(value.MRd_n, Global.SellaVia.Measurement.PointMoment).Value(Global.SellaVia.Measurement.PointMoment.kNm)), 3) < System.Math.Round(System.Math.Abs(CType(value.MEd_n, Global.SellaVia.Measurement.PointMoment).Value(Global.SellaVia.Measurement.PointMoment.kNm)), 3) Then
                 op = "<"
-                If Math.Round(Math.Abs(CType(value.MEd_n, Global.SellaVia.Measurement.PointMoment).Value(Global.SellaVia.Measurement.PointMoment.kNm)), 3) / Math.Round(Math.Abs(CType(value.MRd_n, Global.SellaVia.Measurement.PointMoment).Value(Global.SellaVia.Measurement.PointMoment.kNm)), 3) <= 1.0301 Then
+                If System.Math.Round(System.Math.Abs(CType(value.MEd_n, Global.SellaVia.Measurement.PointMoment).Value(Global.SellaVia.Measurement.PointMoment.kNm)), 3) / System.Math.Round(System.Math.Abs(CType(value.MRd_n, Global.SellaVia.Measurement.PointMoment).Value(Global.SellaVia.Measurement.PointMoment.kNm)), 3) <= 1.0301 Then
                     op = "</SYM/#187/>"
                 End If
             Else
@@ -536,11 +536,11 @@ Public Class SpecificPrinting_HIT2_NL
             .OutTextRowf(g, String.Format("min m</BOT/R,d,red/> = |{0}/m| {2} |{1}/m| = min m</BOT/E,k/>", CType(value.MRd_n, Global.SellaVia.Measurement.PointMoment).ToString(Global.SellaVia.Measurement.PointMoment.kNm, "#0.0"), CType(value.MEd_n, Global.SellaVia.Measurement.PointMoment).ToString(Global.SellaVia.Measurement.PointMoment.kNm, "#0.0"), op))
 
             op = ">"
-            If Math.Round(CType(value.VRd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) > Math.Round(CType(value.VEd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) Then
+            If System.Math.Round(CType(value.VRd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) > System.Math.Round(CType(value.VEd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) Then
                 op = ">"
-            ElseIf Math.Round(CType(value.VRd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) < Math.Round(CType(value.VEd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) Then
+            ElseIf System.Math.Round(CType(value.VRd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) < System.Math.Round(CType(value.VEd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) Then
                 op = "<"
-                If Math.Round(CType(value.VEd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) / Math.Round(CType(value.VRd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) <= 1.0301 Then
+                If System.Math.Round(CType(value.VEd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) / System.Math.Round(CType(value.VRd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) <= 1.0301 Then
                     op = "</SYM/#187/>"
                 End If
             Else
@@ -549,11 +549,11 @@ Public Class SpecificPrinting_HIT2_NL
             .OutTextRowf(g, String.Format("max v</BOT/R,d,red/> = {0}/m {2} {1}/m = max v</BOT/E,k/>", CType(value.VRd, Global.SellaVia.Measurement.Pointload).ToString(Global.SellaVia.Measurement.Pointload.kN, "#0.0"), CType(value.VEd, Global.SellaVia.Measurement.Pointload).ToString(Global.SellaVia.Measurement.Pointload.kN, "#0.0"), op))
 
             op = ">"
-            If Math.Round(Math.Abs(CType(value.VRd_n, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN)), 3) > Math.Round(Math.Abs(CType(value.VEd_n, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN)), 3) Then
+            If System.Math.Round(System.Math.Abs(CType(value.VRd_n, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN)), 3) > System.Math.Round(System.Math.Abs(CType(value.VEd_n, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN)), 3) Then
                 op = ">"
-            ElseIf Math.Round(Math.Abs(CType(value.VRd_n, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN)), 3) < Math.Round(Math.Abs(CType(value.VEd_n, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN)), 3) Then
+            ElseIf System.Math.Round(System.Math.Abs(CType(value.VRd_n, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN)), 3) < System.Math.Round(System.Math.Abs(CType(value.VEd_n, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN)), 3) Then
                 op = "<"
-                If Math.Round(Math.Abs(CType(value.VEd_n, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN)), 3) / Math.Round(Math.Abs(CType(value.VRd_n, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN)), 3) <= 1.0301 Then
+                If System.Math.Round(System.Math.Abs(CType(value.VEd_n, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN)), 3) / System.Math.Round(System.Math.Abs(CType(value.VRd_n, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN)), 3) <= 1.0301 Then
                     op = "</SYM/#187/>"
                 End If
             Else
@@ -581,17 +581,17 @@ Public Class SpecificPrinting_HIT2_NL
             If value.CSB_n = 0 Then
                 'Verlegte Stabtraglage
                 row1 = String.Format("{0}: {1}", My.Resources.SpecificPrintingRes.CountOfCSB, CStr(value.CSBCount))
-                row2 = String.Format("{0}: {1}", My.Resources.SpecificPrintingRes.PayloadsReduction, String.Format("{0} CSB", CStr(Math.Max(0, value.CSBCount - 1))))
+                row2 = String.Format("{0}: {1}", My.Resources.SpecificPrintingRes.PayloadsReduction, String.Format("{0} CSB", CStr(System.Math.Max(0, value.CSBCount - 1))))
                 .OutTextRowf(g, String.Format("</TAB[{0}]/>- {2}</TAB[{1}]/>{3}", tab1, tab2, row1, row2))
             Else
                 'Verlegte Stabtraglage
                 row1 = String.Format("{0} (+): {1}", My.Resources.SpecificPrintingRes.CountOfCSB, CStr(value.CSB_p))
-                row2 = String.Format("{0}: {1}", My.Resources.SpecificPrintingRes.PayloadsReduction, String.Format("{0} CSB (+)", CStr(Math.Max(0, value.CSB_p - 1))))
+                row2 = String.Format("{0}: {1}", My.Resources.SpecificPrintingRes.PayloadsReduction, String.Format("{0} CSB (+)", CStr(System.Math.Max(0, value.CSB_p - 1))))
                 .OutTextRowf(g, String.Format("</TAB[{0}]/>- {2}</TAB[{1}]/>{3}", tab1, tab2, row1, row2))
 
                 'Verlegte Stabtraglage
                 row1 = String.Format("{0} (-): {1}", My.Resources.SpecificPrintingRes.CountOfCSB, CStr(value.CSB_n))
-                row2 = String.Format("{0}: {1}", My.Resources.SpecificPrintingRes.PayloadsReduction, String.Format("{0} CSB (-)", CStr(Math.Max(0, value.CSB_n - 1))))
+                row2 = String.Format("{0}: {1}", My.Resources.SpecificPrintingRes.PayloadsReduction, String.Format("{0} CSB (-)", CStr(System.Math.Max(0, value.CSB_n - 1))))
                 .OutTextRowf(g, String.Format("</TAB[{0}]/>- {2}</TAB[{1}]/>{3}", tab1, tab2, row1, row2))
             End If
 
@@ -610,11 +610,11 @@ Public Class SpecificPrinting_HIT2_NL
             .OutTextRowf(g, String.Format("{0}: m</BOT/R,d,red/> = m</BOT/E,k/> = {1}/m", My.Resources.SpecificPrintingRes.defined, CType(value.MRd, Global.SellaVia.Measurement.PointMoment).ToString(Global.SellaVia.Measurement.PointMoment.kNm, "#0.0")))
 
             Dim op As String = ">"
-            If Math.Round(CType(value.VRd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) > Math.Round(CType(value.VEd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) Then
+            If System.Math.Round(CType(value.VRd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) > System.Math.Round(CType(value.VEd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) Then
                 op = ">"
-            ElseIf Math.Round(CType(value.VRd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) < Math.Round(CType(value.VEd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) Then
+            ElseIf System.Math.Round(CType(value.VRd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) < System.Math.Round(CType(value.VEd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) Then
                 op = "<"
-                If Math.Round(CType(value.VEd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) / Math.Round(CType(value.VRd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) <= 1.0301 Then
+                If System.Math.Round(CType(value.VEd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) / System.Math.Round(CType(value.VRd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) <= 1.0301 Then
                     op = "</SYM/#187/>"
                 End If
             Else
@@ -624,11 +624,11 @@ Public Class SpecificPrinting_HIT2_NL
 
 
             op = ">"
-            If Math.Round(Math.Abs(CType(value.VRd_n, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN)), 3) > Math.Round(Math.Abs(CType(value.VEd_n, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN)), 3) Then
+            If System.Math.Round(System.Math.Abs(CType(value.VRd_n, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN)), 3) > System.Math.Round(System.Math.Abs(CType(value.VEd_n, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN)), 3) Then
                 op = ">"
-            ElseIf Math.Round(Math.Abs(CType(value.VRd_n, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN)), 3) < Math.Round(Math.Abs(CType(value.VEd_n, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN)), 3) Then
+            ElseIf System.Math.Round(System.Math.Abs(CType(value.VRd_n, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN)), 3) < System.Math.Round(System.Math.Abs(CType(value.VEd_n, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN)), 3) Then
                 op = "<"
-                If Math.Round(Math.Abs(CType(value.VEd_n, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN)), 3) / Math.Round(Math.Abs(CType(value.VRd_n, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN)), 3) <= 1.0301 Then
+                If System.Math.Round(System.Math.Abs(CType(value.VEd_n, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN)), 3) / System.Math.Round(System.Math.Abs(CType(value.VRd_n, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN)), 3) <= 1.0301 Then
                     op = "</SYM/#187/>"
                 End If
             Else
@@ -663,17 +663,17 @@ Public Class SpecificPrinting_HIT2_NL
             If value.CSB_n = 0 Then
                 'Verlegte Stabtraglage
                 row1 = String.Format("{0}: {1}", My.Resources.SpecificPrintingRes.CountOfCSB, CStr(value.CSBCount))
-                row2 = String.Format("{0}: {1}", My.Resources.SpecificPrintingRes.PayloadsReduction, String.Format("{0} CSB", CStr(Math.Max(0, value.CSBCount - 1))))
+                row2 = String.Format("{0}: {1}", My.Resources.SpecificPrintingRes.PayloadsReduction, String.Format("{0} CSB", CStr(System.Math.Max(0, value.CSBCount - 1))))
                 .OutTextRowf(g, String.Format("</TAB[{0}]/>- {2}</TAB[{1}]/>{3}", tab1, tab2, row1, row2))
             Else
                 'Verlegte Stabtraglage
                 row1 = String.Format("{0} (+): {1}", My.Resources.SpecificPrintingRes.CountOfCSB, CStr(value.CSB_p))
-                row2 = String.Format("{0}: {1}", My.Resources.SpecificPrintingRes.PayloadsReduction, String.Format("{0} CSB (+)", CStr(Math.Max(0, value.CSB_p - 1))))
+                row2 = String.Format("{0}: {1}", My.Resources.SpecificPrintingRes.PayloadsReduction, String.Format("{0} CSB (+)", CStr(System.Math.Max(0, value.CSB_p - 1))))
                 .OutTextRowf(g, String.Format("</TAB[{0}]/>- {2}</TAB[{1}]/>{3}", tab1, tab2, row1, row2))
 
                 'Verlegte Stabtraglage
                 row1 = String.Format("{0} (-): {1}", My.Resources.SpecificPrintingRes.CountOfCSB, CStr(value.CSB_n))
-                row2 = String.Format("{0}: {1}", My.Resources.SpecificPrintingRes.PayloadsReduction, String.Format("{0} CSB (-)", CStr(Math.Max(0, value.CSB_n - 1))))
+                row2 = String.Format("{0}: {1}", My.Resources.SpecificPrintingRes.PayloadsReduction, String.Format("{0} CSB (-)", CStr(System.Math.Max(0, value.CSB_n - 1))))
                 .OutTextRowf(g, String.Format("</TAB[{0}]/>- {2}</TAB[{1}]/>{3}", tab1, tab2, row1, row2))
             End If
 
@@ -694,7 +694,7 @@ Public Class SpecificPrinting_HIT2_NL
             .OutTextRowf(g, String.Format("{0}: {1:0.00%}", My.Resources.SpecificPrintingRes.MaxUtilizationOfTheShearForceBars, util))
 
             'UTIL Zugstäbe:
-            util = Math.Max(CType(value.AsTreq, Global.SellaVia.Measurement.Surface) / CType(value.AsTprov, Global.SellaVia.Measurement.Surface), CType(value.AsTreq_n, Global.SellaVia.Measurement.Surface) / CType(value.AsTprov_n, Global.SellaVia.Measurement.Surface))
+            util = System.Math.Max(CType(value.AsTreq, Global.SellaVia.Measurement.Surface) / CType(value.AsTprov, Global.SellaVia.Measurement.Surface), CType(value.AsTreq_n, Global.SellaVia.Measurement.Surface) / CType(value.AsTprov_n, Global.SellaVia.Measurement.Surface))
             .OutTextRowf(g, String.Format("{0}: {1:0.00%}", My.Resources.SpecificPrintingRes.MaxUtilizationOfTheTensionBars, util))
             .OutTextRow(g, New String("_"c, 102))
             .OutTextRow(False)
@@ -716,17 +716,17 @@ Public Class SpecificPrinting_HIT2_NL
             If value.CSB_n = 0 Then
                 'Verlegte Stabtraglage
                 row1 = String.Format("{0}: {1}", My.Resources.SpecificPrintingRes.CountOfCSB, CStr(value.CSBCount))
-                row2 = String.Format("{0}: {1}", My.Resources.SpecificPrintingRes.PayloadsReduction, String.Format("{0} CSB", CStr(Math.Max(0, value.CSBCount - 1))))
+                row2 = String.Format("{0}: {1}", My.Resources.SpecificPrintingRes.PayloadsReduction, String.Format("{0} CSB", CStr(System.Math.Max(0, value.CSBCount - 1))))
                 .OutTextRowf(g, String.Format("</TAB[{0}]/>- {2}</TAB[{1}]/>{3}", tab1, tab2, row1, row2))
             Else
                 'Verlegte Stabtraglage
                 row1 = String.Format("{0} (+): {1}", My.Resources.SpecificPrintingRes.CountOfCSB, CStr(value.CSB_p))
-                row2 = String.Format("{0}: {1}", My.Resources.SpecificPrintingRes.PayloadsReduction, String.Format("{0} CSB (+)", CStr(Math.Max(0, value.CSB_p - 1))))
+                row2 = String.Format("{0}: {1}", My.Resources.SpecificPrintingRes.PayloadsReduction, String.Format("{0} CSB (+)", CStr(System.Math.Max(0, value.CSB_p - 1))))
                 .OutTextRowf(g, String.Format("</TAB[{0}]/>- {2}</TAB[{1}]/>{3}", tab1, tab2, row1, row2))
 
                 'Verlegte Stabtraglage
                 row1 = String.Format("{0} (-): {1}", My.Resources.SpecificPrintingRes.CountOfCSB, CStr(value.CSB_n))
-                row2 = String.Format("{0}: {1}", My.Resources.SpecificPrintingRes.PayloadsReduction, String.Format("{0} CSB (-)", CStr(Math.Max(0, value.CSB_n - 1))))
+                row2 = String.Format("{0}: {1}", My.Resources.SpecificPrintingRes.PayloadsReduction, String.Format("{0} CSB (-)", CStr(System.Math.Max(0, value.CSB_n - 1))))
                 .OutTextRowf(g, String.Format("</TAB[{0}]/>- {2}</TAB[{1}]/>{3}", tab1, tab2, row1, row2))
             End If
 
@@ -738,11 +738,11 @@ Public Class SpecificPrinting_HIT2_NL
 
             .OutTextRow(False)
             Dim op As String = ">"
-            If Math.Round(CType(value.VRd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) > Math.Round(CType(value.VEd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) Then
+            If System.Math.Round(CType(value.VRd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) > System.Math.Round(CType(value.VEd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) Then
                 op = ">"
-            ElseIf Math.Round(CType(value.VRd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) < Math.Round(CType(value.VEd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) Then
+            ElseIf System.Math.Round(CType(value.VRd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) < System.Math.Round(CType(value.VEd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) Then
                 op = "<"
-                If Math.Round(CType(value.VEd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) / Math.Round(CType(value.VRd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) <= 1.0301 Then
+                If System.Math.Round(CType(value.VEd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) / System.Math.Round(CType(value.VRd, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN), 3) <= 1.0301 Then
                     op = "</SYM/#187/>"
                 End If
             Else
@@ -751,11 +751,11 @@ Public Class SpecificPrinting_HIT2_NL
             .OutTextRowf(g, String.Format("max v</BOT/R,d,red/> = {0}/m {2} {1}/m = max v</BOT/E,k/>", CType(value.VRd, Global.SellaVia.Measurement.Pointload).ToString(Global.SellaVia.Measurement.Pointload.kN, "#0.0"), CType(value.VEd, Global.SellaVia.Measurement.Pointload).ToString(Global.SellaVia.Measurement.Pointload.kN, "#0.0"), op))
 
             op = ">"
-            If Math.Round(Math.Abs(CType(value.VRd_n, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN)), 3) > Math.Round(Math.Abs(CType(value.VEd_n, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN)), 3) Then
+            If System.Math.Round(System.Math.Abs(CType(value.VRd_n, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN)), 3) > System.Math.Round(System.Math.Abs(CType(value.VEd_n, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN)), 3) Then
                 op = ">"
-            ElseIf Math.Round(Math.Abs(CType(value.VRd_n, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN)), 3) < Math.Round(Math.Abs(CType(value.VEd_n, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN)), 3) Then
+            ElseIf System.Math.Round(System.Math.Abs(CType(value.VRd_n, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN)), 3) < System.Math.Round(System.Math.Abs(CType(value.VEd_n, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN)), 3) Then
                 op = "<"
-                If Math.Round(Math.Abs(CType(value.VEd_n, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN)), 3) / Math.Round(Math.Abs(CType(value.VRd_n, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN)), 3) <= 1.0301 Then
+                If System.Math.Round(System.Math.Abs(CType(value.VEd_n, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN)), 3) / System.Math.Round(System.Math.Abs(CType(value.VRd_n, Global.SellaVia.Measurement.Pointload).Value(Global.SellaVia.Measurement.Pointload.kN)), 3) <= 1.0301 Then
                     op = "</SYM/#187/>"
                 End If
             Else

@@ -65,7 +65,7 @@ Public Class SpecificPrinting_HIT2_SWE : Inherits SpecificPrinting_HIT2_DIN1045_
         Dim circulating As String = String.Empty
         Select Case Pos.Geometry.GeometryCase
             Case "Case2", "Case3", "Case5", "Case6"
-                Dim circ = Pos.Loads.GetComponent(Of LoadsCase4To6)()
+                Dim circ As LoadsCase4To6 = Pos.Loads.GetComponent(Of LoadsCase4To6)()
                 If circ.gBalSurrounding Then
                     circulating = $" ({My.Resources.SpecificPrintingRes.Circulating})"
                 End If

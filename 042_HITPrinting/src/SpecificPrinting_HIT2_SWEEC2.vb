@@ -32,11 +32,11 @@ Public Class SpecificPrinting_HIT2_SWEEC2 : Inherits SpecificPrinting_HIT2_DIN10
     ''' <remarks></remarks>
     Public Overrides Sub PrintLoads(g As Graphics, Page As Integer)
         Dim locPF As PageFrame = _PageFrame
-        Dim cs = Pos.Loads.GetComponent(Of LoadsCase4To6)()
+        Dim cs As LoadsCase4To6 = Pos.Loads.GetComponent(Of LoadsCase4To6)()
         ' PrintLoadCases reads locAppMeasureUnit without assigning it, so it relies on a value
         ' set before it runs, such as this one when PrintLoads prints first.
         locAppMeasureUnit = ServiceContainer.GetService(GetType(IMeasureUnitService))
-        Dim psf = Pos.Loads.GetComponent(Of PartialSafetyFactor_gp)()
+        Dim psf As Object = Pos.Loads.GetComponent(Of PartialSafetyFactor_gp)()
 
         locPF.OutTextRow(False)
         locPF.OutTextRowf(g, String.Format("</UNL/{0}/>", SpecificPrintingRes.LoadingCcharacteristicValues))
@@ -60,10 +60,10 @@ Public Class SpecificPrinting_HIT2_SWEEC2 : Inherits SpecificPrinting_HIT2_DIN10
                                              locAppMeasureUnit.DistributedloadUnit.Symbol,
                                            "</SYM/g/></BOT/F/>", psf.p.ToString("0.0##"), SpecificPrintingRes.LiveLoad, "</SYM/Y/></BOT/0/>", psf.Psi))
 
-        Dim ld = Pos.Loads.GetComponent(Of SnowLoad)()
+        Dim ld As SnowLoad = Pos.Loads.GetComponent(Of SnowLoad)()
         ' Snow takes its factors from PartialSafetyFactor_SWE, not from the factors used for
         ' the other loads.
-        Dim _psf = Pos.Loads.GetComponent(Of PartialSafetyFactor_SWE)()
+        Dim _psf As PartialSafetyFactor_SWE = Pos.Loads.GetComponent(Of PartialSafetyFactor_SWE)()
         ' The characteristic value is s0 times mu in the display unit, e.g. s0 = 2.0 kN/m² and
         ' mu = 0.8 give 1.6. Psi is always evaluated from s0 in kN/m², so the display unit
         ' does not change it. No partial factor is printed for snow.
@@ -80,7 +80,7 @@ Public Class SpecificPrinting_HIT2_SWEEC2 : Inherits SpecificPrinting_HIT2_DIN10
         Dim _s As String = String.Empty
         Select Case Pos.Geometry.GeometryCase
             Case "Case2", "Case3", "Case5", "Case6"
-                If Pos.Loads.GetComponent(Of LoadsCase4To6)().gBalSurrounding Then
+                If CType(Pos.Loads.GetComponent(Of LoadsCase4To6)(), LoadsCase4To6).gBalSurrounding Then
                     _s = String.Format(" ({0})", SpecificPrintingRes.Circulating)
                 End If
         End Select
@@ -142,7 +142,7 @@ Public Class SpecificPrinting_HIT2_SWEEC2 : Inherits SpecificPrinting_HIT2_DIN10
         locPF = Nothing
 
         ' The M/V load block prints only when the position has that component.
-        Dim cs2 = Pos.Loads.GetComponent(Of LoadsMassVAndVasM)()
+        Dim cs2 As LoadsMassVAndVasM = Pos.Loads.GetComponent(Of LoadsMassVAndVasM)()
         If cs2 IsNot Nothing Then
             PrintLoadsHit2(g, Page, cs2)
         End If
@@ -168,7 +168,7 @@ Public Class SpecificPrinting_HIT2_SWEEC2 : Inherits SpecificPrinting_HIT2_DIN10
         Dim s As String = SpecificPrintingRes.LoadCaseInitial
         Select Case locHitP.Geometry.GeometryCase
             Case "Case2"
-                Dim ld = locHitP.Loads.GetComponent(Of LoadsCase4To6)()
+                Dim ld As LoadsCase4To6 = locHitP.Loads.GetComponent(Of LoadsCase4To6)()
 
                 ' Case2 numbering: 1 is permanent and 2 is live. Edge moment and live line
                 ' loads follow when present, and snow is last. With only an edge moment, snow
@@ -187,7 +187,7 @@ Public Class SpecificPrinting_HIT2_SWEEC2 : Inherits SpecificPrinting_HIT2_DIN10
 
                 ' An edge moment of magnitude 0.0001 or less in the current display unit
                 ' counts as absent and takes no case number.
-                If Math.Abs(ld.mR(locAppMeasureUnit.LineMomentUnit)) > 0.0001 Then
+                If System.Math.Abs(ld.mR(locAppMeasureUnit.LineMomentUnit)) > 0.0001 Then
                     locPF.OutTextRow(g, FormattableString.Invariant($"{s}{i} = {SpecificPrintingRes.EdgeMoment}"))
                     i = i + 1
                 End If
@@ -201,7 +201,7 @@ Public Class SpecificPrinting_HIT2_SWEEC2 : Inherits SpecificPrinting_HIT2_DIN10
             ' Case3 has two live load cases and two snow cases. The snow cases take the last
             ' two numbers.
             Case "Case3"
-                Dim ld = locHitP.Loads.GetComponent(Of LoadsCase4To6)()
+                Dim ld As LoadsCase4To6 = locHitP.Loads.GetComponent(Of LoadsCase4To6)()
 
                 Dim s1 As String = FormattableString.Invariant($"{s}1 = {SpecificPrintingRes.DeadLoadOfSlab} + {SpecificPrintingRes.WeightOfCovering} + {SpecificPrintingRes.BalustradeLoad}")
                 If ld.ExtraLineLoadList.Count > 0 Then
@@ -215,7 +215,7 @@ Public Class SpecificPrinting_HIT2_SWEEC2 : Inherits SpecificPrinting_HIT2_DIN10
                 locPF.OutTextRow(g, FormattableString.Invariant($"{s}3 = {SpecificPrintingRes.DistributedLiveLoad}"))
                 Dim i As Integer = 4
 
-                If Math.Abs(ld.mR(locAppMeasureUnit.LineMomentUnit)) > 0.0001 Then
+                If System.Math.Abs(ld.mR(locAppMeasureUnit.LineMomentUnit)) > 0.0001 Then
                     locPF.OutTextRow(g, FormattableString.Invariant($"{s}4 = {SpecificPrintingRes.EdgeMoment}"))
                     i = i + 1
                 End If
@@ -230,7 +230,7 @@ Public Class SpecificPrinting_HIT2_SWEEC2 : Inherits SpecificPrinting_HIT2_DIN10
 
             ' Case4 has two live load cases but only one snow case.
             Case "Case4"
-                Dim ld = locHitP.Loads.GetComponent(Of LoadsCase4To6)()
+                Dim ld As LoadsCase4To6 = locHitP.Loads.GetComponent(Of LoadsCase4To6)()
 
                 Dim s1 As String = FormattableString.Invariant($"{s}1 = {SpecificPrintingRes.DeadLoadOfSlab} + {SpecificPrintingRes.WeightOfCovering} + {SpecificPrintingRes.BalustradeLoad}")
                 If ld.ExtraLineLoadList.Count > 0 Then
@@ -242,7 +242,7 @@ Public Class SpecificPrinting_HIT2_SWEEC2 : Inherits SpecificPrinting_HIT2_DIN10
                 locPF.OutTextRow(g, FormattableString.Invariant($"{s}3 = {SpecificPrintingRes.DistributedLiveLoad}"))
 
                 Dim i As Integer = 4
-                If Math.Abs(ld.mR(locAppMeasureUnit.LineMomentUnit)) > 0.0001 Then
+                If System.Math.Abs(ld.mR(locAppMeasureUnit.LineMomentUnit)) > 0.0001 Then
                     locPF.OutTextRow(g, FormattableString.Invariant($"{s}{i} = {SpecificPrintingRes.EdgeMoment}"))
                     i = i + 1
                 End If
@@ -253,7 +253,7 @@ Public Class SpecificPrinting_HIT2_SWEEC2 : Inherits SpecificPrinting_HIT2_DIN10
 
                 locPF.OutTextRow(g, FormattableString.Invariant($"{s}{i} = {SpecificPrintingRes.SnowLoad}"))
             Case "Case5"
-                Dim ld = locHitP.Loads.GetComponent(Of LoadsCase4To6)()
+                Dim ld As LoadsCase4To6 = locHitP.Loads.GetComponent(Of LoadsCase4To6)()
 
                 Dim s1 As String = FormattableString.Invariant($"{s}1 = {SpecificPrintingRes.DeadLoadOfSlab} + {SpecificPrintingRes.WeightOfCovering} + {SpecificPrintingRes.BalustradeLoad}")
                 If ld.ExtraLineLoadList.Count > 0 Then
@@ -272,7 +272,7 @@ Public Class SpecificPrinting_HIT2_SWEEC2 : Inherits SpecificPrinting_HIT2_DIN10
                 ' maxLF 6 with an edge moment gives 6 - 1 - 1 = 4 = i1, so live LC4, edge
                 ' moment LC5, snow LC6. With maxLF 5 there is no third live case.
                 Dim i2 = FiniteElemente.GetInstance.maxLF
-                If Math.Abs(ld.mR(locAppMeasureUnit.LineMomentUnit)) > 0.0001 Then i2 = i2 - 1
+                If System.Math.Abs(ld.mR(locAppMeasureUnit.LineMomentUnit)) > 0.0001 Then i2 = i2 - 1
                 If IsExtraLineLoadListAsLiveLoad() Then i2 = i2 - 1
                 i2 = i2 - 1
 
@@ -281,7 +281,7 @@ Public Class SpecificPrinting_HIT2_SWEEC2 : Inherits SpecificPrinting_HIT2_DIN10
                     i1 = i1 + 1
                 End If
 
-                If Math.Abs(ld.mR(locAppMeasureUnit.LineMomentUnit)) > 0.0001 Then
+                If System.Math.Abs(ld.mR(locAppMeasureUnit.LineMomentUnit)) > 0.0001 Then
                     locPF.OutTextRow(g, FormattableString.Invariant($"{s}{i1} = {SpecificPrintingRes.EdgeMoment}"))
                     i1 = i1 + 1
                 End If
@@ -296,7 +296,7 @@ Public Class SpecificPrinting_HIT2_SWEEC2 : Inherits SpecificPrinting_HIT2_DIN10
             ' with it. Additional line loads join only the first. Two live cases and two snow
             ' cases follow.
             Case "Case6"
-                Dim ld = locHitP.Loads.GetComponent(Of LoadsCase4To6)()
+                Dim ld As LoadsCase4To6 = locHitP.Loads.GetComponent(Of LoadsCase4To6)()
 
                 Dim s1 As String = FormattableString.Invariant($"{s}1 = {SpecificPrintingRes.DeadLoadOfSlab} + {SpecificPrintingRes.WeightOfCovering}")
                 If ld.ExtraLineLoadList.Count > 0 Then
@@ -309,7 +309,7 @@ Public Class SpecificPrinting_HIT2_SWEEC2 : Inherits SpecificPrinting_HIT2_DIN10
                 locPF.OutTextRow(g, FormattableString.Invariant($"{s}3 = {SpecificPrintingRes.DistributedLiveLoad}"))
                 locPF.OutTextRow(g, FormattableString.Invariant($"{s}4 = {SpecificPrintingRes.DistributedLiveLoad}"))
                 Dim i As Integer = 5
-                If Math.Abs(ld.mR(locAppMeasureUnit.LineMomentUnit)) > 0.0001 Then
+                If System.Math.Abs(ld.mR(locAppMeasureUnit.LineMomentUnit)) > 0.0001 Then
                     locPF.OutTextRow(g, FormattableString.Invariant($"{s}5 = {SpecificPrintingRes.EdgeMoment}"))
                     i = i + 1
                 End If

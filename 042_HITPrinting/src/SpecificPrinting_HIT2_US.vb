@@ -226,7 +226,7 @@ Public Class SpecificPrinting_HIT2_US
             ' The blank row is printed even when no fire protection section follows.
             .OutTextRow(False)
             ' The fire text is fixed and depends only on whether fire protection is required.
-            If Not Pos.GeneralStatements.FireProtection.Equals(FireProtectionType.NotRequired) Then
+            If Not Pos.GeneralStatements.FireProtection.Equals(FireProtectionType.None) Then
                 .OutTextRow(False)
                 .OutTextRowf(g, $"</UNL/{My.Resources.SpecificPrintingRes.FireProtection}/>")
                 .OutTextMultiRowf(g, My.Resources.SpecificPrintingRes.FireResistanceTheChoosenUnitsFulfillTheRequirementsOfFireProtectionClassR90AccordingToASTME119)
@@ -291,7 +291,7 @@ Public Class SpecificPrinting_HIT2_ETA
     Public Overrides Sub PrintFireProtection(ByVal g As Graphics, ByVal Page As Integer)
         With _PageFrame
             .OutTextRow(False)
-            If Not Pos.GeneralStatements.FireProtection.Equals(FireProtectionType.NotRequired) Then
+            If Not Pos.GeneralStatements.FireProtection.Equals(FireProtectionType.None) Then
                 ' Asks for room before the heading, picture and text.
                 NewPageIfAvailableSpaceIsTooSmall(7, 1)
                 .OutTextRowf(g, $"</UNL/{My.Resources.SpecificPrintingRes.FireProtection}/>")

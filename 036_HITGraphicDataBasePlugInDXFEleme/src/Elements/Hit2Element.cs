@@ -6,7 +6,6 @@ using HIT.PlugIn;
 using FentaVan.Extensions;
 using HIT.Contract;
 
-using static HIT.Data.PocoPredicateBuilderExtensions;
 
 namespace HIT.GraphicDataBase.PlugIn.DXFElementGraphic.Elements {
     /// <summary>

@@ -23,9 +23,8 @@ using SellaVia.Measurement;
 using Hardcodet.Util.Dependencies;
 
 using HIT.PlugIn;
-using HIT.PlugIn.Contracts;
 
-using HIT.Data.Graphic.Contracts;
+using Hit2Element = HIT.GraphicDataBase.PlugIn.DXFElementGraphic.Elements.Hit2Element;
 using HIT.GraphicDataBase.PlugIn.DXFElementGraphic.Elements;
 
 namespace HIT.GraphicDataBase.PlugIn.DXFElementGraphic.Filters
@@ -391,13 +390,13 @@ namespace HIT.GraphicDataBase.PlugIn.DXFElementGraphic.Filters
                 // Selections may be shown in any unit, but they are compared in millimetres.
                 // Element heights are in mm, so a selection of 16 cm must equal an element Height
                 // of exactly 160. The test is exact equality on doubles.
-                matchedHeight = element.Height == HeightCondition.SelectedItem.Value(Linear.mm);
+                matchedHeight = element.Height == HeightCondition.SelectedItem.get_Value(Linear.mm);
             }
 
             var matchedLength = m_lengthLoader.IsBusy || !LengthCondition.IsEnabled;
             if (!matchedLength)
             {
-                matchedLength = element.Length == LengthCondition.SelectedItem.Value(Linear.mm);
+                matchedLength = element.Length == LengthCondition.SelectedItem.get_Value(Linear.mm);
             }
 
             // An enabled pattern that is not valid leaves this false, so every element is rejected

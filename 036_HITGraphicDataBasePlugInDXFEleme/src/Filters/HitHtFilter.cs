@@ -58,7 +58,7 @@ namespace HIT.GraphicDataBase.PlugIn.DXFElementGraphic.Filters {
             // Enumerable.Range(16, 35) yields 35 values, 16 through 50, giving one entry per whole
             // centimetre from 16 cm to 50 cm.
             this.HeightCondition.Items = Enumerable.Range(16, 35).Convert(i => (double)i).
-                    Convert(h => MeasurementBase.Create(h, Linear.cm));
+                    Convert(h => MeasurementBase<Linear, MeasurementUnit<Linear>>.Create(h, Linear.cm));
             this.RegExCondition = new FilterRegExCondition();
         }
 
@@ -209,7 +209,7 @@ namespace HIT.GraphicDataBase.PlugIn.DXFElementGraphic.Filters {
             // example 20 cm becomes 200. The comparison is exact, so both values have to be whole
             // numbers to match.
             var isHeight = !this.HeightCondition.IsEnabled ||
-                               (this.HeightCondition.SelectedItem.Value(Linear.mm).Equals(htData.Height));
+                               (this.HeightCondition.SelectedItem.get_Value(Linear.mm).Equals(htData.Height));
             // While enabled, an invalid pattern rejects every element rather than throwing from
             // Regex.IsMatch.
             var isRegExMatch = !this.RegExCondition.IsEnabled ||

@@ -58,7 +58,7 @@ namespace HIT.GraphicDataBase.PlugIn.DXFElementGraphic.Filters {
             // i * 2 + 18 for i from 0 to 5 gives 18, 20, 22, 24, 26 and 28 cm, so only even
             // heights are offered.
             this.HeightCondition.Items = Enumerable.Range(0, 6).Convert(i => (double)(i * 2 + 18)).
-                    Convert(h => MeasurementBase.Create(h, Linear.cm));
+                    Convert(h => MeasurementBase<Linear, MeasurementUnit<Linear>>.Create(h, Linear.cm));
             this.RegExCondition = new FilterRegExCondition();
         }
 
@@ -204,7 +204,7 @@ namespace HIT.GraphicDataBase.PlugIn.DXFElementGraphic.Filters {
             // The selected height is compared in millimetres, for example 22 cm becomes 220, and
             // the match is exact.
             var isHeight = !this.HeightCondition.IsEnabled ||
-                           (typeInfo.Height == this.HeightCondition.SelectedItem.Value(Linear.mm));
+                           (typeInfo.Height == this.HeightCondition.SelectedItem.get_Value(Linear.mm));
             // While enabled, an invalid pattern rejects every element instead of throwing.
             var isRegExMatch = !this.RegExCondition.IsEnabled ||
                                (this.RegExCondition.IsFilterValid &&

@@ -3,7 +3,6 @@ using System.Windows.Forms;
 using System.Windows.Forms.Integration;
 using FentaVan.Extensions;
 using SellaVia;
-using SellaVia.Physical;
 using SellaVia.ViewGraphic;
 using HorizontalAlignment = System.Windows.HorizontalAlignment;
 using VerticalAlignment = System.Windows.VerticalAlignment;

@@ -3,7 +3,6 @@ using System.Windows.Forms;
 using FentaVan.Extensions;
 using SellaVia;
 using SellaVia.Common;
-using SellaVia.Physical;
 using SellaVia.ViewGraphic;
 
 namespace HIT.GraphicDataBase.PlugIn.DXFElementGraphic.Graphic

@@ -12,7 +12,6 @@ using FentaVan.WPF.Controls.MultiSelect;
 
 using SellaVia.Measurement;
 
-using SellaVia.Windows;
 
 using HIT.Data.Elements.Poco;
 using HIT.GraphicDataBase.PlugIn.DXFElementGraphic.Elements;

@@ -1,0 +1,147 @@
+Imports SellaVia.Windows
+Imports SellaVia.Measurement
+Imports SellaVia.Log
+Imports HIT.Project
+Imports HIT.Contract
+Imports HIT.Services
+Imports System.ComponentModel
+
+''' <summary>
+''' The loads view: its LoadsPanel goes into frmInput's Loads tab and shows the load components of
+''' the position (moment and shear, slab loads, snow, load train, extra line loads).
+''' </summary>
+Public Class frmLoads : Inherits frmViewBase : Implements SellaVia.Common.IView
+
+    Friend WithEvents LoadsPanel As New FlowLayoutPanel() With {.FlowDirection = FlowDirection.TopDown, .WrapContents = False, .AutoSize = True, .Width = 560}
+    Friend WithEvents qNumEdit As New NumEditNL()
+    Friend WithEvents mNumEdit As New NumEditNL()
+    Friend WithEvents gSlabNumEdit As New NumEditNL()
+    Friend WithEvents qSlabComboBox As New ComboBox()
+    Friend WithEvents gBalNumEdit As New NumEditNL()
+    Friend WithEvents mRNumEdit As New NumEditNL()
+    Friend WithEvents gCoverNumEdit As New NumEditNL()
+    Friend WithEvents s0NumEdit As New NumEditNL()
+    Friend WithEvents qLoadTrainNumEdit As New NumEditNL()
+    Friend WithEvents aLoadTrainNumEdit As New NumEditNL()
+    Friend WithEvents lLoadTrainNumEdit As New NumEditNL()
+    Friend WithEvents ExtraLineLoadDataGridView As New DataGridView() With {.Width = 540, .Height = 120, .AllowUserToAddRows = False, .AllowUserToDeleteRows = False}
+
+    Private ReadOnly _rows As New Dictionary(Of Control, Panel)
+    Private m_Components As List(Of ILoadData)
+
+    Public Sub New()
+        MyBase.New()
+        Controls.Add(LoadsPanel)
+        AddRow(qNumEdit, "q") : AddRow(mNumEdit, "m")
+        AddRow(gSlabNumEdit, "g Slab") : AddRow(qSlabComboBox, "q Slab")
+        AddRow(gBalNumEdit, "g Balcony") : AddRow(mRNumEdit, "m R") : AddRow(gCoverNumEdit, "g Cover")
+        AddRow(s0NumEdit, "s0")
+        AddRow(qLoadTrainNumEdit, "q Load train") : AddRow(aLoadTrainNumEdit, "a Load train") : AddRow(lLoadTrainNumEdit, "l Load train")
+        For Each name As String In {"Direction", "x", "y", "l", "g", "p"}
+            ExtraLineLoadDataGridView.Columns.Add(name, name)
+        Next
+        ExtraLineLoadDataGridView.Columns(0).ReadOnly = True
+        LoadsPanel.Controls.Add(ExtraLineLoadDataGridView)
+        ViewController.Attach(Me)
+    End Sub
+
+    Private Sub AddRow(editor As Control, caption As String)
+        Dim row As New Panel() With {.Height = 26, .Width = 540}
+        row.Controls.Add(New Label() With {.Text = caption, .Location = New Point(0, 4), .Width = 200})
+        editor.Location = New Point(210, 1)
+        editor.Width = 100
+        row.Controls.Add(editor)
+        _rows(editor) = row
+        LoadsPanel.Controls.Add(row)
+    End Sub
+
+    ''' <summary>The loads panel showing the rows of the components of type T; Nothing when none is there.</summary>
+    Public Function GetPanel(Of T)(ByVal CompList As List(Of ILoadData)) As Panel
+        If CompList Is Nothing OrElse Not CompList.Any(Function(c) TypeOf c Is T) Then Return Nothing
+        RefreshAllValues(CompList)
+        Return LoadsPanel
+    End Function
+
+    Public Sub ModelPropertyChanged(sender As Object, e As PropertyChangedEventArgs) Implements SellaVia.Common.IView.ModelPropertyChanged
+        Try
+            Select Case e.PropertyName
+                Case "IModel", "Geomentry.GeometryCase", "GeneralStatements.DesignCode"
+                    Dim project As HitPosition = ViewController.Model
+                    RefreshAllValues(project.Loads.Components)
+            End Select
+        Catch ex As Exception
+            LogWriter.Write(ELogType.Debug, ex, ex.Message)
+        End Try
+    End Sub
+
+    Private Function Find(Of T As ILoadData)() As T
+        If m_Components Is Nothing Then Return Nothing
+        Return m_Components.OfType(Of T)().FirstOrDefault()
+    End Function
+
+    Private Sub RefreshAllValues(components As List(Of ILoadData))
+        m_Components = components
+        Dim u = locAppMeasureUnit
+        Dim ms = Find(Of LoadsMomentAndShearforce)()
+        Dim slab = Find(Of LoadsCase4To6)()
+        Dim snow = Find(Of SnowLoad)()
+        Dim train = Find(Of LoadTrain)()
+        ShowRows(ms IsNot Nothing, qNumEdit, mNumEdit)
+        ShowRows(slab IsNot Nothing, gSlabNumEdit, qSlabComboBox, gBalNumEdit, mRNumEdit, gCoverNumEdit)
+        ShowRows(snow IsNot Nothing, s0NumEdit)
+        ShowRows(train IsNot Nothing, qLoadTrainNumEdit, aLoadTrainNumEdit, lLoadTrainNumEdit)
+        ExtraLineLoadDataGridView.Visible = slab IsNot Nothing
+        If ms IsNot Nothing Then
+            qNumEdit.Text = u.ValueToStringWithFormat(ms.q(u.LineloadUnit), EVarNameID.Lineload_q)
+            mNumEdit.Text = u.ValueToStringWithFormat(ms.m(u.LineMomentUnit), EVarNameID.LineMoment)
+        End If
+        If slab IsNot Nothing Then
+            gSlabNumEdit.Text = u.ValueToStringWithFormat(slab.gSlab(u.DistributedloadUnit), EVarNameID.gSlab)
+            qSlabComboBox.Text = u.ValueToStringWithFormat(slab.p(u.DistributedloadUnit), EVarNameID.p)
+            gBalNumEdit.Text = u.ValueToStringWithFormat(slab.gBal(u.LineloadUnit), EVarNameID.gBal)
+            mRNumEdit.Text = u.ValueToStringWithFormat(slab.mR(u.LineMomentUnit), EVarNameID.mR)
+            gCoverNumEdit.Text = u.ValueToStringWithFormat(slab.gCover(u.DistributedloadUnit), EVarNameID.gCover)
+            ExtraLineLoadDataGridView.Rows.Clear()
+            For i As Integer = 0 To slab.ExtraLineLoadList.Count - 1
+                Dim x = slab.ExtraLineLoadList(i)
+                ExtraLineLoadDataGridView.Rows.Add(x.Direction.ToString(), x.x(u.MainLinearUnit), x.y(u.MainLinearUnit), x.l(u.MainLinearUnit), x.g(u.LineloadUnit), x.p(u.LineloadUnit))
+            Next
+        End If
+        If snow IsNot Nothing Then s0NumEdit.Text = u.ValueToStringWithFormat(snow.s0(u.DistributedloadUnit), EVarNameID.Distributedload)
+        If train IsNot Nothing Then
+            qLoadTrainNumEdit.Text = u.ValueToStringWithFormat(train.q(u.LineloadUnit), EVarNameID.Lineload)
+            aLoadTrainNumEdit.Text = u.ValueToStringWithFormat(train.a(u.MainLinearUnit), EVarNameID.D)
+            lLoadTrainNumEdit.Text = u.ValueToStringWithFormat(train.l(u.MainLinearUnit), EVarNameID.D)
+        End If
+    End Sub
+
+    Private Sub ShowRows(visible As Boolean, ParamArray editors As Control())
+        For Each editor As Control In editors
+            _rows(editor).Visible = visible
+        Next
+    End Sub
+
+    Private Sub Edit_Validated(sender As Object, e As EventArgs) Handles qNumEdit.Validated, mNumEdit.Validated, gSlabNumEdit.Validated, qSlabComboBox.Validated, gBalNumEdit.Validated, mRNumEdit.Validated, gCoverNumEdit.Validated, s0NumEdit.Validated, qLoadTrainNumEdit.Validated, aLoadTrainNumEdit.Validated, lLoadTrainNumEdit.Validated
+        Dim u = locAppMeasureUnit
+        Dim value As Double
+        If Not Double.TryParse(DirectCast(sender, Control).Text, value) Then Return
+        Dim ms = Find(Of LoadsMomentAndShearforce)()
+        Dim slab = Find(Of LoadsCase4To6)()
+        Dim snow = Find(Of SnowLoad)()
+        Dim train = Find(Of LoadTrain)()
+        Select Case True
+            Case sender Is qNumEdit : ms.q(u.LineloadUnit) = value
+            Case sender Is mNumEdit : ms.m(u.LineMomentUnit) = value
+            Case sender Is gSlabNumEdit : slab.gSlab(u.DistributedloadUnit) = value
+            Case sender Is qSlabComboBox : slab.p(u.DistributedloadUnit) = value
+            Case sender Is gBalNumEdit : slab.gBal(u.LineloadUnit) = value
+            Case sender Is mRNumEdit : slab.mR(u.LineMomentUnit) = value
+            Case sender Is gCoverNumEdit : slab.gCover(u.DistributedloadUnit) = value
+            Case sender Is s0NumEdit : snow.s0(u.DistributedloadUnit) = value
+            Case sender Is qLoadTrainNumEdit : train.q(u.LineloadUnit) = value
+            Case sender Is aLoadTrainNumEdit : train.a(u.MainLinearUnit) = value
+            Case sender Is lLoadTrainNumEdit : train.l(u.MainLinearUnit) = value
+        End Select
+    End Sub
+
+End Class
