@@ -176,8 +176,8 @@ Public Class Program
 
             Dim position As HitPosition = DirectCast(DirectCast(DirectCast(ApplicationServices.GetInstance, IApplicationServices).GetService(GetType(IViewController)), IViewController).Model, HitPosition)
             Dim _return As String = ApplicationServices.getSingletonService(Of SellaVia.Services.IDataElementService).Root.GetDataXML(DirectCast(position, IDataXMLValues))
-            Dim xmldoc = New Xml.Linq.XDocument
-            xmldoc.Add(Xml.Linq.XElement.Parse(_return))
+            Dim xmldoc = New System.Xml.Linq.XDocument
+            xmldoc.Add(System.Xml.Linq.XElement.Parse(_return))
             ex.Data.Add("Position", xmldoc.ToString(System.Xml.Linq.SaveOptions.DisableFormatting))
         Catch
 

@@ -37,13 +37,13 @@ Partial Public Class frmBearing
                             ' 224.599 is 250 - 25.401. For example, 19 in = 482.6 mm, remainder
                             ' 232.6, so it rounds up to 500 mm.
                             If d >= 224.599 Then
-                                Value = (Math.Floor(Value / 250.0) + 1) * 250.0
+                                Value = (System.Math.Floor(Value / 250.0) + 1) * 250.0
                                 part.l(Linear.mm) = Value
                                 ' The cell is rewritten so it shows the snapped length in the slab
                                 ' unit rather than the typed value.
                                 Me.XBearingDataGridView.CurrentCell.Value = Me.locAppMeasureUnit.ValueToStringWithFormat(part.l(locAppMeasureUnit.SlabLinearUnit), EVarNameID.Y_l_Offset)
                             ElseIf d <= 25.401 Then
-                                Value = Math.Floor(Value / 250.0) * 250.0
+                                Value = System.Math.Floor(Value / 250.0) * 250.0
                                 part.l(Linear.mm) = Value
                                 Me.XBearingDataGridView.CurrentCell.Value = Me.locAppMeasureUnit.ValueToStringWithFormat(part.l(locAppMeasureUnit.SlabLinearUnit), EVarNameID.Y_l_Offset)
                             Else

@@ -392,7 +392,7 @@ Partial Public Class frmBearing
                 Dim currentBearing As IBearingPart = bearing.XBearingParts(j)
                 ' The cell's item index is taken as the cover's position in ConcreteCovers. This
                 ' relies on FillConcreteCoverComboBox adding the items in that same order.
-                Dim index As Integer = currentDesignCode.ConcreteCovers.IndexOf(currentDesignCode.ConcreteCovers.FirstOrDefault(Function(c) c = currentBearing.ConcreteCover))
+                Dim index As Integer = currentDesignCode.ConcreteCovers.IndexOf(currentDesignCode.ConcreteCovers.FirstOrDefault(Function(c) c(Linear.mm) = currentBearing.ConcreteCover(Linear.mm)))
                 Dim props As Integer = XBearingDataGridView.Columns.IndexOf(X_ConcreteCover)
                 With DirectCast(XBearingDataGridView.Rows(j).Cells(props), DataGridViewComboBoxCell)
                     .Value = .Items(index)
@@ -403,7 +403,7 @@ Partial Public Class frmBearing
         If yBearing IsNot Nothing Then
             For j As Integer = 0 To yBearing.YBearingParts.Count - 1
                 Dim currentBearing As IBearingPart = yBearing.YBearingParts(j)
-                Dim index As Integer = currentDesignCode.ConcreteCovers.IndexOf(currentDesignCode.ConcreteCovers.FirstOrDefault(Function(c) c = currentBearing.ConcreteCover))
+                Dim index As Integer = currentDesignCode.ConcreteCovers.IndexOf(currentDesignCode.ConcreteCovers.FirstOrDefault(Function(c) c(Linear.mm) = currentBearing.ConcreteCover(Linear.mm)))
                 Dim props As Integer = YBearingDataGridView.Columns.IndexOf(Y_ConcreteCover)
                 With DirectCast(YBearingDataGridView.Rows(j).Cells(props), DataGridViewComboBoxCell)
                     .Value = .Items(index)

@@ -105,7 +105,7 @@ Partial Public Class frmInput
 
                 ' The image index must match the order of the image list. A country not listed
                 ' keeps image 0.
-                Select Case (mDesignCode.AvailableCodes.Item(mIndex).ContryID)
+                Select Case (CType(mDesignCode.AvailableCodes.Item(mIndex), IDesignCodeEnabled).ContryID)
                     Case "D"
                         mImageIndex = 0
                     Case "NL"
@@ -329,10 +329,10 @@ Partial Public Class frmInput
             Next mIndex
 
             ' lFound stays True when no item matched. The form then shows the first entry and
-            ' the model is reset to Hollow_Slab.
+            ' the model is reset to PrefabricatedSlab.
             If lFound AndAlso Me.TypeOfSlabComboBox.Items.Count > 0 Then
                 Me.TypeOfSlabComboBox.SelectedIndex = 0
-                locPosition.GeneralStatements.SlabType = SlabType.Hollow_Slab
+                locPosition.GeneralStatements.SlabType = SlabType.PrefabricatedSlab
             End If
         End If
         If CInt(CType(Me.CutOptimizingComboBox.SelectedItem, SellaVia.ValueListItem).Value) <> locPosition.GeneralStatements.CuttingType Then
@@ -347,10 +347,10 @@ Partial Public Class frmInput
                 End If
             Next mIndex
 
-            ' Same fallback as for the slab type, with the model reset to Split.
+            ' Same fallback as for the slab type, with the model reset to I_MeterElements.
             If lFound AndAlso Me.CutOptimizingComboBox.Items.Count > 0 Then
                 Me.CutOptimizingComboBox.SelectedIndex = 0
-                locPosition.GeneralStatements.CuttingType = Project.CuttingType.Split
+                locPosition.GeneralStatements.CuttingType = Project.CuttingType.I_MeterElements
             End If
 
         End If

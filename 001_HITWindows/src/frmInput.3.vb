@@ -334,7 +334,7 @@ Partial Public Class frmInput
             ' Places the checkbox under the lowest visible label, repeating the gap between the
             ' last two labels. Example: previous label Bottom 80, last label Top 90 and Bottom 110
             ' gives 110 + 10 = 120.
-            cbx_statisfy1_3Vrd.Top = lastTwoControls.Item(0).Bottom + Math.Abs(lastTwoControls.Item(1).Bottom - lastTwoControls.Item(0).Top)
+            cbx_statisfy1_3Vrd.Top = lastTwoControls.Item(0).Bottom + System.Math.Abs(lastTwoControls.Item(1).Bottom - lastTwoControls.Item(0).Top)
 
             'Just for optics are the refrence to another controls adjusted
 

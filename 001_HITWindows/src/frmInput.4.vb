@@ -48,7 +48,7 @@ Partial Public Class frmInput
                     ' The model stores a fraction and the field shows percent, for example 0.85 is
                     ' shown as 85. The field is rewritten only when it differs by more than 0.001,
                     ' so conversion noise does not overwrite what is shown.
-                    If Math.Abs(Me.MaxUtilizationIndexLabelNumEditNL.Value - locPosition.GeneralStatements.MaximumUtilization * 100) > 0.001 Then
+                    If System.Math.Abs(Me.MaxUtilizationIndexLabelNumEditNL.Value - locPosition.GeneralStatements.MaximumUtilization * 100) > 0.001 Then
                         Me.MaxUtilizationIndexLabelNumEditNL.Value = locPosition.GeneralStatements.MaximumUtilization * 100
                     End If
 
@@ -201,7 +201,7 @@ Partial Public Class frmInput
     End Sub
 
     Private Sub InfiniteButton_Click(sender As Object, e As EventArgs) Handles InfiniteButton.Click
-        Dim springConstant = Me.locPosition.Bearing.GetComponent(Of SpringConstant)()
+        Dim springConstant = Me.locPosition.Bearing.GetComponentObject(Of SpringConstant)()
         If springConstant IsNot Nothing Then
             springConstant.SetRigidSupport()
             Me.CvzNumEditNL.Text = springConstant.Cvz(Me.locAppMeasureUnit.CvzSpringStiffnessUnit).ToString("0")
@@ -221,7 +221,7 @@ Partial Public Class frmInput
         Dim wizard As New frmSpringConstantWizard
         Dim dialogResult = wizard.Display()
         If dialogResult = DialogResult.OK Then
-            Dim sc = Me.locPosition.Bearing.GetComponent(Of SpringConstant)()
+            Dim sc = Me.locPosition.Bearing.GetComponentObject(Of SpringConstant)()
             ' The wizard's partial results are read in fixed units. Cvz comes from the bottom
             ' values only, while Cm is the sum of top, slab and bottom. The fields are then
             ' rewritten in the user's display units.
@@ -528,7 +528,7 @@ Partial Public Class frmInput
             ' The two radio buttons are kept exclusive by hand. All four boxes are enabled first,
             ' and then CheckHIT2ElementCheckBoxes may lock some of them again.
             Me.ElementsEndlessRadioButton.Checked = False
-            Me.locPosition.GeneralStatements.UsableElements.ElementsCuttingWasteOptimization = EElementsCuttingWasteOptimization.CustomFitOptimization
+            Me.locPosition.GeneralStatements.UsableElements.ElementsCuttingWasteOptimization = EElementsCuttingWasteOptimization.CustomFit
 
             Me.Elements100cmCheckBox.Enabled = True
             Me.Elements50cmCheckBox.Enabled = True
@@ -542,7 +542,7 @@ Partial Public Class frmInput
     Private Sub ElementsEndlessRadioButton_CheckedChanged(sender As Object, e As EventArgs) Handles ElementsEndlessRadioButton.CheckedChanged
         If Me.ElementsEndlessRadioButton.Checked Then
             Me.ElemensCustomFitRadioButton.Checked = False
-            Me.locPosition.GeneralStatements.UsableElements.ElementsCuttingWasteOptimization = EElementsCuttingWasteOptimization.EndlessElements
+            Me.locPosition.GeneralStatements.UsableElements.ElementsCuttingWasteOptimization = EElementsCuttingWasteOptimization.Endless
 
             Me.Elements100cmCheckBox.Enabled = False
             Me.Elements50cmCheckBox.Enabled = False
@@ -580,7 +580,7 @@ Partial Public Class frmInput
         ' but never less than its minimum size.
         Dim heightOfTabPageHeader = Me.ClientSize.Height - Me.TabControl1.Height
 
-        Me.ButtonPanel.Height = Math.Max(heightOfTabPageHeader, Me.ButtonPanel.MinimumSize.Height)
+        Me.ButtonPanel.Height = System.Math.Max(heightOfTabPageHeader, Me.ButtonPanel.MinimumSize.Height)
 
     End Sub
 
@@ -592,11 +592,11 @@ Partial Public Class frmInput
                 ' After a unit change, both the unit symbol and the value are shown in the new
                 ' unit. The value is shown only when the bearing has a SpringConstant.
                 Me.CvzIndexLabel.TextMeasure = String.Format("[{0}]", Me.locAppMeasureUnit.CvzSpringStiffnessUnit.Symbol)
-                Dim springConstant = Me.locPosition.Bearing.GetComponent(Of SpringConstant)()
+                Dim springConstant = Me.locPosition.Bearing.GetComponentObject(Of SpringConstant)()
                 If springConstant IsNot Nothing Then Me.CvzNumEditNL.Text = springConstant.Cvz(Me.locAppMeasureUnit.CvzSpringStiffnessUnit).ToString("0")
             Case "CmTorsionalStiffnessUnit"
                 Me.CmIndexLabel.TextMeasure = String.Format("[{0}]", Me.locAppMeasureUnit.CmTorsionalStiffnessUnit.Symbol)
-                Dim springConstant = Me.locPosition.Bearing.GetComponent(Of SpringConstant)()
+                Dim springConstant = Me.locPosition.Bearing.GetComponentObject(Of SpringConstant)()
                 If springConstant IsNot Nothing Then Me.CmNumEditNL.Text = springConstant.Cm(Me.locAppMeasureUnit.CmTorsionalStiffnessUnit).ToString("0")
         End Select
     End Sub

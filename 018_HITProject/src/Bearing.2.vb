@@ -494,6 +494,18 @@ Public Class SpringConstant : Implements IDataXMLValues, IModel, IBearingData
 #End Region
 
 #Region "Methods"
+    ''' <summary>Back to the default spring constants (001's "default values" choice).</summary>
+    Public Sub SetDefaultValues()
+        Cvz(SpringStiffness.kN_m_m) = CvzDefault(SpringStiffness.kN_m_m)
+        Cm(TorsionalStiffness.kNm_rad_m) = CmDefault(TorsionalStiffness.kNm_rad_m)
+    End Sub
+
+    ''' <summary>A rigid support (001's "infinite" button): stiffnesses so large that the bearing does not yield.</summary>
+    Public Sub SetRigidSupport()
+        Cvz(SpringStiffness.kN_m_m) = 1.0E+9
+        Cm(TorsionalStiffness.kNm_rad_m) = 1.0E+9
+    End Sub
+
     Public Function GetXMLValues() As String Implements IDataXMLValues.GetXMLValues
         Dim returnValue As String = String.Empty
         returnValue &= "<SpringConstant>"

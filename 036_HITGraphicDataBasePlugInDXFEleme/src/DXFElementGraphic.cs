@@ -1,6 +1,3 @@
-// 008's LambdaHelper (HIT.PlugIn), which the files mean; FentaVan.WPF.Controls declares one of the same name.
-global using LambdaHelper = HIT.PlugIn.LambdaHelper;
-
 using System.Windows;
 using System.Windows.Controls;
 using SellaVia.Common;

@@ -3,7 +3,6 @@ Imports System.IO
 Imports HIT.Contract
 Imports HIT.Graphic
 Imports HIT.Project
-Imports HIT.Services
 Imports Moq
 Imports SellaVia.Common
 Imports SellaVia.Measurement
@@ -11,16 +10,24 @@ Imports SellaVia.Measurement
 Namespace Graphic
 
     ''' <summary>
-    ''' 034's 2D graphic as the program gets it: from a container of the graphic service, on the
-    ''' position the view controller of the application's services holds.
+    ''' 034's 2D graphic as the program gets it: from a container of the graphic service (under the
+    ''' application's services), on the position its view controller holds.
     ''' </summary>
     <Collection("HitData")>
     Public Class GeoGraphicTests
 
-        Private Shared Function NewContainer() As ComponentModel.Design.IServiceContainer
+        ''' <summary>
+        ''' A graphic container with a view controller of its own (enabled, as in the running
+        ''' program) and its own selection, calculation and message sender, so the graphic stays
+        ''' apart from the application's. The load labels take their names from 025's ITVName,
+        ''' which reads the design code's database; here a name stands for itself.
+        ''' </summary>
+        Private Shared Function NewContainer(position As HitPosition) As ComponentModel.Design.IServiceContainer
             Dim container = New GraphicService().GetNewGraphicContainer()
-            ' The load labels take their names from 025's ITVName, which reads the design code's
-            ' database; here a name stands for itself.
+            container.AddService(GetType(IViewController), New ViewController() With {.Model = position, .Enabled = True})
+            container.AddService(GetType(IHitSelection), New Mock(Of IHitSelection)().Object)
+            container.AddService(GetType(ICalculation), New Mock(Of ICalculation)().Object)
+            container.AddService(GetType(IMessageSender), New Mock(Of IMessageSender)().Object)
             Dim names As New Mock(Of ITVName)()
             names.Setup(Function(n) n.getName(It.IsAny(Of String)())).Returns(Function(n As String) n)
             names.Setup(Function(n) n.getIndex(It.IsAny(Of String)())).Returns(String.Empty)
@@ -29,8 +36,7 @@ Namespace Graphic
         End Function
 
         Private Shared Function GraphicOf(position As HitPosition) As GeoGraphic
-            ApplicationServices.getSingletonService(Of IViewController)().Model = position
-            Dim graphic = DirectCast(NewContainer().GetService(GetType(GeoGraphic)), GeoGraphic)
+            Dim graphic = DirectCast(NewContainer(position).GetService(GetType(GeoGraphic)), GeoGraphic)
             graphic.InitPrinting("Geometry")
             Return graphic
         End Function
@@ -86,16 +92,8 @@ Namespace Graphic
             Try
                 graphic.Picture.DXF(file)
                 Assert.Equal({New PointF(0, 0), New PointF(3, 0), New PointF(3, 2), New PointF(0, 2)}, SlabOutline(file))
-                ' A width entered in the model redraws the plan (the view controller passes model
-                ' changes on while it is enabled, as in the running program).
-                Dim controller = ApplicationServices.getSingletonService(Of IViewController)()
-                Dim enabled = controller.Enabled
-                controller.Enabled = True
-                Try
-                    position.Geometry.GetComponentObject(Of Case2SlabGeometrie)().B(Linear.cm) = 250
-                Finally
-                    controller.Enabled = enabled
-                End Try
+                ' A width entered in the model redraws the plan.
+                position.Geometry.GetComponentObject(Of Case2SlabGeometrie)().B(Linear.cm) = 250
                 graphic.Picture.DXF(file)
                 Assert.Equal({New PointF(0, 0), New PointF(2.5F, 0), New PointF(2.5F, 2), New PointF(0, 2)}, SlabOutline(file))
             Finally
@@ -105,11 +103,11 @@ Namespace Graphic
 
         <Fact>
         Public Sub GraphicContainerHoldsOneGraphicAndItsWindow()
-            ApplicationServices.getSingletonService(Of IViewController)().Model = ProjectFileTests.NewPosition("G3")
-            Dim container = NewContainer()
+            Dim position = ProjectFileTests.NewPosition("G3")
+            Dim container = NewContainer(position)
             Dim graphic = DirectCast(container.GetService(GetType(GeoGraphic)), GeoGraphic)
             Assert.Same(graphic, container.GetService(GetType(GeoGraphic)))
-            Assert.NotSame(graphic, NewContainer().GetService(GetType(GeoGraphic)))
+            Assert.NotSame(graphic, NewContainer(position).GetService(GetType(GeoGraphic)))
             Assert.IsType(Of DxfExportController)(container.GetService(GetType(DxfExportController)))
             Using window = DirectCast(graphic.GraphicWindow, frmViewEdit)
                 Assert.Same(graphic.Picture, window.Picture)

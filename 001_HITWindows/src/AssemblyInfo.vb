@@ -1,0 +1,2 @@
+' HITGlobal.Version ("HIT Version 1.0") and 042's printed pages read the entry assembly's description.
+<Assembly: System.Reflection.AssemblyDescription("1.0")>
