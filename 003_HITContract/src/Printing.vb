@@ -78,6 +78,7 @@ End Interface
 ''' <summary>A position of the project as the printing sees it.</summary>
 Public Interface IPosition
     ReadOnly Property GeneralStatements As IGeneralStatements
+    ReadOnly Property Name As String
     Function Clone() As IPosition
 End Interface
 

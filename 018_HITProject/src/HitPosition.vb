@@ -49,6 +49,11 @@ Public Class HitPosition
             Return _GeneralStatements
         End Get
     End Property
+    Private ReadOnly Property Name1 As String Implements IPosition.Name
+        Get
+            Return Name
+        End Get
+    End Property
 #End Region
 
 

@@ -31,7 +31,7 @@ namespace HIT.MergedPrinting.Services
     /// <summary>
     /// Provider service for merged printing service
     /// </summary>
-    internal class MergedPrintingService : IMergedPrintingService
+    internal class MergedPrintingService : IMergedPrintingService, IDelayLoadService
     {
         #region public-event-section
 
