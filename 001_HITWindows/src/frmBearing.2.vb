@@ -66,7 +66,7 @@ Partial Public Class frmBearing
         '
         Dim supportNames As String() = System.Enum.GetNames(GetType(HIT.Project.SupportType))
         For Each supportName As String In supportNames
-            ' Elastic is never offered in the table support type lists.
+            ' ElasticBearing is never offered in the table support type lists.
             If supportName = HIT.Project.SupportType.ElasticBearing.ToString() Then
                 Continue For
             End If

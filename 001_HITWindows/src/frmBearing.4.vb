@@ -388,7 +388,7 @@ Partial Public Class frmBearing
         Dim pos = CType(ViewController.Model, HitPosition)
 
         ' The list is rebuilt only when it holds exactly one item. The order of adding makes
-        ' Continuous index 0 and DevideIn2Parts index 1.
+        ' OnePiece (continuous) index 0 and Multipiece (divided) index 1.
         If BearingPieceTypeComboBox.Items.Count = 1 Then
             BearingPieceTypeComboBox.Items.Clear()
             ' "Durchgehendes Lager"

@@ -37,8 +37,8 @@ Partial Public Class frmBearing
 
     Private Function GetDefaultSupportType() As SupportType
         Dim hp As HitPosition = ViewController.Model
-        ' Only design code "NL HIT2" with geometry case 3, 4 or 6 gives Type_2; every other code
-        ' or case falls back to Type_1.
+        ' Only design code "NL HIT2" with geometry case 3, 4 or 6 gives Hinged; every other code
+        ' or case falls back to Fixed.
         If (hp.GeneralStatements.DesignCode = "NL HIT2" AndAlso
             ((hp.Geometry.GeometryCase = "Case3" Or
               hp.Geometry.GeometryCase = "Case4" Or

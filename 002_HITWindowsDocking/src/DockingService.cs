@@ -23,7 +23,7 @@ namespace HIT.Windows.Docking
     {
         private RadDock m_dock;
 
-        private readonly List<IController> m_imageControllers = new List<IController>();
+        private readonly List<Controllers.IController> m_imageControllers = new List<Controllers.IController>();
 
         string IService.Name { get { return "Docking"; } }
 

@@ -204,11 +204,11 @@ namespace HIT.Windows.Docking.Controllers
                     ProjectExplorer.Show();
                 }
 
-                View2D = graphicsWindows.GeoWindow;
+                View2D = graphicsWindows.GeoWindow as Form;
 
-                ViewFem = graphicsWindows.FEMWindow;
+                ViewFem = graphicsWindows.FEMWindow as Form;
 
-                View3D = graphicsWindows.GeoWindow3D;
+                View3D = graphicsWindows.GeoWindow3D as Form;
 
                 ViewPrinting = new ViewPrinting(ApplicationServices.Instance);
 

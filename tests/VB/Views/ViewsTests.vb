@@ -70,9 +70,11 @@ Public Class ViewsTests
         Dim element As New Mock(Of IHitSumElements)()
         element.SetupGet(Function(e) e.Type).Returns("HIT-DD 10")
         Dim sent As IMessageSubjectValue = Nothing
-        Dim sender = ApplicationServices.getSingletonService(Of IMessageSender)()
-        Dim handler As IMessageSender.SentEventHandler = Sub(o, e) sent = DirectCast(e.Message, IMessageSubjectValue)
-        AddHandler sender.Sent, handler
+        ' 018's sender, for this test only: graphics of other tests listen to a shared one.
+        Dim services = DirectCast(ApplicationServices.getSingletonService(Of IServiceProvider)(), System.ComponentModel.Design.IServiceContainer)
+        Dim sender As New HIT.Project.MessageSender()
+        AddHandler sender.Sent, Sub(o, e) sent = DirectCast(e.Message, IMessageSubjectValue)
+        services.AddService(GetType(IMessageSender), sender)
         Try
             Using form = ShowResults(Section(True), Section(True, element.Object))
                 Dim grid = ViewsTests.Grid(form)
@@ -83,7 +85,7 @@ Public Class ViewsTests
                 Assert.Equal(1, sent.Value)
             End Using
         Finally
-            RemoveHandler sender.Sent, handler
+            services.RemoveService(GetType(IMessageSender))
         End Try
     End Sub
 
