@@ -1098,7 +1098,7 @@ namespace HIT.Windows.Host
 
             this.radButtonElementRegistration.Click += delegate(object sender, EventArgs e)
             {
-                using (frmRegistration registration = new frmRegistration(SRFactory.SoftReg(), false, false, true, false, String.Empty))
+                using (SellaVia.SoftRegAuto.frmRegistration registration = new SellaVia.SoftRegAuto.frmRegistration(SRFactory.SoftReg(), false, false, true, false, String.Empty))
                     registration.ShowDialog();
             };
 
@@ -1111,7 +1111,7 @@ namespace HIT.Windows.Host
             {
                 if (dxfGraphicPlugIn != null)
                 {
-                    dxfGraphicPlugIn.PlugIn.Activate(ApplicationServices.GetInstance());
+                    dxfGraphicPlugIn.PlugIn.Activate((IApplicationServices)ApplicationServices.GetInstance());
                 }
             };
 

@@ -131,7 +131,7 @@ namespace Telerik.WinControls.UI
         }
         public bool IsChecked { get => state == ToggleState.On; set => ToggleState = value ? ToggleState.On : ToggleState.Off; }
         public bool Checked { get => IsChecked; set => IsChecked = value; }
-        public CheckState CheckState => IsChecked ? CheckState.Checked : CheckState.Unchecked;
+        public CheckState CheckState { get => IsChecked ? CheckState.Checked : CheckState.Unchecked; set => IsChecked = value == CheckState.Checked; }
 
         protected virtual Appearance Look => Appearance.Button;
 
@@ -162,6 +162,7 @@ namespace Telerik.WinControls.UI
         public RadMenuItem() { }
         public RadMenuItem(string text) { Text = text; }
         public bool IsChecked { get; set; }
+        public ContentAlignment TextAlignment { get; set; }
     }
 
     public class RadMenuSeparatorItem : RadItem { }
