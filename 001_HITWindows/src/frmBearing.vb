@@ -101,7 +101,7 @@ Partial Public Class frmBearing
     ''' Holds a single character, so a culture's separator must fit in one Char.
     ''' </summary>
     Private NumberDecimalSeparator As Char
-    Private m_yBearingSupportTypeImageList As ImageList
+    Private m_yBearingSupportTypeImageList As New ImageList
     Private m_LanguageService As ILanguageService
     Private m_init As Boolean
 #End Region
