@@ -1,6 +1,9 @@
 using System;
 using HIT.Contract;
 
+// 042's printed pages read the entry assembly's description.
+[assembly: System.Reflection.AssemblyDescription("1.0")]
+
 namespace HIT.Batch
 {
     /// <summary>
