@@ -88,12 +88,13 @@ Public Enum EPrintSubject
     Analysis = Results
     ViewPort = Results
     Figure2D = Results
+    ''' <summary>047's print, preview and image export: the results printout, as 001 prints it.</summary>
+    Complete = Results
     PartsList = 1
     Stückliste = PartsList
     TenderSpecification = 2
     Fem = 3
     FullPrint = 4
-    Complete = FullPrint
 End Enum
 
 Public Enum ESpecialSortOrder

@@ -266,7 +266,19 @@ namespace HIT.Services
         protected void EndLoad()
         {
             // now do the finalization for all our delay loading services since now all services up to this point are resolved
-            m_delayLoadingContainer.ForEach(service => service.OnContainerLoadFinished(m_serviceContainer));
+            // A service that fails here is logged and skipped, as one that fails to be created is,
+            // and the rest still complete.
+            m_delayLoadingContainer.ForEach(service =>
+            {
+                try
+                {
+                    service.OnContainerLoadFinished(m_serviceContainer);
+                }
+                catch (Exception ex)
+                {
+                    Console.WriteLine(ex.Message + " by Type " + service.GetType().FullName);
+                }
+            });
             // Cleared so a second EndLoad throws rather than completing services again.
             m_delayLoadingContainer = null;
         }

@@ -4,6 +4,9 @@ using Telerik.WinControls.UI.Localization;
 
 namespace HIT.Windows.Host
 {
+    // 041's HIT.Resources namespace would hide this assembly's resources.
+    using Resources = HIT.Windows.Host.Properties.Resources;
+
     /// <summary>
     /// Supplies the docking captions from this assembly's resources in place of the library's
     /// built-in texts.

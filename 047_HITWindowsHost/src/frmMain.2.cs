@@ -43,6 +43,9 @@ using System.Drawing;
 
 namespace HIT.Windows.Host
 {
+    // 041's HIT.Resources namespace would hide this assembly's resources.
+    using Resources = HIT.Windows.Host.Properties.Resources;
+
     public partial class frmMain : RadRibbonForm, ILoadSaveDocument, IView
     {
         #region Fields
@@ -217,12 +220,9 @@ namespace HIT.Windows.Host
 
         private void Form1_Load(object sender, EventArgs e)
         {
-            ElementHost e1 = new ElementHost();
-            e1.Dock = DockStyle.Fill;
-            this.recentFilePanel.Controls.Add(e1);
-            RecentControl wpfLabel = new RecentControl();
-            wpfLabel.InitializeComponent();
-            e1.Child = wpfLabel;
+            // Without WPF (Mono) the recent-files panel stays empty and the rest still runs.
+            try { ShowRecentFiles(); }
+            catch (System.IO.FileNotFoundException) { }
             resultController.Run();
 
 
@@ -247,11 +247,23 @@ namespace HIT.Windows.Host
                         this.loadSaveService.Load(cmdLineArgs[1]);
                 }
                 // The background update check runs only in normal mode, and only when both the
-                // program property and the user option allow it.
+                // program property and the user option allow it (no options service, as without
+                // WPF: no check).
                 if (ProgramProperties.StartWithUpdateCheck &&
-                    ApplicationServices.GetInstance().GetService<IOptionsService>().IsSearchForProgramUpdates.Value)
+                    ApplicationServices.GetInstance().GetService<IOptionsService>()?.IsSearchForProgramUpdates.Value == true)
                     new BackgroundUpdateCheck().Start();
             }
+        }
+
+        [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
+        private void ShowRecentFiles()
+        {
+            ElementHost e1 = new ElementHost();
+            e1.Dock = DockStyle.Fill;
+            this.recentFilePanel.Controls.Add(e1);
+            RecentControl wpfLabel = new RecentControl();
+            wpfLabel.InitializeComponent();
+            e1.Child = wpfLabel;
         }
 
         /// <summary>

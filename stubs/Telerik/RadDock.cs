@@ -93,8 +93,10 @@ namespace Telerik.WinControls.UI.Docking
         public RadDock DockManager { get; internal set; }
     }
 
+    /// <summary>Documents sit in the dock's fill strip here, so the container takes no room (nor covers the strips).</summary>
     public class DocumentContainer : Panel
     {
+        public DocumentContainer() { Visible = false; }
     }
 
     public class RadDock : Panel

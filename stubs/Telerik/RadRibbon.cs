@@ -211,7 +211,8 @@ namespace Telerik.WinControls.UI
         internal override Control CreateView()
         {
             var box = new GroupBox { Text = Text, AutoSize = true, AutoSizeMode = AutoSizeMode.GrowAndShrink };
-            var flow = new FlowLayoutPanel { Dock = DockStyle.Fill, AutoSize = true, WrapContents = false };
+            // Not docked: a docked panel leaves the box at its default width; placed, it sizes the box to the elements.
+            var flow = new FlowLayoutPanel { Location = new Point(3, 16), AutoSize = true, AutoSizeMode = AutoSizeMode.GrowAndShrink, WrapContents = false };
             foreach (var i in Items) flow.Controls.Add(i.GetView());
             box.Controls.Add(flow);
             return box;
@@ -231,7 +232,8 @@ namespace Telerik.WinControls.UI
         internal override Control CreateView()
         {
             var page = new TabPage(Text);
-            var flow = new FlowLayoutPanel { Dock = DockStyle.Fill, WrapContents = false };
+            // Groups past the window's edge are reached by scrolling, as the real ribbon collapses them.
+            var flow = new FlowLayoutPanel { Dock = DockStyle.Fill, WrapContents = false, AutoScroll = true };
             foreach (var i in Items) flow.Controls.Add(i.GetView());
             page.Controls.Add(flow);
             return page;
