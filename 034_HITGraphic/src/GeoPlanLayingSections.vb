@@ -173,6 +173,9 @@ Public Class GeoPlanLayingSections
     ''' <param name="e"></param>
     ''' <remarks>Aufrufen</remarks>
     Private Sub Calculation_Calculated(sender As Object, e As EventArgs)
+        ' Clear then redraw, as on a selection change: a new calculation comes without Cleared,
+        ' and shapes of the old selection would find no element.
+        Call Clear()
         Call CreateNewGraphic()
 
         Select Case _GeoCase
