@@ -29,33 +29,36 @@ CREATE TABLE BuildingSiteReinforcement (ID INT PRIMARY KEY, MainType VARCHAR(50)
 CREATE TABLE CantileverLength (Thickness INT, ConcreteCover INT, cv DOUBLE, PRIMARY KEY (Thickness, ConcreteCover));
 
 INSERT INTO TAB_CONCRETES VALUES (1, 'C20/25', 30000), (2, 'C25/30', 31000), (3, 'C30/37', 33000), (4, 'C35/45', 34000);
-INSERT INTO TAB_ELEMENT_MAINTYPE VALUES (1, 'MV'), (2, 'MVX'), (3, 'ZVX'), (4, 'DD');
+INSERT INTO TAB_ELEMENT_MAINTYPE VALUES (1, 'MV'), (2, 'MVX'), (3, 'ZVX'), (4, 'DD'), (5, 'ZDX');
 INSERT INTO TAB_INSULATING_WIDTH VALUES ('HP', 80), ('SP', 120);
--- ID = 2 * type + 0 for HP, + 1 for SP (MVX has two variants: 0805 and 0905).
+-- ID = 2 * type + 0 for HP, + 1 for SP (MVX has two variants: 0805 and 0905; ZDX follows as 12 and 13).
 INSERT INTO TAB_ELEMENT_PROPERTIES VALUES
  (2, 'HIT', 'HP', 1, 8, 0, 5, 1000), (3, 'HIT', 'SP', 1, 8, 0, 5, 1000),
  (4, 'HIT', 'HP', 2, 8, 0, 5, 1000), (5, 'HIT', 'SP', 2, 8, 0, 5, 1000), (10, 'HIT', 'HP', 2, 9, 0, 5, 1000), (11, 'HIT', 'SP', 2, 9, 0, 5, 1000),
  (6, 'HIT', 'HP', 3, 0, 6, 0, 1000), (7, 'HIT', 'SP', 3, 0, 6, 0, 1000),
- (8, 'HIT', 'HP', 4, 8, 6, 0, 1000), (9, 'HIT', 'SP', 4, 8, 6, 0, 1000);
--- Shear bar diameter QsD and tension bar diameter ZsD; ZVX comes with 8 and 10 mm shear bars.
+ (8, 'HIT', 'HP', 4, 8, 6, 0, 1000), (9, 'HIT', 'SP', 4, 8, 6, 0, 1000),
+ (12, 'HIT', 'HP', 5, 0, 6, 0, 1000), (13, 'HIT', 'SP', 5, 0, 6, 0, 1000);
+-- Shear bar diameter QsD and tension bar diameter ZsD; ZVX and ZDX come with 8 and 10 mm shear bars.
 INSERT INTO TAB_ELEMENT_BAR_DIAMETER (Id, ElementID, QsD, ZsD)
- SELECT p.ID * 10 + d.column1, p.ID, d.column1, CASE p.MainType WHEN 3 THEN 8 ELSE 12 END
+ SELECT p.ID * 10 + d.column1, p.ID, d.column1, CASE WHEN p.MainType IN (3, 5) THEN 8 ELSE 12 END
  FROM TAB_ELEMENT_PROPERTIES p JOIN (VALUES (8), (10)) d
-   ON d.column1 = CASE p.MainType WHEN 4 THEN 10 WHEN 3 THEN d.column1 ELSE 8 END;
--- Heights: ZVX is looked up by element height, the others by height less concrete cover (30 or 35 mm).
+   ON d.column1 = CASE WHEN p.MainType = 4 THEN 10 WHEN p.MainType IN (3, 5) THEN d.column1 ELSE 8 END;
+-- Heights: ZVX and ZDX are looked up by element height, the others by height less concrete cover (30 or 35 mm).
 INSERT INTO TAB_ELEMENT_HEIGHT (ID, ElementID, Height)
  SELECT d.Id * 100 + h.column1, d.Id, h.column2
  FROM TAB_ELEMENT_BAR_DIAMETER d JOIN TAB_ELEMENT_PROPERTIES p ON p.ID = d.ElementID
  JOIN (VALUES (1, 160, 1), (2, 180, 1), (3, 200, 1), (4, 220, 1), (5, 250, 1),
               (11, 125, 0), (12, 130, 0), (13, 145, 0), (14, 150, 0), (15, 165, 0), (16, 170, 0), (17, 185, 0), (18, 190, 0), (19, 215, 0), (20, 220, 0)) h
-   ON h.column3 = (p.MainType = 3);
--- Resistances (kNm/m, kN/m) from bar counts, diameters and lever arm, per concrete C20/25, C25/30, C30/37.
+   ON h.column3 = (p.MainType IN (3, 5));
+-- Resistances (kNm/m, kN/m) from bar counts, diameters and lever arm, per concrete C20/25, C25/30, C30/37, stored as
+-- each type's factory and filter read them: MVX the two points (M1 = -MRd/2, V1 = VRd) and (M2 = -MRd, V2 = VRd/2) of its
+-- interaction; ZVX V1 = VRd; DD the magnitudes M1 = M2 = MRd, V1 = V2 = VRd; ZDX V1 = VRd upwards, V2 = -VRd downwards.
 INSERT INTO TAB_ELEMENT_RESISTANCE (ID, ElementID, ConcreteID, M1, M2, V1, V2)
  SELECT h.ID * 10 + c.ID, h.ID, c.ID,
-        CASE p.MainType WHEN 3 THEN 0 ELSE -x.MRd END,
-        CASE p.MainType WHEN 4 THEN x.MRd WHEN 2 THEN ROUND(x.MRd / 2, 1) ELSE 0 END,
-        CASE p.MainType WHEN 4 THEN -x.VRd WHEN 2 THEN ROUND(-x.VRd / 2, 1) ELSE 0 END,
-        x.VRd
+        CASE p.MainType WHEN 1 THEN -x.MRd WHEN 2 THEN ROUND(-x.MRd / 2, 1) WHEN 4 THEN x.MRd ELSE 0 END,
+        CASE p.MainType WHEN 2 THEN -x.MRd WHEN 4 THEN x.MRd ELSE 0 END,
+        CASE p.MainType WHEN 1 THEN 0 ELSE x.VRd END,
+        CASE p.MainType WHEN 1 THEN x.VRd WHEN 2 THEN ROUND(x.VRd / 2, 1) WHEN 4 THEN x.VRd WHEN 5 THEN -x.VRd ELSE 0 END
  FROM TAB_ELEMENT_HEIGHT h JOIN TAB_ELEMENT_BAR_DIAMETER d ON d.Id = h.ElementID JOIN TAB_ELEMENT_PROPERTIES p ON p.ID = d.ElementID
  JOIN TAB_CONCRETES c ON c.ID <= 3
  JOIN (SELECT h2.ID AS HID, c2.ID AS CID,
@@ -68,7 +71,7 @@ INSERT INTO TAB_ELEMENT_RESISTANCE (ID, ElementID, ConcreteID, M1, M2, V1, V2)
 INSERT INTO TAB_ELEMENT_RESISTANCE_FALLBACK (Id, ElementId, ConcreteId, M1, M2, V1, V2)
  SELECT r.ID, r.ElementID, r.ConcreteID, r.M1, r.M2, ROUND(r.V1 / 3, 1), ROUND(r.V2 / 3, 1)
  FROM TAB_ELEMENT_RESISTANCE r JOIN TAB_ELEMENT_HEIGHT h ON h.ID = r.ElementID JOIN TAB_ELEMENT_BAR_DIAMETER d ON d.Id = h.ElementID
- JOIN TAB_ELEMENT_PROPERTIES p ON p.ID = d.ElementID WHERE p.MainType IN (3, 4);
+ JOIN TAB_ELEMENT_PROPERTIES p ON p.ID = d.ElementID WHERE p.MainType IN (3, 4, 5);
 -- Camber (per mille) by height less cover, insulating width and concrete: Value1 up to 8 tension bars, Value2 above.
 INSERT INTO TAB_CAMBER_VALUES (ID, Height, InsulatingWidthName, ConcreteID, Value1, Value2)
  SELECT h.column1 * 10 + w.column2 * 2 + c.ID, h.column1, w.column1, c.ID,

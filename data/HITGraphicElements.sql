@@ -1,5 +1,5 @@
 -- HITGraphicElements.mdb: bar shapes and plan arrangements of the HIT2 elements (015 factories, 025 ShearReinforcementAngleProvider, 026 ShearbarPartProvider).
--- Lengths and positions in mm, angles in degrees; consistent with the catalogue (MV, MVX, ZVX, DD; HP 80 mm, SP 120 mm).
+-- Lengths and positions in mm, angles in degrees; consistent with the catalogue (MV, MVX, ZVX, DD, ZDX; HP 80 mm, SP 120 mm).
 CREATE TABLE SavedQueries (Name VARCHAR(64) PRIMARY KEY, Parameters VARCHAR(255), Sql TEXT NOT NULL);
 CREATE TABLE TAB_HIT_MAIN_TYPES (ID INT PRIMARY KEY, Name VARCHAR(50) NOT NULL);
 CREATE TABLE TAB_JOINT_WIDTH (ID INT PRIMARY KEY, Name VARCHAR(50) NOT NULL, Width INT NOT NULL);
@@ -24,7 +24,7 @@ CREATE TABLE TAB_CSB_PLAN_KEYS (Id INTEGER PRIMARY KEY, MainTypeId INT NOT NULL,
 CREATE TABLE TAB_CSB_PLAN_POSITIONS (Id INT PRIMARY KEY, XPosition DOUBLE NOT NULL, YPosition DOUBLE NOT NULL, Mirrored BIT NOT NULL);
 CREATE TABLE TAB_CSB_PLAN_ARRANGEMENT (Id INTEGER PRIMARY KEY, KeyId INT NOT NULL, PositionId INT NOT NULL, [Index] INT NOT NULL);
 
-INSERT INTO TAB_HIT_MAIN_TYPES VALUES (1, 'MV'), (2, 'MVX'), (3, 'ZVX'), (4, 'DD');
+INSERT INTO TAB_HIT_MAIN_TYPES VALUES (1, 'MV'), (2, 'MVX'), (3, 'ZVX'), (4, 'DD'), (5, 'ZDX');
 INSERT INTO TAB_JOINT_WIDTH VALUES (1, 'HP', 80), (2, 'SP', 120);
 INSERT INTO TAB_INSULATING_TYPE VALUES (1, 'HP'), (2, 'SP'), (3, 'ALL');
 -- Shear bars cross the joint at 45 degrees (HP) or 40 degrees (SP), variant A.
@@ -34,7 +34,7 @@ INSERT INTO TAB_ELEMENT_HCV_SHEARREINFORCEMENT_ANGLE (MainType, JointWidth, hCv,
 INSERT INTO TAB_SHEARREINFORCEMENT_VARIANT (MainType, JointWidth, BarDiameter, CSBCount, Variant)
  SELECT t.ID, j.ID, d.column1, c.column1, 'A' FROM TAB_HIT_MAIN_TYPES t, TAB_JOINT_WIDTH j, (VALUES (8), (10)) d, (VALUES (0), (5), (10)) c;
 INSERT INTO TAB_SHEARREINFORCEMENT_XVARIANT (MainType, JointWidth, ElementHeight, BarDiameter, Variant)
- SELECT t.ID, j.ID, h.column1, d.column1, 'A' FROM TAB_HIT_MAIN_TYPES t, TAB_JOINT_WIDTH j, (VALUES (160), (180), (200), (220), (250)) h, (VALUES (8), (10)) d WHERE t.Name IN ('MVX', 'ZVX');
+ SELECT t.ID, j.ID, h.column1, d.column1, 'A' FROM TAB_HIT_MAIN_TYPES t, TAB_JOINT_WIDTH j, (VALUES (160), (180), (200), (220), (250)) h, (VALUES (8), (10)) d WHERE t.Name IN ('MVX', 'ZVX', 'ZDX');
 INSERT INTO TAB_SHEAR_REINFORCEMENTS VALUES (1, 'HIT-QS-8-HP-45-A', 8), (2, 'HIT-QS-10-HP-45-A', 10), (3, 'HIT-QS-8-SP-40-A', 8), (4, 'HIT-QS-10-SP-40-A', 10);
 -- Each shear bar: anchorage, the inclined leg through the joint (stainless), anchorage.
 INSERT INTO TAB_SHEAR_PARTS (ShearReinforcementID, Position, Diameter, ArcStart, ArcEnd, ArcMx, ArcMy, ArcRadius, IsStainlessSteel, Length, LengthRotation)

@@ -10,7 +10,8 @@ namespace HIT.Batch
     {
         public void Main(string[] args)
         {
-            // Set before the mode check, so this data folder applies in every mode.
+            // Set before the mode check, so these data folders apply in every mode.
+            ProgramProperties.DatabaseDirectory = new FileInfo(System.Reflection.Assembly.GetExecutingAssembly().Location).DirectoryName;
             ProgramProperties.CustomDatabaseDirectory = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "HIT");
 
             // Outside batch mode nothing further runs here.

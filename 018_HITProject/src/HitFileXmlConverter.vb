@@ -421,11 +421,13 @@ Partial Public Class HitFileXmlConverter
         Private Function GetConcrete(ByVal Abschnitt As String, ByVal designCode As String) As String
             ' The concrete list comes from the static ApplicationServices instance, even when
             ' the converter was built with a service provider.
-            Dim lstcodes = CType(CType(HIT.Services.ApplicationServices.GetInstance(), IApplicationServices).GetService(GetType(IDesignCodeService)), IDesignCodeService).AvailableCodes
+            Dim codeService = CType(CType(HIT.Services.ApplicationServices.GetInstance(), IApplicationServices).GetService(GetType(IDesignCodeService)), HITDesignCode)
+            Dim lstcodes = codeService.AvailableCodes
+            ' The old code's concretes are those of the code the position is upgraded to.
+            designCode = codeService.GetNewerCodeID(designCode)
             Dim lstconcrete As System.Collections.Generic.List(Of Concrete) = Nothing
             For i As Integer = 0 To lstcodes.Count - 1
-                ' The first code whose ID equals the design code is used. An empty or unknown
-                ' design code leaves the list Nothing.
+                ' The first code whose ID equals the upgraded design code is used.
                 If lstcodes(i).ID = designCode Then
                     lstconcrete = CType(lstcodes(i), DesignCode).Concrete
                     Exit For

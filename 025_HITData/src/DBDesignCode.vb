@@ -133,7 +133,13 @@ Friend Class DBDesignCode
         m_serviceProvider = serviceProvider
         Me._ConnectionString = connectionString
         Me.Refresh()
-        Me.DataElementFactory = New Elements.Factories.StrictNameHitDataElementFactory
+        ' With the user's own elements registered, the catalogue names are asked first, then the own elements.
+        Dim custom = TryCast(serviceProvider?.GetService(GetType(ICustomHit2ElementProviderService)), ICustomHit2ElementProviderService)
+        If custom Is Nothing Then
+            Me.DataElementFactory = New Elements.Factories.StrictNameHitDataElementFactory
+        Else
+            Me.DataElementFactory = New CustomDataElementFactory(New Elements.Factories.StrictNameHitDataElementFactory, New CustomElementAdapter(custom)) With {.SearchPattern = ECustomElementNameSearchPattern.Unlimited}
+        End If
     End Sub
 
     ''' <summary>

@@ -179,6 +179,7 @@ namespace HIT.Data.Custom
             creator("PL HIT2");
             creator("CZ HIT2");
             creator("EC2 CZ HIT2");
+            creator("CZ EC2 HIT2");
             creator("SIA 262 HIT2");
             creator("BS HIT2");
             creator("SWE HIT2");

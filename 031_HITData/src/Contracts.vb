@@ -99,10 +99,36 @@ Namespace Contracts
             Return Create(elements, DirectCast(parameter, T))
         End Function
 
-        ''' <summary>With a custom data element factory in the parameter, the listed elements take their data from it.</summary>
+        ''' <summary>
+        ''' With a custom data element factory in the parameter, the user's own elements of the type that carry
+        ''' the demand join the list (unless only the catalogue is searched), and the listed elements take their data from it.
+        ''' </summary>
         Protected Sub SupportCustom(selElement As ISelectableHitElement(Of IHit2Element), parameter As T)
             Dim custom = TryCast(parameter, ICustomDataElementFactoryParameter)?.CustomDataElementFactory
             If custom Is Nothing Then Return
+            Dim adapter = TryCast(custom.Adapter, CustomElementAdapter)
+            If adapter IsNot Nothing AndAlso custom.SearchPattern <> ECustomElementNameSearchPattern.Exclusive Then
+                Dim own As IEnumerable(Of IHit2Element) = Nothing
+                Dim p As Object = parameter
+                If TypeOf p Is Mvx.Parameter Then
+                    With DirectCast(p, Mvx.Parameter)
+                        own = adapter.GetMvElements(.l, .h, .insulatingWidth, .m_2, .v_1, .staticForces, .loadFactor, .nomC + .incTopCoverConstructive)
+                    End With
+                ElseIf TypeOf p Is Zvx.Parameter Then
+                    With DirectCast(p, Zvx.Parameter)
+                        own = adapter.GetZvElements(.l, .h, .insulatingWidth, .m, .q, .staticForces, .loadFactor, .nomC + .incTopCoverConstructive)
+                    End With
+                ElseIf TypeOf p Is Dd.Parameter Then
+                    With DirectCast(p, Dd.Parameter)
+                        own = adapter.GetDdElements(.l, .h, .insulatingWidth, .m_1, .m_2, .v_1, .v_2, .staticForces, .loadFactor, .nomC + .incTopCoverConstructive)
+                    End With
+                ElseIf TypeOf p Is Zdx.Parameter Then
+                    With DirectCast(p, Zdx.Parameter)
+                        own = adapter.GetZdElements(.l, .h, .insulatingWidth, 0, 0, .v_max, .v_min, .staticForces, .loadFactor, .nomC + .incTopCoverConstructive)
+                    End With
+                End If
+                If own IsNot Nothing Then selElement.ElementList.AddRange(own)
+            End If
             For Each element In selElement.ElementList.OfType(Of Hit2Element)()
                 element.Data = TryCast(custom.GetElement(element.Type), IHit2DataElement)
             Next
@@ -110,9 +136,10 @@ Namespace Contracts
 
         ''' <summary>The element carries a copy of the forces and the load factor; the ratios come from the maximum shear and moment (line: per metre, point: absolute).</summary>
         Protected Sub SetStaticForces(element As Hit2Element, staticForces As IStaticForces, loadFactor As Double)
+            ' The forces first: the load factor's setter computes the utilisation from them.
+            If staticForces IsNot Nothing Then element.StaticForces = DirectCast(staticForces.Clone(), IStaticForces)
             element.LoadFactor = loadFactor
             If staticForces Is Nothing Then Return
-            element.StaticForces = DirectCast(staticForces.Clone(), IStaticForces)
             If TypeOf staticForces Is IHit2StaticForcesLine Then
                 Dim sf = DirectCast(staticForces, IHit2StaticForcesLine)
                 element.Ved_Ratio = sf.maxV.Value(SellaVia.Measurement.Lineload.kN_m)

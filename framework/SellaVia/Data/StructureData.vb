@@ -231,7 +231,7 @@ Namespace Data
             Dim sb As New StringBuilder()
             AppendHeader(sb)
             AppendList(sb, mRoot)
-            If AppendXMLString IsNot Nothing Then sb.Append(AppendXMLString())
+            If AppendXMLString IsNot Nothing Then sb.Append(AppendXMLString.Invoke())
             sb.Append("</DOCUMENT>")
             Return sb.ToString()
         End Function
