@@ -28,7 +28,7 @@ Namespace Dd
                 Dim M_2 = element.M2
                 Dim V_1 = element.V1
                 Dim V_2 = element.V2
-                ' M1 and V2 are stored negated, so the allowed negative moment and the allowed
+                ' M1 and V2 are stored as magnitudes and negated here, so the allowed negative moment and the allowed
                 ' negative shear carry a minus sign.
                 hit2Element.allow_Mminus = -M_1
                 hit2Element.allow_Mplus = M_2

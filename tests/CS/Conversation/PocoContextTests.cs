@@ -31,7 +31,7 @@ namespace HIT.Tests.Conversation
         {
             var properties = CreateContext().GetRepository<Hit2Properties>().ToList();
 
-            Assert.Equal(10, properties.Count);
+            Assert.Equal(12, properties.Count);
             var mvx0905 = Assert.Single(properties, p => p.MainType == "MVX" && p.TB == 9 && p.InsulatingWidth == EInsulatingWidth.HP);
             Assert.Equal(10, mvx0905.Id);
             Assert.Equal(5, mvx0905.CSB);
@@ -45,7 +45,7 @@ namespace HIT.Tests.Conversation
 
             Assert.Equal(108142, resistance.Id);
             Assert.Equal("C25/30", resistance.Concrete);
-            Assert.Equal(new[] { -46.2, 23.1, -41.8, 83.6 }, new[] { resistance.M1, resistance.M2, resistance.V1, resistance.V2 });
+            Assert.Equal(new[] { -23.1, -46.2, 83.6, 41.8 }, new[] { resistance.M1, resistance.M2, resistance.V1, resistance.V2 });
             Assert.True(resistance.Is1_3VRdStatisfied);
             Assert.Equal(150, resistance.Height.Height);
             Assert.Equal(12, resistance.Height.Diameter.ZsD);
@@ -61,10 +61,10 @@ namespace HIT.Tests.Conversation
             var fallback = Assert.Single(repository.GetFallbackRepository().Select(builder));
             var main = Assert.Single(repository.Select(builder));
 
-            Assert.Equal(33.4, fallback.V2);
+            Assert.Equal(33.4, fallback.V1);
             Assert.False(fallback.Is1_3VRdStatisfied);
             Assert.Equal(main.Height.Id, fallback.ElementId);
-            Assert.Equal(100.3, main.V2);
+            Assert.Equal(100.3, main.V1);
             // MVX elements have no fallback rows.
             Assert.Null(repository.GetFallbackRepository().Select(MvxHp0905(150)));
         }

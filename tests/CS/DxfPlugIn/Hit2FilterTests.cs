@@ -61,7 +61,7 @@ namespace HIT.Tests.DxfPlugIn
             var withX = elements.Where(CreateFilter(true).Match).Select(e => e.MainType).Distinct().OrderBy(t => t);
 
             Assert.Equal(new[] { "DD", "MV" }, withoutX);
-            Assert.Equal(new[] { "DD", "MVX", "ZVX" }, withX);
+            Assert.Equal(new[] { "DD", "MVX", "ZDX", "ZVX" }, withX);
         }
 
         [Fact]

@@ -24,7 +24,7 @@ namespace HIT.Tests.Search
 
             Assert.Equal(new[] { 8, 9 }, found.Select(r => r.Tb));
             Assert.All(found, r => Assert.Equal(("MVX", 150.0), (r.MainType, r.Height)));
-            Assert.Equal((-41.1, 20.6, -41.8, 83.6), (found[0].M1, found[0].M2, found[0].V1, found[0].V2));
+            Assert.Equal((-20.6, -41.1, 83.6, 41.8), (found[0].M1, found[0].M2, found[0].V1, found[0].V2));
             Assert.Empty(absent);
         }
 

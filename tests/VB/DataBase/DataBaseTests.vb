@@ -12,7 +12,7 @@ Namespace DataBase
         Public Sub DataBaseReaderReadsTheMainTypes()
             Using reader As New DataBaseReader(Path.Combine(DataFolder, "HIT2_DIN.mdb"), DataBaseTypes.ACCESS_MDB, DataBaseSecurityLevel.SECURED, New UserInfo("Admin", "<password>"))
                 Dim table = reader.readDataTable("SELECT MainType FROM TAB_ELEMENT_MAINTYPE;", "TAB_ELEMENT_MAINTYPE")
-                Assert.Equal({"MV", "MVX", "ZVX", "DD"}, table.Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("MainType"))))
+                Assert.Equal({"MV", "MVX", "ZVX", "DD", "ZDX"}, table.Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("MainType"))))
             End Using
         End Sub
 

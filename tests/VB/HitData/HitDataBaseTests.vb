@@ -16,6 +16,8 @@ Public NotInheritable Class HitDataServicesFixture
     Public Sub New()
         ' HIT.mdb and the catalogue files are opened from <DatabaseDirectory>\Data, where the build writes them.
         ProgramProperties.DatabaseDirectory = AppDomain.CurrentDomain.BaseDirectory
+        ' The user's own elements (027) open their files here when the container loads.
+        ProgramProperties.CustomDatabaseDirectory = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N"))
         Container = DirectCast(ConfigurationManager.GetSection("HitDataServices"), IServiceContainer)
     End Sub
 
@@ -38,18 +40,20 @@ Public Class HitDataBaseTests
         Dim viewController = m_container.GetService(Of IViewController)()
         viewController.Enabled = True
         viewController.Model = ProjectFileTests.NewPosition("D1")
+        ' The program's design code, which the user's own elements follow.
+        m_container.GetService(Of IDesignCodeService)().SetCodeAsString("DIN 1045-1 HIT2")
         m_dataBase = m_container.GetService(Of IHitDataBase)()
     End Sub
 
-    ''' <summary>A hogging line load, as the selection hands it to the database: h 200 mm, cover 30 mm, 1 m long, HP.</summary>
-    Private Function FindElements(m As Double, q As Double) As ISelectableHitElement
+    ''' <summary>A hogging line load, as the selection hands it to the database: h 200 mm, cover 30 mm, 1 m long, HP; the shear from qMin to q.</summary>
+    Private Function FindElements(m As Double, q As Double, Optional qMin As Double? = Nothing) As ISelectableHitElement
         Dim forces As New Hit2StaticForcesLine()
         forces.maxM.Value(LineMoment.kNm_m) = m
         forces.minM.Value(LineMoment.kNm_m) = m
         forces.assM_maxV.Value(LineMoment.kNm_m) = m
         forces.assM_minV.Value(LineMoment.kNm_m) = m
         forces.maxV.Value(Lineload.kN_m) = q
-        forces.minV.Value(Lineload.kN_m) = q
+        forces.minV.Value(Lineload.kN_m) = If(qMin, q)
         forces.assV_maxM.Value(Lineload.kN_m) = q
         forces.assV_minM.Value(Lineload.kN_m) = q
         Dim args As New Mock(Of IHIT2DataArguments)()
@@ -75,9 +79,57 @@ Public Class HitDataBaseTests
         Dim element = DirectCast(found.Element, IHit2Element)
         ' Catalogue.sql: the lightest MVX at 170 mm (200 less cover) in C20/25, 8 tension bars of 12 mm: MRd 46 kNm/m.
         Assert.Equal("HIT-HP MVX-0805-20-100-30", element.Type)
-        Assert.Equal(-46.0, element.allow_Mminus)
-        Assert.True(element.utiliz_M < 1 AndAlso element.utiliz_V < 1)
-        Assert.All(found.ElementList.Cast(Of IHit2Element)(), Sub(e) Assert.True(e.utiliz_M < 1.0))
+        ' The interaction between (-23, 79.2) and (-46, 39.6) on the load's ray m/v = 20/30, and the utilisation its real ratio.
+        Assert.Equal(-36.8745, element.allow_Mminus, 4)
+        Assert.Equal(Math.Round(20 / 36.8745, 4), element.utiliz_M, 4)
+        Assert.Equal(Math.Round(30 / 55.3117, 4), element.utiliz_V, 4)
+    End Sub
+
+    <Fact>
+    Public Sub AnOverloadedElementIsNotChosen()
+        Dim found = FindElements(-46, 40)
+
+        ' MVX 0805 carries 45.85 kNm/m on this ray (1.003) and DD 46 (1.0): only MVX 0905 stays, at its real ratio.
+        Dim element = DirectCast(Assert.Single(found.ElementList), IHit2Element)
+        Assert.Equal("HIT-HP MVX-0905-20-100-30", element.Type)
+        Assert.Equal(Math.Round(46 / -element.allow_Mminus, 4), element.utiliz_M, 4)
+        Assert.InRange(element.utiliz_M, 0.9, 0.99)
+    End Sub
+
+    <Fact>
+    Public Sub ShearOnlyFindsZvx()
+        Dim element = DirectCast(FindElements(0, 30).Element, IHit2Element)
+
+        ' Catalogue.sql: ZVX 6 bars of 8 mm at 200 mm, C20/25: VRd 95 kN/m.
+        Assert.Equal("HIT-HP ZVX-0600-20-100-30-08", element.Type)
+        Assert.Equal(Math.Round(30 / 95, 4), element.utiliz_V, 4)
+    End Sub
+
+    <Fact>
+    Public Sub ShearBothWaysWithoutMomentFindsZdx()
+        ' The x-line of Case 3: no moment, the shear from -51.7 to 9.9 kN/m.
+        Dim element = DirectCast(FindElements(0, 9.9, -51.7).Element, IHit2Element)
+
+        Assert.Equal("HIT-HP ZDX-0600-20-100-30-08", element.Type)
+        Assert.Equal(Math.Round(51.7 / 95, 4), element.utiliz_V, 4)
+    End Sub
+
+    <Fact>
+    Public Sub AnOwnElementIsChosenForADemandOnlyItCovers()
+        Dim repository = m_container.GetService(Of ICustomHit2ElementProviderService)().CurrentRepository
+        Dim own As New HIT.Data.Custom.Elements.Hit2DataElement With {
+            .MainType = "MV", .InsulatingWidth = EInsulatingWidth.HP, .Length = 1000, .Height = 200, .Tensionbars = 10, .CompoundShearBrackets = 6,
+            .TensionbarDiameter = 12, .ShearbarDiameter = 8, .ConcreteCover = 30, .Concrete = "C20/25", .M1 = 60, .V1 = 80, .M2 = 70, .V2 = 50}
+        repository.Add(own)
+        Try
+            ' Beyond every catalogue element at 200 mm (MVX 0905 carries 48.9 kNm/m on this ray).
+            Dim element = DirectCast(FindElements(-50, 45).Element, IHit2Element)
+
+            Assert.Equal("HIT-HP MV-1006-20-100-30-12", element.Type)
+            Assert.Equal(Math.Round(50 / 60, 4), element.utiliz_M, 4)
+        Finally
+            repository.Remove(own)
+        End Try
     End Sub
 
     <Fact>
@@ -93,8 +145,8 @@ Public Class HitDataBaseTests
 
         Dim camber = m_dataBase.GetPreCamper(element, 2.0, -20)
 
-        ' Catalogue.sql: 170 mm, HP, C20/25, 8 bars per metre: 0.39 per mille; times lk 2 m * 10 * |20 / (0.524 * 46)|.
-        Assert.Equal(0.39 * 2 * 10 * 20 / (0.524 * 46), camber, 6)
+        ' Catalogue.sql: 170 mm, HP, C20/25, 8 bars per metre: 0.39 per mille; times lk 2 m * 10 * |20 / (0.524 * 36.87)|.
+        Assert.Equal(0.39 * 2 * 10 * 20 / (0.524 * -element.allow_Mminus), camber, 6)
     End Sub
 
     <Fact>

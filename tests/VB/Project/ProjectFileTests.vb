@@ -43,6 +43,8 @@ Public Class ProjectFileTests
         mData.AddElement(position)
         Dim file = TempFile(".hit")
         mData.Save(file)
+        ' The document ends with the Movex block of its positions.
+        Assert.Matches("<MOVEX>.*<POSITION Text=""A1"".*</MOVEX></DOCUMENT>\s*$", IO.File.ReadAllText(file))
 
         mData.Clear()
         mData.Load(file)
@@ -62,7 +64,7 @@ Public Class ProjectFileTests
         IO.File.WriteAllText(file, String.Join(vbCrLf,
             "HIT V 3.1", "1",
             "[Projekt]", "Projekt_1=Wohnhaus Linde", "ProNr=4711",
-            "[Berechnung_1]", "Pos=7", "Bem=Loggia", "AnzPlatten=2", "Norm=10", "Fall=Fall21", "d0=20", "h_HIT=18"), Encoding.GetEncoding("ISO-8859-1"))
+            "[Berechnung_1]", "Pos=7", "Bem=Loggia", "AnzPlatten=2", "Norm=10", "Fall=Fall21", "d0=20", "h_HIT=18", "Concrete=C 25/30"), Encoding.GetEncoding("ISO-8859-1"))
 
         mData.Load(file)
 
@@ -74,6 +76,8 @@ Public Class ProjectFileTests
         Assert.Equal("Loggia", loaded.Comment)
         ' The old code "DIN 1045-1" (Norm=10) is taken over as its HIT2 successor.
         Assert.Equal("DIN 1045-1 HIT2", loaded.GeneralStatements.DesignCode)
+        ' Its concrete is looked up among the concretes of that successor.
+        Assert.Equal("C25/30", loaded.GeneralStatements.Concrete.Name)
         Assert.Equal("Case2", loaded.Geometry.GeometryCase)
         ' Centimetres in the old file, millimetres in the position.
         Assert.Equal(180, loaded.Geometry.GetComponentObject(Of hHitGeometry)().hHIT(Linear.mm), 3)
