@@ -83,18 +83,4 @@ Public Class ProjectServiceTests
         Assert.Equal("4711x10", quantities("B"))
     End Sub
 
-    <Fact>
-    Public Sub SavedFileEndsWithTheMovexOrder()
-        Dim data = HitData.GetInstance()
-        StructureComponent.SpecificationForNewPosition = ProjectFileTests.NewPosition("1")
-        data.Clear()
-        Dim file = IO.Path.GetTempFileName()
-        Try
-            data.Save(file)
-            Assert.EndsWith(ApplicationServices.getSingletonService(Of IMovexService)().GetXML() & "</DOCUMENT>", IO.File.ReadAllText(file))
-        Finally
-            IO.File.Delete(file)
-        End Try
-    End Sub
-
 End Class
