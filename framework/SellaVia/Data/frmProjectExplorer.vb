@@ -64,8 +64,10 @@ Namespace Data
             End Set
         End Property
 
+        ''' <summary>Shows the tree of the given data (also where the form is docked into a panel of its host).</summary>
         Public Sub Display(data As StructureData)
             Me.Data = data
+            Show()
         End Sub
 
         ''' <summary>Rebuilds the tree from the data.</summary>
