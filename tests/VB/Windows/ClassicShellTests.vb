@@ -2,7 +2,9 @@ Imports System.Drawing
 Imports System.Windows.Forms
 Imports HIT.Project
 Imports HIT.Windows
+Imports SellaVia.Common
 Imports SellaVia.Data
+Imports HIT.Services
 
 ''' <summary>001's main window behind the licence check: the project explorer and the input form as frmMain joins them.</summary>
 Public Class ClassicShellTests
@@ -23,6 +25,8 @@ Public Class ClassicShellTests
     Public Sub TheInputFormsButtonsLieInsideTheVisibleForm()
         Using main As New frmMainInput(HitData.GetInstance()) With {.ClientSize = New Size(1000, 700)}
             main.Show()
+            ' As frmMain's Load: the view controller hands the model to the views (the geometry forms keep it for later unit changes).
+            ApplicationServices.getSingletonService(Of IViewController)().Refresh()
             Dim input = main.Controls.Find("frmInput", True).Single()
             Dim tabs = input.Controls.Find("TabControl1", True).Single()
             For Each name In {"CalculationButton", "ReceivePositionButton"}
