@@ -12,7 +12,7 @@ Imports HIT.Contract
 ' --------------------------------------------------- 
 <Serializable()>
 Public Class TensionBarPartLength
-    Inherits ATensionBarPart(Of ITensionBarPartLength, vp_Rectangle)
+    Inherits ATensionBarPart(Of ITensionBarPartLength, vp_RectangleP)
 
     ' ----------------------------------------------- 
     '  Parameterbesetzende Konstruktormethode 
@@ -25,7 +25,7 @@ Public Class TensionBarPartLength
     ''' The graphic must be a vp_RectangleP, or DirectCast throws. Its height is the full
     ''' diameter ds.
     ''' </summary>
-    Protected Overrides Sub SetContour(part As ITensionBarPartLength, graphic As vp_Rectangle, partOffsetX As Double, partOffsetY As Double)
+    Protected Overrides Sub SetContour(part As ITensionBarPartLength, graphic As vp_RectangleP, partOffsetX As Double, partOffsetY As Double)
         DirectCast(graphic, vp_RectangleP).SetValueC(partOffsetX, partOffsetY, part.Length, part.ds)
     End Sub
 

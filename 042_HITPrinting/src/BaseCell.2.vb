@@ -118,7 +118,9 @@ Friend Class FormatCell
         Dim sizef = g.MeasureString(text, font, _ptf, Format)
         ' The dry draw goes to a throwaway 1x1 bitmap using the caller's PageUnit and
         ' PageScale. TextWidth is then in g's units, and nothing lands on the page.
-        Using image As Image = New Bitmap(1, 1)
+        Using image As New Bitmap(1, 1)
+            ' At g's resolution, as FString measures for the resolution it draws at.
+            image.SetResolution(g.DpiX, g.DpiY)
             Dim tmpG = Graphics.FromImage(image)
             tmpG.PageUnit = g.PageUnit
             tmpG.PageScale = g.PageScale

@@ -29,10 +29,10 @@ Public MustInherit Class PagePrintingBase
     Implements IPrintingSubject
 
     '黑白打印
-    Public Overridable Property ColorBlackWhite As Boolean = False Implements IPrintingSubject.ColorBlackWhite
+    Public Overridable Property ColorBlackWhite As Boolean Implements IPrintingSubject.ColorBlackWhite
 
     '传真
-    Public Overridable Property OptimizedForFax As Boolean = False Implements IPrintingSubject.OptimizedForFax
+    Public Overridable Property OptimizedForFax As Boolean Implements IPrintingSubject.OptimizedForFax
     Protected Property ServiceContainer As IServiceProvider
 
     Public Sub New(printer As Print_PHYSICAL, pageFrame As PageFrame, serviceContainer As IServiceProvider)

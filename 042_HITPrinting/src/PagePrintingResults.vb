@@ -1323,7 +1323,8 @@ Public Class PagePrintingResults
                 Dim bound As New RectangleF(.Current.X, .Current.Y - 0.95F * .HeightRow, 0.9F * .HeightRow, 0.9F * .HeightRow)
 
                 Using Font As New Font("Arial", 8)
-                    Dim StingFormat As StringFormat = StringFormat.GenericTypographic
+                    ' A copy: Mono hands out GenericTypographic as one shared object.
+                    Dim StingFormat As StringFormat = CType(StringFormat.GenericTypographic.Clone(), StringFormat)
                     StingFormat.LineAlignment = StringAlignment.Center
                     StingFormat.Alignment = StringAlignment.Center
                     ' The centre Y uses the width, which equals the height because the bound

@@ -11,7 +11,7 @@ Imports System.Windows.Forms
 ''' </summary>
 Public Class FString
 
-    Private Shared ReadOnly s_tag As New Regex("</\s*(\w+)(?:\+(\w+))?(?:\[([^\]]*)\])?\s*(?:/(.*?))?/>", RegexOptions.Singleline)
+    Private Shared ReadOnly s_tag As New Regex("</\s*(\w+)(?:\+(\w+))?(?:\[([^\]]*)\])?\s*(?:/(.*?))??/>", RegexOptions.Singleline)
     Private Const Greek As String = "abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLMNOPQRSTUVWXYZ"
     Private Const GreekSymbols As String = "αβχδεφγηιϕκλμνοπθρστυϖωξψζΑΒΧΔΕΦΓΗΙϑΚΛΜΝΟΠΘΡΣΤΥςΩΞΨΖ"
     Private Shared ReadOnly s_symbolCodes As New Dictionary(Of Integer, Char) From {
@@ -32,24 +32,35 @@ Public Class FString
         ' Typographic, so runs join without padding; trailing spaces count, as a tag may follow them.
         Dim format = CType(StringFormat.GenericTypographic.Clone(), StringFormat)
         format.FormatFlags = format.FormatFlags Or StringFormatFlags.MeasureTrailingSpaces
-        ' The runs are measured first, then placed after the alignment is known.
+        ' The runs are measured first, then placed after the alignment is known. They are measured
+        ' in pixels on a scratch page of g's resolution, as PageFrame.WidthOf does (libgdiplus
+        ' measures in pixels whatever the page unit), and turned into g's page units.
         Dim position As Single = 0
         Dim placed As New List(Of Tuple(Of Run, Single, Font))
-        For Each run In runs
-            If run.Tab.HasValue Then
-                position = System.Math.Max(position, run.Tab.Value)
-                Continue For
-            End If
-            Dim runFont As New Font(font.FontFamily, If(run.Shift = 0, font.Size, font.Size * 0.7F), run.Style, font.Unit)
-            placed.Add(Tuple.Create(run, position, runFont))
-            position += g.MeasureString(run.Text, runFont, PointF.Empty, format).Width
-        Next
+        Dim height As Single
+        Using scratch As New Bitmap(1, 1)
+            scratch.SetResolution(g.DpiX, g.DpiY)
+            Using measure As Graphics = Graphics.FromImage(scratch)
+                measure.PageUnit = GraphicsUnit.Pixel
+                ' The pages are drawn in millimetres (PagePrintingBase.Draw), PageFrame measures in pixels.
+                Dim toPage As Single = If(g.PageUnit = GraphicsUnit.Millimeter, 25.4F / g.DpiX, 1)
+                height = font.GetHeight(measure) * toPage
+                For Each run In runs
+                    If run.Tab.HasValue Then
+                        position = System.Math.Max(position, run.Tab.Value)
+                        Continue For
+                    End If
+                    Dim runFont As New Font(font.FontFamily, If(run.Shift = 0, font.Size, font.Size * 0.7F), run.Style, font.Unit)
+                    placed.Add(Tuple.Create(run, position, runFont))
+                    position += measure.MeasureString(run.Text, runFont, PointF.Empty, format).Width * toPage
+                Next
+            End Using
+        End Using
         _TextWidth = position
 
         Dim left As Single = x
         If HorizontalAlignment = HorizontalAlignment.Center Then left -= position / 2
         If HorizontalAlignment = HorizontalAlignment.Right Then left -= position
-        Dim height As Single = font.GetHeight(g)
         Dim top As Single = y
         If VerticalAlignment = StringAlignment.Center Then top -= height / 2
         If VerticalAlignment = StringAlignment.Far Then top -= height
