@@ -1329,7 +1329,12 @@ Public Class PagePrintingResults
                     StingFormat.Alignment = StringAlignment.Center
                     ' The centre Y uses the width, which equals the height because the bound
                     ' is square.
-                    g.DrawString(text, Font, Brushes.Black, bound.X + (bound.Width / 2), bound.Y + (bound.Width / 2), StingFormat)
+                    ' Placed by moving the origin, as FString does (libgdiplus takes DrawString's point
+                    ' in pixels whatever the page unit).
+                    Dim state = g.Save()
+                    g.TranslateTransform(bound.X + (bound.Width / 2), bound.Y + (bound.Width / 2))
+                    g.DrawString(text, Font, Brushes.Black, 0, 0, StingFormat)
+                    g.Restore(state)
                 End Using
                 g.DrawEllipse(New Pen(Color.Black, 0.1F), bound.X, bound.Y, bound.Width, bound.Height)
             End If

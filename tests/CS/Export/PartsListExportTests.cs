@@ -69,7 +69,8 @@ namespace HIT.Tests.Export
                         .ToDictionary(c => c.CellReference.Value.ToUpperInvariant());
                     Func<string, string> text = reference => cells[reference].InnerText;
 
-                    // Title row 1, position header row 3, positions in rows 4 and 5.
+                    // Title row 1 (plain, no placeholder left), position header row 3, positions in rows 4 and 5.
+                    Assert.Equal("Teileliste", text("A1"));
                     Assert.Equal("Artikelnummer", text("D3"));
                     Assert.Equal(new[] { "Pos 1", "HIT-HP MV 160", "5042161", "2", "6" }, new[] { "A4", "B4", "D4", "F4", "G4" }.Select(text));
                     Assert.Equal(new[] { "Pos 2", "HIT-HP MV 180", "5042181", "1", "4" }, new[] { "A5", "B5", "D5", "F5", "G5" }.Select(text));
