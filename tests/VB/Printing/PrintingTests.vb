@@ -34,13 +34,13 @@ Public Class PrintingTests
     ''' PrintDocument.Print cannot run): the frame is drawn, then IMergedPrintingItem.Print draws the
     ''' content. Returns the dark pixels of the page and the page count the printout reports.
     ''' </summary>
-    Private Shared Function RenderPartsList(printing As IPrinting, position As IPosition, ByRef hasMorePages As Boolean) As Integer
+    Private Shared Function RenderPartsList(printing As IPrinting, position As IPosition, ByRef hasMorePages As Boolean, Optional subject As EPrintSubject = EPrintSubject.PartsList) As Integer
         Dim printer As New SellaVia.Print_PHYSICAL()
         Dim doc As New PrintDocument()
         printer.SetDefaultMarginBounds(doc)
         Dim frame As New SellaVia.PageFrame()
         frame.Init(printer, New Font("Arial", 9))
-        DirectCast(printing, IMergedPrintingItem).Init(position, EPrintSubject.PartsList, printing.Options, frame)
+        DirectCast(printing, IMergedPrintingItem).Init(position, subject, printing.Options, frame)
         Using bmp As New Bitmap(827, 1169)
             bmp.SetResolution(100, 100)
             Using g = Graphics.FromImage(bmp)
@@ -85,6 +85,90 @@ Public Class PrintingTests
         Assert.Equal(1, ApplicationServices.getSingletonService(Of IPartsListManager)().PartsListy.PartsListSinglePositionsList.Count)
         Assert.True(withRows > frameOnly, $"{withRows} dark pixels with rows, {frameOnly} without")
         Assert.False(more)
+    End Sub
+
+    ''' <summary>The programs' Services entries the results printout reads.</summary>
+    Private Const ProgramServices As String =
+        "<Services>" &
+        "<service id='DesignCode' type='SellaVia.Common.IDesignCodeService, SellaVia' assembly='HITProject' implementationType='HIT.Project.HITDesignCodeFactory' />" &
+        "<service id='MeasureUnit' type='SellaVia.Common.IMeasureUnitService, SellaVia' assembly='HITProject' implementationType='HIT.Project.HitMeasurementServiceFactory'><AdditionalRegistrations><x>HIT.Project.IHitMeasurementService, HITProject</x></AdditionalRegistrations></service>" &
+        "<service id='ViewController' type='SellaVia.Common.IViewController, SellaVia' assembly='HITProject' implementationType='HIT.Project.ViewControllerFactory'><AdditionalRegistrations><x>SellaVia.Services.IDataElementService, SellaVia</x></AdditionalRegistrations></service>" &
+        "<service id='HitDataBase' type='HIT.Contract.IHitDataBase, HIT.Contract' assembly='HITData' implementationType='HIT.Data.DataBaseFactory' />" &
+        "<service id='TVName' type='HIT.Contract.ITVName, HIT.Contract' assembly='HITData' implementationType='HIT.Data.TVNameFactory' />" &
+        "<service id='Selection' type='HIT.Contract.IHitSelection, HIT.Contract' assembly='HITSelection' implementationType='HIT.Selection.SelectionFactory' />" &
+        "<service id='SelectionObjects' type='HIT.Contract.IHitSelectionObjectFactory, HIT.Contract' assembly='HITSelection' implementationType='HIT.Selection.HitSelectionObjectFactoryFactory' />" &
+        "<service id='Calculation' type='HIT.Contract.ICalculation, HIT.Contract' assembly='HITFEM' implementationType='HIT.FEM.FemCalculationFactory' />" &
+        "<service id='Validating' type='HIT.Contract.IValidatingController, HIT.Contract' assembly='HITValidating' implementationType='HIT.Validating.ValidatingControllerFactory' />" &
+        "</Services>"
+
+    Private Shared Function CreatePrinting(Optional container As IServiceProvider = Nothing) As IPrinting
+        Dim service = New HIT.Printing.PrintingFactory().CreateService()
+        DirectCast(service, SellaVia.Services.IDelayLoadService).OnContainerLoadFinished(If(container, CType(ApplicationServices.GetInstance(), IServiceProvider)))
+        Return DirectCast(service, IPrinting)
+    End Function
+
+    ''' <summary>After the splash screen the program runs in its entry assembly's neutral language (the one the language list offers); the printing service is created under it.</summary>
+    <Fact>
+    Public Sub ThePrintingServiceIsCreatedUnderTheProgramsLanguage()
+        Dim neutral = GetType(HIT.Windows.frmMain).Assembly.GetCustomAttributes(GetType(Resources.NeutralResourcesLanguageAttribute), False).Cast(Of Resources.NeutralResourcesLanguageAttribute)().Single()
+        Assert.Contains(neutral.CultureName, ProgramProperties.UI_Languages)
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo(neutral.CultureName)
+
+        Assert.NotNull(CreatePrinting().Options)
+    End Sub
+
+    ''' <summary>The results printout of a position builds and writes its first page (input and graphics left out).</summary>
+    <Fact>
+    Public Sub TheResultsPrintoutOfAPositionWritesItsFirstPage()
+        ProgramProperties.DatabaseDirectory = AppDomain.CurrentDomain.BaseDirectory
+        Dim section As New Xml.XmlDocument()
+        section.LoadXml(ProgramServices)
+        Dim container = DirectCast(New ServiceContainerConfigHandler().Create(Nothing, Nothing, section.DocumentElement), System.ComponentModel.Design.ServiceContainer)
+        Try
+            Dim a = ProjectFileTests.NewPosition("A")
+            DirectCast(container.GetService(GetType(SellaVia.Common.IDesignCodeService)), SellaVia.Common.IDesignCodeService).SetCodeAsString(a.GeneralStatements.DesignCode)
+            Dim viewController = DirectCast(container.GetService(GetType(SellaVia.Common.IViewController)), SellaVia.Common.IViewController)
+            viewController.Enabled = True
+            viewController.Model = a
+            DirectCast(container.GetService(GetType(ICalculation)), ICalculation).Start()
+            Dim printing = CreatePrinting(container)
+            ' Input heads its page with the entry assembly's version, which the test host lacks.
+            Dim options = DirectCast(printing.Options, IResultPrintOption)
+            options.Graphic = 0
+            options.Input = False
+            Dim more As Boolean
+
+            Dim dark = RenderPartsList(printing, a, more, EPrintSubject.Results)
+
+            Assert.True(dark > 2000, $"{dark} dark pixels")
+        Finally
+            container.Dispose()
+        End Try
+    End Sub
+
+    Private Shared Function DarkColumns(draw As Action(Of Graphics)) As Integer()
+        Using bmp As New Bitmap(800, 100)
+            bmp.SetResolution(200, 200)
+            Using g = Graphics.FromImage(bmp)
+                g.Clear(Color.White)
+                g.PageUnit = GraphicsUnit.Millimeter
+                draw(g)
+            End Using
+            Return Enumerable.Range(0, bmp.Width).Where(Function(x) Enumerable.Range(0, bmp.Height).Any(Function(y) bmp.GetPixel(x, y).GetBrightness() < 0.5F)).ToArray()
+        End Using
+    End Function
+
+    ''' <summary>A markup line on a page in millimetres: a bold run goes on where the text before it ends, and a tab stop does not take the tag after it along.</summary>
+    <Fact>
+    Public Sub MarkupRunsFollowEachOtherAndTabsKeepTheNextTag()
+        Dim font As New Font("Arial", 9)
+        Dim plain = DarkColumns(Sub(g) Call New SellaVia.FString().Draw("abcd", g, font, Brushes.Black, 5, 2))
+        Dim marked = DarkColumns(Sub(g) Call New SellaVia.FString().Draw("ab</BOLD/cd/>", g, font, Brushes.Black, 5, 2))
+        Dim tabbed = DarkColumns(Sub(g) Call New SellaVia.FString().Draw("</tab[40]/></BOLD/X/>", g, font, Brushes.Black, 5, 2))
+
+        Assert.InRange(marked.Last(), plain.Last() - 2, plain.Last() + 6)
+        ' 45 mm at 200 dpi is pixel 354.
+        Assert.InRange(tabbed.First(), 352, 362)
     End Sub
 
     ''' <summary>The result printout's design-code variant: geometry and design code lists match entry by entry (trimmed); no match gives the default printing (Nothing).</summary>
