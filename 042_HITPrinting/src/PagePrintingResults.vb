@@ -1323,12 +1323,18 @@ Public Class PagePrintingResults
                 Dim bound As New RectangleF(.Current.X, .Current.Y - 0.95F * .HeightRow, 0.9F * .HeightRow, 0.9F * .HeightRow)
 
                 Using Font As New Font("Arial", 8)
-                    Dim StingFormat As StringFormat = StringFormat.GenericTypographic
+                    ' A copy: Mono hands out GenericTypographic as one shared object.
+                    Dim StingFormat As StringFormat = CType(StringFormat.GenericTypographic.Clone(), StringFormat)
                     StingFormat.LineAlignment = StringAlignment.Center
                     StingFormat.Alignment = StringAlignment.Center
                     ' The centre Y uses the width, which equals the height because the bound
                     ' is square.
-                    g.DrawString(text, Font, Brushes.Black, bound.X + (bound.Width / 2), bound.Y + (bound.Width / 2), StingFormat)
+                    ' Placed by moving the origin, as FString does (libgdiplus takes DrawString's point
+                    ' in pixels whatever the page unit).
+                    Dim state = g.Save()
+                    g.TranslateTransform(bound.X + (bound.Width / 2), bound.Y + (bound.Width / 2))
+                    g.DrawString(text, Font, Brushes.Black, 0, 0, StingFormat)
+                    g.Restore(state)
                 End Using
                 g.DrawEllipse(New Pen(Color.Black, 0.1F), bound.X, bound.Y, bound.Width, bound.Height)
             End If
