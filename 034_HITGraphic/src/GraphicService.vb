@@ -1,4 +1,5 @@
 Imports System.ComponentModel.Design
+Imports System.Configuration
 Imports SellaVia.Common
 Imports SellaVia.ViewGraphic
 Imports HIT.Contract
@@ -12,6 +13,7 @@ Public Class GraphicService
     Implements IGraphicService, IGraphicWindows
 
     Private m_container As IServiceContainer
+    Private ReadOnly m_view3D As New Lazy(Of IViewArea)(AddressOf CreateView3D)
 
     Public ReadOnly Property Name As String Implements IService.Name
         Get
@@ -55,12 +57,25 @@ Public Class GraphicService
         End Get
     End Property
 
-    ''' <summary>The 3D model view is not drawn by this part.</summary>
+    ''' <summary>The 3D model view: the window of the view area created by CreateView3D.</summary>
     Private ReadOnly Property GeoWindow3D As Control Implements IGraphicWindows.GeoWindow3D
         Get
-            Return Nothing
+            Return m_view3D.Value?.MainControl
         End Get
     End Property
+
+    ''' <summary>
+    ''' The IViewArea named by the View3DFactory.Assembly and View3DFactory.Class app settings (037's
+    ''' View3DFactory), as 001's ViewArea creates its view area; Nothing when that fails (as under Mono).
+    ''' </summary>
+    Private Shared Function CreateView3D() As IViewArea
+        Try
+            Return CType(Activator.CreateInstance(ConfigurationManager.AppSettings("View3DFactory.Assembly"),
+                         ConfigurationManager.AppSettings("View3DFactory.Class")).Unwrap(), IViewArea)
+        Catch ex As Exception
+            Return Nothing
+        End Try
+    End Function
 
     Private ReadOnly Property FEMWindow As Control Implements IGraphicWindows.FEMWindow
         Get

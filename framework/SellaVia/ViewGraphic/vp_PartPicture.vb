@@ -280,9 +280,10 @@ Namespace ViewGraphic
             End Using
         End Sub
 
-        ''' <summary>Writes the visible lines, polylines, circles, arcs and texts as an ASCII DXF file in world coordinates.</summary>
+        ''' <summary>Writes the visible lines, polylines, circles, arcs and texts as an ASCII DXF file in world coordinates,
+        ''' as ANSI (Windows-1252) text without a byte-order mark on every platform.</summary>
         Public Sub DXF(fileName As String)
-            Using sw As New StreamWriter(fileName, False, System.Text.Encoding.Default)
+            Using sw As New StreamWriter(fileName, False, System.Text.Encoding.GetEncoding(1252))
                 Dim w As New DxfWriter(sw, Viewport)
                 w.Begin()
                 WriteDXF(w)

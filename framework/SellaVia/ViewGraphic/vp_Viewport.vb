@@ -278,11 +278,11 @@ Namespace ViewGraphic
             Return c
         End Function
 
-        ''' <summary>Millimetres per world unit for the PrinterMeasure.</summary>
+        ''' <summary>Millimetres per world unit for the PrinterMeasure: mm counts millimetres; eDecimeter (metres
+        ''' written as decimals, as the plan's callers give them) and m count metres.</summary>
         Friend Shared Function UnitInMillimetre(unit As eLongMeasure) As Double
             Select Case unit
                 Case eLongMeasure.mm : Return 1
-                Case eLongMeasure.eDecimeter : Return 100
                 Case Else : Return 1000
             End Select
         End Function
