@@ -20,7 +20,7 @@ Namespace FEM
         Private Const ServicesSection As String =
             "<Services><service id='Calculation' type='HIT.Contract.ICalculation, HIT.Contract' assembly='HITFEM' implementationType='HIT.FEM.FemCalculationFactory' /></Services>"
 
-        Private Shared Function CalculationOf(position As HitPosition, Optional selection As IHitSelection = Nothing) As ICalculation
+        Friend Shared Function CalculationOf(position As HitPosition, Optional selection As IHitSelection = Nothing) As ICalculation
             Dim section As New XmlDocument()
             section.LoadXml(ServicesSection)
             Dim container = DirectCast(New ServiceContainerConfigHandler().Create(Nothing, Nothing, section.DocumentElement), IServiceContainer)

@@ -15,28 +15,38 @@ Namespace Graphic
     ''' </summary>
     <Collection("HitData")>
     Public Class GeoGraphicTests
+        Implements IClassFixture(Of HitDataServicesFixture)
+
+        Private ReadOnly m_hitData As IServiceProvider
+
+        Public Sub New(fixture As HitDataServicesFixture)
+            m_hitData = fixture.Container
+        End Sub
 
         ''' <summary>
         ''' A graphic container with a view controller of its own (enabled, as in the running
         ''' program) and its own selection, calculation and message sender, so the graphic stays
         ''' apart from the application's. The load labels take their names from 025's ITVName,
-        ''' which reads the design code's database; here a name stands for itself.
+        ''' which reads the design code's database; unless given, a name stands for itself.
         ''' </summary>
-        Private Shared Function NewContainer(position As HitPosition) As ComponentModel.Design.IServiceContainer
+        Private Shared Function NewContainer(position As HitPosition, Optional names As ITVName = Nothing, Optional calculation As ICalculation = Nothing) As ComponentModel.Design.IServiceContainer
             Dim container = New GraphicService().GetNewGraphicContainer()
             container.AddService(GetType(IViewController), New ViewController() With {.Model = position, .Enabled = True})
             container.AddService(GetType(IHitSelection), New Mock(Of IHitSelection)().Object)
-            container.AddService(GetType(ICalculation), New Mock(Of ICalculation)().Object)
+            container.AddService(GetType(ICalculation), If(calculation, New Mock(Of ICalculation)().Object))
             container.AddService(GetType(IMessageSender), New Mock(Of IMessageSender)().Object)
-            Dim names As New Mock(Of ITVName)()
-            names.Setup(Function(n) n.getName(It.IsAny(Of String)())).Returns(Function(n As String) n)
-            names.Setup(Function(n) n.getIndex(It.IsAny(Of String)())).Returns(String.Empty)
-            container.AddService(GetType(ITVName), names.Object)
+            If names Is Nothing Then
+                Dim same As New Mock(Of ITVName)()
+                same.Setup(Function(n) n.getName(It.IsAny(Of String)())).Returns(Function(n As String) n)
+                same.Setup(Function(n) n.getIndex(It.IsAny(Of String)())).Returns(String.Empty)
+                names = same.Object
+            End If
+            container.AddService(GetType(ITVName), names)
             Return container
         End Function
 
-        Private Shared Function GraphicOf(position As HitPosition) As GeoGraphic
-            Dim graphic = DirectCast(NewContainer(position).GetService(GetType(GeoGraphic)), GeoGraphic)
+        Private Shared Function GraphicOf(position As HitPosition, Optional names As ITVName = Nothing) As GeoGraphic
+            Dim graphic = DirectCast(NewContainer(position, names).GetService(GetType(GeoGraphic)), GeoGraphic)
             graphic.InitPrinting("Geometry")
             Return graphic
         End Function
@@ -91,6 +101,8 @@ Namespace Graphic
             Dim file = Path.GetTempFileName()
             Try
                 graphic.Picture.DXF(file)
+                ' Plain ANSI text: the file begins with the group code "0", without a byte-order mark.
+                Assert.Equal(AscW("0"c), CInt(IO.File.ReadAllBytes(file)(0)))
                 Assert.Equal({New PointF(0, 0), New PointF(3, 0), New PointF(3, 2), New PointF(0, 2)}, SlabOutline(file))
                 ' A width entered in the model redraws the plan.
                 position.Geometry.GetComponentObject(Of Case2SlabGeometrie)().B(Linear.cm) = 250
@@ -99,6 +111,60 @@ Namespace Graphic
             Finally
                 IO.File.Delete(file)
             End Try
+        End Sub
+
+        <Fact>
+        Public Sub SectionLoadLabelsReadTheNamesOfTheCatalogue()
+            ' 025's name service over the design code's catalogue, as the program registers it.
+            Dim viewController = DirectCast(m_hitData.GetService(GetType(IViewController)), IViewController)
+            viewController.Enabled = True
+            viewController.Model = ProjectFileTests.NewPosition("G4")
+            Dim graphic = GraphicOf(ProjectFileTests.NewPosition("G4"), DirectCast(m_hitData.GetService(GetType(ITVName)), ITVName))
+            Dim file = Path.GetTempFileName()
+            Try
+                ' As the ribbon's DXF export writes the graphic.
+                graphic.InitPrinting(String.Empty)
+                graphic.Picture.DXF(file)
+                Dim lines = IO.File.ReadAllLines(file)
+                ' The default Case2 section: slab, covering, live load, balustrade and edge moment, each labelled once.
+                For Each name In {"gPL", "gBel", "p", "gGel", "mR"}
+                    Assert.Single(lines, Function(l) l.StartsWith(name & " = "))
+                Next
+            Finally
+                IO.File.Delete(file)
+            End Try
+        End Sub
+
+        <Fact>
+        Public Sub PrintAtScaleDrawsThePlanInItsTrueSize()
+            Dim graphic = GraphicOf(ProjectFileTests.NewPosition("G5"))
+            Dim printer As New SellaVia.Print_PHYSICAL() With {.Scale = 50}
+            Using bmp As New Bitmap(1654, 1169)
+                bmp.SetResolution(100, 100)
+                Using g = Graphics.FromImage(bmp)
+                    g.Clear(Color.White)
+                    graphic.Picture.Print(printer, g)
+                End Using
+                ' The plan is in metres: at 1:50 one metre is 20 mm on paper, 20 / 25.4 * 100 px at 100 dpi.
+                Dim expected = graphic.Picture.Bounds.Width * 20 / 25.4 * 100
+                Dim inked = Enumerable.Range(0, bmp.Width).Where(Function(x) InkColumns(bmp, x, x + 1) > 0).ToList()
+                Assert.InRange(inked.Last() - inked.First(), 0.95 * expected, 1.02 * expected)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub LoadCasesShowTheLoadsOfTheCalculatedPosition()
+            Dim position = ProjectFileTests.NewPosition("G6")
+            Dim calculation = FEM.CalculationTests.CalculationOf(position)
+            Dim graphic = DirectCast(NewContainer(position, calculation:=calculation).GetService(GetType(FEMGraphic)), FEMGraphic)
+            calculation.Start()
+
+            graphic.ReactionAdapter.Selection = FemReactionController.SelectionType.LoadCases
+
+            ' Load case 1 holds the area loads, labelled in the user's unit.
+            Dim loads = GraphicDataBaseTests.Descendants(graphic.Picture).OfType(Of FEMLoads.DistributedLoad)().ToList()
+            Assert.NotEmpty(loads)
+            Assert.All(loads, Sub(l) Assert.EndsWith(" kN/m²", l.Text.ContentText))
         End Sub
 
         <Fact>

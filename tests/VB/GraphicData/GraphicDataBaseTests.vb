@@ -42,6 +42,26 @@ Public Class GraphicDataBaseTests
     End Sub
 
     <Fact>
+    Public Sub ElementGraphicDrawsTheTensionBarsAcrossTheJoint()
+        Dim element As New Mock(Of IHit2Element)()
+        element.SetupGet(Function(e) e.Type).Returns("HIT-HP MVX-0805-20-100-30")
+
+        ' As 034's graphic service draws the element graphic of the 2D view.
+        Dim picture = New HIT.Graphic.GraphicService().GetElementDetailGrapic(m_graphicDataBase.GetGraphicElement(element.Object), New SellaVia.ViewGraphic.vp_Viewport())
+
+        ' HITGraphicElements.sql: each bar is 665 + 180 + 665 mm long, its middle part across the joint (y = 0).
+        Dim parts = Descendants(picture).OfType(Of HIT.Graphic.TensionBarPartLength)().Select(Function(p) p.Bounds).ToList()
+        Dim across = parts.Where(Function(b) b.Top < 0 AndAlso b.Bottom > 0).ToList()
+        Assert.True(across.Count >= 8)
+        Assert.All(across, Sub(b) Assert.Equal(180.0F, b.Height))
+        Assert.Equal({-755.0F, 755.0F}, {parts.Min(Function(b) b.Top), parts.Max(Function(b) b.Bottom)})
+    End Sub
+
+    Friend Shared Function Descendants(picture As SellaVia.ViewGraphic.vp_PartPicture) As IEnumerable(Of Object)
+        Return picture.Collection.SelectMany(Function(p) If(TypeOf p Is SellaVia.ViewGraphic.vp_PartPicture, {CObj(p)}.Concat(Descendants(DirectCast(p, SellaVia.ViewGraphic.vp_PartPicture))), {CObj(p)}))
+    End Function
+
+    <Fact>
     Public Sub HtTypeNameIsDecodedIntoItsFoamBody()
         Dim graphic = m_graphicDataBase.GetGraphicElement("HIT-SP HT4-16-035")
 
