@@ -84,8 +84,8 @@ Class HitMeasurementService
             EVarNameID.HeightOffset, EVarNameID.heightOffsetWidth, EVarNameID.BearingHeightOffSetWidth, EVarNameID.BearingSideLength, EVarNameID.EdgeElementLenght, EVarNameID.Y_ComponentWidth_Offset,
             EVarNameID.bearingNotchStart, EVarNameID.bearingNotchEnd, EVarNameID.bearingPartComponentWidth, EVarNameID.NotchStart, EVarNameID.NotchEnd}
         VarNamesInLineloadUnit = New List(Of EVarNameID) From {EVarNameID.Lineload, EVarNameID.Lineload_q, EVarNameID.gBal, EVarNameID.gBal2, EVarNameID.gGel, EVarNameID.gGelExtra, EVarNameID.gLineEx, EVarNameID.pExtra, EVarNameID.ExtraLineLoadG,
-            EVarNameID.e_add_g, EVarNameID.e_gBal, EVarNameID.gAddLineLoad2, EVarNameID.vnPlatten_SExtra, EVarNameID.vnPlatten_gBal, EVarNameID.vnPlatten_gExtra, EVarNameID.vnPlatten_pExtra}
-        VarNamesInLineMomentUnit = New List(Of EVarNameID) From {EVarNameID.LineMoment, EVarNameID.mR, EVarNameID.mR2, EVarNameID.e_mR, EVarNameID.vnPlatten_mR}
+            EVarNameID.e_add_g, EVarNameID.e_gBal, EVarNameID.gAddLineLoad2, EVarNameID.vnPlatten_SExtra, EVarNameID.vnPlatten_gBal, EVarNameID.vnPlatten_gExtra, EVarNameID.vnPlatten_pExtra, EVarNameID.fx}
+        VarNamesInLineMomentUnit = New List(Of EVarNameID) From {EVarNameID.LineMoment, EVarNameID.mR, EVarNameID.mR2, EVarNameID.e_mR, EVarNameID.vnPlatten_mR, EVarNameID.m}
         VarNamesInDistributedloadUnit = New List(Of EVarNameID) From {EVarNameID.Distributedload, EVarNameID.p, EVarNameID.p3, EVarNameID.gSlab, EVarNameID.gSlab3, EVarNameID.gPL, EVarNameID.gCover, EVarNameID.gCover3, EVarNameID.gBel,
             EVarNameID.e_p, EVarNameID.e_gSlab, EVarNameID.e_gCover, EVarNameID.vnPlatten_p, EVarNameID.vnPlatten__gSlab, EVarNameID.vnPlatten_gCover}
         VarNamesInPointloadUnit = New List(Of EVarNameID) From {EVarNameID.LoadsParallelToJoints, EVarNameID.LoadsVerticalToJoints}

@@ -88,7 +88,16 @@ Namespace Global.FentaVan.Printing.Table
                 While c < row.Length
                     Dim span = System.Math.Max(1, System.Math.Min(row(c).ColumnSpan, row.Length - c))
                     Dim rect As New RectangleF(x, y, m_columnWidths.Skip(c).Take(span).Sum(), height)
-                    row(c).Content?.Draw(g, rect)
+                    ' The content gets its cell in pixels: libgdiplus takes the rectangle given to
+                    ' DrawString in pixels whatever the page unit, so a cell in millimetres stays empty.
+                    ' The clip goes along, as libgdiplus keeps it in the page unit it was set in.
+                    Dim state = g.Save()
+                    Dim toPixels = If(g.PageUnit = GraphicsUnit.Millimeter, g.DpiX / 25.4F, 1)
+                    Dim clip = g.ClipBounds
+                    g.PageUnit = GraphicsUnit.Pixel
+                    g.SetClip(New RectangleF(clip.X * toPixels, clip.Y * toPixels, clip.Width * toPixels, clip.Height * toPixels))
+                    row(c).Content?.Draw(g, New RectangleF(rect.X * toPixels, rect.Y * toPixels, rect.Width * toPixels, rect.Height * toPixels))
+                    g.Restore(state)
                     If row(c).IsDrawCellFrame Then g.DrawRectangle(pen, rect.X, rect.Y, rect.Width, rect.Height)
                     x += rect.Width
                     c += span
