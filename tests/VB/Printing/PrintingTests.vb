@@ -171,6 +171,45 @@ Public Class PrintingTests
         Assert.InRange(tabbed.First(), 352, 362)
     End Sub
 
+    ''' <summary>A table cell of the printed pages (as on the EnEV page) draws its text inside the cell of a page in millimetres.</summary>
+    <Fact>
+    Public Sub ATableCellDrawsItsTextInsideItsCell()
+        Dim frame As New SellaVia.PageFrame()
+        frame.Init(Nothing, New Font("Arial", 9))
+        ' The cell spans 10 to 40 mm: pixels 79 to 315 at 200 dpi.
+        Dim table As New FentaVan.Printing.Table.Table(10, 2, 30, 1, {1.0})
+        table.RowHeight = 8
+        table.Cells(0, 0).IsDrawCellFrame = False
+        ' 042's ValueCell (Friend), without its frame edges.
+        Dim cell = Activator.CreateInstance(GetType(HIT.Printing.PrintingFactory).Assembly.GetType("HIT.Printing.ValueCell", True), "1,400", frame.Font)
+        cell.GetType().GetProperty("FrameCell").SetValue(cell, 0)
+        table.Cells(0, 0).Content = DirectCast(cell, FentaVan.Printing.Table.ICellContent)
+
+        Dim drawn = DarkColumns(Sub(g) table.Draw(g, frame))
+
+        Assert.NotEmpty(drawn)
+        Assert.InRange(drawn.First(), 80, 314)
+        Assert.InRange(drawn.Last(), 80, 314)
+    End Sub
+
+    ''' <summary>Text written without a line end moves the frame's place along (the circled position number follows "Position"); a tab later in the row still counts from the row's start.</summary>
+    <Fact>
+    Public Sub TextWithoutALineEndMovesTheCurrentPlaceAlong()
+        Dim frame As New SellaVia.PageFrame()
+        frame.Init(Nothing, New Font("Arial", 9))
+        Dim afterLabel As Single
+
+        Dim drawn = DarkColumns(Sub(g)
+                                    frame.OutTextRowf(g, "Position  ", False)
+                                    afterLabel = frame.Current.X
+                                    frame.OutTextRowf(g, "</tab[40]/>X")
+                                End Sub)
+
+        Assert.InRange(afterLabel, 5, 20)
+        ' 40 mm at 200 dpi is pixel 315.
+        Assert.InRange(drawn.Last(), 313, 330)
+    End Sub
+
     ''' <summary>The result printout's design-code variant: geometry and design code lists match entry by entry (trimmed); no match gives the default printing (Nothing).</summary>
     <Theory>
     <InlineData("DIN 1045-1 HIT2", "Case2", "SpecificPrinting_HIT2_DIN1045_1")>
