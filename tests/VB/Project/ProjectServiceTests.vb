@@ -36,7 +36,7 @@ Public Class ProjectServiceTests
 
     <Fact>
     Public Sub MeasurementServiceFormatsAValueInTheUnitSet()
-        Dim service = DirectCast(ApplicationServices.getSingletonService(Of IMeasureUnitService)(), IHitMeasurementService)
+        Dim service = DirectCast(New HitMeasurementServiceFactory().CreateService(), IHitMeasurementService)
         Dim culture = Threading.Thread.CurrentThread.CurrentCulture
         Threading.Thread.CurrentThread.CurrentCulture = CultureInfo.InvariantCulture
         Try
