@@ -36,15 +36,23 @@ INSERT INTO TAB_SHEARREINFORCEMENT_VARIANT (MainType, JointWidth, BarDiameter, C
 INSERT INTO TAB_SHEARREINFORCEMENT_XVARIANT (MainType, JointWidth, ElementHeight, BarDiameter, Variant)
  SELECT t.ID, j.ID, h.column1, d.column1, 'A' FROM TAB_HIT_MAIN_TYPES t, TAB_JOINT_WIDTH j, (VALUES (160), (180), (200), (220), (250)) h, (VALUES (8), (10)) d WHERE t.Name IN ('MVX', 'ZVX', 'ZDX');
 INSERT INTO TAB_SHEAR_REINFORCEMENTS VALUES (1, 'HIT-QS-8-HP-45-A', 8), (2, 'HIT-QS-10-HP-45-A', 10), (3, 'HIT-QS-8-SP-40-A', 8), (4, 'HIT-QS-10-SP-40-A', 10);
--- Each shear bar: anchorage, the inclined leg through the joint (stainless), anchorage.
+-- Each shear bar: anchorage, bend, the inclined leg through the joint, bend, anchorage, as 015's createOffsetX and the
+-- cut drawing read them (length, arc, length, ...). Bends have radius 3d; an arc row has Length 0, its centre (ArcMx, ArcMy)
+-- and its start and end angle in the bar's own coordinates, which begin at (0, 0). Bends and inclined leg are stainless;
+-- the leg is short enough for the bar to fit the lowest element (160 mm) between the covers.
 INSERT INTO TAB_SHEAR_PARTS (ShearReinforcementID, Position, Diameter, ArcStart, ArcEnd, ArcMx, ArcMy, ArcRadius, IsStainlessSteel, Length, LengthRotation)
- SELECT s.ID, p.column1, s.Diameter, 0, 0, 0, 0, 0, p.column1 = 2,
-        CASE p.column1 WHEN 2 THEN CASE WHEN s.Name LIKE '%-HP-%' THEN 160 ELSE 220 END ELSE 300 + 10 * s.Diameter END,
-        CASE p.column1 WHEN 2 THEN CASE WHEN s.Name LIKE '%-HP-%' THEN -45 ELSE -40 END ELSE 0 END
- FROM TAB_SHEAR_REINFORCEMENTS s, (VALUES (1), (2), (3)) p;
+ SELECT g.ID, p.column1, g.d,
+        CASE p.column1 WHEN 2 THEN 90 WHEN 4 THEN -90 - g.w ELSE 0 END,
+        CASE p.column1 WHEN 2 THEN 90 - g.w WHEN 4 THEN -90 ELSE 0 END,
+        CASE p.column1 WHEN 2 THEN g.L1 WHEN 4 THEN ROUND(g.L1 + 2 * g.R * sin(radians(g.w)) + g.L2 * cos(radians(g.w)), 2) ELSE 0 END,
+        CASE p.column1 WHEN 2 THEN -g.R WHEN 4 THEN ROUND(-g.R + 2 * g.R * cos(radians(g.w)) - g.L2 * sin(radians(g.w)), 2) ELSE 0 END,
+        CASE WHEN p.column1 IN (2, 4) THEN g.R ELSE 0 END, p.column1 BETWEEN 2 AND 4,
+        CASE p.column1 WHEN 3 THEN g.L2 WHEN 2 THEN 0 WHEN 4 THEN 0 ELSE g.L1 END, CASE p.column1 WHEN 3 THEN -g.w ELSE 0 END
+ FROM (SELECT ID, Diameter AS d, 3 * Diameter AS R, 300 + 10 * Diameter AS L1, CASE WHEN Name LIKE '%-HP-%' THEN 100 ELSE 120 END AS L2,
+              CASE WHEN Name LIKE '%-HP-%' THEN 45 ELSE 40 END AS w FROM TAB_SHEAR_REINFORCEMENTS) g, (VALUES (1), (2), (3), (4), (5)) p;
+-- The ZVX and ZDX bars are the same bars, mirrored: the inclined leg rises.
 INSERT INTO TAB_SHEAR_PARTS_XTYPES (ShearReinforcementID, Position, Diameter, ArcStart, ArcEnd, ArcMx, ArcMy, ArcRadius, IsStainlessSteel, Length, LengthRotation)
- SELECT ShearReinforcementID, Position, Diameter, ArcStart, ArcEnd, ArcMx, ArcMy, ArcRadius, IsStainlessSteel, Length, -LengthRotation FROM TAB_SHEAR_PARTS WHERE Position = 2
- UNION ALL SELECT ShearReinforcementID, Position, Diameter, ArcStart, ArcEnd, ArcMx, ArcMy, ArcRadius, IsStainlessSteel, Length, LengthRotation FROM TAB_SHEAR_PARTS WHERE Position <> 2;
+ SELECT ShearReinforcementID, Position, Diameter, -ArcStart, -ArcEnd, ArcMx, -ArcMy, ArcRadius, IsStainlessSteel, Length, -LengthRotation FROM TAB_SHEAR_PARTS;
 -- Bars spread evenly over one metre of element. XPosition is the distance from the previous bar (the first: from the element's end); the factories and drawings add them up.
 WITH RECURSIVE i(n) AS (SELECT 1 UNION ALL SELECT n + 1 FROM i WHERE n < 12)
 INSERT INTO TAB_SHEAR_REINFORCEMENT_PLAN_ARRANGEMENT (MainType, BarCount, CSBCount, BarDiameter, Length, [Index], XPosition, YPosition, Mirrored)

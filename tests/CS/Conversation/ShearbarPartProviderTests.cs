@@ -26,10 +26,12 @@ namespace HIT.Tests.Conversation
             {
                 var parts = new ShearbarPartProvider(connection, false, false, false).GetParts("MV", "HIT-QS-8-HP-45-A");
 
-                var lengths = parts.Cast<IShearReinforcementPartLength>().ToList();
-                Assert.Equal(new[] { 380.0, 160.0, 380.0 }, lengths.Select(p => p.Length));
+                var lengths = parts.OfType<IShearReinforcementPartLength>().ToList();
+                Assert.Equal(new[] { 380.0, 100.0, 380.0 }, lengths.Select(p => p.Length));
                 Assert.Equal(-45, lengths[1].Rotation);
-                Assert.Equal(new[] { false, true, false }, parts.Select(p => p.IsStainlessSteel));
+                // Bends of radius 3d between the straight parts; bends and inclined leg are stainless.
+                Assert.Equal(24.0, ((IShearReinforcementPartArc)parts[1]).Radius);
+                Assert.Equal(new[] { false, true, true, true, false }, parts.Select(p => p.IsStainlessSteel));
             }
         }
 
@@ -40,7 +42,7 @@ namespace HIT.Tests.Conversation
             {
                 var parts = new ShearbarPartProvider(connection, false, false, false).GetParts("zvx", "HIT-QS-8-HP-45-A");
 
-                Assert.Equal(45, ((IShearReinforcementPartLength)parts[1]).Rotation);
+                Assert.Equal(45, ((IShearReinforcementPartLength)parts[2]).Rotation);
             }
         }
     }

@@ -133,6 +133,22 @@ Public Class HitDataBaseTests
     End Sub
 
     <Fact>
+    Public Sub EveryElementTheSelectionOffersIsDrawnWithItsShearBars()
+        Dim graphics = m_container.GetService(Of HIT.Data.Graphic.IHitGraphicDataBase)()
+        ' Hogging with shear, shear only, and the shear both ways of Case 3's x-line: MVX, DD, ZVX and ZDX.
+        For Each found In {FindElements(-20, 30), FindElements(0, 30), FindElements(0, 9.9, -51.7)}
+            For Each element In found.ElementList
+                Dim data = DirectCast(m_dataBase.DataElementFactory.GetElement(DirectCast(element, IHit2Element).Type), IHit2DataElement)
+
+                Dim bars = graphics.GetGraphicElement(element).Items.OfType(Of IShearReinforcementList)().SingleOrDefault()
+
+                ' HITGraphicElements.sql: every shear bar is anchorage, bend, inclined leg, bend, anchorage.
+                If data.Shearbars > 0 Then Assert.All(bars, Sub(b) Assert.IsAssignableFrom(Of IShearReinforcementPartArc)(b.Part(1)))
+            Next
+        Next
+    End Sub
+
+    <Fact>
     Public Sub LoadBeyondTheCatalogueFindsNoElement()
         Dim found = FindElements(-500, 30)
 
