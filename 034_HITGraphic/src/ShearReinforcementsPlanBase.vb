@@ -20,7 +20,7 @@ Public Class ShearReinforcementsPlanBase
     ''' at least one bar.
     ''' </summary>
     Public Overridable Sub Init(shearReinforcements As IShearReinforcementList, poly As HIT.Contract.IPolystyrolFoam)
-        ThrowIfNull(poly)
+        poly.ThrowIfNull(NameOf(poly))
 
         GuardExtensions.ThrowIfNull(shearReinforcements, NameOf(shearReinforcements))
 
