@@ -168,6 +168,22 @@ Namespace Graphic
         End Sub
 
         <Fact>
+        Public Sub FemViewKeepsItsWorkStripsInsideTheTopPanelWhenWidened()
+            Dim graphic = DirectCast(NewContainer(ProjectFileTests.NewPosition("G7")).GetService(GetType(FEMGraphic)), FEMGraphic)
+            Using window = DirectCast(graphic.GraphicWindow, ViewFEM)
+                window.Show()
+                Global.System.Windows.Forms.Application.DoEvents()
+                window.Width = 1900
+                Global.System.Windows.Forms.Application.DoEvents()
+                Dim top = window.Controls.OfType(Of Global.System.Windows.Forms.ToolStripContainer)().Single().TopToolStripPanel
+                For Each name In {"WorkToolStrip", "WorkToolStrip2"}
+                    Dim strip = top.Controls(name)
+                    Assert.InRange(strip.Top + strip.Height \ 2, 0, top.Height)
+                Next
+            End Using
+        End Sub
+
+        <Fact>
         Public Sub GraphicContainerHoldsOneGraphicAndItsWindow()
             Dim position = ProjectFileTests.NewPosition("G3")
             Dim container = NewContainer(position)
