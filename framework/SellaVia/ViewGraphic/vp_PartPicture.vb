@@ -184,10 +184,19 @@ Namespace ViewGraphic
             SetBounds()
         End Sub
 
-        ''' <summary>A deep copy: every part is cloned.</summary>
+        ''' <summary>A deep copy: every part is cloned, and a subclass's field that holds one of the parts
+        ''' (034's outlines it fills) holds that part's copy, so the copy draws where it is moved.</summary>
         Public Overrides Function Clone() As vp_ViewBase
             Dim c = CType(MemberwiseClone(), vp_PartPicture)
             c.mCollection = mCollection.Select(Function(i) i.Clone()).ToList()
+            Dim t = [GetType]()
+            Do Until t Is GetType(vp_PartPicture)
+                For Each f In t.GetFields(Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.DeclaredOnly)
+                    Dim i = mCollection.IndexOf(TryCast(f.GetValue(Me), vp_ViewBase))
+                    If i >= 0 Then f.SetValue(c, c.mCollection(i))
+                Next
+                t = t.BaseType
+            Loop
             Return c
         End Function
 

@@ -57,6 +57,24 @@ Public Class GraphicDataBaseTests
         Assert.Equal({-755.0F, 755.0F}, {parts.Min(Function(b) b.Top), parts.Max(Function(b) b.Bottom)})
     End Sub
 
+    <Fact>
+    Public Sub ElementGraphicFillsEachShearBarStripWhereTheStripWasMoved()
+        Dim element As New Mock(Of IHit2Element)()
+        element.SetupGet(Function(e) e.Type).Returns("HIT-HP ZDX-0600-20-100-30-08")
+        Dim viewport = New SellaVia.ViewGraphic.vp_Viewport()
+        Dim picture = New HIT.Graphic.GraphicService().GetElementDetailGrapic(m_graphicDataBase.GetGraphicElement(element.Object), viewport)
+
+        ' The bars change material along their length; every bar is a moved copy of one bar picture of such strips.
+        Dim strip = Descendants(picture).OfType(Of RENVAREX.Graphic.ShearReinforcementPlan)().Last()
+        Using bmp As New System.Drawing.Bitmap(200, 200), g = System.Drawing.Graphics.FromImage(bmp)
+            g.Clear(System.Drawing.Color.White)
+            viewport.Size(0, 0, 200, 200, False)
+            viewport.Reset() : viewport.Union(strip.Bounds) : viewport.SetScale()
+            strip.Draw(g)
+            Assert.NotEqual(System.Drawing.Color.White.ToArgb(), bmp.GetPixel(100, 100).ToArgb())
+        End Using
+    End Sub
+
     Friend Shared Function Descendants(picture As SellaVia.ViewGraphic.vp_PartPicture) As IEnumerable(Of Object)
         Return picture.Collection.SelectMany(Function(p) If(TypeOf p Is SellaVia.ViewGraphic.vp_PartPicture, {CObj(p)}.Concat(Descendants(DirectCast(p, SellaVia.ViewGraphic.vp_PartPicture))), {CObj(p)}))
     End Function
