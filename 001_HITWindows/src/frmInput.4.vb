@@ -209,12 +209,18 @@ Partial Public Class frmInput
         End If
     End Sub
     Private Sub CvzNumEditNL_Validating(sender As Object, e As CancelEventArgs) Handles CvzNumEditNL.Validating
-        ' This requires the bearing to carry a SpringConstant component. The field value is taken
-        ' in the current display unit and stored through the unit-aware Cvz accessor.
-        DirectCast(Me.locPosition.Bearing.GetComponent(Of SpringConstant)(), SpringConstant).Cvz(Me.locAppMeasureUnit.CvzSpringStiffnessUnit) = CType(sender, SellaVia.Windows.NumEditNL).Value
+        ' The field value is taken in the current display unit and stored through the unit-aware
+        ' Cvz accessor. A bearing without a SpringConstant component (case 1.x) keeps nothing.
+        Dim springConstant = Me.locPosition.Bearing.GetComponentObject(Of SpringConstant)()
+        If springConstant IsNot Nothing Then
+            springConstant.Cvz(Me.locAppMeasureUnit.CvzSpringStiffnessUnit) = CType(sender, SellaVia.Windows.NumEditNL).Value
+        End If
     End Sub
     Private Sub CmNumEditNL_Validating(sender As Object, e As CancelEventArgs) Handles CmNumEditNL.Validating
-        DirectCast(Me.locPosition.Bearing.GetComponent(Of SpringConstant)(), SpringConstant).Cm(Me.locAppMeasureUnit.CmTorsionalStiffnessUnit) = CType(sender, SellaVia.Windows.NumEditNL).Value
+        Dim springConstant = Me.locPosition.Bearing.GetComponentObject(Of SpringConstant)()
+        If springConstant IsNot Nothing Then
+            springConstant.Cm(Me.locAppMeasureUnit.CmTorsionalStiffnessUnit) = CType(sender, SellaVia.Windows.NumEditNL).Value
+        End If
     End Sub
 
     Private Sub SpringConstantWizardButton_Click(sender As Object, e As EventArgs) Handles SpringConstantWizardButton.Click

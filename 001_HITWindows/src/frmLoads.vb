@@ -8,13 +8,22 @@ Imports System.ComponentModel
 
 ''' <summary>
 ''' The loads view: its LoadsPanel goes into frmInput's Loads tab and shows the load components of
-''' the position (moment and shear, slab loads, snow, load train, extra line loads).
+''' the position (moment and shear, the extremes of moment and shear with the values acting
+''' with them, slab loads, snow, load train, extra line loads).
 ''' </summary>
 Public Class frmLoads : Inherits frmViewBase : Implements SellaVia.Common.IView
 
     Friend WithEvents LoadsPanel As New FlowLayoutPanel() With {.FlowDirection = FlowDirection.TopDown, .WrapContents = False, .AutoSize = True, .Width = 560}
     Friend WithEvents qNumEdit As New NumEditNL()
     Friend WithEvents mNumEdit As New NumEditNL()
+    Friend WithEvents maxMNumEdit As New NumEditNL()
+    Friend WithEvents assV_maxMNumEdit As New NumEditNL()
+    Friend WithEvents minMNumEdit As New NumEditNL()
+    Friend WithEvents assV_minMNumEdit As New NumEditNL()
+    Friend WithEvents maxVNumEdit As New NumEditNL()
+    Friend WithEvents assM_maxVNumEdit As New NumEditNL()
+    Friend WithEvents minVNumEdit As New NumEditNL()
+    Friend WithEvents assM_minVNumEdit As New NumEditNL()
     Friend WithEvents gSlabNumEdit As New NumEditNL()
     Friend WithEvents qSlabComboBox As New ComboBox()
     Friend WithEvents gBalNumEdit As New NumEditNL()
@@ -33,6 +42,10 @@ Public Class frmLoads : Inherits frmViewBase : Implements SellaVia.Common.IView
         MyBase.New()
         Controls.Add(LoadsPanel)
         AddRow(qNumEdit, "q") : AddRow(mNumEdit, "m")
+        AddRow(maxMNumEdit, "max mEd") : AddRow(assV_maxMNumEdit, "vEd (max mEd)")
+        AddRow(minMNumEdit, "min mEd") : AddRow(assV_minMNumEdit, "vEd (min mEd)")
+        AddRow(maxVNumEdit, "max vEd") : AddRow(assM_maxVNumEdit, "mEd (max vEd)")
+        AddRow(minVNumEdit, "min vEd") : AddRow(assM_minVNumEdit, "mEd (min vEd)")
         AddRow(gSlabNumEdit, "g Slab") : AddRow(qSlabComboBox, "q Slab")
         AddRow(gBalNumEdit, "g Balcony") : AddRow(mRNumEdit, "m R") : AddRow(gCoverNumEdit, "g Cover")
         AddRow(s0NumEdit, "s0")
@@ -83,10 +96,12 @@ Public Class frmLoads : Inherits frmViewBase : Implements SellaVia.Common.IView
         m_Components = components
         Dim u = locAppMeasureUnit
         Dim ms = Find(Of LoadsMomentAndShearforce)()
+        Dim mv = Find(Of LoadsMassVAndVasM)()
         Dim slab = Find(Of LoadsCase4To6)()
         Dim snow = Find(Of SnowLoad)()
         Dim train = Find(Of LoadTrain)()
         ShowRows(ms IsNot Nothing, qNumEdit, mNumEdit)
+        ShowRows(mv IsNot Nothing, maxMNumEdit, assV_maxMNumEdit, minMNumEdit, assV_minMNumEdit, maxVNumEdit, assM_maxVNumEdit, minVNumEdit, assM_minVNumEdit)
         ShowRows(slab IsNot Nothing, gSlabNumEdit, qSlabComboBox, gBalNumEdit, mRNumEdit, gCoverNumEdit)
         ShowRows(snow IsNot Nothing, s0NumEdit)
         ShowRows(train IsNot Nothing, qLoadTrainNumEdit, aLoadTrainNumEdit, lLoadTrainNumEdit)
@@ -94,6 +109,16 @@ Public Class frmLoads : Inherits frmViewBase : Implements SellaVia.Common.IView
         If ms IsNot Nothing Then
             qNumEdit.Text = u.ValueToStringWithFormat(ms.q(u.LineloadUnit), EVarNameID.Lineload_q)
             mNumEdit.Text = u.ValueToStringWithFormat(ms.m(u.LineMomentUnit), EVarNameID.LineMoment)
+        End If
+        If mv IsNot Nothing Then
+            maxMNumEdit.Text = u.ValueToStringWithFormat(mv.maxM(u.LineMomentUnit), EVarNameID.LineMoment)
+            assV_maxMNumEdit.Text = u.ValueToStringWithFormat(mv.assV_maxM(u.LineloadUnit), EVarNameID.Lineload)
+            minMNumEdit.Text = u.ValueToStringWithFormat(mv.minM(u.LineMomentUnit), EVarNameID.LineMoment)
+            assV_minMNumEdit.Text = u.ValueToStringWithFormat(mv.assV_minM(u.LineloadUnit), EVarNameID.Lineload)
+            maxVNumEdit.Text = u.ValueToStringWithFormat(mv.maxV(u.LineloadUnit), EVarNameID.Lineload)
+            assM_maxVNumEdit.Text = u.ValueToStringWithFormat(mv.assM_maxV(u.LineMomentUnit), EVarNameID.LineMoment)
+            minVNumEdit.Text = u.ValueToStringWithFormat(mv.minV(u.LineloadUnit), EVarNameID.Lineload)
+            assM_minVNumEdit.Text = u.ValueToStringWithFormat(mv.assM_minV(u.LineMomentUnit), EVarNameID.LineMoment)
         End If
         If slab IsNot Nothing Then
             gSlabNumEdit.Text = u.ValueToStringWithFormat(slab.gSlab(u.DistributedloadUnit), EVarNameID.gSlab)
@@ -121,26 +146,37 @@ Public Class frmLoads : Inherits frmViewBase : Implements SellaVia.Common.IView
         Next
     End Sub
 
-    Private Sub Edit_Validated(sender As Object, e As EventArgs) Handles qNumEdit.Validated, mNumEdit.Validated, gSlabNumEdit.Validated, qSlabComboBox.Validated, gBalNumEdit.Validated, mRNumEdit.Validated, gCoverNumEdit.Validated, s0NumEdit.Validated, qLoadTrainNumEdit.Validated, aLoadTrainNumEdit.Validated, lLoadTrainNumEdit.Validated
+    Private Sub Edit_Validated(sender As Object, e As EventArgs) Handles qNumEdit.Validated, mNumEdit.Validated, maxMNumEdit.Validated, assV_maxMNumEdit.Validated, minMNumEdit.Validated, assV_minMNumEdit.Validated, maxVNumEdit.Validated, assM_maxVNumEdit.Validated, minVNumEdit.Validated, assM_minVNumEdit.Validated, gSlabNumEdit.Validated, qSlabComboBox.Validated, gBalNumEdit.Validated, mRNumEdit.Validated, gCoverNumEdit.Validated, s0NumEdit.Validated, qLoadTrainNumEdit.Validated, aLoadTrainNumEdit.Validated, lLoadTrainNumEdit.Validated
         Dim u = locAppMeasureUnit
         Dim value As Double
         If Not Double.TryParse(DirectCast(sender, Control).Text, value) Then Return
         Dim ms = Find(Of LoadsMomentAndShearforce)()
+        Dim mv = Find(Of LoadsMassVAndVasM)()
         Dim slab = Find(Of LoadsCase4To6)()
         Dim snow = Find(Of SnowLoad)()
         Dim train = Find(Of LoadTrain)()
+        ' Mono validates every child control on close, also the rows of load types the position
+        ' does not have: those keep nothing.
         Select Case True
-            Case sender Is qNumEdit : ms.q(u.LineloadUnit) = value
-            Case sender Is mNumEdit : ms.m(u.LineMomentUnit) = value
-            Case sender Is gSlabNumEdit : slab.gSlab(u.DistributedloadUnit) = value
-            Case sender Is qSlabComboBox : slab.p(u.DistributedloadUnit) = value
-            Case sender Is gBalNumEdit : slab.gBal(u.LineloadUnit) = value
-            Case sender Is mRNumEdit : slab.mR(u.LineMomentUnit) = value
-            Case sender Is gCoverNumEdit : slab.gCover(u.DistributedloadUnit) = value
-            Case sender Is s0NumEdit : snow.s0(u.DistributedloadUnit) = value
-            Case sender Is qLoadTrainNumEdit : train.q(u.LineloadUnit) = value
-            Case sender Is aLoadTrainNumEdit : train.a(u.MainLinearUnit) = value
-            Case sender Is lLoadTrainNumEdit : train.l(u.MainLinearUnit) = value
+            Case ms IsNot Nothing AndAlso sender Is qNumEdit : ms.q(u.LineloadUnit) = value
+            Case ms IsNot Nothing AndAlso sender Is mNumEdit : ms.m(u.LineMomentUnit) = value
+            Case mv IsNot Nothing AndAlso sender Is maxMNumEdit : mv.maxM(u.LineMomentUnit) = value
+            Case mv IsNot Nothing AndAlso sender Is assV_maxMNumEdit : mv.assV_maxM(u.LineloadUnit) = value
+            Case mv IsNot Nothing AndAlso sender Is minMNumEdit : mv.minM(u.LineMomentUnit) = value
+            Case mv IsNot Nothing AndAlso sender Is assV_minMNumEdit : mv.assV_minM(u.LineloadUnit) = value
+            Case mv IsNot Nothing AndAlso sender Is maxVNumEdit : mv.maxV(u.LineloadUnit) = value
+            Case mv IsNot Nothing AndAlso sender Is assM_maxVNumEdit : mv.assM_maxV(u.LineMomentUnit) = value
+            Case mv IsNot Nothing AndAlso sender Is minVNumEdit : mv.minV(u.LineloadUnit) = value
+            Case mv IsNot Nothing AndAlso sender Is assM_minVNumEdit : mv.assM_minV(u.LineMomentUnit) = value
+            Case slab IsNot Nothing AndAlso sender Is gSlabNumEdit : slab.gSlab(u.DistributedloadUnit) = value
+            Case slab IsNot Nothing AndAlso sender Is qSlabComboBox : slab.p(u.DistributedloadUnit) = value
+            Case slab IsNot Nothing AndAlso sender Is gBalNumEdit : slab.gBal(u.LineloadUnit) = value
+            Case slab IsNot Nothing AndAlso sender Is mRNumEdit : slab.mR(u.LineMomentUnit) = value
+            Case slab IsNot Nothing AndAlso sender Is gCoverNumEdit : slab.gCover(u.DistributedloadUnit) = value
+            Case snow IsNot Nothing AndAlso sender Is s0NumEdit : snow.s0(u.DistributedloadUnit) = value
+            Case train IsNot Nothing AndAlso sender Is qLoadTrainNumEdit : train.q(u.LineloadUnit) = value
+            Case train IsNot Nothing AndAlso sender Is aLoadTrainNumEdit : train.a(u.MainLinearUnit) = value
+            Case train IsNot Nothing AndAlso sender Is lLoadTrainNumEdit : train.l(u.MainLinearUnit) = value
         End Select
     End Sub
 

@@ -66,7 +66,9 @@ Class HitMeasurementService
     Public Sub New()
         mhHITLinearUnit = StoredUnit(NameOf(hHITLinearUnit), Linear.cm)
         mMainLinearUnit = StoredUnit(NameOf(MainLinearUnit), Linear.cm)
-        mSlabLinearUnit = StoredUnit(NameOf(SlabLinearUnit), Linear.m)
+        ' The slab unit is an object of its own: 001's frmMain tells the slab from the main unit by
+        ' reference, also where both are the same unit.
+        mSlabLinearUnit = StoredUnit(NameOf(SlabLinearUnit), Linear.m).Copy()
         mLineloadUnit = StoredUnit(NameOf(LineloadUnit), Lineload.kN_m)
         mPointloadUnit = StoredUnit(NameOf(PointloadUnit), Pointload.kN)
         mLineMomentUnit = StoredUnit(NameOf(LineMomentUnit), LineMoment.kNm_m)
@@ -142,7 +144,7 @@ Class HitMeasurementService
         End Get
         Set(value As MeasurementUnit(Of [Linear]))
             If mSlabLinearUnit IsNot value Then
-                mSlabLinearUnit = value
+                mSlabLinearUnit = value.Copy()
                 SellaVia.Setting.SetValue(
                                     "MeasurementUnit",
                                     NameOf(SlabLinearUnit),

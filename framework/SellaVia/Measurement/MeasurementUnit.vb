@@ -61,6 +61,19 @@ Namespace Measurement
             Return MeasurementBase.InUnit(value * Factor, toUnit)
         End Function
 
+        ''' <summary>A unit object of its own with this unit's symbol, name and factor; it equals this unit.</summary>
+        Public Function Copy() As MeasurementUnit(Of T)
+            Return New MeasurementUnit(Of T)(Symbol, Name, Factor)
+        End Function
+
+        Public Overrides Function Equals(obj As Object) As Boolean
+            Return TypeOf obj Is MeasurementUnit(Of T) AndAlso DirectCast(obj, MeasurementUnit(Of T)).Symbol = Symbol
+        End Function
+
+        Public Overrides Function GetHashCode() As Integer
+            Return Symbol.GetHashCode()
+        End Function
+
         ''' <summary>All units of T, in the order T declares them.</summary>
         Public Shared Function GetUnits() As MeasurementUnit(Of T)()
             Return DirectCast(Units().Clone(), MeasurementUnit(Of T)())
