@@ -488,8 +488,8 @@ Namespace ViewGraphic
         End Sub
     End Class
 
-    ''' <summary>An axis-parallel rectangle as a four-point polygon.</summary>
-    Public Class vp_Rectangle
+    ''' <summary>A rectangle given by two opposite corner points, as a four-point polygon; it keeps its corners when rotated.</summary>
+    Public Class vp_RectangleP
         Inherits vp_Polygon
 
         Public Sub New()
@@ -516,9 +516,9 @@ Namespace ViewGraphic
         End Sub
     End Class
 
-    ''' <summary>A rectangle given by two opposite corner points; it keeps its corners when rotated.</summary>
-    Public Class vp_RectangleP
-        Inherits vp_Rectangle
+    ''' <summary>An axis-parallel rectangle; 034 draws a vp_Rectangle through the vp_RectangleP it is (TensionBarPartLength).</summary>
+    Public Class vp_Rectangle
+        Inherits vp_RectangleP
 
         Public Sub New()
         End Sub
