@@ -1,13 +1,170 @@
-Imports System.Drawing
-Imports System.Windows.Forms
+Imports HIT.Contract
 Imports HIT.Project
+Imports HIT.Services
 Imports HIT.Windows
 Imports SellaVia.Common
 Imports SellaVia.Data
-Imports HIT.Services
+Imports SellaVia.Measurement
+Imports System.Drawing
+Imports System.IO
+Imports System.Reflection
+Imports System.Threading
+Imports System.Windows.Forms
 
-''' <summary>001's main window behind the licence check: the project explorer and the input form as frmMain joins them.</summary>
+''' <summary>
+''' 001's main window behind the licence check, as Program.Main makes it after the splash: in an
+''' application domain of its own that reads 001's App.config (HIT.Windows.exe.config).
+''' </summary>
 Public Class ClassicShellTests
+
+    ''' <summary>
+    ''' Runs HIT.Windows.exe in a domain with 001's configuration up to the licence check (the splash
+    ''' offers the registration and is closed), then body on an STA thread; returns what body stored
+    ''' as "result" or throws what it failed with.
+    ''' </summary>
+    Private Shared Function InShell(body As CrossAppDomainDelegate) As String
+        Dim setup As New AppDomainSetup() With {
+            .ApplicationBase = AppDomain.CurrentDomain.BaseDirectory,
+            .ConfigurationFile = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "HIT.Windows.exe.config")}
+        Dim domain = AppDomain.CreateDomain("001", Nothing, setup)
+        Try
+            Dim start As New Thread(Sub() domain.ExecuteAssembly(Path.Combine(setup.ApplicationBase, "HIT.Windows.exe")))
+            start.SetApartmentState(ApartmentState.STA)
+            start.Start()
+            Dim closer As New Thread(Sub() domain.DoCallBack(AddressOf CloseSplash))
+            closer.Start()
+            Assert.True(start.Join(60000))
+            Dim thread As New Thread(Sub() domain.DoCallBack(body))
+            thread.SetApartmentState(ApartmentState.STA)
+            thread.Start()
+            ' The window's message loop may go on after the job (a closed main window): its answer ends the wait.
+            For i As Integer = 1 To 1200
+                If domain.GetData("result") IsNot Nothing OrElse domain.GetData("failure") IsNot Nothing Then Exit For
+                Thread.Sleep(100)
+            Next
+            Dim failure = CStr(domain.GetData("failure"))
+            If failure IsNot Nothing Then Throw New Xunit.Sdk.XunitException(failure)
+            Return CStr(domain.GetData("result"))
+        Finally
+            AppDomain.Unload(domain)
+        End Try
+    End Function
+
+    Private Shared Sub CloseSplash()
+        For i As Integer = 1 To 300
+            Dim splash = Application.OpenForms.OfType(Of frmSplashScreen)().FirstOrDefault()
+            If splash IsNot Nothing AndAlso splash.Visible Then
+                splash.Invoke(New MethodInvoker(AddressOf splash.Close))
+                Return
+            End If
+            Thread.Sleep(100)
+        Next
+    End Sub
+
+    ''' <summary>File > New in the shown window.</summary>
+    Private Shared Function NewPosition(main As frmMain) As frmMain
+        main.MainMenuStrip.Items.Cast(Of ToolStripMenuItem)().First().DropDownItems.OfType(Of ToolStripMenuItem)().First(Function(i) i.Name = "NewToolStripMenuItem").PerformClick()
+        Application.DoEvents()
+        Return main
+    End Function
+
+    ''' <summary>Application.Run(frmMain) as Program.Main does; the job runs from the window's message loop after File > New.</summary>
+    Private Shared Sub Run(job As Func(Of frmMain, String))
+        Dim main As frmMain = Nothing
+        Dim timer As New System.Windows.Forms.Timer() With {.Interval = 500}
+        AddHandler timer.Tick, Sub()
+                                   timer.Stop()
+                                   Try
+                                       AppDomain.CurrentDomain.SetData("result", job(NewPosition(main)))
+                                   Catch ex As Exception
+                                       AppDomain.CurrentDomain.SetData("failure", ex.ToString())
+                                   End Try
+                                   If Not main.IsDisposed Then main.Dispose()
+                               End Sub
+        ' The user's machine (the tries run with LANG=de_DE.UTF-8): 042's print options read the region of the culture.
+        Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        ' Program.Main after the splash, with the settings in a file of its own.
+        SellaVia.Setting.Load(Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".cfg"), "Default")
+        ProgramProperties.DatabaseDirectory = AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c, "\"c)
+        ProgramProperties.CustomDatabaseDirectory = Path.Combine(Path.GetTempPath(), "HIT")
+        ' An exception the window's message loop catches fails the job.
+        AddHandler Application.ThreadException, Sub(sender, e) AppDomain.CurrentDomain.SetData("failure", e.Exception.ToString())
+        main = New frmMain()
+        timer.Start()
+        Application.Run(main)
+    End Sub
+
+    Private Shared ReadOnly Property Position As HitPosition
+        Get
+            Return DirectCast(HIT.Services.ApplicationServices.getSingletonService(Of IViewController)().Model, HitPosition)
+        End Get
+    End Property
+
+    ''' <summary>What clicking a geometry case button does (frmMain.GeomtrieCaseToolStrip_ItemClicked).</summary>
+    Private Shared Sub SelectCase(id As String)
+        HIT.Services.ApplicationServices.getSingletonService(Of IGeometryCaseService)().SetGeometryCaseAsString(id)
+        Position.Geometry.GeometryCase = id
+        Application.DoEvents()
+    End Sub
+
+    Private Shared Function Find(main As frmMain, name As String) As Control
+        Return Application.OpenForms.OfType(Of frmInput)().Single().Controls.Find(name, True).Single()
+    End Function
+
+    ''' <summary>A user's entry in a field: the text, then leaving the field.</summary>
+    Private Shared Sub Enter(field As Control, text As String)
+        field.Text = text
+        GetType(Control).GetMethod("OnValidated", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(field, New Object() {EventArgs.Empty})
+    End Sub
+
+    <Fact>
+    Public Sub ConfigCreatesTheGraphicAndPrintingServices()
+        Assert.Equal("True True", InShell(Sub() Run(Function(main)
+                                                         Dim services = HIT.Services.ApplicationServices.GetInstance()
+                                                         Return $"{services.GetService(GetType(IGraphicService)) IsNot Nothing} {services.GetService(GetType(IPrinting)) IsNot Nothing}"
+                                                     End Function)))
+    End Sub
+
+    ''' <summary>For a HIT2 code, case 1.1's loads (LoadsMassVAndVasM) have rows in the Loads tab that take the user's values.</summary>
+    <Fact>
+    Public Sub Case1_1LoadsOfAHit2CodeCanBeEntered()
+        Assert.Equal("20 -10 40 5", InShell(Sub() Run(Function(main)
+                                                           SelectCase("Case1_1")
+                                                           Dim tabs = DirectCast(Find(main, "TabControl1"), TabControl)
+                                                           tabs.SelectedTab = tabs.TabPages("LoadsTabPage")
+                                                           Dim rows = Find(main, "LoadsContainerPanel").Controls(0).Controls.Cast(Of Control)().Where(Function(r) r.Visible)
+                                                           For Each entry In {("max mEd", "20"), ("min mEd", "-10"), ("max vEd", "40"), ("min vEd", "5")}
+                                                               Enter(rows.Single(Function(r) r.Controls(0).Text = entry.Item1).Controls(1), entry.Item2)
+                                                           Next
+                                                           Dim loads = DirectCast(Position.Loads.GetComponent(Of LoadsMassVAndVasM)(), LoadsMassVAndVasM)
+                                                           Return $"{loads.maxM(LineMoment.kNm_m)} {loads.minM(LineMoment.kNm_m)} {loads.maxV(Lineload.kN_m)} {loads.minV(Lineload.kN_m)}"
+                                                       End Function)))
+    End Sub
+
+    ''' <summary>File > Close in case 1.1, whose bearing has no spring constant: Mono validates every field on closing.</summary>
+    <Fact>
+    Public Sub FileCloseClosesInCase1_1()
+        Assert.Equal("True", InShell(Sub() Run(Function(main)
+                                                    SelectCase("Case1_1")
+                                                    main.MainMenuStrip.Items.Cast(Of ToolStripMenuItem)().First().DropDownItems.OfType(Of ToolStripMenuItem)().First(Function(i) i.Name = "CloseToolStripMenuItem").PerformClick()
+                                                    Application.DoEvents()
+                                                    Return main.IsDisposed.ToString()
+                                                End Function)))
+    End Sub
+
+    ''' <summary>With slab and main unit both cm, right-clicking the main unit and choosing mm changes the main unit.</summary>
+    <Fact>
+    Public Sub UnitMenuOfTheMainUnitChangesTheMainUnit()
+        Assert.Equal("cm mm", InShell(Sub() Run(Function(main)
+                                                     Dim units = DirectCast(HIT.Services.ApplicationServices.getSingletonService(Of IMeasureUnitService)(), IHitMeasurementService)
+                                                     units.SlabLinearUnit = Linear.cm
+                                                     Dim label = main.Controls.Find("StatusStrip1", True).Cast(Of StatusStrip)().Select(Function(strip) strip.Items("MainLinearUnitToolStripStatusLabel")).Single(Function(item) item IsNot Nothing)
+                                                     GetType(ToolStripItem).GetMethod("OnMouseDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(label, New Object() {New MouseEventArgs(MouseButtons.Right, 1, 2, 2, 0)})
+                                                     Dim menu = DirectCast(GetType(frmMain).GetProperty("LinearMeasureContextMenuStrip", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(main), ContextMenuStrip)
+                                                     menu.Items.Cast(Of ToolStripItem)().Single(Function(i) i.Text = "mm").PerformClick()
+                                                     Return $"{units.SlabLinearUnit.Symbol} {units.MainLinearUnit.Symbol}"
+                                                 End Function)))
+    End Sub
 
     ''' <summary>frmMain docks the explorer into its panel, then hands it the data: from then on it is seen.</summary>
     <Fact>
