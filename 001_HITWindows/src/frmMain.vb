@@ -179,8 +179,6 @@ Public Class frmMain
     Private Sub InitGeometryCaseToolBar()
 
         ' The designer buttons are dropped and rebuilt in the order of AvailableCases.
-        ' DesignCodeChanged addresses the buttons by fixed position (Case1_1 at 0 up to Case7 at
-        ' 7), so the two only agree when the service lists the cases in that order.
         Me.GeomtrieCaseToolStrip.Items.Clear()
 
         Dim wImage As Image = Nothing
@@ -713,27 +711,9 @@ Public Class frmMain
 
         Dim wDesignCode As DesignCode = DirectCast(Me.mDesignCode.Code, DesignCode)
         For iCase As Integer = 0 To Me.mGeometryCase.AvailableCases.Count - 1
-            Select Case mGeometryCase.AvailableCases(iCase).ID
-                Case "Case1_1"
-                    ' A case button is visible only when the current design code lists that case.
-                    Me.GeomtrieCaseToolStrip.Items.Item(0).Visible = wDesignCode.GeometryCases.Contains(Me.mGeometryCase.AvailableCases(iCase).ID)
-
-                Case "Case1_2"
-                    Me.GeomtrieCaseToolStrip.Items.Item(1).Visible = wDesignCode.GeometryCases.Contains(Me.mGeometryCase.AvailableCases(iCase).ID)
-                Case "Case2"
-                    Me.GeomtrieCaseToolStrip.Items.Item(2).Visible = wDesignCode.GeometryCases.Contains(Me.mGeometryCase.AvailableCases(iCase).ID)
-                Case "Case3"
-                    Me.GeomtrieCaseToolStrip.Items.Item(3).Visible = wDesignCode.GeometryCases.Contains(Me.mGeometryCase.AvailableCases(iCase).ID)
-                Case "Case4"
-                    Me.GeomtrieCaseToolStrip.Items.Item(4).Visible = wDesignCode.GeometryCases.Contains(Me.mGeometryCase.AvailableCases(iCase).ID)
-                Case "Case5"
-                    Me.GeomtrieCaseToolStrip.Items.Item(5).Visible = wDesignCode.GeometryCases.Contains(Me.mGeometryCase.AvailableCases(iCase).ID)
-                Case "Case6"
-                    Me.GeomtrieCaseToolStrip.Items.Item(6).Visible = wDesignCode.GeometryCases.Contains(Me.mGeometryCase.AvailableCases(iCase).ID)
-                Case "Case7"
-                    Me.GeomtrieCaseToolStrip.Items.Item(7).Visible = wDesignCode.GeometryCases.Contains(Me.mGeometryCase.AvailableCases(iCase).ID)
-            End Select
-
+            ' A case button is visible only when the current design code lists that case. The
+            ' buttons were built in the order of AvailableCases, so button iCase is case iCase.
+            Me.GeomtrieCaseToolStrip.Items.Item(iCase).Visible = wDesignCode.GeometryCases.Contains(Me.mGeometryCase.AvailableCases(iCase).ID)
         Next iCase
 
 
