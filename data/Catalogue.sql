@@ -96,6 +96,8 @@ INSERT INTO TAB_SC_RESISTANCES (Id, Vrd, Mrd_Minus, Mrd_Plus)
  CROSS JOIN (VALUES (0, 1.0), (1, 0.8), (2, 0.6)) s;
 INSERT INTO TVName VALUES ('MRd', 'm_Rd', '1'), ('VRd', 'v_Rd', '2'), ('MEd', 'm_Ed', '3'), ('VEd', 'v_Ed', '4'), ('Utilization', 'eta', '5');
 INSERT INTO TVName VALUES ('gPL', 'g', 'PL'), ('gBel', 'g', 'Bel'), ('p', 'p', ''), ('gGel', 'g', 'Gel'), ('mR', 'm', 'R'), ('s', 's', ''), ('zL', 'zL', '');
+INSERT INTO TVName VALUES ('Cvz', 'C', 'vz'), ('Cm', 'C', 'm'), ('h', 'h', ''), ('d0', 'd', '0'), ('v', 'v', ''), ('nomC', 'c', 'nom'), ('nomCx', 'c', 'nom,x'), ('nomCy', 'c', 'nom,y'),
+    ('addLineLoad', 'g', ''), ('addLineLoad_p', 'p', ''), ('qZug', 'q', ''), ('aZug', 'a', '');
 -- Heights in cm, moments in kNm/m, shear in kN/m.
 INSERT INTO LoadCarryingCapacity VALUES
  (1, 'BX-20-18', 'BX', '', '20', 'Q', 18, 'C25/30', 3, 25.0, 60.0), (2, 'BX-30-20', 'BX', '', '30', 'Q', 20, 'C25/30', 3, 38.0, 80.0),
