@@ -25,6 +25,7 @@ Public Class frmLoads : Inherits frmViewBase : Implements SellaVia.Common.IView
     Friend WithEvents minVNumEdit As New NumEditNL()
     Friend WithEvents assM_minVNumEdit As New NumEditNL()
     Friend WithEvents gSlabNumEdit As New NumEditNL()
+    Friend WithEvents gSlabAutoCheckBox As New CheckBox() With {.Text = "auto: h × 25", .Location = New Point(390, 2), .AutoSize = True}
     Friend WithEvents qSlabComboBox As New ComboBox()
     Friend WithEvents gBalNumEdit As New NumEditNL()
     Friend WithEvents mRNumEdit As New NumEditNL()
@@ -36,20 +37,27 @@ Public Class frmLoads : Inherits frmViewBase : Implements SellaVia.Common.IView
     Friend WithEvents ExtraLineLoadDataGridView As New DataGridView() With {.Width = 540, .Height = 120, .AllowUserToAddRows = False, .AllowUserToDeleteRows = False}
 
     Private ReadOnly _rows As New Dictionary(Of Control, Panel)
+    Private ReadOnly _units As New Dictionary(Of Label, Func(Of String))
     Private m_Components As List(Of ILoadData)
 
     Public Sub New()
         MyBase.New()
         Controls.Add(LoadsPanel)
-        AddRow(qNumEdit, "q") : AddRow(mNumEdit, "m")
-        AddRow(maxMNumEdit, "max mEd") : AddRow(assV_maxMNumEdit, "vEd (max mEd)")
-        AddRow(minMNumEdit, "min mEd") : AddRow(assV_minMNumEdit, "vEd (min mEd)")
-        AddRow(maxVNumEdit, "max vEd") : AddRow(assM_maxVNumEdit, "mEd (max vEd)")
-        AddRow(minVNumEdit, "min vEd") : AddRow(assM_minVNumEdit, "mEd (min vEd)")
-        AddRow(gSlabNumEdit, "g Slab") : AddRow(qSlabComboBox, "q Slab")
-        AddRow(gBalNumEdit, "g Balcony") : AddRow(mRNumEdit, "m R") : AddRow(gCoverNumEdit, "g Cover")
-        AddRow(s0NumEdit, "s0")
-        AddRow(qLoadTrainNumEdit, "q Load train") : AddRow(aLoadTrainNumEdit, "a Load train") : AddRow(lLoadTrainNumEdit, "l Load train")
+        ' Each row's unit is read from the measurement service whenever the values are shown.
+        Dim lineload As Func(Of String) = Function() locAppMeasureUnit.LineloadUnit.Symbol
+        Dim moment As Func(Of String) = Function() locAppMeasureUnit.LineMomentUnit.Symbol
+        Dim area As Func(Of String) = Function() locAppMeasureUnit.DistributedloadUnit.Symbol
+        Dim length As Func(Of String) = Function() locAppMeasureUnit.MainLinearUnit.Symbol
+        AddRow(qNumEdit, "q", lineload) : AddRow(mNumEdit, "m", moment)
+        AddRow(maxMNumEdit, "max mEd", moment) : AddRow(assV_maxMNumEdit, "vEd (max mEd)", lineload)
+        AddRow(minMNumEdit, "min mEd", moment) : AddRow(assV_minMNumEdit, "vEd (min mEd)", lineload)
+        AddRow(maxVNumEdit, "max vEd", lineload) : AddRow(assM_maxVNumEdit, "mEd (max vEd)", moment)
+        AddRow(minVNumEdit, "min vEd", lineload) : AddRow(assM_minVNumEdit, "mEd (min vEd)", moment)
+        AddRow(gSlabNumEdit, "g Slab", area) : AddRow(qSlabComboBox, "q Slab", area)
+        _rows(gSlabNumEdit).Controls.Add(gSlabAutoCheckBox)
+        AddRow(gBalNumEdit, "g Balcony", lineload) : AddRow(mRNumEdit, "m R", moment) : AddRow(gCoverNumEdit, "g Cover", area)
+        AddRow(s0NumEdit, "s0", area)
+        AddRow(qLoadTrainNumEdit, "q Load train", lineload) : AddRow(aLoadTrainNumEdit, "a Load train", length) : AddRow(lLoadTrainNumEdit, "l Load train", length)
         For Each name As String In {"Direction", "x", "y", "l", "g", "p"}
             ExtraLineLoadDataGridView.Columns.Add(name, name)
         Next
@@ -58,12 +66,15 @@ Public Class frmLoads : Inherits frmViewBase : Implements SellaVia.Common.IView
         ViewController.Attach(Me)
     End Sub
 
-    Private Sub AddRow(editor As Control, caption As String)
+    Private Sub AddRow(editor As Control, caption As String, unit As Func(Of String))
         Dim row As New Panel() With {.Height = 26, .Width = 540}
         row.Controls.Add(New Label() With {.Text = caption, .Location = New Point(0, 4), .Width = 200})
         editor.Location = New Point(210, 1)
         editor.Width = 100
         row.Controls.Add(editor)
+        Dim unitLabel As New Label() With {.Location = New Point(315, 4), .AutoSize = True}
+        row.Controls.Add(unitLabel)
+        _units(unitLabel) = unit
         _rows(editor) = row
         LoadsPanel.Controls.Add(row)
     End Sub
@@ -100,6 +111,9 @@ Public Class frmLoads : Inherits frmViewBase : Implements SellaVia.Common.IView
         Dim slab = Find(Of LoadsCase4To6)()
         Dim snow = Find(Of SnowLoad)()
         Dim train = Find(Of LoadTrain)()
+        For Each unitLabel As Label In _units.Keys
+            unitLabel.Text = String.Format("[{0}]", _units(unitLabel)())
+        Next
         ShowRows(ms IsNot Nothing, qNumEdit, mNumEdit)
         ShowRows(mv IsNot Nothing, maxMNumEdit, assV_maxMNumEdit, minMNumEdit, assV_minMNumEdit, maxVNumEdit, assM_maxVNumEdit, minVNumEdit, assM_minVNumEdit)
         ShowRows(slab IsNot Nothing, gSlabNumEdit, qSlabComboBox, gBalNumEdit, mRNumEdit, gCoverNumEdit)
@@ -122,6 +136,8 @@ Public Class frmLoads : Inherits frmViewBase : Implements SellaVia.Common.IView
         End If
         If slab IsNot Nothing Then
             gSlabNumEdit.Text = u.ValueToStringWithFormat(slab.gSlab(u.DistributedloadUnit), EVarNameID.gSlab)
+            gSlabAutoCheckBox.Checked = slab.gSlabAuto
+            gSlabNumEdit.Enabled = Not slab.gSlabAuto
             qSlabComboBox.Text = u.ValueToStringWithFormat(slab.p(u.DistributedloadUnit), EVarNameID.p)
             gBalNumEdit.Text = u.ValueToStringWithFormat(slab.gBal(u.LineloadUnit), EVarNameID.gBal)
             mRNumEdit.Text = u.ValueToStringWithFormat(slab.mR(u.LineMomentUnit), EVarNameID.mR)
@@ -138,6 +154,21 @@ Public Class frmLoads : Inherits frmViewBase : Implements SellaVia.Common.IView
             aLoadTrainNumEdit.Text = u.ValueToStringWithFormat(train.a(u.MainLinearUnit), EVarNameID.D)
             lLoadTrainNumEdit.Text = u.ValueToStringWithFormat(train.l(u.MainLinearUnit), EVarNameID.D)
         End If
+    End Sub
+
+    ''' <summary>After a change of units the rows show the values and their units anew.</summary>
+    Protected Overrides Sub RefreshMearsureUnits()
+        If m_Components IsNot Nothing Then RefreshAllValues(m_Components)
+    End Sub
+
+    ''' <summary>
+    ''' The slab's self-weight switch: while on, the calculation overwrites g Slab with h × 25; while
+    ''' off, the entered g Slab is kept.
+    ''' </summary>
+    Private Sub gSlabAutoCheckBox_CheckedChanged(sender As Object, e As EventArgs) Handles gSlabAutoCheckBox.CheckedChanged
+        Dim slab = Find(Of LoadsCase4To6)()
+        If slab IsNot Nothing Then slab.gSlabAuto = gSlabAutoCheckBox.Checked
+        gSlabNumEdit.Enabled = Not gSlabAutoCheckBox.Checked
     End Sub
 
     Private Sub ShowRows(visible As Boolean, ParamArray editors As Control())

@@ -141,6 +141,30 @@ Public Class ClassicShellTests
                                                        End Function)))
     End Sub
 
+    ''' <summary>
+    ''' Case 2 with the slab's self-weight switch turned off in the Loads tab: Calculate keeps the entered
+    ''' g Slab, and it is the slab load of the permanent load case (not h × 25).
+    ''' </summary>
+    <Fact>
+    Public Sub Case2EnteredSlabLoadWithTheSwitchOffIsTheCalculatedSlabLoad()
+        Assert.Equal("False 7 True", InShell(Sub() Run(Function(main)
+                                                            SelectCase("Case2")
+                                                            Dim tabs = DirectCast(Find(main, "TabControl1"), TabControl)
+                                                            tabs.SelectedTab = tabs.TabPages("LoadsTabPage")
+                                                            Dim row = Find(main, "LoadsContainerPanel").Controls(0).Controls.Cast(Of Control)().Single(Function(r) r.Visible AndAlso r.Controls(0).Text = "g Slab")
+                                                            row.Controls.OfType(Of CheckBox)().Single().Checked = False
+                                                            Enter(row.Controls(1), "7")
+                                                            DirectCast(Find(main, "CalculationButton"), Button).PerformClick()
+                                                            Dim loads = DirectCast(Position.Loads.GetComponent(Of LoadsCase2To3)(), LoadsCase2To3)
+                                                            Dim geometry = Position.Geometry.GetComponentObject(Of Case2SlabGeometrie)()
+                                                            ' As in the generation test: the slab reaches over the edge distance and the 80 mm joint.
+                                                            Dim b As Double = geometry.B(Linear.m), l As Double = geometry.L(Linear.m) + geometry.ty(Linear.m) + 0.08
+                                                            Dim permanent As Double = (7 + loads.gCover(Distributedload.kN_m2)) * b * l + loads.gBal(Lineload.kN_m) * (b + 2 * l)
+                                                            Dim action As Double = SellaVia.FEM.FiniteElemente.GetInstance().ConditionOfEquilibrium(0).Action
+                                                            Return $"{loads.gSlabAuto} {loads.gSlab(Distributedload.kN_m2)} {Math.Abs(action - permanent) < 0.000001}"
+                                                        End Function)))
+    End Sub
+
     ''' <summary>File > Close in case 1.1, whose bearing has no spring constant: Mono validates every field on closing.</summary>
     <Fact>
     Public Sub FileCloseClosesInCase1_1()
