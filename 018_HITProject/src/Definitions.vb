@@ -41,13 +41,17 @@ End Enum
 ''' Unlike the other enums here, these members carry no Description.
 ''' </summary>
 Public Enum BearingPieceType
+    ' 034 (HIT.Graphic) names the one-piece bearing (one height offset of its own) V and the bearing
+    ' made of parts H. Each stands before its first name: ToString (as a bearing's piece is saved)
+    ' finds a value by binary search over the names in this (value) order, which with these eight
+    ' lands on the second of each pair.
+    V = OnePiece
     OnePiece = 0
+    H = Multipiece
     Multipiece = 1
     ' A point bearing, which 001's CalculationCommand leaves unmerged.
     Point = 2
     ' Further kinds 034 (HIT.Graphic) reads.
-    V = 100
-    H = 101
     steel = 102
     HitBearingPaper = 103
     BXECK = 104

@@ -95,6 +95,17 @@ Namespace Graphic
         End Sub
 
         <Fact>
+        Public Sub Case3SectionBBStandsBesideThePlanAfterItsWallAndJoint()
+            Dim position = ProjectFileTests.NewPosition("G8")
+            position.Geometry.GeometryCase = "Case3"
+            Dim cuts = GraphicOf(position).Picture.Collection.OfType(Of GeoCutCollection)().Single()
+            ' B-B (the cut in y, after A-A) starts 2 m right of the 3 m wide slab, at its left wall: the
+            ' one-piece bearing's slab begins after the 1.2 m wall and the 0.08 m joint.
+            Dim slab = cuts.Collection.OfType(Of GeoCut)().Last().Collection.OfType(Of SellaVia.ViewGraphic.vp_Polygon)().First()
+            Assert.Equal(3.0 + 2.0 + 1.2 + 0.08, slab.Point(0).X, 3)
+        End Sub
+
+        <Fact>
         Public Sub DxfHoldsTheSlabOutlineAndFollowsAChangedWidth()
             Dim position = ProjectFileTests.NewPosition("G2")
             Dim graphic = GraphicOf(position)

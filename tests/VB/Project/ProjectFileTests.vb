@@ -38,6 +38,7 @@ Public Class ProjectFileTests
         position.Comment = "Balkon Nord"
         position.Geometry.GetComponentObject(Of hHitGeometry)().hHIT(Linear.mm) = 220
         position.Bearing.GetComponentObject(Of HitBearingCase3)().BearingSideLength(Linear.mm) = 300
+        position.Bearing.GetComponentObject(Of HitBearingCase3)().Piece = BearingPieceType.Multipiece
         StructureComponent.SpecificationForNewPosition = position
         mData.Clear()
         mData.AddElement(position)
@@ -45,6 +46,8 @@ Public Class ProjectFileTests
         mData.Save(file)
         ' The document ends with the Movex block of its positions.
         Assert.Matches("<MOVEX>.*<POSITION Text=""A1"".*</MOVEX></DOCUMENT>\s*$", IO.File.ReadAllText(file))
+        ' The piece is saved under its first name, not under 034's alias (H).
+        Assert.Contains("<Piece value=""Multipiece""", IO.File.ReadAllText(file))
 
         mData.Clear()
         mData.Load(file)
