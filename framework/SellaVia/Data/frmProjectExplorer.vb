@@ -6,14 +6,15 @@ Namespace Data
     ''' <summary>
     ''' The project tree: the project header on top, below it the components and positions of the
     ''' root component. A tool bar adds a position or a component, renames or deletes the selected
-    ''' element. Selecting a node selects its element in the data.
+    ''' element; it wraps its buttons into rows, so none falls into the overflow (under Mono a click
+    ''' there never reaches the bar's ItemClicked). Selecting a node selects its element in the data.
     ''' </summary>
     Public Class frmProjectExplorer
         Inherits Form
 
         Private WithEvents mData As StructureData
         Private WithEvents mTree As New TreeView With {.Dock = DockStyle.Fill, .LabelEdit = True, .HideSelection = False}
-        Private WithEvents mToolBar As New ToolStrip With {.Dock = DockStyle.Top}
+        Private WithEvents mToolBar As New ToolStrip With {.Dock = DockStyle.Top, .LayoutStyle = ToolStripLayoutStyle.Flow}
         Private ReadOnly mAddPosition As New ToolStripButton("Add position")
         Private ReadOnly mAddComponent As New ToolStripButton("Add component")
         Private ReadOnly mRename As New ToolStripButton("Rename")

@@ -177,6 +177,31 @@ Public Class ClassicShellTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' At both window widths every explorer button stays on the bar (Mono raises a click in the overflow on the drop-down,
+    ''' not on the bar); a mouse click on Add component adds a component and shows its form.
+    ''' </summary>
+    <Fact>
+    Public Sub TheExplorersButtonsStayOnItsBarAndAddComponentShowsTheComponentForm()
+        Assert.Equal("Main Main Main Main Main Main Main Main StructureComponent True", InShell(Sub() Run(Function(main)
+            Dim explorer = Application.OpenForms.OfType(Of frmProjectExplorer)().Single()
+            Dim bar = explorer.Controls.OfType(Of ToolStrip)().Single()
+            Dim placements As New List(Of String)
+            For Each size In {New Size(1270, 1000), New Size(1024, 740)}
+                main.Size = size
+                Application.DoEvents()
+                placements.AddRange(bar.Items.Cast(Of ToolStripItem)().Select(Function(i) i.Placement.ToString()))
+            Next
+            Dim item = bar.Items.Cast(Of ToolStripItem)().Single(Function(i) i.Text = "Add component")
+            Dim mouse As New MouseEventArgs(MouseButtons.Left, 1, item.Bounds.X + 5, item.Bounds.Y + 5, 0)
+            For Each handler In {"OnMouseMove", "OnMouseDown", "OnMouseUp"}
+                GetType(ToolStrip).GetMethod(handler, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(bar, New Object() {mouse})
+            Next
+            Application.DoEvents()
+            Return $"{String.Join(" ", placements)} {HitData.GetInstance().SelectedElement.GetType().Name} {Application.OpenForms.OfType(Of frmComponent)().Single().Visible}"
+        End Function)))
+    End Sub
+
     ''' <summary>In the work area, the input form keeps Calculate and Receive position inside its visible part, below the tabs.</summary>
     <Fact>
     Public Sub TheInputFormsButtonsLieInsideTheVisibleForm()
