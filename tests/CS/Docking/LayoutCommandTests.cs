@@ -48,6 +48,29 @@ namespace HIT.Tests.Docking
             Assert.NotNull(dock.GetWindow<DockWindow>("PROJECTEXPLORER"));
         }
 
+        /// <summary>In FEME mode the controller also holds the project explorer.</summary>
+        private class ExplorerLayoutController : FormsLayoutController
+        {
+            protected override void InitializeComponent()
+            {
+                base.InitializeComponent();
+                ProjectExplorer = new Form();
+            }
+        }
+
+        [Fact]
+        public void OldLayoutDocksTheExplorerBesideTheInput()
+        {
+            var controller = new ExplorerLayoutController();
+            var dock = DockInForm();
+
+            new LoadOldLayoutCommand(controller).Execute(dock);
+
+            var explorer = dock.GetWindow<HostWindow>("PROJECTEXPLORER");
+            Assert.Same(controller.ProjectExplorer, explorer.Content);
+            Assert.Same(dock.GetWindow<DockWindow>("INPUT").Parent, explorer.Parent);
+        }
+
         [Fact]
         public void SavedLayoutLoadsBackWithTheFormsAndDropsTheEmptyExplorer()
         {
