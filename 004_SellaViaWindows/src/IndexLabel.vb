@@ -7,20 +7,27 @@ Imports System.ComponentModel
 Public Class IndexLabel
     ''' <summary>
     ''' Pixels by which the index overlaps the notation label. This is applied only while the index
-    ''' text is non-empty.
+    ''' text is non-empty, and never beyond the blank room beside the notation's text (see
+    ''' IndexOverlap).
     ''' </summary>
     Private _dxIndex As Integer = 4
+
+    ''' <summary>
+    ''' The overlap takes up only the blank room of the auto-sized notation label. Under Mono that
+    ''' room is 3 pixels, and a 4-pixel overlap drew the index over the notation's last column (a
+    ''' "d" read as "c").
+    ''' </summary>
+    Private Function IndexOverlap() As Integer
+        If Index_Label.Text.Length = 0 Then Return 0
+        Return Math.Max(0, Math.Min(_dxIndex, NotationLabel.Width - TextRenderer.MeasureText(NotationLabel.Text, NotationLabel.Font, Size.Empty, TextFormatFlags.NoPadding).Width))
+    End Function
 
 
     ''' <summary>
     ''' The labels auto-size, so any text change resizes one of them and re-lays out all four.
     ''' </summary>
     Private Sub TextLabel_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles TextLabel.Resize, NotationLabel.Resize, Index_Label.Resize, MeasureLabel.Resize
-        Dim lKey As Integer = 0
-
-        If Index_Label.Text.Length > 0 Then
-            lKey = _dxIndex
-        End If
+        Dim lKey As Integer = IndexOverlap()
 
         NotationLabel.Location = New Point(TextLabel.Width, 0)
 
@@ -39,11 +46,7 @@ Public Class IndexLabel
     End Function
 
     Private Sub IndexLabel_Resize(sender As Object, e As EventArgs) Handles Me.Resize
-        Dim lKey As Integer = 0
-
-        If Index_Label.Text.Length > 0 Then
-            lKey = _dxIndex
-        End If
+        Dim lKey As Integer = IndexOverlap()
 
         ' Width is the sum of the four widths minus the overlap. Height ends at the bottom of the
         ' index label because it sits lowest.
