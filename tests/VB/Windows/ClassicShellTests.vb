@@ -195,4 +195,21 @@ Public Class ClassicShellTests
         End Using
     End Sub
 
+    ''' <summary>On the last tab (Bearing, moved in from its own form) Continue becomes Start New Calc, 38 wider to the left: both buttons read their action and lie whole inside the page.</summary>
+    <Fact>
+    Public Sub TheLastTabsBackAndStartNewCalcLieWholeInsideThePage()
+        Assert.Equal("BearingTabPage: Back, Start New Calc", InShell(Sub() Run(Function(main)
+                                                                                   Dim tabs = DirectCast(Find(main, "TabControl1"), TabControl)
+                                                                                   tabs.SelectedIndex = tabs.TabCount - 1
+                                                                                   Application.DoEvents()
+                                                                                   Dim page = tabs.SelectedTab
+                                                                                   Dim buttons = page.Controls(0).Controls.OfType(Of Button)().OrderBy(Function(b) b.Left).ToList()
+                                                                                   For Each button In buttons
+                                                                                       Dim bounds = page.RectangleToClient(button.RectangleToScreen(button.ClientRectangle))
+                                                                                       Assert.True(page.ClientRectangle.Contains(bounds), button.Text & " " & bounds.ToString())
+                                                                                   Next
+                                                                                   Return page.Name & ": " & String.Join(", ", buttons.Select(Function(b) b.Text))
+                                                                               End Function)))
+    End Sub
+
 End Class
