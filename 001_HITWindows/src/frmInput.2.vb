@@ -264,17 +264,23 @@ Partial Public Class frmInput
 
         Me.CountNumEdit.Value = locPosition.Count
         ' The dependent lists must be refilled for the stored code before any of them is
-        ' searched below.
+        ' searched below. A refill selects the code's default concretes, which writes them into
+        ' the position, so the position's own are kept here and put back after the refills.
+        Dim concrete As Concrete = locPosition.GeneralStatements.Concrete, concreteSlab As Concrete = locPosition.GeneralStatements.ConcreteSlab
         If mDesignCode.Code.ID <> locPosition.GeneralStatements.DesignCode Then
             mDesignCode.SetCodeAsString(locPosition.GeneralStatements.DesignCode)
             Me.DesignCodeChanged()
         End If
+        ' The design code box shows the position's code.
+        Me.DesignCodeComboBox.SelectedIndex = Me.DesignCodeComboBox.Items.Cast(Of ImageComboItem)().ToList().FindIndex(Function(item) item.Tag.ToString() = mDesignCode.Code.ID)
 
         ' Also refills on the first restore, when the list is still empty, and always in
         ' member balcony mode.
         If Me.ConcreteComboBox.Items.Count = 0 Or ProgramProperties.ProgramMode = EProgramMode.MemberBalconySystem Then
             Me.DesignCodeChanged()
         End If
+        locPosition.GeneralStatements.Concrete = concrete
+        locPosition.GeneralStatements.ConcreteSlab = concreteSlab
 
         ' The geometry case must be set before the slab type and fire protection lists are
         ' searched, because GeometryCaseChanged refills them.

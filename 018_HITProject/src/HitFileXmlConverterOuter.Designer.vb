@@ -30,7 +30,8 @@ Partial Public Class HitFileXmlConverter
             Case Else
                 str = DefaultStr
         End Select
-        If GetType(T) Is GetType(Single) Or GetType(T) Is GetType(Double) Or GetType(T) Is GetType(Decimal) Then str = str.Replace(","c, "."c)
+        ' Numbers are read with "." as the decimal point whatever the program's culture (under de-DE "4.2" would read as 42).
+        If GetType(T) Is GetType(Single) Or GetType(T) Is GetType(Double) Or GetType(T) Is GetType(Decimal) Then Return CType(Convert.ChangeType(str.Replace(","c, "."c), GetType(T), System.Globalization.CultureInfo.InvariantCulture), T)
         Return CType(CObj(str), T)
     End Function
     Private Shared Function StripTerminator(ByVal strString As String) As String

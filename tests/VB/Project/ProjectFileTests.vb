@@ -59,12 +59,14 @@ Public Class ProjectFileTests
 
     <Fact>
     Public Sub OldHitFileIsImportedIntoAPosition()
-        If Not mData.FileConverterList.ContainsKey("HIT") Then mData.FileConverterList.Add("HIT", New HitFileXmlConverter(CType(HIT.Services.ApplicationServices.GetInstance(), IServiceProvider)))
+        ' The services first: loading them registers the converter (018 ViewController) when no test has yet.
+        Dim services = CType(HIT.Services.ApplicationServices.GetInstance(), IServiceProvider)
+        If Not mData.FileConverterList.ContainsKey("HIT") Then mData.FileConverterList.Add("HIT", New HitFileXmlConverter(services))
         Dim file = TempFile(".HIT")
         IO.File.WriteAllText(file, String.Join(vbCrLf,
             "HIT V 3.1", "1",
             "[Projekt]", "Projekt_1=Wohnhaus Linde", "ProNr=4711",
-            "[Berechnung_1]", "Pos=7", "Bem=Loggia", "AnzPlatten=2", "Norm=10", "Fall=Fall21", "d0=20", "h_HIT=18", "Concrete=C 25/30"), Encoding.GetEncoding("ISO-8859-1"))
+            "[Berechnung_1]", "Pos=7", "Bem=Balkon Süd", "AnzPlatten=2", "Norm=10", "Fall=Fall21", "d0=20", "h_HIT=18", "Concrete=C 25/30"), Encoding.GetEncoding("ISO-8859-1"))
 
         mData.Load(file)
 
@@ -73,7 +75,7 @@ Public Class ProjectFileTests
         Dim loaded = mData.RootComponent.List.OfType(Of HitPosition)().Single()
         Assert.Equal("7", loaded.Text)
         Assert.Equal(2, loaded.Count)
-        Assert.Equal("Loggia", loaded.Comment)
+        Assert.Equal("Balkon Süd", loaded.Comment)
         ' The old code "DIN 1045-1" (Norm=10) is taken over as its HIT2 successor.
         Assert.Equal("DIN 1045-1 HIT2", loaded.GeneralStatements.DesignCode)
         ' Its concrete is looked up among the concretes of that successor.

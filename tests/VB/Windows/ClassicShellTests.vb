@@ -166,6 +166,20 @@ Public Class ClassicShellTests
                                                  End Function)))
     End Sub
 
+    ''' <summary>File > Open of an old INI-style .HIT file (ANSI, with an umlaut): the input form shows the position's code, concretes and comment, and Calculate is enabled.</summary>
+    <Fact>
+    Public Sub AnOldHitFileOpensIntoTheInputFormReadyToCalculate()
+        Assert.Equal("DIN 1045-1 HIT2 C30/37 C30/37 Balkon Süd True", InShell(Sub() Run(Function(main)
+            Dim file = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".HIT")
+            IO.File.WriteAllText(file, String.Join(vbCrLf, "HIT V 3.1", "1", "[Projekt]", "Projekt_1=Haus", "[Berechnung_1]", "Pos=B4", "Bem=Balkon Süd", "AnzPlatten=3",
+                "Norm=10", "Fall=Fall21", "h_HIT=18", "Concrete=C 30/37", "lx=4.2", "ly=1.8", "gGel=2.5"), System.Text.Encoding.GetEncoding("ISO-8859-1"))
+            DirectCast(GetType(frmMain).GetField("AppLoadSave", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(main), SellaVia.LoadSave).Load(file)
+            Application.DoEvents()
+            Dim code = DirectCast(DirectCast(Find(main, "DesignCodeComboBox"), ComboBox).SelectedItem, ImageComboItem).Tag
+            Return $"{code} {Find(main, "ConcreteSlabComboBox").Text} {Find(main, "ConcreteComboBox").Text} {Find(main, "CommentTextBox").Text} {Find(main, "CalculationButton").Enabled}"
+        End Function)))
+    End Sub
+
     ''' <summary>frmMain docks the explorer into its panel, then hands it the data: from then on it is seen.</summary>
     <Fact>
     Public Sub TheExplorerDockedInThePanelShowsOnDisplay()
