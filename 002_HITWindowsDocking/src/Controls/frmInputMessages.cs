@@ -6,7 +6,8 @@ namespace HIT.Windows.Controls
 {
     /// <summary>
     /// The validation panel: lists the validating controller's messages (status and text) and
-    /// follows every change of its message list.
+    /// follows every change of its message list. Activating a message (double-click or Enter)
+    /// hands it to the controller, whose managers select the page and focus its field.
     /// </summary>
     internal class frmInputMessages : Form
     {
@@ -25,6 +26,7 @@ namespace HIT.Windows.Controls
             if (m_controller != null)
             {
                 m_controller.MessageListChanged += (s, e) => fill();
+                m_list.ItemActivate += (s, e) => m_controller.MessageHandling((IValidatingMessage)m_list.FocusedItem.Tag);
                 fill();
             }
         }
@@ -34,7 +36,7 @@ namespace HIT.Windows.Controls
             m_list.BeginUpdate();
             m_list.Items.Clear();
             foreach (var message in m_controller.MessageList)
-                m_list.Items.Add(new ListViewItem(new[] { message.Status.ToString(), message.Text }));
+                m_list.Items.Add(new ListViewItem(new[] { message.Status.ToString(), message.Text }) { Tag = message });
             m_list.EndUpdate();
         }
     }
