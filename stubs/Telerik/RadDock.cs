@@ -90,10 +90,19 @@ namespace Telerik.WinControls.UI.Docking
     /// <summary>A strip of tabbed dock windows.</summary>
     public class DockTabStrip : TabControl
     {
-        public RadDock DockManager { get; internal set; }
+        internal RadDock Owner;
+        internal DockPosition Position;
+
+        /// <summary>Docks for the strip's dock; a window docked to Fill through it becomes a tab of this strip.</summary>
+        public DockTabStrip DockManager { get { return this; } }
+
+        public void DockWindow(DockWindow window, DockPosition position)
+        {
+            Owner.DockWindow(window, position == DockPosition.Fill ? Position : position);
+        }
     }
 
-    /// <summary>Documents sit in the dock's fill strip here, so the container takes no room (nor covers the strips).</summary>
+    /// <summary>Documents sit in the dock's strips here, so the container takes no room (nor covers the strips).</summary>
     public class DocumentContainer : Panel
     {
         public DocumentContainer() { Visible = false; }
@@ -103,6 +112,7 @@ namespace Telerik.WinControls.UI.Docking
     {
         private readonly List<DockWindow> m_windows = new List<DockWindow>();
         private readonly Dictionary<DockPosition, DockTabStrip> m_strips = new Dictionary<DockPosition, DockTabStrip>();
+        private int m_documentStrips;
 
         /// <summary>Every window of the dock, hidden ones included.</summary>
         public IEnumerable<DockWindow> DockWindows { get { return m_windows.ToArray(); } }
@@ -112,7 +122,7 @@ namespace Telerik.WinControls.UI.Docking
             DockTabStrip strip;
             if (!m_strips.TryGetValue(position, out strip))
             {
-                strip = new DockTabStrip { DockManager = this };
+                strip = new DockTabStrip { Owner = this, Position = position };
                 switch (position)
                 {
                     case DockPosition.Left: strip.Dock = DockStyle.Left; strip.Width = 250; break;
@@ -128,9 +138,11 @@ namespace Telerik.WinControls.UI.Docking
             return strip;
         }
 
+        /// <summary>The first document strip asked for fills the middle, the next one is docked below it.</summary>
         public DockTabStrip CreateDefaultTabStrip(DockType dockType)
         {
-            return Strip(dockType == DockType.Document ? DockPosition.Fill : DockPosition.Left);
+            if (dockType != DockType.Document) return Strip(DockPosition.Left);
+            return Strip(m_documentStrips++ == 0 ? DockPosition.Fill : DockPosition.Bottom);
         }
 
         public void DockWindow(DockWindow window, DockPosition position)
@@ -162,6 +174,7 @@ namespace Telerik.WinControls.UI.Docking
         public void RemoveAllWindows()
         {
             foreach (var window in m_windows.ToArray()) RemoveWindow(window);
+            m_documentStrips = 0;
         }
 
         public void SaveToXml(string fileName)
