@@ -203,9 +203,13 @@ Namespace Data
             Return component
         End Function
 
+        ''' <summary>Renames the element; the active input form, where it shows this element, reads it anew.</summary>
         Public Sub RenameElement(element As StructureElement, text As String)
+            Dim handling = If(element Is mSelected, TryCast(mActiveForm, IDataSelectedElementHandling), Nothing)
+            If handling IsNot Nothing Then handling.DataSelectedElementChanging(Me, EventArgs.Empty)
             element.Text = text
             Changed = True
+            If handling IsNot Nothing Then handling.DataSelectedElementChanged(Me, EventArgs.Empty)
         End Sub
 
         ''' <summary>The element of the current component with the given caption, or Nothing.</summary>

@@ -10,12 +10,16 @@ Namespace Data
         Private mText As String = String.Empty
         Private mPosition As String = String.Empty
 
+        ''' <summary>Raised when Text is set (the project explorer shows the new caption).</summary>
+        <NonSerialized> Public Event TextChanged As EventHandler
+
         Public Overridable Property Text As String
             Get
                 Return mText
             End Get
             Set(value As String)
                 mText = If(value, String.Empty)
+                RaiseEvent TextChanged(Me, EventArgs.Empty)
             End Set
         End Property
 

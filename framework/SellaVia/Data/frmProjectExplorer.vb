@@ -89,6 +89,8 @@ Namespace Data
         Private Sub AddNodes(nodes As TreeNodeCollection, component As StructureComponent)
             For Each element In component.List
                 Dim node = NewNode(element, element.Text)
+                RemoveHandler element.TextChanged, AddressOf Element_TextChanged
+                AddHandler element.TextChanged, AddressOf Element_TextChanged
                 nodes.Add(node)
                 If TypeOf element Is StructureComponent Then AddNodes(node.Nodes, DirectCast(element, StructureComponent))
             Next
@@ -151,6 +153,12 @@ Namespace Data
         Private Sub mData_SelectedElementChanged(sender As Object, e As EventArgs) Handles mData.SelectedElementChanged
             If TypeOf mData.SelectedElement Is StructurePosition Then mLastPosition = DirectCast(mData.SelectedElement, StructurePosition)
             SelectNodeOf(mData.SelectedElement)
+        End Sub
+
+        ''' <summary>A caption set elsewhere (e.g. typed into the component's form) shows at once.</summary>
+        Private Sub Element_TextChanged(sender As Object, e As EventArgs)
+            Dim node = FindNode(mTree.Nodes, DirectCast(sender, StructureElement))
+            If node IsNot Nothing Then node.Text = DirectCast(sender, StructureElement).Text
         End Sub
 
         Private Sub mTree_AfterSelect(sender As Object, e As TreeViewEventArgs) Handles mTree.AfterSelect
