@@ -89,7 +89,10 @@ Public Class frmLoads : Inherits frmViewBase : Implements SellaVia.Common.IView
     Public Sub ModelPropertyChanged(sender As Object, e As PropertyChangedEventArgs) Implements SellaVia.Common.IView.ModelPropertyChanged
         Try
             Select Case e.PropertyName
-                Case "IModel", "Geomentry.GeometryCase", "GeneralStatements.DesignCode"
+                ' The loads raise their changes as "<type>.<property>"; a change of h from the hHIT list
+                ' writes g Slab while the controller is off and is announced as "hHitGeometry.hHit".
+                Case "IModel", "Geomentry.GeometryCase", "GeneralStatements.DesignCode",
+                     "LoadsCase2To3.gSlab", "LoadsCase4To6.gSlab", "hHitGeometry.hHit"
                     Dim project As HitPosition = ViewController.Model
                     RefreshAllValues(project.Loads.Components)
             End Select

@@ -1,0 +1,45 @@
+Imports HIT.Contract
+Imports HIT.Project
+Imports SellaVia.Common
+Imports SellaVia.Measurement
+Imports System.ComponentModel
+Imports System.Globalization
+Imports System.Reflection
+Imports System.Windows.Forms
+
+' Issue 25: the Loads tab's g Slab and the cover rows of the geometry page, in 001's shell as ClassicShellTests starts it.
+Partial Public Class ClassicShellTests
+
+    ''' <summary>
+    ''' Case 2, g Slab entered as 7 with the self-weight switch off, then the switch on: after Calculate, after a typed
+    ''' h of 24 cm and after the element height 22 from its list, the field shows the model's h × 25.
+    ''' </summary>
+    <Fact>
+    Public Sub TheSlabLoadFieldShowsTheModelsValueWithTheSwitchOn()
+        Assert.Equal("5 True 6 True 5.5 True", InShell(Sub() Run(Function(main)
+            SelectCase("Case2")
+            Dim tabs = DirectCast(Find(main, "TabControl1"), TabControl)
+            tabs.SelectedTab = tabs.TabPages("LoadsTabPage")
+            Dim row = Find(main, "LoadsContainerPanel").Controls(0).Controls.Cast(Of Control)().Single(Function(r) r.Visible AndAlso r.Controls(0).Text = "g Slab")
+            Dim switch = row.Controls.OfType(Of CheckBox)().Single()
+            switch.Checked = False
+            Enter(row.Controls(1), "7")
+            switch.Checked = True
+            Dim units = DirectCast(HIT.Services.ApplicationServices.getSingletonService(Of IMeasureUnitService)(), IHitMeasurementService)
+            Dim loads = DirectCast(Position.Loads.GetComponent(Of LoadsCase2To3)(), LoadsCase2To3)
+            Dim seen As New List(Of String)
+            Dim look = Sub() seen.Add($"{loads.gSlab(Distributedload.kN_m2).ToString(CultureInfo.InvariantCulture)} {row.Controls(1).Text = units.ValueToStringWithFormat(loads.gSlab(units.DistributedloadUnit), EVarNameID.gSlab)}")
+            DirectCast(Find(main, "CalculationButton"), Button).PerformClick()
+            look()
+            Dim h = Find(main, "hNumEdit")
+            h.Text = "24"
+            GetType(Control).GetMethod("OnValidating", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(h, New Object() {New CancelEventArgs()})
+            look()
+            Dim hHit = DirectCast(Find(main, "hHitComboBox"), ComboBox)
+            hHit.SelectedIndex = hHit.Items.IndexOf("22")
+            look()
+            Return String.Join(" ", seen)
+        End Function)))
+    End Sub
+
+End Class
