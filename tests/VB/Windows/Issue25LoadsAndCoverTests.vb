@@ -42,4 +42,20 @@ Partial Public Class ClassicShellTests
         End Function)))
     End Sub
 
+    ''' <summary>Case 3 with the main unit mm: both cover labels read "[mm (cm)]" and end left of their combo boxes.</summary>
+    <Fact>
+    Public Sub TheCoverLabelsEndLeftOfTheirFieldsWithTheMainUnitMm()
+        Assert.Equal("True True", InShell(Sub() Run(Function(main)
+            DirectCast(HIT.Services.ApplicationServices.getSingletonService(Of IMeasureUnitService)(), IHitMeasurementService).MainLinearUnit = Linear.mm
+            SelectCase("Case3")
+            Dim tabs = DirectCast(Find(main, "TabControl1"), TabControl)
+            tabs.SelectedTab = tabs.TabPages("GeometryTabPage")
+            Application.DoEvents()
+            Return String.Join(" ", {("NomCLabel", "nomCComboBox"), ("NomCyLabel", "nomCyComboBox")}.Select(Function(pair)
+                Dim label = Find(main, pair.Item1), field = Find(main, pair.Item2)
+                Return (label.Visible AndAlso field.Visible AndAlso label.ToString().EndsWith("[mm (cm)]") AndAlso label.Right < field.Left).ToString()
+            End Function))
+        End Function)))
+    End Sub
+
 End Class
