@@ -295,22 +295,22 @@ Partial Friend Class ValidatingKernel
 					IDList.Add(40110)
 					IDList.Add(40120)
 
-				Case "PartialSafetyFactor_NL.DefaultValues"
+				Case "PartialSafetyFactor_NL.DefaultValues", "PartialSafetyFactor_NLHIT2.DefaultValues"
 					IDList.Add(40110)
 					IDList.Add(40120)
 					IDList.Add(40130)
 					IDList.Add(40140)
 
-				Case "PartialSafetyFactor_gp.g", "PartialSafetyFactor_SIA.g", "PartialSafetyFactor_NL.g", "PartialSafetyFactor_SWE.g"
+				Case "PartialSafetyFactor_gp.g", "PartialSafetyFactor_SIA.g", "PartialSafetyFactor_NL.g", "PartialSafetyFactor_NLHIT2.g", "PartialSafetyFactor_SWE.g"
 					IDList.Add(40110)
 
-				Case "PartialSafetyFactor_gp.p", "PartialSafetyFactor_SIA.p", "PartialSafetyFactor_NL.p", "PartialSafetyFactor_SWE.p"
+				Case "PartialSafetyFactor_gp.p", "PartialSafetyFactor_SIA.p", "PartialSafetyFactor_NL.p", "PartialSafetyFactor_NLHIT2.p", "PartialSafetyFactor_SWE.p"
 					IDList.Add(40120)
 
-				Case "PartialSafetyFactor_NL.gg"
+				Case "PartialSafetyFactor_NL.gg", "PartialSafetyFactor_NLHIT2.gg"
 					IDList.Add(40130)
 
-				Case "PartialSafetyFactor_NL.mf"
+				Case "PartialSafetyFactor_NL.mf", "PartialSafetyFactor_NLHIT2.mf"
 					IDList.Add(40140)
 
 				Case "PartialSafetyFactor_PL.DefaultValues", "PartialSafetyFactor_CZ.DefaultValues"

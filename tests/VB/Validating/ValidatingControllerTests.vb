@@ -30,7 +30,9 @@ Public Class EmptySelectionFactory
     Implements IServiceFactory
 
     Public Function CreateService() As IService Implements IServiceFactory.CreateService
-        Return New Mock(Of IHitSelection)().Object
+        Dim selection As New Mock(Of IHitSelection)()
+        selection.Setup(Function(s) s.GetHIT2CuttingVariants(It.IsAny(Of Double)(), It.IsAny(Of String)())).Returns(New List(Of IList(Of ICuttingElement))())
+        Return selection.Object
     End Function
 End Class
 
