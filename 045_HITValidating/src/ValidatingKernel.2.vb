@@ -291,7 +291,7 @@ Partial Friend Class ValidatingKernel
 				Case "ExtraLineLoad.p"
 					IDList.Add(30342)
 
-				Case "PartialSafetyFactor_gp.DefaultValues", "PartialSafetyFactor_SIA.DefaultValues"
+				Case "PartialSafetyFactor_gp.DefaultValues", "PartialSafetyFactor_SIA.DefaultValues", "PartialSafetyFactor_US.DefaultValues"
 					IDList.Add(40110)
 					IDList.Add(40120)
 
@@ -301,10 +301,10 @@ Partial Friend Class ValidatingKernel
 					IDList.Add(40130)
 					IDList.Add(40140)
 
-				Case "PartialSafetyFactor_gp.g", "PartialSafetyFactor_SIA.g", "PartialSafetyFactor_NL.g", "PartialSafetyFactor_NLHIT2.g", "PartialSafetyFactor_SWE.g"
+				Case "PartialSafetyFactor_gp.g", "PartialSafetyFactor_SIA.g", "PartialSafetyFactor_NL.g", "PartialSafetyFactor_NLHIT2.g", "PartialSafetyFactor_SWE.g", "PartialSafetyFactor_SWEEC2.g", "PartialSafetyFactor_US.g"
 					IDList.Add(40110)
 
-				Case "PartialSafetyFactor_gp.p", "PartialSafetyFactor_SIA.p", "PartialSafetyFactor_NL.p", "PartialSafetyFactor_NLHIT2.p", "PartialSafetyFactor_SWE.p"
+				Case "PartialSafetyFactor_gp.p", "PartialSafetyFactor_SIA.p", "PartialSafetyFactor_NL.p", "PartialSafetyFactor_NLHIT2.p", "PartialSafetyFactor_SWE.p", "PartialSafetyFactor_SWEEC2.p", "PartialSafetyFactor_US.p"
 					IDList.Add(40120)
 
 				Case "PartialSafetyFactor_NL.gg", "PartialSafetyFactor_NLHIT2.gg"
@@ -339,16 +339,16 @@ Partial Friend Class ValidatingKernel
 				Case "PartialSafetyFactor_PL.ExLineLoads", "PartialSafetyFactor_CZ.ExLineLoads"
 					IDList.Add(40200)
 
-				Case "PartialSafetyFactor_SWE.DefaultValues"
+				Case "PartialSafetyFactor_SWE.DefaultValues", "PartialSafetyFactor_SWEEC2.DefaultValues"
 					IDList.Add(40110)
 					IDList.Add(40120)
 					IDList.Add(40210)
 					IDList.Add(40220)
 
-				Case "PartialSafetyFactor_SWE.MueSnow"
+				Case "PartialSafetyFactor_SWE.MueSnow", "PartialSafetyFactor_SWEEC2.MueSnow"
 					IDList.Add(40210)
 
-				Case "PartialSafetyFactor_SWE.SaftyClass"
+				Case "PartialSafetyFactor_SWE.SaftyClass", "PartialSafetyFactor_SWEEC2.SaftyClass"
 					IDList.Add(40220)
 
 				' After a calculation, result-dependent checks are queued together with the
