@@ -43,6 +43,7 @@ Namespace ViewGraphic
         Private ReadOnly mOverObservers As New List(Of IMouseOverObserver)
         Private ReadOnly mClickObservers As New List(Of IMouseClickObserver)
         Private mCurrent As IMouseOver
+        Private mHighlighting As Boolean
         Private mZoomStart As Point?
 
         Public Property PrinterMeasure As eLongMeasure = eLongMeasure.m
@@ -234,7 +235,15 @@ Namespace ViewGraphic
                 g.SmoothingMode = SmoothingMode.AntiAlias
                 g.Clear(Picture.BackColor)
                 Picture.Draw(g)
-                If mCurrent IsNot Nothing AndAlso mCurrent.allowHightlighting Then mCurrent.SetHightLighting(g, True)
+                ' An object may highlight itself by recolouring and calling Refresh: that redraw leaves this step out.
+                If mCurrent IsNot Nothing AndAlso mCurrent.allowHightlighting AndAlso Not mHighlighting Then
+                    mHighlighting = True
+                    Try
+                        mCurrent.SetHightLighting(g, True)
+                    Finally
+                        mHighlighting = False
+                    End Try
+                End If
             End Using
             mPictureBox.Image = mBitmap
             mPictureBox.Invalidate()
