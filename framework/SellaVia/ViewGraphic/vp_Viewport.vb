@@ -236,7 +236,7 @@ Namespace ViewGraphic
                 g.Clear(Picture.BackColor)
                 Picture.Draw(g)
                 ' An object may highlight itself by recolouring and calling Refresh: that redraw leaves this step out.
-                If mCurrent IsNot Nothing AndAlso mCurrent.allowHightlighting AndAlso Not mHighlighting Then
+                If mCurrent IsNot Nothing AndAlso mCurrent.allowHightlighting AndAlso Not mHighlighting AndAlso PictureParts().Contains(mCurrent) Then
                     mHighlighting = True
                     Try
                         mCurrent.SetHightLighting(g, True)
@@ -345,12 +345,26 @@ Namespace ViewGraphic
             mMouseClick.Remove(item)
         End Sub
 
-        ''' <summary>Finds the object under the mouse and tells the observers when it changed.</summary>
+        ''' <summary>The picture drawn here and its parts at any depth. Parts a rebuilt picture dropped stay
+        ''' registered through their allowMouseOver / allowMouseClick, but are not among these.</summary>
+        Private Function PictureParts() As HashSet(Of Object)
+            Dim parts As New HashSet(Of Object)
+            Dim todo As New Stack(Of vp_ViewBase)
+            If Picture IsNot Nothing Then todo.Push(Picture)
+            Do While todo.Count > 0
+                Dim item = todo.Pop()
+                If parts.Add(item) AndAlso item.List IsNot Nothing Then item.List.ForEach(AddressOf todo.Push)
+            Loop
+            Return parts
+        End Function
+
+        ''' <summary>Finds the object of the picture under the mouse and tells the observers when it changed.</summary>
         Public Sub OnMouseMove(sender As Object, e As MouseEventArgs)
             If Not Enabled Then Exit Sub
             Dim found As IMouseOver = Nothing
+            Dim parts = PictureParts()
             For Each item In mMouseOver.ToArray()
-                If item.allowMouseOver AndAlso item.MouseOver(e) Then
+                If item.allowMouseOver AndAlso parts.Contains(item) AndAlso item.MouseOver(e) Then
                     found = item
                     Exit For
                 End If
@@ -387,8 +401,9 @@ Namespace ViewGraphic
                 MeasureDistance.Pick(ScreenToWorld(e.X, e.Y))
                 Exit Sub
             End If
+            Dim parts = PictureParts()
             For Each item In mMouseClick.ToArray()
-                If item.allowMouseClick AndAlso item.MouseOver(e) Then
+                If item.allowMouseClick AndAlso parts.Contains(item) AndAlso item.MouseOver(e) Then
                     For Each o In mClickObservers.ToArray()
                         o.MouseClick(Me, New MouseClickEventArgs(item))
                     Next
