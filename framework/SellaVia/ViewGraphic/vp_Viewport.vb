@@ -353,7 +353,7 @@ Namespace ViewGraphic
             If Picture IsNot Nothing Then todo.Push(Picture)
             Do While todo.Count > 0
                 Dim item = todo.Pop()
-                If parts.Add(item) AndAlso item.List IsNot Nothing Then item.List.ForEach(AddressOf todo.Push)
+                If item IsNot Nothing AndAlso parts.Add(item) AndAlso item.List IsNot Nothing Then item.List.ForEach(AddressOf todo.Push)
             Loop
             Return parts
         End Function
