@@ -29,25 +29,19 @@ namespace HIT.Tests.Host
                 ApplicationBase = AppDomain.CurrentDomain.BaseDirectory,
                 ConfigurationFile = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "HIT.exe.config")
             };
+            // The domain is not unloaded: Mono's X11 backend would go on calling back into it, and the test host crashes.
             var domain = AppDomain.CreateDomain("047", null, setup);
-            try
+            foreach (CrossAppDomainDelegate step in new CrossAppDomainDelegate[] { StartToTheSplash, body })
             {
-                foreach (CrossAppDomainDelegate step in new CrossAppDomainDelegate[] { StartToTheSplash, body })
-                {
-                    Exception thrown = null;
-                    var thread = new Thread(() => { try { domain.DoCallBack(step); } catch (Exception ex) { thrown = ex; } });
-                    thread.SetApartmentState(ApartmentState.STA);
-                    thread.Start();
-                    Assert.True(thread.Join(120000));
-                    var failure = thrown?.ToString() ?? (string)domain.GetData("failure");
-                    if (failure != null) throw new Xunit.Sdk.XunitException(failure);
-                }
-                return (string)domain.GetData("result");
+                Exception thrown = null;
+                var thread = new Thread(() => { try { domain.DoCallBack(step); } catch (Exception ex) { thrown = ex; } });
+                thread.SetApartmentState(ApartmentState.STA);
+                thread.Start();
+                Assert.True(thread.Join(120000));
+                var failure = thrown?.ToString() ?? (string)domain.GetData("failure");
+                if (failure != null) throw new Xunit.Sdk.XunitException(failure);
             }
-            finally
-            {
-                AppDomain.Unload(domain);
-            }
+            return (string)domain.GetData("result");
         }
 
         private static void StartToTheSplash()
