@@ -23,10 +23,11 @@ namespace HIT.Tests.Docking
 
         private static readonly string[] Panels = { "VIEW2D", "VIEW3D", "VIEW FEM", "VIEW PRINTING", "VALIDATION", "RESULTS", "POSITION", "ELEMENTS", "INPUT" };
 
+        /// <summary>The dock fills a window, as in 047's main window.</summary>
         private static RadDock DockInForm()
         {
             var dock = new RadDock { Dock = DockStyle.Fill };
-            new Form().Controls.Add(dock);
+            new Form { Size = new System.Drawing.Size(1000, 800) }.Controls.Add(dock);
             return dock;
         }
 
@@ -88,6 +89,33 @@ namespace HIT.Tests.Docking
             Assert.Equal(Forms(controller), Panels.Select(p => dock.GetWindow<HostWindow>(p).Content));
             Assert.Equal(DockingResources.VIEW_INPUT_HEADER, dock.GetWindow<DockWindow>("INPUT").Text);
             Assert.Null(dock.GetWindow<DockWindow>("PROJECTEXPLORER"));
+        }
+
+        private static void AssertViewsAboveLists(RadDock dock)
+        {
+            var views = (TabControl)dock.GetWindow<DockWindow>("VIEW2D").Parent;
+            var lists = (TabControl)dock.GetWindow<DockWindow>("VALIDATION").Parent;
+            Assert.Equal(new[] { "VIEW2D", "VIEW3D", "VIEW FEM", "VIEW PRINTING" }, views.TabPages.Cast<TabPage>().Select(p => p.Name));
+            Assert.Equal(new[] { "VALIDATION", "RESULTS", "POSITION", "ELEMENTS" }, lists.TabPages.Cast<TabPage>().Select(p => p.Name));
+            Assert.True(lists.Top >= views.Bottom);
+        }
+
+        [Fact]
+        public void NewLayoutPutsTheListsInAStripBelowTheViewsAndASavedLayoutKeepsBoth()
+        {
+            var controller = new FormsLayoutController();
+            var saved = DockInForm();
+            new CreateNewLayoutCommand(controller).Execute(saved);
+            AssertViewsAboveLists(saved);
+
+            string file = Path.GetTempFileName();
+            saved.SaveToXml(file);
+            var dock = DockInForm();
+            using (var stream = File.OpenRead(file))
+                new LoadLayoutCommand(dock) { SetContentCommand = new SetContentCommand(controller) }.Execute(stream);
+            File.Delete(file);
+
+            AssertViewsAboveLists(dock);
         }
     }
 }

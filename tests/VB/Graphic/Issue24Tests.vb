@@ -28,6 +28,22 @@ Namespace Graphic
                 Invoke(box, {New MouseEventArgs(MouseButtons.None, 0, p.X, p.Y, 0)})
         End Sub
 
+        ''' <summary>034's graphic of the position as the graphic service builds it, drawing the selection.</summary>
+        Private Shared Function NewGraphic(position As HitPosition, selection As IHitSelection) As GeoGraphic
+            Dim names As New Mock(Of ITVName)()
+            names.Setup(Function(n) n.getName(It.IsAny(Of String)())).Returns(Function(n As String) n)
+            names.Setup(Function(n) n.getIndex(It.IsAny(Of String)())).Returns(String.Empty)
+            Dim container = New GraphicService().GetNewGraphicContainer()
+            container.AddService(GetType(IViewController), New ViewController() With {.Model = position, .Enabled = True})
+            container.AddService(GetType(IHitSelection), selection)
+            container.AddService(GetType(ICalculation), New Mock(Of ICalculation)().Object)
+            container.AddService(GetType(IMessageSender), New Mock(Of IMessageSender)().Object)
+            container.AddService(GetType(ITVName), names.Object)
+            Dim graphic = DirectCast(container.GetService(GetType(GeoGraphic)), GeoGraphic)
+            graphic.InitPrinting("Geometry")
+            Return graphic
+        End Function
+
         <Fact>
         Public Sub ThePointerOnAnElementDarkensItOnceAndLeavingRestoresIt()
             ' One laying section along the slab's bearing edge with one 1 m element, as the selection hands it over.
@@ -45,17 +61,7 @@ Namespace Graphic
             Dim selection As New Mock(Of IHitSelection)()
             selection.SetupGet(Function(s) s.LayingSelectionList).Returns(New List(Of ILayingSection) From {section.Object})
             selection.SetupGet(Function(s) s.PosElementList).Returns(New List(Of IHitSumElements))
-            Dim names As New Mock(Of ITVName)()
-            names.Setup(Function(n) n.getName(It.IsAny(Of String)())).Returns(Function(n As String) n)
-            names.Setup(Function(n) n.getIndex(It.IsAny(Of String)())).Returns(String.Empty)
-            Dim container = New GraphicService().GetNewGraphicContainer()
-            container.AddService(GetType(IViewController), New ViewController() With {.Model = ProjectFileTests.NewPosition("I24"), .Enabled = True})
-            container.AddService(GetType(IHitSelection), selection.Object)
-            container.AddService(GetType(ICalculation), New Mock(Of ICalculation)().Object)
-            container.AddService(GetType(IMessageSender), New Mock(Of IMessageSender)().Object)
-            container.AddService(GetType(ITVName), names.Object)
-            Dim graphic = DirectCast(container.GetService(GetType(GeoGraphic)), GeoGraphic)
-            graphic.InitPrinting("Geometry")
+            Dim graphic = NewGraphic(ProjectFileTests.NewPosition("I24"), selection.Object)
             selection.Raise(Sub(s) AddHandler s.ElementChanged, Nothing, New ElementChangedEventArg(0, 0))
             Dim rectangle = GraphicDataBaseTests.Descendants(graphic.Picture).OfType(Of RectangleElement)().Single()
             Dim fill = rectangle.FillColor
@@ -82,6 +88,40 @@ Namespace Graphic
 
                 MoveTo(box, New Point(box.Width - 2, box.Height - 2))
                 Assert.Equal(normal, pixel())
+            End Using
+        End Sub
+
+        ''' <summary>The plan rebuilt for another geometry case, and the pointer where the old plan lay.</summary>
+        <Fact>
+        Public Sub WhatTheRebuiltPlanDroppedIsNotFoundUnderThePointer()
+            Dim position = ProjectFileTests.NewPosition("I24S")
+            Dim selection As New Mock(Of IHitSelection)()
+            selection.SetupGet(Function(s) s.LayingSelectionList).Returns(New List(Of ILayingSection))
+            Dim graphic = NewGraphic(position, selection.Object)
+
+            Using window = graphic.GraphicWindow
+                window.Show()
+                Application.DoEvents()
+                Dim box = DirectCast(window.Controls.Find("ViewBox", True).Single(), PictureBox)
+                Dim viewport = graphic.Picture.Viewport
+                Dim plan = graphic.Picture.Collection.OfType(Of GeoPlan)().Single()
+                Dim oldL = plan.Collection.OfType(Of vp_Dimensional_Line)().Single(Function(d) d.ID = "L")
+                Dim line = oldL.Collection.OfType(Of vp_Line)().First()
+
+                ' The user switches to Case 3: the plan is built anew.
+                position.Geometry.GeometryCase = "Case3"
+                Application.DoEvents()
+                Dim parts = GraphicDataBaseTests.Descendants(graphic.Picture).ToList()
+                Assert.DoesNotContain(oldL, parts)
+
+                ' The pointer along the place of Case 2's length dimension.
+                For Each f In {0.1, 0.3, 0.5, 0.7, 0.9}
+                    Dim p As New vp_Point(line.StartPoint.X * (1 - f) + line.EndPoint.X * f, line.StartPoint.Y * (1 - f) + line.EndPoint.Y * f)
+                    viewport.TransformPoint(p)
+                    MoveTo(box, New Point(CInt(p.XDraw), CInt(p.YDraw)))
+                    Dim found = viewport.CurrentMouseOver
+                    Assert.True(found Is Nothing OrElse parts.Contains(found), $"at {f}: a {found?.GetType().Name} '{found?.ID}' of the old plan")
+                Next
             End Using
         End Sub
 
