@@ -124,8 +124,12 @@ namespace HIT.Services
 
                 foreach (XmlNode nodeParameter in nodeRegistrations.ChildNodes)
                 {
-                    // Every child node, including comments and whitespace, adds its inner text as
-                    // a type name.
+                    // Every child element adds its inner text as a type name; comments and
+                    // whitespace are skipped.
+                    if (nodeParameter.NodeType != XmlNodeType.Element)
+                    {
+                        continue;
+                    }
                     AdditionalRegistrations.Add(nodeParameter.InnerText);
                 }
             }
