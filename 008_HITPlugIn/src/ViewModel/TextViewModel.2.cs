@@ -39,8 +39,11 @@ namespace HIT.PlugIn.ViewModel {
 		/// <returns>Converted value (object based). This value can be <c>null</c>.</returns>
 		protected override object ConvertTextToValue(string text) {
 			// Called from the base constructor's binding before m_converter is assigned, so it can
-			// run while m_converter is still null. Blank text is passed through unchanged; the
-			// converter decides how to handle it.
+			// run while m_converter is still null. Blank text is not passed to the converter; no
+			// value is stored for it.
+			if(m_converter == null || string.IsNullOrEmpty(text)) {
+				return null;
+			}
 			return m_converter(text);
 		}
 	}
