@@ -32,7 +32,7 @@ namespace HIT.Data.Graphic.Sc
         {
             var typeInfo = ScTypeInfo.FromElementName(element.Type);
 
-            return Create(typeInfo, serviceProvider);
+            return Create(typeInfo, serviceProvider, element);
         }
 
         /// <summary>
