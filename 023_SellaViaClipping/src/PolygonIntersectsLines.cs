@@ -73,7 +73,7 @@ namespace SellaVia.Clipping
             SellaVia.Math.Geo.PolygonClearIdenticalPoints(intersectionPoints);
             // The branches below cover every combination of endpoint inside/outside and crossing
             // count 0, 1 or at least 2.
-            if (p1InPolygon && p2InPolygon && intersectionPoints.Count == 0)
+            if (p1InPolygon && p2InPolygon && intersectionPoints.Count <= 1)
             {
                 // complete line inside Polygon 
                 return new List<List<PointF>> { new List<PointF> { p1, p2 } };
@@ -110,6 +110,7 @@ namespace SellaVia.Clipping
             else
             {
                 // line verläuft durch das Polygon und enthält mindestens 2 Intersectionpoints
+                intersectionPoints = intersectionPoints.OrderBy(n => SellaVia.Math.Geo.Distance(p1, n)).ToList();
                 double t = 0;
                 // t places p1 on the line through the first two crossings, using whichever
                 // coordinate differs. Example: crossings (2,0) and (6,0) with p1 at (0,0) give t =
@@ -131,8 +132,8 @@ namespace SellaVia.Clipping
                 }
                 bool startPointInPolygon = false;
                 // When t <= 0, p1 comes before the first crossing, so the chain starts at p1.
-                // Otherwise the chain runs from p2 to p1. The crossings keep the order in which
-                // the polygon edges produced them.
+                // Otherwise the chain runs from p2 to p1. The crossings are sorted by their
+                // distance from p1.
                 if (t <= 0)
                 {
                     // Endpunkt von Linie1 ist im Polygon
@@ -268,6 +269,7 @@ namespace SellaVia.Clipping
                 return new List<List<PointF>> { new List<PointF> { p1, p2 } };
             }
             // line verläuft durch das Polygon und enthält mindestens 2 Intersectionpoints
+            intersectionPoints = intersectionPoints.OrderBy(n => SellaVia.Math.Geo.Distance(p1, n)).ToList();
             double t = 0;
             // This uses the same ordering through t as GetLinesInSidePolygon. The only difference
             // is the negated midpoint test below.
