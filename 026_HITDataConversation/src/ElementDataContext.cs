@@ -182,6 +182,7 @@ namespace HIT.Data.Conversation
                 }
                 else resistance.ElementId = resistance.Height.Id.Value;
             }
+            else resistance.ElementId = resistance.Height.Id.Value;
 
             var inserted = TryExecute(connection =>
             {
