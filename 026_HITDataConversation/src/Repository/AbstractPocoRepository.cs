@@ -71,12 +71,12 @@ namespace HIT.Data.Conversation.Repository
 
 		IEnumerator IEnumerable.GetEnumerator()
 		{
-			return Select().GetEnumerator();
+			return GetEnumerator();
 		}
 
 		public IEnumerator<T> GetEnumerator()
 		{
-			return Select().GetEnumerator();
+			return (Select() ?? new List<T>()).GetEnumerator();
 		}
 
 		#endregion
@@ -197,8 +197,8 @@ namespace HIT.Data.Conversation.Repository
 
 				return elements.Count > 0;
 			}, null, "Select");
-			// Both no rows and an error give null, not an empty list, so enumerating the
-			// repository can throw.
+			// Both no rows and an error give null, not an empty list; enumerating the
+			// repository treats that as empty.
 			return result ? elements : null;
 		}
 
