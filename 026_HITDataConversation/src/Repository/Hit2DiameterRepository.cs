@@ -47,10 +47,11 @@ namespace HIT.Data.Conversation.Repository
 						   {
 							   if (table.Rows.Count > 0)
 							   {
-								   // Field<Int32> on the MAX(ID) result assumes the table already
-								   // holds at least one row, because MAX over an empty table
-								   // yields a single NULL row rather than no rows.
-								   item.Id = table.Rows[0].Field<Int32>(0) + 1;
+								   // MAX over an empty table yields a single NULL row rather than
+								   // no rows, so a NULL result counts as zero; the value is
+								   // converted because its integer width depends on the provider.
+								   object maxId = table.Rows[0][0];
+								   item.Id = (maxId == null || maxId == DBNull.Value ? 0 : Convert.ToInt32(maxId, CultureInfo.InvariantCulture)) + 1;
 							   }
 						   }
 
@@ -205,7 +206,7 @@ namespace HIT.Data.Conversation.Repository
 
 				if (builder.Length != null)
 				{
-					sb.AppendFormat(" AND (TAB_ELEMENT_PROPERTIES.Length = {0})", builder.Length);
+					sb.AppendFormat(CultureInfo.InvariantCulture, " AND (TAB_ELEMENT_PROPERTIES.Length = {0})", builder.Length);
 				}
 
 				if (builder.QsD != null)
