@@ -60,11 +60,10 @@ namespace HIT.Data.Conversation.Repository
 				{
 					throw new InvalidOperationException("Kann keinen Durchmesser aus der Datenbank ermitteln");
 				}
-
-				// ElementId is only set here, when the diameter had to be resolved. A diameter
-				// that already has an Id leaves ElementId as the caller supplied it.
-				item.ElementId = item.Diameter.Id.Value;
 			}
+
+			// ElementId is taken from the stored diameter.
+			item.ElementId = item.Diameter.Id.Value;
 
 			if (TryExecute(connection =>
 					   {
@@ -138,9 +137,9 @@ namespace HIT.Data.Conversation.Repository
 							{
 								if (table.Rows.Count > 0)
 								{
-									// Field<Int32> on the MAX(ID) result assumes the height table
-									// already holds at least one row.
-									maxId = table.Rows[0].Field<Int32>(0);
+									// An empty height table yields NULL for MAX(ID), which is
+									// taken as 0.
+									maxId = table.Rows[0].Field<Int32?>(0) ?? 0;
 								}
 							}
 
@@ -253,7 +252,7 @@ namespace HIT.Data.Conversation.Repository
 
 				if (builder.Length != null)
 				{
-					sb.AppendFormat(" AND (TAB_ELEMENT_PROPERTIES.Length = {0})", builder.Length);
+					sb.AppendFormat(CultureInfo.InvariantCulture, " AND (TAB_ELEMENT_PROPERTIES.Length = {0})", builder.Length);
 				}
 
 				if (builder.QsD != null)
@@ -277,7 +276,7 @@ namespace HIT.Data.Conversation.Repository
 				}
 				if (builder.Height != null)
 				{
-					sb.AppendFormat(" AND (TAB_ELEMENT_HEIGHT.Height = {0})", builder.Height);
+					sb.AppendFormat(CultureInfo.InvariantCulture, " AND (TAB_ELEMENT_HEIGHT.Height = {0})", builder.Height);
 				}
 
 				return select +
