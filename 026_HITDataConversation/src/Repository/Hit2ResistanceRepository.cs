@@ -105,8 +105,7 @@ namespace HIT.Data.Conversation.Repository
                 throw new ArgumentException("Schlechte Höhe");
 
             // A height without an Id is matched against an existing row by template or added.
-            // ElementId is taken from the height only in this branch; if the height already has an
-            // Id, the caller's ElementId is kept.
+            // ElementId is then taken from the stored height.
             if (!resistance.Height.Id.HasValue)
             {
                 var repository = m_context.GetPocoRepository<Hit2Height>();
@@ -123,9 +122,9 @@ namespace HIT.Data.Conversation.Repository
 
                 if (resistance.Height == null)
                     throw new InvalidOperationException("Kann keine Höhe aus der Datenbank ermitteln");
-
-                resistance.ElementId = resistance.Height.Id.Value;
             }
+
+            resistance.ElementId = resistance.Height.Id.Value;
             
 
             //Einfügen
@@ -228,15 +227,14 @@ namespace HIT.Data.Conversation.Repository
 
                 command.CommandText = String.Format("SELECT MAX(ID) FROM {0}", QueryFactory.ResistanceTableName);
 
-                // If the table is empty, MAX(ID) returns NULL and Field<int> throws. This happens
-                // inside TryExecute.
+                // If the table is empty, MAX(ID) returns NULL and maxId stays 0.
                 int maxId = 0;
 
                 using (var dataTable = command.ExecuteReader().ToDataTable())
                 {
                     if (dataTable.Rows.Count > 0)
                     {
-                        maxId = dataTable.Rows[0].Field<int>(0);
+                        maxId = dataTable.Rows[0].Field<int?>(0) ?? 0;
                     }
                 }
 
@@ -369,7 +367,7 @@ namespace HIT.Data.Conversation.Repository
                 }
                 if (builder.Length.HasValue)
                 {
-                    queryBuilder.AppendFormat(" AND (TAB_ELEMENT_PROPERTIES.Length = {0})", builder.Length);
+                    queryBuilder.AppendFormat(CultureInfo.InvariantCulture, " AND (TAB_ELEMENT_PROPERTIES.Length = {0})", builder.Length);
                 }
                 if (builder.QsD.HasValue)
                 {
@@ -389,7 +387,7 @@ namespace HIT.Data.Conversation.Repository
                 }
                 if(builder.Height.HasValue)
                 {
-                    queryBuilder.AppendFormat(" AND (TAB_ELEMENT_HEIGHT.Height = {0})", builder.Height);
+                    queryBuilder.AppendFormat(CultureInfo.InvariantCulture, " AND (TAB_ELEMENT_HEIGHT.Height = {0})", builder.Height);
                 }
                 if (!String.IsNullOrEmpty(builder.Concrete))
                 {
