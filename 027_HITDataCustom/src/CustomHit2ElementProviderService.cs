@@ -189,9 +189,11 @@ namespace HIT.Data.Custom
             creator("ETA HIT2");
             creator("US HIT2");
             #endregion
-            // Enumerates the DIN repository once while the dictionary is built. This key must
-            // exist, because the indexer throws if its creator failed.
-            repositories["DIN 1045-1 HIT2"].Count();
+            // Enumerates the DIN repository once while the dictionary is built. This is skipped
+            // if its creator failed and the key is missing.
+            IRepository<IHit2DataElement> dinRepository;
+            if (repositories.TryGetValue("DIN 1045-1 HIT2", out dinRepository))
+                dinRepository.Count();
             return repositories;
         }
         #endregion
