@@ -46,8 +46,8 @@ namespace HIT.Data.Custom.Repository
             }
 
             // If Fill failed because TAB_ELEMENTS is missing, the DataSet has no tables and
-            // First() throws InvalidOperationException.
-            var rows = ds.Tables.OfType<DataTable>().First().Rows.OfType<DataRow>().ToList();
+            // an empty list is returned.
+            var rows = ds.Tables.OfType<DataTable>().FirstOrDefault()?.Rows.OfType<DataRow>().ToList() ?? new List<DataRow>();
             // Reads every row into memory; a NULL or wrongly typed column makes FromDataRow throw
             // on its cast.
             return rows.ConvertAll(Hit2DataElement.FromDataRow).GetEnumerator();
@@ -108,15 +108,15 @@ namespace HIT.Data.Custom.Repository
                     }
 
                     transaction.Commit();
-                    // Cleared only after Commit; after a rollback the queue keeps its disposed
-                    // commands.
+                    // Cleared after Commit; after a rollback the queue is cleared as well.
                     m_pendingChanges.Clear();
                 }
                 catch (Exception)
                 {
-                    // The exception is swallowed, so a caller cannot tell a failed submit from a
-                    // successful one.
+                    // The exception is passed on to the caller after the rollback.
                     transaction.Rollback();
+                    m_pendingChanges.Clear();
+                    throw;
                 }
             }
         }
