@@ -51,14 +51,18 @@ namespace HIT.Data.Elements.Poco {
         } 
  
         /// <summary>
-        /// The hash comes from Id alone, so it does not follow the value-based Equals above.
+        /// The hash comes from the value members that Equals always compares.
         /// </summary>
         public int GetHashCode(Hit2Diameter obj) { 
             if (obj == null) 
                 return 0; 
-            if (obj.Id.HasValue) 
-                return obj.Id.Value; 
-            return 0; 
+            unchecked { 
+                int hash = obj.QsD; 
+                hash = hash * 31 + obj.ZsD; 
+                hash = hash * 31 + (obj.ExcludedHalve ? 1 : 0); 
+                hash = hash * 31 + (obj.QuartersExcluded ? 1 : 0); 
+                return hash; 
+            } 
         } 
     } 
 } 
