@@ -36,9 +36,7 @@ namespace HIT.Data.Elements.Poco {
         public int GetHashCode(Hit2Height obj) { 
             if (obj == null) 
                 return 0; 
-            if (obj.Id.HasValue) 
-                return obj.Id.Value; 
-            return 0; 
+            return obj.Height.GetHashCode( ); 
         } 
     } 
 } 
