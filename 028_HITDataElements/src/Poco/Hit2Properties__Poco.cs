@@ -50,15 +50,22 @@ namespace HIT.Data.Elements.Poco {
         } 
  
         /// <summary>
-        /// The hash uses Id only, so records with equal values but different Ids land in different
-        /// buckets.
+        /// The hash uses the same value fields as Equals and ignores Id, so records with equal values
+        /// land in the same bucket.
         /// </summary>
         public int GetHashCode(Hit2Properties obj) { 
             if (obj == null) 
                 return 0; 
-            if (obj.Id.HasValue) 
-                return obj.Id.Value; 
-            return 0; 
+            unchecked {
+                int hash = obj.CSB;
+                hash = (hash * 397) ^ EqualityComparer<EInsulatingWidth>.Default.GetHashCode(obj.InsulatingWidth);
+                hash = (hash * 397) ^ obj.Length.GetHashCode();
+                hash = (hash * 397) ^ (obj.MainType != null ? obj.MainType.GetHashCode() : 0);
+                hash = (hash * 397) ^ (obj.Prefix != null ? obj.Prefix.GetHashCode() : 0);
+                hash = (hash * 397) ^ obj.SB;
+                hash = (hash * 397) ^ obj.TB;
+                return hash;
+            }
         } 
     } 
 } 
