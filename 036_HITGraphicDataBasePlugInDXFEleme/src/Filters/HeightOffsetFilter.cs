@@ -49,10 +49,10 @@ namespace HIT.GraphicDataBase.PlugIn.DXFElementGraphic.Filters
         {
             // While the loader runs, or when the condition is disabled, every element passes the
             // height-offset test.
-            bool isMatched = m_heightOffsetLoader.IsBusy || !HeightOffsetCondition.IsEnabled;
+            bool isMatched = m_heightOffsetLoader.IsBusy || HeightOffsetCondition == null || !HeightOffsetCondition.IsEnabled;
             if (!isMatched)
             {
-                // This throws if no condition has been loaded yet and the loader is idle.
+                // Reached only when a condition has been loaded and is enabled.
                 isMatched = Equals(element.HeightOffset, HeightOffsetCondition.View.CurrentItem);
             }
             return base.Match(element) && isMatched;
