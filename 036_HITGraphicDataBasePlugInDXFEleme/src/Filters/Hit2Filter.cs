@@ -363,19 +363,18 @@ namespace HIT.GraphicDataBase.PlugIn.DXFElementGraphic.Filters
             // While a loader is still busy, its criterion counts as matched. A reload therefore
             // widens the result instead of filtering against a half-built condition. The same rule
             // holds for every loaded criterion below.
-            var matchedMainType = m_mainTypeLoader.IsBusy || !MainTypeCondition.IsEnabled;
+            var matchedMainType = m_mainTypeLoader.IsBusy || MainTypeCondition == null || !MainTypeCondition.IsEnabled;
             if (!matchedMainType)
             {
                 matchedMainType = object.Equals(element.MainType, MainTypeCondition.SelectedItem);
             }
 
-            var matchedInsulatingWidth = m_insulatingWidthLoader.IsBusy || !InsulatingWidthCondition.IsEnabled;
+            var matchedInsulatingWidth = m_insulatingWidthLoader.IsBusy || InsulatingWidthCondition == null || !InsulatingWidthCondition.IsEnabled;
             if (!matchedInsulatingWidth)
             {
-                // The selected item is unboxed straight to EInsulatingWidth. The insulating-width
-                // list must therefore hold only that enum type, as built in
-                // OnInsulatingWidthLoading.
-                matchedInsulatingWidth = element.InsulatingWidth == (EInsulatingWidth)InsulatingWidthCondition.SelectedItem;
+                // The selected item is compared as an object, so an enabled condition with no
+                // selection matches no element.
+                matchedInsulatingWidth = Equals(element.InsulatingWidth, InsulatingWidthCondition.SelectedItem);
             }
 
             var matchedLoadRange = m_loadRangeLoader.IsBusy || !LoadRangeCondition.IsEnabled;
@@ -519,8 +518,8 @@ namespace HIT.GraphicDataBase.PlugIn.DXFElementGraphic.Filters
                     "SELECT MainType FROM TAB_ELEMENT_MAINTYPE;", "TAB_ELEMENT_MAINTYPE");
             }
 
-            // A null table produces no result. The Loaded handler would then assign a null
-            // condition, which Match does not guard against.
+            // A null table produces no result. The Loaded handler then keeps the existing
+            // condition.
             if (mainTypeTable != null)
             {
 
@@ -572,7 +571,7 @@ namespace HIT.GraphicDataBase.PlugIn.DXFElementGraphic.Filters
         {
             // The condition is replaced only after a load that succeeded and was not cancelled. On
             // an error the previous condition stays as it was.
-            if (e.Error == null && !e.Cancelled)
+            if (e.Error == null && !e.Cancelled && e.Result != null)
             {
                 MainTypeCondition = (FilterCondition)e.Result;
             }
@@ -629,7 +628,7 @@ namespace HIT.GraphicDataBase.PlugIn.DXFElementGraphic.Filters
 
         private void OnInsulatingWidthLoaded(object sender, RunWorkerCompletedEventArgs e)
         {
-            if (e.Error == null && !e.Cancelled)
+            if (e.Error == null && !e.Cancelled && e.Result != null)
             {
                 InsulatingWidthCondition = (FilterCondition)e.Result;
             }
