@@ -201,10 +201,10 @@ namespace HIT.GraphicDataBase.PlugIn.DXFElementGraphic.Filters {
             // only matches a main type that Equals null.
             var isMainType = !this.MainTypeCondition.IsEnabled ||
                                Equals(htData.MainType, this.MainTypeCondition.SelectedItem);
-            // The selected item is cast straight to EInsulatingWidth, so an enabled condition with
-            // no selection throws.
+            // The selected item is compared as an object, so an enabled condition with no selection
+            // matches no element.
             var isAlloy = !this.InsulatingWidthCondition.IsEnabled ||
-                               (htData.InsulatingWidth == (EInsulatingWidth)this.InsulatingWidthCondition.SelectedItem);
+                               Equals(htData.InsulatingWidth, this.InsulatingWidthCondition.SelectedItem);
             // The selection is converted to millimetres before comparing with htData.Height, for
             // example 20 cm becomes 200. The comparison is exact, so both values have to be whole
             // numbers to match.
