@@ -63,7 +63,16 @@ namespace HIT.GraphicDataBase.PlugIn.DXFElementGraphic.Graphic
                     m_graphicElement = value;
                     // The picture is rebuilt only on a real change. Setting the same element again
                     // does not redraw it.
-                    setGraphicElementForPicture(value);
+                    if (value == null)
+                    {
+                        Picture.Clear();
+                        Picture.Reset();
+                        m_viewPort.ZoomAll();
+                    }
+                    else
+                    {
+                        setGraphicElementForPicture(value);
+                    }
                 }
             }
         }
@@ -96,8 +105,8 @@ namespace HIT.GraphicDataBase.PlugIn.DXFElementGraphic.Graphic
 
         private void setGraphicElementForPicture(IGraphicElement element)
         {
-            // Setting GraphicElement to null throws here, after the field has already been
-            // assigned.
+            // Setting GraphicElement to null clears the view in the setter and does not reach
+            // this point.
             element.ThrowIfNull("element");
 
             this.Picture.Clear();
