@@ -210,7 +210,7 @@ namespace HIT.GraphicDataBase.PlugIn.DXFElementGraphic.Views
                     // is unregistered that was registered.
                     var descriptor = System.ComponentModel.DependencyPropertyDescriptor.FromProperty(
                            System.Windows.Controls.RowDefinition.HeightProperty,
-                           typeof (System.Windows.Controls.ItemsControl));
+                           typeof (System.Windows.Controls.RowDefinition));
                     if (m_Hit2ElementViewControl != null)
                     {       
                         descriptor.RemoveValueChanged(m_Hit2ElementViewControl.MainGrid.RowDefinitions[1], HeightChanged);
@@ -379,6 +379,10 @@ namespace HIT.GraphicDataBase.PlugIn.DXFElementGraphic.Views
                     Results.Add(item);
 
                 }
+            }
+            else if (e.Error != null)
+            {
+                MessageBox.Show(e.Error.Message);
             }
 
             InvalidateCanExport();
