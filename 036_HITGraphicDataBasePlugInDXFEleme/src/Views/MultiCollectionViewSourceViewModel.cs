@@ -50,6 +50,7 @@ namespace HIT.GraphicDataBase.PlugIn.DXFElementGraphic.Views
                                                               View =
                                                               (MultiSelectCollectionView<T>)
                                                               ((CollectionViewSource)o).View);
+            View = (MultiSelectCollectionView<T>)source.View;
         }
 
         public CollectionViewSource Source
