@@ -230,11 +230,11 @@ namespace HIT.Graphics3D
                     double _x = r2 * System.Math.Cos(angle * System.Math.Min(i + istep, 360));
                     double _y = r2 * System.Math.Sin(angle * System.Math.Min(i + istep, 360));
 
-                    // The bottom cap uses the same winding as the top cap, so both faces point the
-                    // same way, +Z by the cross-product normal.
+                    // The bottom cap uses the opposite winding to the top cap, so it faces -Z by
+                    // the cross-product normal.
                     Point3D a = new Point3D(0, 0, startz);
-                    Point3D b = new Point3D(x, y, startz);
-                    Point3D c = new Point3D(_x, _y, startz);
+                    Point3D b = new Point3D(_x, _y, startz);
+                    Point3D c = new Point3D(x, y, startz);
 
                     createTriangel(a, b, c, true, vertices, normals, indices, textures);
                 }
