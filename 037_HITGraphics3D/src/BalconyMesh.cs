@@ -143,7 +143,7 @@ namespace HIT.Graphics3D
                 {
                     // The contour's X/Y map to the mesh's X/Z, and the start sits on the bottom
                     // face at -Height/2.
-                    return new Point3D(this._netGen.Contour[0].X, -Height / 2, this._netGen.Contour[0].Y);
+                    return new Point3D(this._netGen.Contour[0].X / 1000, -Height / 2, this._netGen.Contour[0].Y / 1000);
                 }
                 else
                 {
