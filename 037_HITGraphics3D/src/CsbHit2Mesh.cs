@@ -262,7 +262,7 @@ namespace HIT.Graphics3D
             pw = hitw + bw;
 
 
-            pendH = after[0].Y;
+            pendH = hity2 - u2 - bh;
             for (int i = 1; i <= n1; i++)
             {
                 bw = n1l * ((Math.Cos(thema - i * n1angle)) - Math.Cos(thema));
@@ -299,9 +299,8 @@ namespace HIT.Graphics3D
 
             for (int i = 0; i < points.Count - 1; i++)
             {
-                // The fan always passes true, so the orientation is set by the point order alone
-                // and showsFront has no effect.
-                createTriangel(tp, points[i], points[i + 1], true, vertices, normals, indices, textures);
+                // The fan passes showsFront, so the flag sets which side of the cap faces out.
+                createTriangel(tp, points[i], points[i + 1], showsFront, vertices, normals, indices, textures);
             }
         }
 
