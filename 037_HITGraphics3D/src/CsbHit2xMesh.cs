@@ -263,8 +263,8 @@ namespace HIT.Graphics3D
 
             createCover(inner, false, vertices, normals, indices, textures);
 
-            // Starts at -sideH rather than -sideH + knrcar, unlike the front cap's matching step.
-            inner = PointFactory.getDSLPathPoints3D(kernrand, knruadh, levisa, lcornercount, -sideH, localMatrix);
+            // Starts at -sideH + knrcar, like the front cap's matching step.
+            inner = PointFactory.getDSLPathPoints3D(kernrand, knruadh, levisa, lcornercount, -sideH + knrcar, localMatrix);
             iR = ConvertMMtoLinearUnit(30.8);
             for (int i = 1; i <= lcornerrand; i++)
             {
