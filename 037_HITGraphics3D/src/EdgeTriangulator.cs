@@ -154,9 +154,9 @@ namespace HIT.Graphics3D
         {
             Point3D p1 = this.H;
             Point3D p2 = this.E;
-            // These points start from the origin rather than Center.
-            Point3D p3 = default(Point3D) + topVectors[0] + new Vector3D(0, 0, 0.5) * this.Size.Z;
-            Point3D p4 = default(Point3D) + topVectors[0] + new Vector3D(0, 0, -0.5) * this.Size.Z;
+            // These points start from Center.
+            Point3D p3 = this.Center + topVectors[0] + new Vector3D(0, 0, 0.5) * this.Size.Z;
+            Point3D p4 = this.Center + topVectors[0] + new Vector3D(0, 0, -0.5) * this.Size.Z;
 
             // The rectangle is skipped only when both pairs of corners coincide, which leaves no
             // area to draw.
@@ -171,8 +171,8 @@ namespace HIT.Graphics3D
         {
             Point3D p1 = this.F;
             Point3D p2 = this.G;
-            Point3D p3 = default(Point3D) + topVectors[topVectors.Count - 1] + new Vector3D(0, 0, -0.5) * this.Size.Z;
-            Point3D p4 = default(Point3D) + topVectors[topVectors.Count - 1] + new Vector3D(0, 0, 0.5) * this.Size.Z;
+            Point3D p3 = this.Center + topVectors[topVectors.Count - 1] + new Vector3D(0, 0, -0.5) * this.Size.Z;
+            Point3D p4 = this.Center + topVectors[topVectors.Count - 1] + new Vector3D(0, 0, 0.5) * this.Size.Z;
 
 
             if (!Point3D.Equals(p1, p4) || !Point3D.Equals(p2, p3))
@@ -208,21 +208,21 @@ namespace HIT.Graphics3D
                     p4 = layer01 + new Vector3D(0, (j + 1), 0) * layerHeight;
                     // Clamping to the profile height makes the upper corners stop at the profile,
                     // so rows can turn into triangles.
-                    p1.Y = Math.Min(prev.Y, p1.Y);
-                    p2.Y = Math.Min(current.Y, p2.Y);
-                    p3.Y = Math.Min(current.Y, p3.Y);
-                    p4.Y = Math.Min(prev.Y, p4.Y);
+                    p1.Y = Math.Min(center.Y + prev.Y, p1.Y);
+                    p2.Y = Math.Min(center.Y + current.Y, p2.Y);
+                    p3.Y = Math.Min(center.Y + current.Y, p3.Y);
+                    p4.Y = Math.Min(center.Y + prev.Y, p4.Y);
                     this.createRectangle(p1, p2, p3, p4, showsFront, vertices, normals, indices, textures);
                     // Once both upper corners reach the profile the column is done and later rows
                     // would be empty.
-                    if (p3.Y == current.Y && p4.Y == prev.Y)
+                    if (p3.Y == center.Y + current.Y && p4.Y == center.Y + prev.Y)
                     {
                         break;
                     }
                 }
                 // If Layers rows did not reach the profile, one more piece closes the gap from the
                 // last row to the profile points.
-                if (!(p3.Y == current.Y && p4.Y == prev.Y))
+                if (!(p3.Y == center.Y + current.Y && p4.Y == center.Y + prev.Y))
                 {
                     p1 = p4;
                     p2 = p3;
