@@ -40,6 +40,8 @@ namespace HIT.Graphics3D
 
         protected List<List<PointD>> m_openings = new List<List<PointD>>();
 
+        private bool m_retried;
+
         public event System.EventHandler Triangulated;
 
         #endregion
@@ -107,13 +109,17 @@ namespace HIT.Graphics3D
         protected virtual void OnNetGenFinished(object sender, EventArgs e)
         {
             // If the run failed, was cancelled or produced no triangles, it retries with the plain
-            // contour and all openings cleared. If that run also yields nothing, the retry repeats
-            // without limit.
+            // contour and all openings cleared. If that run also yields nothing, no further retry
+            // is made until the next change.
             if (m_netGen.HasErrors || m_netGen.IsCanceled || m_netGen.TraingleIndices.Count == 0)
             {
-                m_netGen.Openings.Clear();
-                m_netGen.Contour = getContour(m_netGen);
-                m_netGen.Start();
+                if (!m_retried)
+                {
+                    m_retried = true;
+                    m_netGen.Openings.Clear();
+                    m_netGen.Contour = getContour(m_netGen);
+                    m_netGen.Start();
+                }
             }
             else
             {
@@ -157,6 +163,7 @@ namespace HIT.Graphics3D
                         DoEvents();//防止死循环
                     }
                 }
+                m_retried = false;
                 m_netGen.Start();
             }
         }
