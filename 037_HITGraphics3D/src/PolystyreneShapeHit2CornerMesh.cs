@@ -40,6 +40,11 @@ namespace HIT.Graphics3D
 
 		#region Methods
 
+		protected override Freezable CreateInstanceCore()
+		{
+			return new PolystyreneShapeHit2CornerMesh();
+		}
+
 		protected override void Triangulate(
 			DependencyPropertyChangedEventArgs args,
 			Point3DCollection vertices,
