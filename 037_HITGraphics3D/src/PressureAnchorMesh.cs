@@ -122,14 +122,15 @@ namespace HIT.Graphics3D
                     var p11 = new Point3D(x1, centerY, z1);
                     var p01 = new Point3D(x0, centerY, z0);
                     // With an inner radius of zero both inner points coincide, so each slice
-                    // collapses to a triangle fan around the axis.
+                    // collapses to a triangle fan around the axis. The flag is the
+                    // opposite of the top cap's, so the bottom cap faces -Y.
                     if (p00 == p10)
                     {
-                        createTriangel(p00, p11, p01, true, vertices, normals, indices, textures);
+                        createTriangel(p00, p11, p01, false, vertices, normals, indices, textures);
                     }
                     else
                     {
-                        createRectangle(p00, p10, p11, p01, true, vertices, normals, indices, textures);
+                        createRectangle(p00, p10, p11, p01, false, vertices, normals, indices, textures);
                     }
                 }
             }
@@ -186,11 +187,10 @@ namespace HIT.Graphics3D
             double y = centerY;
             double z = 0;
 
-            // Head sizes are divided by SCALE rather than passed through Convert, so they come out
-            // in metres whatever LinearUnit is.
-            double headWidth = Values.HeadWidth / SCALE;
-            double headLength = Values.HeadLength / SCALE;
-            double headDepth = Values.HeadDepth / SCALE;
+            // Head sizes are passed through Convert, so they share the shaft's LinearUnit.
+            double headWidth = MeasurementBase<Linear, MeasurementUnit<Linear>>.Convert(Values.HeadWidth, Linear.mm, LinearUnit);
+            double headLength = MeasurementBase<Linear, MeasurementUnit<Linear>>.Convert(Values.HeadLength, Linear.mm, LinearUnit);
+            double headDepth = MeasurementBase<Linear, MeasurementUnit<Linear>>.Convert(Values.HeadDepth, Linear.mm, LinearUnit);
 
             // Each face of the head box is built from two triangles; the c and p names are corner
             // pairs sharing one diagonal.
@@ -219,12 +219,12 @@ namespace HIT.Graphics3D
             // Side walls join bottom and top corners, two triangles each.
             CreateTriangel(c00b, c10b, c10, false, vertices, normals, indices, textures);
             CreateTriangel(p000b, c10, c00, false, vertices, normals, indices, textures);
-            CreateTriangel(p010b, c11b, p110, false, vertices, normals, indices, textures);
-            CreateTriangel(p010b, p110, p010, false, vertices, normals, indices, textures);
+            CreateTriangel(p010b, c11b, p110, true, vertices, normals, indices, textures);
+            CreateTriangel(p010b, p110, p010, true, vertices, normals, indices, textures);
             CreateTriangel(c00b, c00, p010, false, vertices, normals, indices, textures);
             CreateTriangel(c00b, p010, p010b, false, vertices, normals, indices, textures);
-            CreateTriangel(c10b, c10, c11, false, vertices, normals, indices, textures);
-            CreateTriangel(c10b, c11, c11b, false, vertices, normals, indices, textures);
+            CreateTriangel(c10b, c10, c11, true, vertices, normals, indices, textures);
+            CreateTriangel(c10b, c11, c11b, true, vertices, normals, indices, textures);
         }
 
         /// <summary>
