@@ -85,8 +85,12 @@ namespace HIT.Graphics3D.Mesh
 			normals.Clear();
 			indices.Clear();
 			textures.Clear();
-			// Throws if Triangulators is null, which is its default value until a collection is
-			// assigned.
+			// Triangulators is null by default until a collection is assigned; the mesh then
+			// stays empty.
+			if (Triangulators == null)
+			{
+				return;
+			}
 			foreach (BoxTriangulator triangulator in Triangulators)
 			{
 				triangulator.Triangulate(vertices, normals, indices, textures);
