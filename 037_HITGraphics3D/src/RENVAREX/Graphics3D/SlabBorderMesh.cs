@@ -144,8 +144,8 @@ namespace HIT.Graphics3D
             //周期性扰动
             double o = 0;
             // The crest amplitude is just under the full height, so the top never dips to y =
-            // Height/2 - Height*0.99, keeping it above the bottom edge at -Height/2 only when
-            // Stacks is 1 and Height is positive.
+            // Height/2 - Height*0.99, keeping it above the bottom edge at -Height/2 when
+            // Height is positive.
             double A = -Height * 0.99;
 
             int StartIndex = 0;
@@ -166,12 +166,12 @@ namespace HIT.Graphics3D
                     // 0.99*Height.
                     o = 2 * Math.PI / Slices * iSlice * Frequency - t;
                     var temp_y = y;
-                    // Only the first row (iStack 0) sits at Height/2, so only the top edge of the
-                    // face is displaced; lower rows stay straight. The exact equality holds
-                    // because row 0 computes y from the same expression.
-                    if (y == Height / 2)
+                    // The wave is applied in full to the top edge (iStack 0) and scaled down row
+                    // by row to nothing at the bottom row, so rows keep their order and the
+                    // bottom edge stays straight.
+                    if (iStack < Stacks)
                     {
-                        y = y + A * Math.Sin(o);
+                        y = y + A * Math.Sin(o) * (Stacks - iStack) / Stacks;
                     }
                     Point3D point = new Point3D(x, y, z);
 
@@ -216,9 +216,9 @@ namespace HIT.Graphics3D
                     // same x when Frequency is a whole number, keeping the two wavy edges aligned.
                     o = 2 * Math.PI / Slices * iSlice * Frequency + t;
                     var temp_y = y;
-                    if (y == Height / 2)
+                    if (iStack < Stacks)
                     {
-                        y = y - A * Math.Sin(o);
+                        y = y - A * Math.Sin(o) * (Stacks - iStack) / Stacks;
                     }
                     // Reversing x reverses the winding, so the same index pattern as the front
                     // face yields triangles facing -z.
