@@ -79,10 +79,9 @@ namespace HIT.Graphics3D
         {
             List<PointD> contour = new List<PointD>();
             Graphic3DManager.GetHITElementDepth();
-            // Outline is a Width by Height rectangle in the x–z plane, from z = -Height to 0;
-            // Depth is not used in it.
-            contour.Add(new PointD( 0,    -Height*SCALE));
-            contour.Add(new PointD( Width*SCALE,-Height*SCALE));
+            // Outline is a Width by Depth rectangle in the x–z plane, from z = -Depth to 0.
+            contour.Add(new PointD( 0,    -Depth*SCALE));
+            contour.Add(new PointD( Width*SCALE,-Depth*SCALE));
             contour.Add(new PointD( Width*SCALE,  0));
             contour.Add(new PointD( 0,    0 ));
             // Triangulate reads both _netGen.Points and _netGen.Contour, so the contour must be
