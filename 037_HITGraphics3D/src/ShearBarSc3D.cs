@@ -86,9 +86,8 @@ namespace HIT.Graphics3D {
                         IScReinforcementBarPartArc arc = parts[i] as IScReinforcementBarPartArc;
                         if (arc != null) {
                             // Same stepping as the other bar types: 90 degrees gives 10 steps, and
-                            // under 9 degrees gives 0 steps, which means a division by zero with
-                            // no points added.
-                            int Subparts = (int)(Math.Ceiling(Math.Abs(arc.ArcEnd - arc.ArcStart)) / 9);
+                            // under 9 degrees uses a single step.
+                            int Subparts = Math.Max(1, (int)(Math.Ceiling(Math.Abs(arc.ArcEnd - arc.ArcStart)) / 9));
                             double Angle = (arc.ArcEnd - arc.ArcStart) / Subparts;
                             Point3D lastPoint = Point[Point.Count - 1];
                             // Mx and My are offsets from the arc's start point, scaled by 0.001,
@@ -103,7 +102,7 @@ namespace HIT.Graphics3D {
                     }
                     if (i == parts.Count - 1) {
                         imd.EndIndex = Point.Count - 1;
-                    } else if (parts[i + 1].StainlessSteel != imd.IsStainlessSteel) {                        
+                    } else if (parts[i + 1].StainlessSteel != imd.IsStainlessSteel || parts[i + 1].Diameter != imd.Diameter) {
                         imd.EndIndex = Point.Count - 1;
                         imd = new IndexMaterialDiameter() {
                             StartIndex = Point.Count - 1,
