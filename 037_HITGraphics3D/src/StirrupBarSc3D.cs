@@ -87,9 +87,8 @@ namespace HIT.Graphics3D {
                         IScReinforcementBarPartArc arc = parts[i] as IScReinforcementBarPartArc;
                         if (arc != null) {
                             // The arc is split into roughly 9 degree steps. For example, 180
-                            // degrees gives 20 steps. Sweeps under 9 degrees give 0 steps, so
-                            // there is a division by zero and no points are added.
-                            int Subparts = (int)(Math.Ceiling(Math.Abs(arc.ArcEnd - arc.ArcStart)) / 9);
+                            // degrees gives 20 steps. Sweeps under 9 degrees use a single step.
+                            int Subparts = Math.Max(1, (int)(Math.Ceiling(Math.Abs(arc.ArcEnd - arc.ArcStart)) / 9));
                             double Angle = (arc.ArcEnd - arc.ArcStart) / Subparts;
                             Point3D lastPoint = Point[Point.Count - 1];
                             // The centre is relative to the last point, with Mx and My scaled by
@@ -104,7 +103,7 @@ namespace HIT.Graphics3D {
                     }
                     if (i == parts.Count - 1) {
                         imd.EndIndex = Point.Count - 1;
-                    } else if (parts[i + 1].StainlessSteel != imd.IsStainlessSteel) {
+                    } else if (parts[i + 1].StainlessSteel != imd.IsStainlessSteel || parts[i + 1].Diameter != imd.Diameter) {
                         imd.EndIndex = Point.Count - 1;
                         imd = new IndexMaterialDiameter() {
                             StartIndex = Point.Count - 1,
