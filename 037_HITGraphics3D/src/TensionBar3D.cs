@@ -299,9 +299,9 @@ namespace HIT.Graphics3D
 
                     if (part is ITensionBarPartList)
                     {
-                        // List parts move up by a fixed 0.797 instead of their own length, unlike
-                        // every other kind of part.
-                        yPos = yPos + 0.797;
+                        // List parts move down by their own length, like every other kind of
+                        // part.
+                        yPos = yPos - this.getLength(part);
                         partMesh3D.Center.OffsetY = yPos;
                     }
                     else
