@@ -73,13 +73,13 @@ namespace HIT.Graphics3D
             // The list is cleared so that a refresh does not keep runs from the previous build.
             IndexMaterialDiameterList.Clear();
 
-            //定义第一个外径12mm的
+            //定义第一段
             IndexMaterialDiameter indexMaterialDiameter = new IndexMaterialDiameter();
-            // The first run always starts at diameter 12, not parts[0].ds; if the next part
+            // The first run starts at parts[0].ds; if the next part
             // differs, that run is closed and a new one opened.
             indexMaterialDiameter.StartIndex = 0;
             indexMaterialDiameter.IsStainlessSteel = parts[0].IsStainlessSteel;
-            indexMaterialDiameter.Diameter = 12;
+            indexMaterialDiameter.Diameter = parts[0].ds;
             IndexMaterialDiameterList.Add(indexMaterialDiameter);
             
             for (int i = 0; i < parts.Count; i++)
@@ -141,7 +141,10 @@ namespace HIT.Graphics3D
                     if (studPart != null)
                     {
                         //设置为锚板片材质和半径1
-                        IndexMaterialDiameterList.RemoveAt(IndexMaterialDiameterList.Count - 1);//删除之前的
+                        if (indexMaterialDiameter.StartIndex == polyLinePoints.Count - 3)
+                            IndexMaterialDiameterList.RemoveAt(IndexMaterialDiameterList.Count - 1);//删除之前的
+                        else
+                            indexMaterialDiameter.EndIndex = polyLinePoints.Count - 3;
                         indexMaterialDiameter = new IndexMaterialDiameter();
                         // AddShearStudPart adds exactly two points, so with 10 points the runs are
                         // indices 7 to 8 and 8 to 9.
@@ -176,9 +179,9 @@ namespace HIT.Graphics3D
 
             }
 
-            // Needs at least five path points or this throws; the view is centred between the
+            // With fewer than five path points the last points are used; the view is centred between the
             // fourth and fifth points along X only.
-            Center.OffsetX = -(polyLinePoints[4].X + polyLinePoints[3].X) / 2;
+            Center.OffsetX = -(polyLinePoints[Math.Min(4, polyLinePoints.Count - 1)].X + polyLinePoints[Math.Min(3, polyLinePoints.Count - 1)].X) / 2;
             Center.OffsetY = 0;
             Center.OffsetZ = 0;
 
