@@ -478,8 +478,8 @@ namespace HIT.Graphics3D
             {
                 x1 = p1 * Math.Cos(radConv * i);
                 z1 = p1 * Math.Sin(radConv * i);
-                x2 = p1 * Math.Cos(radConv * Math.Min(i + j, 90 + ind2));
-                z2 = p1 * Math.Sin(radConv * Math.Min(i + j, 90 + ind2));
+                x2 = p1 * Math.Cos(radConv * Math.Min(i + w, 90 + ind2));
+                z2 = p1 * Math.Sin(radConv * Math.Min(i + w, 90 + ind2));
 
                 x3 = b / 2 * Math.Cos(radConv * k);
                 z3 = b / 2 * Math.Sin(radConv * k);
@@ -529,8 +529,8 @@ namespace HIT.Graphics3D
             {
                 x1 = p1 * Math.Cos(radConv * i);
                 z1 = p1 * Math.Sin(radConv * i);
-                x2 = p1 * Math.Cos(radConv * Math.Min(i + j, 270 + ind2));
-                z2 = p1 * Math.Sin(radConv * Math.Min(i + j, 270 + ind2));
+                x2 = p1 * Math.Cos(radConv * Math.Min(i + w, 270 + ind2));
+                z2 = p1 * Math.Sin(radConv * Math.Min(i + w, 270 + ind2));
 
                 x3 = b / 2 * Math.Cos(radConv * k);
                 z3 = b / 2 * Math.Sin(radConv * k);
@@ -828,9 +828,9 @@ namespace HIT.Graphics3D
             {
                 x1 = p1 * Math.Cos(radConv * i);
                 z1 = p1 * Math.Sin(radConv * i);
-                // This clamps with j rather than pw, matching the start-side loop.
-                x2 = p1 * Math.Cos(radConv * Math.Min(i + j, 90 + ind4));
-                z2 = p1 * Math.Sin(radConv * Math.Min(i + j, 90 + ind4));
+                // The outer edge advances by pw, in step with i.
+                x2 = p1 * Math.Cos(radConv * Math.Min(i + pw, 90 + ind4));
+                z2 = p1 * Math.Sin(radConv * Math.Min(i + pw, 90 + ind4));
 
                 x3 = b / 2 * Math.Cos(radConv * o);
                 z3 = b / 2 * Math.Sin(radConv * o);
@@ -875,8 +875,8 @@ namespace HIT.Graphics3D
             {
                 x1 = p1 * Math.Cos(radConv * i);
                 z1 = p1 * Math.Sin(radConv * i);
-                x2 = p1 * Math.Cos(radConv * Math.Min(i + j, 270 + ind4));
-                z2 = p1 * Math.Sin(radConv * Math.Min(i + j, 270 + ind4));
+                x2 = p1 * Math.Cos(radConv * Math.Min(i + pw, 270 + ind4));
+                z2 = p1 * Math.Sin(radConv * Math.Min(i + pw, 270 + ind4));
 
                 x3 = b / 2 * Math.Cos(radConv * o);
                 z3 = b / 2 * Math.Sin(radConv * o);
