@@ -36,9 +36,9 @@ namespace HIT.Graphics3D
 
             _model.Transform = _transformGroup;
 
-            // The visual and its model group share the same transform instance, so centre and
-            // rotation changes apply through both.
-            this.Transform = _model.Transform;
+            // Only the model group carries the transform instance, so centre and
+            // rotation changes apply once.
+            this.Transform = Transform3D.Identity;
             this.Content  = _model;
         }
 
