@@ -247,8 +247,8 @@ namespace HIT.Graphics3D
                 var barXOffset = 0.0;
                 var barYOffset = -_virtualHitElement.Y / 2;
                 // The mirror axis distance is seeded from the first bar that is not mirrored.
-                // First throws if the list holds no such bar.
-                var mirrorAxisDistance = new ShearBar3D(shearBars.First(bar => !bar.Mirrored), 0.0).MirrorAxisDistance;
+                // Without such a bar it starts at 0.
+                var mirrorAxisDistance = shearBars.Any(bar => !bar.Mirrored) ? new ShearBar3D(shearBars.First(bar => !bar.Mirrored), 0.0).MirrorAxisDistance : 0.0;
                 foreach (var sb in shearBars)
                 {
                     barXOffset += LinearMeasurement.Convert(sb.dX, Linear.mm, Linear.m);
