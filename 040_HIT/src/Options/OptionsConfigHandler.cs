@@ -57,7 +57,7 @@ namespace HIT.Options
                     {
                         // Doubles go through the invariant culture both ways, so a value such as
                         // "0.5" is read back the same whatever the user's locale.
-                        settingValue = double.Parse(Setting.GetValue("Option", name, defaultValue).ToString(), CultureInfo.InvariantCulture);
+                        settingValue = double.Parse(Convert.ToString(Setting.GetValue("Option", name, defaultValue), CultureInfo.InvariantCulture), CultureInfo.InvariantCulture);
                     }
                     else if (defaultValue is Color)
                     {
@@ -86,7 +86,7 @@ namespace HIT.Options
                     else
                     {
                         settingValue = typeConverter.ConvertFromString(null, CultureInfo.InvariantCulture,
-                            Setting.GetValue("Option", name, defaultValue).ToString());
+                            Convert.ToString(Setting.GetValue("Option", name, defaultValue), CultureInfo.InvariantCulture));
                     }
 
                     reference = createGenericReference(type, name, settingValue, defaultValue);
