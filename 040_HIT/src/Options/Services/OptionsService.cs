@@ -212,8 +212,8 @@ namespace HIT.Options.Services {
                             // Change threshold for the utilization limit. The model is only
                             // touched when the value moved by more than 0.0001, so re-confirming
                             // the same number leaves the open position unchanged.
-                            if (Math.Abs(m_MaximumUtilization.Value - maximumUtilization.Value) > 0.0001) {
-                                (viewController.Model as HitPosition).GeneralStatements.MaximumUtilization = m_MaximumUtilization.Value;
+                            if (Math.Abs(m_MaximumUtilization.Value - maximumUtilization.Value) > 0.0001 && viewController.Model is HitPosition hitPosition) {
+                                hitPosition.GeneralStatements.MaximumUtilization = m_MaximumUtilization.Value;
                             }
                         }
                     }
