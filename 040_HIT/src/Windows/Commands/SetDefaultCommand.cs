@@ -8,10 +8,12 @@ namespace HIT.Windows.Commands
     internal sealed class SetDefaultCommand : ICommand
     {
         public event EventHandler CanExecuteChanged;
+        private readonly EventHandler requerySuggestedHandler;
         public SetDefaultCommand()
         {
             // Forwards WPF's global requery signal so bound controls re-evaluate this command.
-            CommandManager.RequerySuggested += OnRequerySuggested;
+            requerySuggestedHandler = OnRequerySuggested;
+            CommandManager.RequerySuggested += requerySuggestedHandler;
         }
 
         /// <summary>
