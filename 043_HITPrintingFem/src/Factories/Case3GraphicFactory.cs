@@ -279,7 +279,7 @@ namespace HIT.Printing.Fem.Factories
 
         /// <summary>
         /// Only acts for PIECE0 groups that contain a point bearing; otherwise the bearings stay
-        /// untouched and false is returned. On success the first bearing's nodes are replaced in
+        /// untouched and false is returned. On success the point bearing's nodes are replaced in
         /// place, so later force generation for this group sees the widened load.
         /// </summary>
         private bool TryExtendPointLoadY(IEnumerable<IFeBearing> bearings, IEnumerable<ILayingSection> sections, HitPosition position, MeasurementSettings units)
@@ -293,7 +293,7 @@ namespace HIT.Printing.Fem.Factories
                     // metres, e.g. 12 kNm over l = 0.4 m gives 30 kNm/m. A zero length divides by
                     // zero.
                     var l = piece.get_BearingSideLength(Linear.m);
-                    var feBearing = (FeBearing)bearings.First();
+                    var feBearing = (FeBearing)bearings.First(b => b.IsCase3PointBearing);
                     var node = (FeBearingNode)feBearing.Nodes.First();
                     var section = sections.First();
                     // The single node is turned into two nodes at the start and end of the first
