@@ -123,7 +123,7 @@ namespace HIT.Printing.Fem.Factories {
             }
 
             var slab = position.Geometry.GetComponentObject<Case4SlabGeometrie>();
-            if (slab != null) Linear.Create(slab.get_ty(Linear.mm), Linear.mm);
+            if (slab != null) return Linear.Create(slab.get_ty(Linear.mm), Linear.mm);
             // With the FEM offset option on, bearings start at zero.
             if (ProgramProperties.FEM_with_Offset.UseOffset) return Linear.Create();
 
