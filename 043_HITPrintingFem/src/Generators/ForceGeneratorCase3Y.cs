@@ -12,13 +12,15 @@ namespace HIT.Printing.Fem.Generators
 			// Left-piece bearings keep total values; only the right piece is spread over its side
 			// length.
 			double bottomLength = 1;
+			double minMoment = node.MomentForce.Min.ValueSI;
+			double maxMoment = node.MomentForce.Max.ValueSI;
 			HitBearingCase3 bearing = (HitBearingCase3)position.Bearing.GetComponentObject<HitBearingCase3>();
 			if(bearing.Piece == BearingPieceType.OnePiece)
 			{
 				bottomLength = bearing.get_BearingSideLength(Linear.m);
 
-				// This writes into the node's own values, so calling again on the same node
-				// divides again. E.g. 12 kNm over 3 m gives 4 kNm/m.
+				// This writes into the node's own values for the base call; they are restored
+				// afterwards. E.g. 12 kNm over 3 m gives 4 kNm/m.
 				node.MomentForce.Min.ValueSI /= bottomLength;
 				node.MomentForce.Max.ValueSI /= bottomLength;
 
@@ -28,12 +30,17 @@ namespace HIT.Printing.Fem.Generators
 				node.MomentForce.Max.ValueSI = LineMoment.Convert(node.MomentForce.Max.ValueSI, LineMoment.kNm_m, Units.LineMomentUnit);
 			}
 
-			return base.GeneratePointBearingMomentForce(node, nodePosition, position);
+			IFemGraphicForce force = base.GeneratePointBearingMomentForce(node, nodePosition, position);
+			node.MomentForce.Min.ValueSI = minMoment;
+			node.MomentForce.Max.ValueSI = maxMoment;
+			return force;
 		}
 
 		protected override IFemGraphicForce GeneratePointBearingShearForce(IFeBearingNode node, Linear nodePosition, HitPosition position)
 		{
 			double bottomLength = 1;
+			double minShear = node.ShearForce.Min.ValueSI;
+			double maxShear = node.ShearForce.Max.ValueSI;
 			HitBearingCase3 bearing = (HitBearingCase3)position.Bearing.GetComponentObject<HitBearingCase3>();
 			if (bearing.Piece == BearingPieceType.OnePiece)
 			{
@@ -47,7 +54,10 @@ namespace HIT.Printing.Fem.Generators
 				node.ShearForce.Max.ValueSI = Lineload.Convert(node.ShearForce.Max.ValueSI, Lineload.kN_m, Units.LineloadUnit);
 			}
 
-			return base.GeneratePointBearingShearForce(node, nodePosition, position);
+			IFemGraphicForce force = base.GeneratePointBearingShearForce(node, nodePosition, position);
+			node.ShearForce.Min.ValueSI = minShear;
+			node.ShearForce.Max.ValueSI = maxShear;
+			return force;
 		}
 	}
 }
