@@ -121,8 +121,8 @@ namespace HIT.TestWriter
             // Lower case is needed because bool.ToString() gives "True" or "False", which does not
             // compile as a C# literal.
             sb.AppendLine($"sf.DefaultValues = {sf.DefaultValues.ToString().ToLower()};");
-            // Values are formatted with the current culture, so a comma decimal separator produces
-            // code that does not compile.
+            // GetTest has switched the thread to the invariant culture, so the values come out with
+            // a decimal point and the generated code compiles.
             sb.AppendLine($"sf.g = {sf.g};");
             sb.AppendLine($"sf.p = {sf.p};");
             sb.AppendLine($"sf.gg = {sf.gg};");
