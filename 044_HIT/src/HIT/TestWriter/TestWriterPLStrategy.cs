@@ -94,8 +94,8 @@ namespace HIT.TestWriter
             sb.AppendLine("PartialSafetyFactor_PL sf = position.Loads.GetComponent<PartialSafetyFactor_PL>() as PartialSafetyFactor_PL;");
             // Lower case turns "True" or "False" into valid C# literals.
             sb.AppendLine($"sf.DefaultValues = {sf.DefaultValues.ToString().ToLower()};");
-            // Factors are formatted with the current culture; a comma decimal separator yields
-            // invalid code.
+            // GetTest has switched the thread to the invariant culture, so the emitted code uses a
+            // decimal point.
             sb.AppendLine($"sf.Balustrade = {sf.Balustrade};");
             sb.AppendLine($"sf.Cover = {sf.Cover};");
             sb.AppendLine($"sf.ExLineLoads = {sf.ExLineLoads};");
