@@ -96,8 +96,8 @@ namespace HIT.TestWriter
             // Lower case is required because bool.ToString() is capitalised and is not a valid C#
             // literal.
             sb.AppendLine($"sf.DefaultValues = {sf.DefaultValues.ToString().ToLower()};");
-            // Values are formatted with the current culture, so a comma decimal separator breaks
-            // the generated code.
+            // GetTest has switched the thread to the invariant culture, so the generated code
+            // always uses a point as decimal separator.
             sb.AppendLine($"sf.g = {sf.g};");
             sb.AppendLine($"sf.p = {sf.p};");
         }
