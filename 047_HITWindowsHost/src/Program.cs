@@ -21,6 +21,7 @@ namespace HIT.Windows.Host
     public class Program : IMain
     {
         static private frmProgressWindow ProgressWindow;
+        static private ManualResetEvent _progressHandleCreated = new ManualResetEvent(false);
         static private string _ConfigFileName = "Dalnono_config.cfg";
         private static cConfigData _Data = null;
         static string _programID = "860";
@@ -39,7 +40,7 @@ namespace HIT.Windows.Host
             Application.EnableVisualStyles();
             Application.SetCompatibleTextRenderingDefault(false);
             // These calls must run before the first form is created, or they throw.
-            Application.SetUnhandledExceptionMode(UnhandledExceptionMode.ThrowException);
+            Application.SetUnhandledExceptionMode(UnhandledExceptionMode.CatchException);
 
             // This branch covers a local start, or one with the remote protocol switched off.
             // Settings and registration load here when enabled, and databases come from the
@@ -76,6 +77,7 @@ namespace HIT.Windows.Host
             // The progress window runs its own modal loop on a second thread, so it keeps painting
             // while frmMain is built here. The field must be set before the thread starts.
             ProgressWindow = new frmProgressWindow();
+            ProgressWindow.HandleCreated += delegate { _progressHandleCreated.Set(); };
             Thread t1 = new Thread(new ThreadStart(ShowProgressWindow));
             t1.Start();
             Form mainForm = new frmMain();
@@ -179,7 +181,9 @@ namespace HIT.Windows.Host
         static private void InitializationFinalised(object sender, EventArgs e)
         {
             // This runs on the main UI thread, but the progress window belongs to the progress
-            // thread, so Close is marshalled there without making Load wait.
+            // thread, so Close is marshalled there. Load waits only until that thread has created
+            // the window's handle, which BeginInvoke needs.
+            _progressHandleCreated.WaitOne();
             ProgressWindow.BeginInvoke(new CloseProgressWindowDelegate(CloseProgressWindow));
         }
 
