@@ -124,9 +124,9 @@ Public Class frmElements
     If m_ElementSorting = ElementSorting.PriceAndBuildingPhysics Then
       ' The item text is the type padded to 35 characters, then the percentage right-aligned in 10
       ' characters, so the combo columns line up in a fixed-width view.
-      result = element.Type.PadRight(elementTypeTextLength) & String.Format("{0} % W/(m K)", element.BuildingPhysics.PercentDifference.ToString("0").PadLeft(10))
+      result = element.Type.PadRight(elementTypeTextLength) & String.Format("{0} % W/(m K)", element.BuildingPhysics.PercentDifference.ToString("0").PadLeft(LambdaTextLength))
     Else
-      result = element.Type.PadRight(elementTypeTextLength) & String.Format("{0} % € {1} % W/(m K)", element.Costs.PercentExpensive.ToString("0").PadLeft(10), element.BuildingPhysics.PercentDifference.ToString("0").PadLeft(10))
+      result = element.Type.PadRight(elementTypeTextLength) & String.Format("{0} % € {1} % W/(m K)", element.Costs.PercentExpensive.ToString("0").PadLeft(priceTextLength), element.BuildingPhysics.PercentDifference.ToString("0").PadLeft(LambdaTextLength))
     End If
     Return result
   End Function
