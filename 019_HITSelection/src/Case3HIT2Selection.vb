@@ -555,8 +555,6 @@ Public Class Case3HIT2Selection
     ''' </summary>
     Protected Function GenerateMultiPieceBearingInfills(ByVal layingSections As IList(Of HIT.Contract.ILayingSection)) As IList(Of HIT.Contract.ILayingSection)
 
-        Const INFILL_MIN_LENGTH As Double = 40
-
         Dim infills As New List(Of HIT.Contract.ILayingSection)
 
         ' The numeric value of InsulatingWidth, used as a length in mm.
