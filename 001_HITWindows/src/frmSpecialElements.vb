@@ -769,8 +769,8 @@ Public Class frmSpecialElements
     ''' </summary>
     Private Sub CultureChanged(sender As Object, e As EventArgs)
         Dim componentResourceManager As New ComponentResourceManager(Me.GetType)
-        m_LanguageService.ApplyResources(componentResourceManager, CType(SpecialElementsTabPage, Control), m_LanguageService.Culture, True)
-        m_LanguageService.ApplyResources(componentResourceManager, CType(Me, Control), m_LanguageService.Culture, True)
+        m_LanguageService.ApplyResources(componentResourceManager, SpecialElementsTabPage, m_LanguageService.Culture, True)
+        m_LanguageService.ApplyResources(componentResourceManager, Me, m_LanguageService.Culture, True)
         RefreshAllValues(m_specialElements)
         RefreshMearsureUnits()
     End Sub
