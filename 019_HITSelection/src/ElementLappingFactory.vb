@@ -5,7 +5,6 @@ Friend Class ElementLappingFactory
     ''' Returns a new ElementLapping on every call. Nothing is shared.
     ''' </summary>
     Public Shared Function GetElementLapping(ByVal serviceContainer As IServiceProvider) As IElementLapping
-        Dim eleSelect As IElementLapping = New ElementLapping(serviceContainer)
-        Return eleSelect
+        Return New ElementLapping(serviceContainer)
     End Function
 End Class

@@ -405,8 +405,7 @@ Public Class BearingSituation
                 With DirectCast(geoData, Case2SlabGeometrie)
                     Dim propertyType = .GetType.GetProperty(prop)
                     ' The getter takes a unit argument; Linear.m gives the length in metres.
-                    Dim length = CDbl(propertyType.GetGetMethod.Invoke(geoData, {Linear.m}))
-                    Return length
+                    Return CDbl(propertyType.GetGetMethod.Invoke(geoData, {Linear.m}))
                 End With
 
             End If
