@@ -31,8 +31,7 @@ Public Class CutWall
     Private vtWall As vp_Polygon
 
     ''' <summary>
-    ''' Must equal 0.95 + wallBlockWidth (0.25). The 0.95 and 0.3 literals below depend on this,
-    ''' and the 0.3 literals also equal wallBlockHeight.
+    ''' Must equal 0.95 + wallBlockWidth (0.25). The 0.95 literals below depend on this.
     ''' </summary>
     Private Const wallWidth As Double = 1.2
     Private Const wallBlockHeight As Double = 0.3
@@ -126,33 +125,33 @@ Public Class CutWall
                 ' (0,h). The block hangs below the inner end, at x 0.95 to 1.2.
                 wall.SetPoint(0, 0.0#, 0.0#)
                 wall.SetPointDelta(1, 0.95, 0)
-                wall.SetPointDelta(2, 0, -0.3)
+                wall.SetPointDelta(2, 0, -wallBlockHeight)
                 wall.SetPointDelta(3, wallBlockWidth, 0)
                 wall.SetPointDelta(4, 0, wallBlockHeight)
                 wall.SetPointDelta(5, 0, hHit.h(Linear.m))
-                wall.SetPointDelta(6, -1.2, 0)
+                wall.SetPointDelta(6, -wallWidth, 0)
 
                 wallTop.SetPoint(0, 0.0#, 0.0#)
                 wallTop.SetPointDelta(1, 0, wallBlockHeight)
                 wallTop.SetPointDelta(2, wallBlockWidth, 0)
-                wallTop.SetPointDelta(3, 0, -(0.3))
+                wallTop.SetPointDelta(3, 0, -wallBlockHeight)
                 wallTop.Move(0.95, hHit.h(Linear.m))
 
             Case ELocation.RIGHT
                 ' This is the mirror image: the block hangs below x 0 to 0.25, and the wall
                 ' runs to x 1.2.
                 wall.SetPoint(0, 0.0#, 0.0#)
-                wall.SetPointDelta(1, 0, -0.3)
+                wall.SetPointDelta(1, 0, -wallBlockHeight)
                 wall.SetPointDelta(2, wallBlockWidth, 0)
                 wall.SetPointDelta(3, 0, wallBlockHeight)
                 wall.SetPointDelta(4, 0.95, 0)
                 wall.SetPointDelta(5, 0, hHit.h(Linear.m))
-                wall.SetPointDelta(6, -1.2, 0)
+                wall.SetPointDelta(6, -wallWidth, 0)
 
                 wallTop.SetPoint(0, 0.0#, 0.0#)
                 wallTop.SetPointDelta(1, 0, wallBlockHeight)
                 wallTop.SetPointDelta(2, wallBlockWidth, 0)
-                wallTop.SetPointDelta(3, 0, -(0.3))
+                wallTop.SetPointDelta(3, 0, -wallBlockHeight)
                 wallTop.Move(0, hHit.h(Linear.m))
         End Select
     End Sub
@@ -197,12 +196,12 @@ Public Class CutWall
                 wall.NewPointDelta(0, -wallBlockHeight)
                 wall.NewPointDelta(-wallBlockWidth, 0)
                 wall.NewPointDelta(0, wallBlockHeight)
-                wall.NewPointDelta(-(wallWidth - 0.25), 0)
+                wall.NewPointDelta(-(wallWidth - wallBlockWidth), 0)
 
                 wallTop.SetPoint(0, 0.0#, 0.0#)
                 wallTop.SetPointDelta(1, 0, wallBlockHeight)
                 wallTop.SetPointDelta(2, wallBlockWidth, 0)
-                wallTop.SetPointDelta(3, 0, -(0.3))
+                wallTop.SetPointDelta(3, 0, -wallBlockHeight)
                 wallTop.Move(0.95, hHit.h(Linear.m))
 
             Case ELocation.RIGHT
@@ -211,7 +210,7 @@ Public Class CutWall
                 wall.NewPointDelta(0, -wallBlockHeight)
                 wall.NewPointDelta(wallBlockWidth, 0)
                 wall.NewPointDelta(0, wallBlockHeight)
-                wall.NewPointDelta((wallWidth - 0.25), 0)
+                wall.NewPointDelta((wallWidth - wallBlockWidth), 0)
                 wall.NewPointDelta(0, hHit.h(Linear.m))
 
                 ' x becomes 1.2 - 1.231 = -0.031. The following steps bring the outline back
@@ -233,7 +232,7 @@ Public Class CutWall
                 wallTop.SetPoint(0, 0.0#, 0.0#)
                 wallTop.SetPointDelta(1, 0, wallBlockHeight)
                 wallTop.SetPointDelta(2, wallBlockWidth, 0)
-                wallTop.SetPointDelta(3, 0, -(0.3))
+                wallTop.SetPointDelta(3, 0, -wallBlockHeight)
                 wallTop.Move(0, hHit.h(Linear.m))
 
         End Select
