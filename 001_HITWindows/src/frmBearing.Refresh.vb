@@ -242,7 +242,7 @@ Partial Public Class frmBearing
         m_BearingData = data
         Dim bearing As HitBearingBase = CType(data, HitBearingBase)
         If setDefaultValue Then
-            Dim code As DesignCode = DirectCast(CType(DirectCast(ApplicationServices.GetInstance().GetService(GetType(IDesignCodeService)), IDesignCodeService).Code, DesignCode), DesignCode)
+            Dim code As DesignCode = CType(DirectCast(ApplicationServices.GetInstance().GetService(GetType(IDesignCodeService)), IDesignCodeService).Code, DesignCode)
             ' The design code's BearingTypeDefault becomes both the combo index and the model
             ' Piece, so it has to be a valid item index.
             BearingPieceTypeComboBox.SelectedIndex = code.BearingTypeDefault
