@@ -198,9 +198,10 @@ namespace HIT.GraphicDataBase.PlugIn.DXFElementGraphic.Filters {
             // A disabled condition accepts every element.
             var isMainType = !this.MainTypeCondition.IsEnabled ||
                              Equals(typeInfo.MainType, this.MainTypeCondition.SelectedItem);
-            // The cast throws when this condition is enabled and nothing is selected.
+            // The selected item is compared as an object, so an enabled condition with no selection
+            // matches no element.
             var isInsulatingWidth = !this.InsulatingWidthCondition.IsEnabled ||
-                               (typeInfo.InsulatingWidth == (EInsulatingWidth)this.InsulatingWidthCondition.SelectedItem);
+                               Equals(typeInfo.InsulatingWidth, this.InsulatingWidthCondition.SelectedItem);
             // The selected height is compared in millimetres, for example 22 cm becomes 220, and
             // the match is exact.
             var isHeight = !this.HeightCondition.IsEnabled ||
