@@ -68,5 +68,19 @@ namespace HIT.Tests.DxfPlugIn
             Assert.Contains("HIT-SP MVX-0905-18-100-30", dxf);
             Assert.Contains("1000.0", dxf);
         }
+
+        [Fact]
+        public void AnElementWithoutGraphicClearsThePreviousPicture()
+        {
+            var factory = new DxfFactory(new LineGraphicService(), new GraphicDataBase());
+            var graphic = factory.CreateNewGraphic();
+            graphic.GraphicElement = factory.GraphicDataBase.GetGraphicElement("HIT-SP MVX-0905-18-100-30");
+            Assert.NotEmpty(graphic.Picture.Collection);
+
+            graphic.GraphicElement = factory.GraphicDataBase.GetGraphicElement((IHitElement)null);
+
+            Assert.Null(graphic.GraphicElement);
+            Assert.Empty(graphic.Picture.Collection);
+        }
     }
 }

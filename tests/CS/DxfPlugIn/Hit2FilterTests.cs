@@ -65,6 +65,21 @@ namespace HIT.Tests.DxfPlugIn
         }
 
         [Fact]
+        public void AnInsulatingWidthTickedBeforeAChoiceSelectsNothingUntilOneIsChosen()
+        {
+            var elements = LoadElements();
+            var filter = CreateFilter(false);
+            filter.InsulatingWidthCondition.IsEnabled = true;
+
+            Assert.Empty(elements.Where(filter.Match));
+
+            filter.InsulatingWidthCondition.SelectedItem = HIT.Contract.EInsulatingWidth.HP;
+            var chosen = elements.Where(filter.Match).ToList();
+            Assert.NotEmpty(chosen);
+            Assert.All(chosen, e => Assert.Equal(HIT.Contract.EInsulatingWidth.HP, e.InsulatingWidth));
+        }
+
+        [Fact]
         public void LoadRangeIsTheBarCountPairPerMetre()
         {
             var builder = new PocoPredicateBuilder { Prefix = "HIT", InsulatingWidth = HIT.Contract.EInsulatingWidth.HP, MainType = "MV", TB = 4, SB = 0, CSB = 3, Length = 500, QsD = 8, ZsD = 10, Height = 150 };
