@@ -70,7 +70,7 @@ namespace HIT.valdeVik
             private set;
         }
 
-        private int uuidTotalCross;
+        private int uuidDigitSum;
 
         public void OnApplicationServiceLoadFinished(HIT.Contract.IApplicationService sender)
         {
@@ -135,7 +135,7 @@ namespace HIT.valdeVik
                 System.Threading.Thread.CurrentThread.CurrentCulture = Culture;
                 System.Threading.Thread.CurrentThread.CurrentUICulture = Culture;
             }
-            uuidTotalCross = UUIDtotalcross(GetXmlValue("m_strProzessUUID"));
+            uuidDigitSum = UUIDDigitSum(GetXmlValue("m_strProzessUUID"));
         }
 
         public void Load()
@@ -461,7 +461,7 @@ namespace HIT.valdeVik
             var results = new XElement("Ergebnisse");
             // The process identifier is written back as the digit sum computed in Init, not as the
             // original UUID text.
-            results.Add(new XElement("m_strProzessUUID", uuidTotalCross.ToString()));
+            results.Add(new XElement("m_strProzessUUID", uuidDigitSum.ToString()));
             var service = (ICalculation)applicationService.GetService(typeof(ICalculation));
             // Status is 1 when the calculation status is OK and 0 otherwise.
             results.Add(new XElement("Status", service.Status.OK ? 1 : 0));
@@ -513,7 +513,7 @@ namespace HIT.valdeVik
         /// Example: "a1b2-3c" gives 1+2+3 = 6. An empty or digit-free string gives 0. Different
         /// UUIDs can give the same sum.
         /// </summary>
-        private int UUIDtotalcross(String uuid)
+        private int UUIDDigitSum(String uuid)
         {
             int value = 0;
             MatchCollection mc = Regex.Matches(uuid, @"(\d)");
