@@ -37,7 +37,7 @@ namespace HIT.GraphicDataBase.PlugIn.DXFElementGraphic.Filters
             // Typing restarts this 250 ms timer, so the filter reruns only after a quarter second
             // without a keystroke.
             searchEventDelayTimer.Interval = new TimeSpan(0, 0, 0, 0, 250);
-            searchEventDelayTimer.Tick += OnSeachEventDelayTimerTick;
+            searchEventDelayTimer.Tick += OnSearchEventDelayTimerTick;
         }
 
 
@@ -110,7 +110,7 @@ namespace HIT.GraphicDataBase.PlugIn.DXFElementGraphic.Filters
         public bool IsFilterValid { get; private set; }
 
         /// <summary>搜尋事件延遲計時器滴答事件</summary>
-        private void OnSeachEventDelayTimerTick(object o, EventArgs e)
+        private void OnSearchEventDelayTimerTick(object o, EventArgs e)
         {
             // 關閉暫停計時器
             searchEventDelayTimer.Stop();
