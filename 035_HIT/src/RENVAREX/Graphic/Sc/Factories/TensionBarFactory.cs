@@ -105,7 +105,7 @@ namespace HIT.Graphic.Sc.Factories
             //area
             objects.ForEach(n =>
             {
-                var temp = (vp_PolygonWithColourGradient)(object)n;
+                var temp = (vp_PolygonWithColourGradient)n;
                 temp.ColourGradient = true;
                 picture.Add(n);
             });
@@ -199,7 +199,7 @@ namespace HIT.Graphic.Sc.Factories
             var objects = PolygonFactory.CreatePolygonWithClipping(viewport, outlines.First(), cutouts);
             objects.ForEach(n =>
             {
-                var temp = (vp_PolygonWithColourGradient)(object)n;
+                var temp = (vp_PolygonWithColourGradient)n;
                 temp.ColourGradient = true;
                 picture.Add(n);
             });
