@@ -14,6 +14,7 @@ Imports SellaVia.Services
 Public Class Program
     Implements IMain
     Private Shared ProgressWindow As frmProgressWindow
+    Private Shared ProgressHandleCreated As New ManualResetEvent(False)
 
     Protected Delegate Sub _
         CloseProgressWindowDelegate()
@@ -115,6 +116,7 @@ Public Class Program
             AndAlso _SplashScreen.Aborted Then Exit Sub
 
         ProgressWindow = New frmProgressWindow
+        AddHandler ProgressWindow.HandleCreated, Sub() ProgressHandleCreated.Set()
         ' ShowDialog runs its own message loop on this thread, so the progress window stays
         ' responsive while the main form builds.
         Dim _ProgressWindowThread As New Thread(New ThreadStart(AddressOf ShowProgressWindow))
@@ -136,7 +138,9 @@ Public Class Program
     Private Shared Sub InitializationFinalised(sender As Object, e As EventArgs)
 
         ' BeginInvoke hands the close to the progress window's own thread, because the event
-        ' fires on the UI thread.
+        ' fires on the UI thread. It needs the window's handle, so this waits until that thread
+        ' has created it.
+        ProgressHandleCreated.WaitOne()
         ProgressWindow.BeginInvoke(New CloseProgressWindowDelegate(AddressOf CloseProgressWindow))
     End Sub
     Private Shared Sub CloseProgressWindow()
