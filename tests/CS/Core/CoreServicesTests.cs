@@ -96,6 +96,20 @@ namespace HIT.Tests.Core
         }
 
         [Fact]
+        public void ACommentAmongTheAdditionalRegistrationsLeavesTheExtraNameRegistered()
+        {
+            var document = new XmlDocument();
+            document.LoadXml("<Services>" +
+                             "<service type='HIT.Contract.ILanguageService, HIT.Contract' assembly='HIT.Services' implementationType='HIT.Services.Factories.LanguageServiceFactory'>" +
+                             "<AdditionalRegistrations><!-- also as a plain service --><x>SellaVia.Common.IService, SellaVia</x></AdditionalRegistrations></service>" +
+                             "</Services>");
+
+            var container = (System.ComponentModel.Design.IServiceContainer)new ServiceContainerConfigHandler().Create(null, null, document.DocumentElement);
+
+            Assert.IsAssignableFrom<ILanguageService>(container.GetService(typeof(SellaVia.Common.IService)));
+        }
+
+        [Fact]
         public void AnElementOtherThanServiceIsRefused()
         {
             var document = new XmlDocument();
