@@ -44,7 +44,7 @@ namespace HIT.Tests.FemPrint
         /// A 4 m x 2 m slab on spring bearings along its two long edges (y = 0 and y = 2), loaded
         /// with 10 kN/m² and combined as 1.35*L1.
         /// </summary>
-        private static FemBearing SolveSlab()
+        private static FemBearing SolveSlab(Action<FemBearingList, FiniteElemente> addBearings = null)
         {
             var modeling = FemModeling.GetInstance();
             var fem = FiniteElemente.GetInstance();
@@ -61,6 +61,7 @@ namespace HIT.Tests.FemPrint
             }
             bearings.Bearing.Add(front);
             bearings.Bearing.Add(back);
+            addBearings?.Invoke(bearings, fem);
             modeling.SetAreaLoad(1, 10.0, "Eigengewicht", "g");
             ILoadCombination combination = new FentaVan.Calculation.LoadCombination();
             combination.SubLoadCaseTerms.Add(combination.CreateNewLoadCaseTerm(1, ELoadCaseType.Permanent, 1.35));
@@ -209,6 +210,44 @@ namespace HIT.Tests.FemPrint
             Assert.Equal(380, labels.Last().X);
             Assert.Equal(labels.Select(l => l.X).OrderBy(x => x), labels.Select(l => l.X));
             Assert.Equal(front.Count, labels.Select(l => l.X).Distinct().Count());
+        }
+
+        /// <summary>
+        /// Case 3, one piece: at x = 0 a y line bearing comes before a point bearing; the point
+        /// bearing's reaction, spread over the 0.5 m bearing side, is drawn over the y section.
+        /// </summary>
+        [Fact]
+        public void Case3_APointBearingAfterALineBearingIsSpreadOverTheSection()
+        {
+            var line = new FemBearing { TYP = FemBearing.eTypeLager.Pressure };
+            var point = new FemBearing { TYP = FemBearing.eTypeLager.Punktlager };
+            SolveSlab((bearings, fem) =>
+            {
+                var mid = (fem.nKy + 1) / 2;
+                for (var i = 2; i < mid; i++)
+                    line.Add(i);
+                point.Add(mid);
+                bearings.Bearing.Add(line);
+                bearings.Bearing.Add(point);
+            });
+
+            var section = new Mock<ILayingSection>();
+            section.SetupGet(s => s.Direction).Returns("y");
+            section.SetupGet(s => s.StartPoint).Returns(new PointF(0, 500));
+            section.SetupGet(s => s.EndPoint).Returns(new PointF(0, 1500));
+            section.SetupGet(s => s.ElementList).Returns(new List<ISelectableHitElement>());
+            var selection = Mock.Of<IHitSelection>(s => s.LayingSelectionList == new List<ILayingSection> { section.Object } && s.PosElementList == new List<IHitSumElements>());
+            var position = new HitPosition { Text = "FEM" };
+            position.GeneralStatements.DesignCode = "DIN 1045-1 HIT2";
+            position.Geometry.GeometryCase = "Case3";
+            position.Geometry.GetComponentObject<Case3SlabGeometrie>().set_L(Linear.mm, 2000);
+            position.Bearing.GetComponentObject<HitBearingCase3>().set_BearingSideLength(Linear.mm, 500);
+            var factory = new FemGraphicFactory(Services);
+            var graphics = factory.CreateGraphics(position, selection, factory.CreateViewportParameters(false, false, new Font(FontFamily.GenericSansSerif, 8))).ToList();
+
+            var vz = Math.Round(Lineload.Convert(point.CombinationValueList["Vz"].Ex.get_Note(0).Max / 0.5, Lineload.kN_m, Units.LineloadUnit), 3);
+            var labels = FirstCurveMaxLabels(graphics[2], line.Count + 2).Skip(line.Count).ToList();
+            Assert.Equal(new[] { (50d, vz.ToString("0.00")), (150d, vz.ToString("0.00")) }, labels);
         }
 
         /// <summary>A laying section mixing fillers (FK) with other elements gives both diagrams the filler hint.</summary>
