@@ -118,8 +118,8 @@ namespace HIT.Printing.Fem.Factories
 
             List<IFemPrintGraphic> femPrintGraphics = new List<IFemPrintGraphic>();
             string vHeader, mHeader;
-            HeaderGenerator step5HeaderGenerator = new HeaderGenerator();
-            step5HeaderGenerator.Generate(vForces, mForces, measurementSettings, out vHeader, out mHeader);
+            HeaderGenerator headerGenerator = new HeaderGenerator();
+            headerGenerator.Generate(vForces, mForces, measurementSettings, out vHeader, out mHeader);
 
             // Computed once and given to both graphics, so the shear and moment diagrams are drawn
             // at the same height scale.

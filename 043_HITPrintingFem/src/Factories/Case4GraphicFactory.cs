@@ -52,7 +52,7 @@ namespace HIT.Printing.Fem.Factories {
                                                                            GetDiagramWidthY(position) - edgeInset);
             // The printed width stays the full slab length even when the bearings were squeezed
             // into a narrower span.
-            var diagraemWith = GetDiagramWidthY(position).get_Value(units.LinearUnit);
+            var diagramWidth = GetDiagramWidthY(position).get_Value(units.LinearUnit);
 
             var forces = new ForceGenerator {
                 Units = units,
@@ -61,25 +61,25 @@ namespace HIT.Printing.Fem.Factories {
             };
             // Forces are read along the node Y coordinate with no extra offset.
             forces.Generate(position, bearings, m => m.Y,
-                            out var kigonud,
-                            out var kmgonud);
+                            out var vForces,
+                            out var mForces);
 
             var capacities = new CapacityGenerator(new SumElementLegendPositionProvider(selection.PosElementList)) {
                 Units = units
             };
             capacities.Generate(position, layingsections, m => m.Y,
-                              out var kigonuds,
-                              out var kmgonuds,
-                              out var kigonudsLegends,
-                              out var kmgonudsLegends);
+                              out var vCapacities,
+                              out var mCapacities,
+                              out var vLegends,
+                              out var mLegends);
 
             var headerGenerator = new HeaderGenerator();
-            // Header 1 belongs to the kigonud pair and header 2 to the kmgonud pair; the graphics
+            // Header 1 belongs to the vForces pair and header 2 to the mForces pair; the graphics
             // below keep that pairing.
-            headerGenerator.Generate(kigonud, kmgonud, units, out var header1, out var header2);
+            headerGenerator.Generate(vForces, mForces, units, out var header1, out var header2);
 
             // to keep Fem-Graphics together
-            var heightScale = GetHeightScale(kigonud, kmgonud, kigonuds, kmgonuds);
+            var heightScale = GetHeightScale(vForces, mForces, vCapacities, mCapacities);
             // layingsections is a lazy query over the selection and is enumerated anew by each Any
             // and by the capacity generator.
             var hasFKInLay = layingsections.Any(IsMixedFkLayingSection);
@@ -87,10 +87,10 @@ namespace HIT.Printing.Fem.Factories {
             var graphics = new List<IFemPrintGraphic>();
             graphics.Add(new FemPrintGraphic(viewport) {
                 HeightScale = heightScale,
-                DiagramWidth = diagraemWith,
-                Forces = kigonud,
-                Capacities = kigonuds,
-                Legend = kigonudsLegends,
+                DiagramWidth = diagramWidth,
+                Forces = vForces,
+                Capacities = vCapacities,
+                Legend = vLegends,
                 Header = header1
             });
             // Hints attach to the graphic just added, so they must follow each Add; both diagrams
@@ -99,10 +99,10 @@ namespace HIT.Printing.Fem.Factories {
             if (hasHTInLay) AddHTElementsHint(graphics.Last());
             graphics.Add(new FemPrintGraphic(viewport) {
                 HeightScale = heightScale,
-                DiagramWidth = diagraemWith,
-                Forces = kmgonud,
-                Capacities = kmgonuds,
-                Legend = kmgonudsLegends,
+                DiagramWidth = diagramWidth,
+                Forces = mForces,
+                Capacities = mCapacities,
+                Legend = mLegends,
                 Header = header2
             });
             if (hasFKInLay) AddFKElementsHint(graphics.Last());

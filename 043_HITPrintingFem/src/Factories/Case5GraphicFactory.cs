@@ -52,7 +52,7 @@ namespace HIT.Printing.Fem.Factories {
 
             Compressors.CommonCompressor.CompressorX.CompressFeBearingNode(bearings, GetFeBearingXOffset(position),
                                                                            GetDiagramWidthX(position) - edgeInset);
-            var diagraemWith = GetDiagramWidthX(position).get_Value(units.LinearUnit);
+            var diagramWidth = GetDiagramWidthX(position).get_Value(units.LinearUnit);
 
             var forces = new ForceGenerator {
                 Units = units,
@@ -62,39 +62,39 @@ namespace HIT.Printing.Fem.Factories {
             // Forces are shifted by the bearing x offset in metres so they line up with the
             // compressed bearings, while capacities use the raw X below.
             forces.Generate(position, bearings, m => m.X + (float) GetFeBearingXOffset(position).get_Value(Linear.m),
-                            out var kigonud, out var kmgonud);
+                            out var vForces, out var mForces);
 
             var capacities = new CapacityGenerator(new SumElementLegendPositionProvider(selection.PosElementList)) {
                 Units = units
             };
             capacities.Generate(position, layingsections, m => m.X,
-                              out var kigonuds, out var kmgonuds,
-                              out var kigonudsLegends, out var kmgonudsLegends);
+                              out var vCapacities, out var mCapacities,
+                              out var vLegends, out var mLegends);
 
             var headerGenerator = new HeaderGenerator();
-            headerGenerator.Generate(kigonud, kmgonud, units, out var header1, out var header2);
+            headerGenerator.Generate(vForces, mForces, units, out var header1, out var header2);
 
             // to keep Fem-Graphics together
-            var heightScale = GetHeightScale(kigonud, kmgonud, kigonuds, kmgonuds);
+            var heightScale = GetHeightScale(vForces, mForces, vCapacities, mCapacities);
             var hasFKInLay = layingsections.Any(IsMixedFkLayingSection);
             var hasHTInLay = layingsections.Any(IsMixedHTLayingSection);
             var graphics = new List<IFemPrintGraphic>();
             graphics.Add(new FemPrintGraphic(viewport) {
                 HeightScale = heightScale,
-                DiagramWidth = diagraemWith,
-                Forces = kigonud,
-                Capacities = kigonuds,
-                Legend = kigonudsLegends,
+                DiagramWidth = diagramWidth,
+                Forces = vForces,
+                Capacities = vCapacities,
+                Legend = vLegends,
                 Header = header1
             });
             if (hasFKInLay) AddFKElementsHint(graphics.Last());
             if (hasHTInLay) AddHTElementsHint(graphics.Last());
             graphics.Add(new FemPrintGraphic(viewport) {
                 HeightScale = heightScale,
-                DiagramWidth = diagraemWith,
-                Forces = kmgonud,
-                Capacities = kmgonuds,
-                Legend = kmgonudsLegends,
+                DiagramWidth = diagramWidth,
+                Forces = mForces,
+                Capacities = mCapacities,
+                Legend = mLegends,
                 Header = header2
             });
             if (hasFKInLay) AddFKElementsHint(graphics.Last());
@@ -119,7 +119,7 @@ namespace HIT.Printing.Fem.Factories {
             // Compress must run before GetDiagramWidth and before forces are generated, since both
             // rely on the compressed bearings.
             case5YCompressor.Compress(position, bearings);
-            double diagraemWith = case5YCompressor.GetDiagramWidth(position).get_Value(units.LinearUnit);
+            double diagramWidth = case5YCompressor.GetDiagramWidth(position).get_Value(units.LinearUnit);
 
             var forces = new ForceGeneratorCase5Y {
                 Units = units,
@@ -127,8 +127,8 @@ namespace HIT.Printing.Fem.Factories {
                 ForceFormat = GetFormat(units.LineMomentUnit)
             };
             forces.Generate(position, bearings, m => m.Y,
-                            out var kigonud,
-                            out var kmgonud);
+                            out var vForces,
+                            out var mForces);
 
             // Both "y" and "-y" laying sections count for y, so sections from either side share
             // one capacity diagram.
@@ -139,23 +139,23 @@ namespace HIT.Printing.Fem.Factories {
                 Units = units
             };
             capacities.Generate(position, layingsections, m => m.Y,
-                                out var kigonuds, out var kmgonuds,
-                                out var kigonudsLegends, out var kmgonudsLegends);
+                                out var vCapacities, out var mCapacities,
+                                out var vLegends, out var mLegends);
 
             var headerGenerator = new HeaderGenerator();
-            headerGenerator.Generate(kigonud, kmgonud, units, out var header1, out var header2);
+            headerGenerator.Generate(vForces, mForces, units, out var header1, out var header2);
 
             // to keep Fem-Graphics together
-            var heightScale = GetHeightScale(kigonud, kmgonud, kigonuds, kmgonuds);
+            var heightScale = GetHeightScale(vForces, mForces, vCapacities, mCapacities);
             var hasFKInLay = layingsections.Any(IsMixedFkLayingSection);
             var hasHTInLay = layingsections.Any(IsMixedHTLayingSection);
             var graphics = new List<IFemPrintGraphic>();
             graphics.Add(new FemPrintGraphic(viewport) {
                 HeightScale = heightScale,
-                DiagramWidth = diagraemWith,
-                Forces = kigonud,
-                Capacities = kigonuds,
-                Legend = kigonudsLegends,
+                DiagramWidth = diagramWidth,
+                Forces = vForces,
+                Capacities = vCapacities,
+                Legend = vLegends,
                 Header = header1
             });
             // Each hint goes onto the graphic just added; the same hints are repeated on the
@@ -164,10 +164,10 @@ namespace HIT.Printing.Fem.Factories {
             if (hasHTInLay) AddHTElementsHint(graphics.Last());
             graphics.Add(new FemPrintGraphic(viewport) {
                 HeightScale = heightScale,
-                DiagramWidth = diagraemWith,
-                Forces = kmgonud,
-                Capacities = kmgonuds,
-                Legend = kmgonudsLegends,
+                DiagramWidth = diagramWidth,
+                Forces = mForces,
+                Capacities = mCapacities,
+                Legend = mLegends,
                 Header = header2
             });
             if (hasFKInLay) AddFKElementsHint(graphics.Last());
