@@ -22,7 +22,7 @@ namespace HIT.Printing.Fem.Factories {
         /// The y diagram spans the full slab length L, read in millimetres.
         /// </summary>
         protected override Linear GetDiagramWidthY(HitPosition position) =>
-            Linear.Create(((Case4SlabGeometrie) position.Geometry.GetComponentObject<Case4SlabGeometrie>()).get_L(Linear.mm), Linear.mm);
+            Linear.Create(position.Geometry.GetComponentObject<Case4SlabGeometrie>().get_L(Linear.mm), Linear.mm);
 
         protected override IEnumerable<IFemPrintGraphic> GetYGraphics(HitPosition position, IHitSelection selection, SellaVia.ViewGraphic.vp_Viewport viewport) {
             // Without a laying selection there is nothing to compare against, so no y graphics are
@@ -40,7 +40,7 @@ namespace HIT.Printing.Fem.Factories {
             // A middle bearing with infills arranged between bearings and edge infills in use
             // keeps 5 cm clear, so the bearings are compressed into the diagram width minus that
             // inset.
-            if (((HitBearingCase4) position.Bearing.GetComponentObject<HitBearingCase4>()).Piece == BearingPieceType.OnePiece
+            if (position.Bearing.GetComponentObject<HitBearingCase4>().Piece == BearingPieceType.OnePiece
                 && position.GeneralStatements.ArrangeInfillsBetweenBearings
                 && position.GeneralStatements.UseEdgeInfills) {
                 edgeInset.set_Value(Linear.cm, 5);
@@ -111,7 +111,7 @@ namespace HIT.Printing.Fem.Factories {
         }
 
         protected override Linear GetFeBearingXOffset(HitPosition position) {
-            var bearing = ((HitBearingCase4) position.Bearing.GetComponentObject<HitBearingCase4>());
+            var bearing = position.Bearing.GetComponentObject<HitBearingCase4>();
             // Edge pieces keep the base offset unchanged.
             if (bearing.Piece == BearingPieceType.Multipiece) return base.GetFeBearingXOffset(position);
             if (bearing.Piece == BearingPieceType.OnePiece

@@ -44,7 +44,7 @@ namespace HIT.Printing.Fem.Factories {
             var edgeInset = Linear.Create();
             // Same 5 cm edge inset as for middle bearings with edge infills; it only narrows the
             // compression target, not the printed width.
-            if (((HitBearingCase5) position.Bearing.GetComponentObject<HitBearingCase5>()).Piece ==
+            if (position.Bearing.GetComponentObject<HitBearingCase5>().Piece ==
                 BearingPieceType.OnePiece && position.GeneralStatements.ArrangeInfillsBetweenBearings &&
                 position.GeneralStatements.UseEdgeInfills) {
                 edgeInset.set_Value(Linear.cm, 5);

@@ -22,6 +22,6 @@ namespace HIT.Printing.Fem.Factories {
         protected override IEnumerable<IFeBearing> GetFeBearingsX(HitPosition position) =>
             base.GetFeBearingsX(position)
                 .Where(b => b.Nodes.All(n => n.Position.Y >=
-                                             ((Case6SlabGeometrie) position.Geometry.GetComponentObject<Case6SlabGeometrie>()).get_L(Linear.m)));
+                                             position.Geometry.GetComponentObject<Case6SlabGeometrie>().get_L(Linear.m)));
     }
 }

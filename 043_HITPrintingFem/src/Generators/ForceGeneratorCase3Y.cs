@@ -14,7 +14,7 @@ namespace HIT.Printing.Fem.Generators
 			double bottomLength = 1;
 			double minMoment = node.MomentForce.Min.ValueSI;
 			double maxMoment = node.MomentForce.Max.ValueSI;
-			HitBearingCase3 bearing = (HitBearingCase3)position.Bearing.GetComponentObject<HitBearingCase3>();
+			HitBearingCase3 bearing = position.Bearing.GetComponentObject<HitBearingCase3>();
 			if(bearing.Piece == BearingPieceType.OnePiece)
 			{
 				bottomLength = bearing.get_BearingSideLength(Linear.m);
@@ -41,7 +41,7 @@ namespace HIT.Printing.Fem.Generators
 			double bottomLength = 1;
 			double minShear = node.ShearForce.Min.ValueSI;
 			double maxShear = node.ShearForce.Max.ValueSI;
-			HitBearingCase3 bearing = (HitBearingCase3)position.Bearing.GetComponentObject<HitBearingCase3>();
+			HitBearingCase3 bearing = position.Bearing.GetComponentObject<HitBearingCase3>();
 			if (bearing.Piece == BearingPieceType.OnePiece)
 			{
 				bottomLength = bearing.get_BearingSideLength(Linear.m);
