@@ -38,7 +38,7 @@ namespace HIT.TestWriter
         /// Throws if the loads hold no PartialSafetyFactor_CZ component, since the cast then gives
         /// null.
         /// </summary>
-        protected override void PartialSavetyFactor()
+        protected override void PartialSafetyFactor()
         {
             sb.AppendLine("//Teilsicherheitsbeiwerte");
             var psf = position.Loads.GetComponent<PartialSafetyFactor_CZ>() as PartialSafetyFactor_CZ;

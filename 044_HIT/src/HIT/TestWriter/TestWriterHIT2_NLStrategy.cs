@@ -56,7 +56,7 @@ namespace HIT.TestWriter
         /// <summary>
         /// Throws if the loads hold no PartialSafetyFactor_NL component.
         /// </summary>
-        protected override void PartialSavetyFactor()
+        protected override void PartialSafetyFactor()
         {
             sb.AppendLine("//Teilsicherheitsbeiwerte");
             var psf = position.Loads.GetComponent<PartialSafetyFactor_NL>() as PartialSafetyFactor_NL;

@@ -38,7 +38,7 @@ namespace HIT.TestWriter
         /// <summary>
         /// Throws if the loads hold no PartialSafetyFactor_SIA component.
         /// </summary>
-        protected override void PartialSavetyFactor()
+        protected override void PartialSafetyFactor()
         {
             sb.AppendLine("//Teilsicherheitsbeiwerte");
             var psf = position.Loads.GetComponent<PartialSafetyFactor_SIA>() as PartialSafetyFactor_SIA;

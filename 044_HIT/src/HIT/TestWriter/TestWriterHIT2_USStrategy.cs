@@ -37,7 +37,7 @@ namespace HIT.TestWriter
         /// The written lines set the same fields read here, so the test restores the factors that
         /// were in effect.
         /// </summary>
-        protected override void PartialSavetyFactor()
+        protected override void PartialSafetyFactor()
         {
             sb.AppendLine("//Teilsicherheitsbeiwerte");
             var psf = position.Loads.GetComponent<PartialSafetyFactor_US>() as PartialSafetyFactor_US;

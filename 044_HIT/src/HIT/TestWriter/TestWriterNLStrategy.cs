@@ -111,7 +111,7 @@ namespace HIT.TestWriter
 
         // ---------------------------------------------------------------------------------------------------------
 
-        protected override void PartialSavetyFactor()
+        protected override void PartialSafetyFactor()
         {
             sb.AppendLine("//Teilsicherheitsbeiwerte");
             // The cast yields null if the position holds no NL factor component, and the next read

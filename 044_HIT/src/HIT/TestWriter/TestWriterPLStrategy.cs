@@ -85,7 +85,7 @@ namespace HIT.TestWriter
 
         // ---------------------------------------------------------------------------------------------------------
 
-        protected override void PartialSavetyFactor()
+        protected override void PartialSafetyFactor()
         {
             sb.AppendLine("//Teilsicherheitsbeiwerte");
             // The cast yields null if the position has no PL factor component, and the following

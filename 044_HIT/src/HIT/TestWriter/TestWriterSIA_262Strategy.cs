@@ -86,7 +86,7 @@ namespace HIT.TestWriter
 
         // ---------------------------------------------------------------------------------------------------------
 
-        protected override void PartialSavetyFactor()
+        protected override void PartialSafetyFactor()
         {
             sb.AppendLine("//Teilsicherheitsbeiwerte");
             // The cast yields null if the position has no SIA factor component, and the next read

@@ -23,7 +23,7 @@ namespace HIT.TestWriter
         /// written into the test is a valid C# literal. For example, 0.5 comes out as "0.5", never
         /// "0,5".
         /// </summary>
-        protected CultureInfo ci = new CultureInfo(string.Empty);
+        protected CultureInfo invariantCulture = new CultureInfo(string.Empty);
         private IViewController viewController;
         private readonly IServiceProvider m_serviceContainer;
 
@@ -50,7 +50,7 @@ namespace HIT.TestWriter
                 // ToString calls inside string.Format and setProperties then use the invariant
                 // culture without passing it each time.
                 CultureInfo oldCI = Thread.CurrentThread.CurrentCulture;
-                Thread.CurrentThread.CurrentCulture = ci;
+                Thread.CurrentThread.CurrentCulture = invariantCulture;
 
                 CreateText();
 
@@ -317,7 +317,7 @@ namespace HIT.TestWriter
             GeometryCase2();
             BearingCase2();
             LoadsCase2_3();
-            PartialSavetyFactor();
+            PartialSafetyFactor();
         }
 
         /// <summary>
@@ -395,7 +395,7 @@ namespace HIT.TestWriter
             GeometryCase3();
             BearingCase3();
             LoadsCase2_3();
-            PartialSavetyFactor();
+            PartialSafetyFactor();
         }
 
         private void CommonCase3()
@@ -483,7 +483,7 @@ namespace HIT.TestWriter
             GeometryCase4();
             BearingCase4();
             LoadsCase4_6();
-            PartialSavetyFactor();
+            PartialSafetyFactor();
         }
 
         private void CommonCase4()
@@ -561,7 +561,7 @@ namespace HIT.TestWriter
             GeometryCase5();
             BearingCase5();
             LoadsCase4_6();
-            PartialSavetyFactor();
+            PartialSafetyFactor();
         }
 
         private void CommonCase5()
@@ -649,7 +649,7 @@ namespace HIT.TestWriter
             GeometryCase6();
             BearingCase6();
             LoadsCase4_6();
-            PartialSavetyFactor();
+            PartialSafetyFactor();
         }
 
         private void CommonCase6()
@@ -859,9 +859,9 @@ namespace HIT.TestWriter
         /// <summary>
         /// Fügt die Eingaben für die Teilsicherheitsbeiwerte ein.
         /// </summary>
-        protected virtual void PartialSavetyFactor()
+        protected virtual void PartialSafetyFactor()
         {
-            //PartialSavetyFactor
+            //PartialSafetyFactor
             sb.AppendLine("//Teilsicherheitsbeiwerte");
             var sf = position.Loads.GetComponent<PartialSafetyFactor_gp>() as PartialSafetyFactor_gp;
             sb.AppendLine("PartialSafetyFactor_gp sf = position.Loads.GetComponent<PartialSafetyFactor_gp>() as PartialSafetyFactor_gp;");

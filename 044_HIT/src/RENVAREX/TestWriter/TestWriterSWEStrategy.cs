@@ -77,19 +77,19 @@ namespace HIT.TestWriter
 
             // Runs after the base input so the factors follow the common case input in the
             // generated test.
-            this.PartialSavetyFactor();
+            this.PartialSafetyFactor();
         }
 
         protected override void CreateCase1_2SpecificInput()
         {
             base.CreateCase1_2SpecificInput();
 
-            this.PartialSavetyFactor();
+            this.PartialSafetyFactor();
         }
 
         #region SpecificInputs
 
-        protected override void PartialSavetyFactor()
+        protected override void PartialSafetyFactor()
         {
             sb.AppendLine("//Teilsicherheitsbeiwerte");
 
