@@ -22,6 +22,17 @@ namespace HIT.Tests.Elements
         }
 
         [Fact]
+        public void GetElement_DecodesAShearBarNameWithoutTheOptionalShearBarDiameter()
+        {
+            var element = (IHit2DataElement)new StrictNameHitDataElementFactory().GetElement("HIT-HP ZV-0606-20-100-35");
+
+            Assert.Equal("ZV", element.MainType);
+            Assert.Equal(6, element.Shearbars);
+            Assert.Equal(0, element.ShearbarDiameter);
+            Assert.Equal(200, element.Height);
+        }
+
+        [Fact]
         public void GetElement_GivesNullForANameNoProviderKnows()
         {
             Assert.Null(new StrictNameHitDataElementFactory().GetElement("HIT-XP MVX-0805-20-100-35"));
