@@ -33,29 +33,29 @@ namespace HIT.Export.Excel
                 });
             }
 
-            SheetData firstChildOrCreate = SheetPart.Worksheet.GetFirstChildOrCreate<SheetData>();
+            SheetData sheetData = SheetPart.Worksheet.GetFirstChildOrCreate<SheetData>();
             var startingRowIndex = 1;
             var row = new Row { RowIndex = (uint)startingRowIndex };
             row.Append(getCell("a", PartsList.SheetHeader, startingRowIndex, 4));
-            firstChildOrCreate.Append(row);
+            sheetData.Append(row);
             // The title spans A to G so it runs across the full table width.
             SheetPart.Worksheet.MergeCells("A" + startingRowIndex, "G" + startingRowIndex);
             startingRowIndex++;
             // The title takes the first row, the row after it stays empty, and the parts table
             // starts at row 3 because of the pre-increment.
-            startingRowIndex = writeTable(firstChildOrCreate, Source.PartsListSinglePositionsList, ++startingRowIndex);
+            startingRowIndex = writeTable(sheetData, Source.PartsListSinglePositionsList, ++startingRowIndex);
 
             // writeTable returns the row after its last data row, which is left empty, so the
             // composition title lands one row further on. With two parts: header row 3, data rows
             // 4 and 5, blank row 6, title row 7.
             row = new Row { RowIndex = (uint)++startingRowIndex };
             row.Append(getCell("a", PartsList.CompositionHeader, startingRowIndex, 4));
-            firstChildOrCreate.Append(row);
+            sheetData.Append(row);
             SheetPart.Worksheet.MergeCells("A" + startingRowIndex, "G" + startingRowIndex);
             startingRowIndex++;
             // The second table starts two rows below its title in the same way. The return value
             // is unused because nothing follows.
-            startingRowIndex = writeTable(firstChildOrCreate, Source.PartsListSumOfPositionsList, ++startingRowIndex);
+            startingRowIndex = writeTable(sheetData, Source.PartsListSumOfPositionsList, ++startingRowIndex);
         }
 
         protected int writeTable(SheetData data, List<IPartsListSinglePositions> singlePositions, int startingRowIndex)
