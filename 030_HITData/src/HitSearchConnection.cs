@@ -71,14 +71,14 @@ namespace HIT.Data
 
             // Concretes are tried in the order QueryConcretes returns them. The first concrete
             // that yields any match ends the search.
-            foreach (var concretes in QueryConcretes(concreteName))
+            foreach (var concrete in QueryConcretes(concreteName))
             {
-                var bePredicate = ExpressionBuilder.HeightLengthConcrete(height, length, concretes.Name);
-                bePredicate = bePredicate.AndAlso(ExpressionBuilder.IsMainType(maintype));
-                bePredicate = bePredicate.AndAlso(ExpressionBuilder.Resistance(m1, m2, v1, v2));
+                var predicate = ExpressionBuilder.HeightLengthConcrete(height, length, concrete.Name);
+                predicate = predicate.AndAlso(ExpressionBuilder.IsMainType(maintype));
+                predicate = predicate.AndAlso(ExpressionBuilder.Resistance(m1, m2, v1, v2));
 
                 //Start > select the first suitable element, which is small as possible
-                query = resistanceTable.Where(bePredicate)
+                query = resistanceTable.Where(predicate)
                                        .OrderBy(r => r.Concrete.Name)
                                        .ThenBy(r => r.Height.Diameter.Properties.MainType.Name)
                                        .ThenBy(r => r.Height.Diameter.Properties.CSB + r.Height.Diameter.Properties.TB +
