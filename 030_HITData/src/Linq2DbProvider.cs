@@ -7,7 +7,7 @@ using LinqToDB.DataProvider.SQLite;
 namespace HIT.Data
 {
     /// <summary>
-    /// A2DB-Provider für die Linq-Abfragen.
+    /// Linq2DB-Provider für die Linq-Abfragen.
     /// </summary>
     public class Linq2DbProvider : ILinq2DbProvider
     {
