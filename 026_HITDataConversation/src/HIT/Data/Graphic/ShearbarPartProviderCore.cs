@@ -42,19 +42,19 @@ namespace HIT.Data.Graphic
             // rather than a null-parameter error.
             nameParameter.Value = barName ?? string.Empty;
             cmdGetBowType.Parameters.Add(nameParameter);
-            using (IDataReader r = cmdGetBowType.ExecuteReader())
+            using (IDataReader barReader = cmdGetBowType.ExecuteReader())
             {
                 // Only the first matching bar row is used.
-                if (r.Read())
+                if (barReader.Read())
                 {
                     IDbCommand cmdGetBows = m_connection.CreateCommand();
                     // The ID is put into the SQL as text and is not a parameter. ORDER BY
                     // [Position] sets the order of parts in the list.
-                    cmdGetBows.CommandText = string.Format("SELECT * FROM {0} WHERE ShearReinforcementID = {1} ORDER BY [Position]", m_partTableName, r["ID"]);
+                    cmdGetBows.CommandText = string.Format("SELECT * FROM {0} WHERE ShearReinforcementID = {1} ORDER BY [Position]", m_partTableName, barReader["ID"]);
 
-                    using (IDataReader z = cmdGetBows.ExecuteReader())
+                    using (IDataReader partReader = cmdGetBows.ExecuteReader())
                     {
-                        if (!z.Read())
+                        if (!partReader.Read())
                         {
                             throw new Exception(string.Format("Keine Teilstücke für Stab \"{0}\" in {1} definiert.", barName, m_partTableName));
                         }
@@ -65,23 +65,23 @@ namespace HIT.Data.Graphic
                             // A Length of exactly 0 marks an arc row; any other value is a
                             // straight length. The casts need the columns to come back as REAL and
                             // boolean, otherwise an InvalidCastException is thrown.
-                            if ((double)z["Length"] == 0)
+                            if ((double)partReader["Length"] == 0)
                             {
-                                list.Add(new ShearReinforcementPartArc((double)z["ArcStart"],
-                                                                       (double)z["ArcEnd"],
-                                                                       (double)z["ArcMx"],
-                                                                       (double)z["ArcMy"],
-                                                                       (double)z["ArcRadius"],
-                                                                       (bool)z["IsStainlessSteel"]));
+                                list.Add(new ShearReinforcementPartArc((double)partReader["ArcStart"],
+                                                                       (double)partReader["ArcEnd"],
+                                                                       (double)partReader["ArcMx"],
+                                                                       (double)partReader["ArcMy"],
+                                                                       (double)partReader["ArcRadius"],
+                                                                       (bool)partReader["IsStainlessSteel"]));
                             }
                             else
                             {
-                                list.Add(new ShearReinforcementPartLength((double)z["Length"],
-                                                                          (double)z["LengthRotation"],
-                                                                          (bool)z["IsStainlessSteel"]));
+                                list.Add(new ShearReinforcementPartLength((double)partReader["Length"],
+                                                                          (double)partReader["LengthRotation"],
+                                                                          (bool)partReader["IsStainlessSteel"]));
                             }
                         }
-                        while (z.Read());
+                        while (partReader.Read());
 
                         return list;
                     }
