@@ -74,7 +74,7 @@ namespace HIT.Data
                     momentAssoziation.Moment.Moment >= Math.Abs(mrd)));
             }
 
-            var list = query.ToList().ConvertAll(r =>
+            return query.ToList().ConvertAll(r =>
             {
                 var result = new HitHtResistance
                 {
@@ -97,8 +97,6 @@ namespace HIT.Data
 
                 return result;
             });
-
-            return list;
         }
 
         /// <summary>
