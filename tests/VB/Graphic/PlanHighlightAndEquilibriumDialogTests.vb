@@ -61,7 +61,7 @@ Namespace Graphic
             Dim selection As New Mock(Of IHitSelection)()
             selection.SetupGet(Function(s) s.LayingSelectionList).Returns(New List(Of ILayingSection) From {section.Object})
             selection.SetupGet(Function(s) s.PosElementList).Returns(New List(Of IHitSumElements))
-            Dim graphic = NewGraphic(ProjectFileTests.NewPosition("I24"), selection.Object)
+            Dim graphic = NewGraphic(ProjectFileTests.NewPosition("H1"), selection.Object)
             selection.Raise(Sub(s) AddHandler s.ElementChanged, Nothing, New ElementChangedEventArg(0, 0))
             Dim rectangle = GraphicDataBaseTests.Descendants(graphic.Picture).OfType(Of RectangleElement)().Single()
             Dim fill = rectangle.FillColor
@@ -94,7 +94,7 @@ Namespace Graphic
         ''' <summary>The plan rebuilt for another geometry case, and the pointer where the old plan lay.</summary>
         <Fact>
         Public Sub WhatTheRebuiltPlanDroppedIsNotFoundUnderThePointer()
-            Dim position = ProjectFileTests.NewPosition("I24S")
+            Dim position = ProjectFileTests.NewPosition("H2")
             Dim selection As New Mock(Of IHitSelection)()
             selection.SetupGet(Function(s) s.LayingSelectionList).Returns(New List(Of ILayingSection))
             Dim graphic = NewGraphic(position, selection.Object)

@@ -15,7 +15,7 @@ namespace HIT.Tests.Host
     /// 047's main window behind the licence check, as Program.Main makes it after the splash: in an
     /// application domain of its own that reads 047's App.config (HIT.exe.config).
     /// </summary>
-    public class Issue26Tests
+    public class ValidationPanelTests
     {
         /// <summary>
         /// Runs HIT.exe in a domain with 047's configuration up to the licence check (the splash offers

@@ -7,7 +7,7 @@ Imports System.Globalization
 Imports System.Reflection
 Imports System.Windows.Forms
 
-' Issue 25: the Loads tab's g Slab and the cover rows of the geometry page, in 001's shell as ClassicShellTests starts it.
+' The Loads tab's g Slab and the cover rows of the geometry page, in 001's shell as ClassicShellTests starts it.
 Partial Public Class ClassicShellTests
 
     ''' <summary>

@@ -5,7 +5,7 @@ Imports SellaVia.Common
 
 ''' <summary>045's factor checks (40110 to 40220) on new positions, as the view controller hands them to the validation.</summary>
 <Collection("HitData")>
-Public Class Issue26Tests
+Public Class SafetyFactorValidationTests
 
     Private ReadOnly m_codes As HITDesignCode
     Private ReadOnly m_viewController As IViewController
@@ -23,7 +23,7 @@ Public Class Issue26Tests
     Private Function Show(codeID As String, geometryCase As String) As HitPosition
         Dim code = DirectCast(m_codes.GetCode(codeID), DesignCode)
         m_codes.SetCodeAsString(codeID)
-        Dim position As New HitPosition With {.Text = "26"}
+        Dim position As New HitPosition With {.Text = "F1"}
         position.GeneralStatements.DesignCode = codeID
         position.Geometry.GeometryCase = geometryCase
         position.GeneralStatements.Concrete = code.Concrete(0)

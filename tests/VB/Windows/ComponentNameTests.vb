@@ -9,7 +9,7 @@ Imports System.Windows.Forms
 ''' forms (frmMainInput) and the explorer on the one HitData.
 ''' </summary>
 <Collection("HitData")>
-Public Class Issue25Tests
+Public Class ComponentNameTests
 
     ''' <summary>A new project, then Add component on the explorer's bar; returns the explorer's tree.</summary>
     Private Shared Function AddComponent(main As frmMainInput, explorer As frmProjectExplorer) As TreeView
