@@ -144,8 +144,8 @@ Public Class LayingSectionStaticForcePrinter
 
 			For z As Integer = 0 To list.Count - 1
 				Dim subLayingSection As ISubLayingSection = list(z)
-				Dim wobi As Integer = section.SubLayingSectionList.IndexOf(subLayingSection)
-				Me.m_pageFrame.OutTextRow(g, String.Format("{0} {1}", My.Resources.PagePrintingResultsRes.SubLayingSection, wobi), False)
+				Dim subSectionIndex As Integer = section.SubLayingSectionList.IndexOf(subLayingSection)
+				Me.m_pageFrame.OutTextRow(g, String.Format("{0} {1}", My.Resources.PagePrintingResultsRes.SubLayingSection, subSectionIndex), False)
 				Me.PrintLocation(g, Page, section, subLayingSection)
 				Me.PrintStatus(g, Page, subLayingSection.Status, False)
 				printSubSection.Invoke(subLayingSection)

@@ -1173,8 +1173,8 @@ Public Class PagePrintingResults
                 Dim Vv_small As String = "v"
                 Dim minMax As String
                 Dim unit As String
-                Dim allowedVdString As Double
-                Dim veString As Double
+                Dim allowedInUnit As Double
+                Dim valueInUnit As Double
                 Dim AbsText As String
                 ' A shear unit without "/" is a point load and is shown with a capital V; a
                 ' line load keeps the lower-case v.
@@ -1191,16 +1191,16 @@ Public Class PagePrintingResults
                 End Select
 
                 unit = shearUnit
-                allowedVdString = allowedV
-                veString = vValue
+                allowedInUnit = allowedV
+                valueInUnit = vValue
 
                 ' Units other than "kN/m" and "kN" are printed as passed in, without
                 ' conversion.
                 Select Case shearUnit
                     Case "kN/m"
                         unit = CType(locAppMeasureUnit, Project.IHitMeasurement).LineloadUnit.Symbol
-                        allowedVdString = Meas.Lineload.Convert(allowedV, Meas.Lineload.kN_m, CType(locAppMeasureUnit, Project.IHitMeasurement).LineloadUnit)
-                        veString = Meas.Lineload.Convert(vValue, Meas.Lineload.kN_m, CType(locAppMeasureUnit, Project.IHitMeasurement).LineloadUnit)
+                        allowedInUnit = Meas.Lineload.Convert(allowedV, Meas.Lineload.kN_m, CType(locAppMeasureUnit, Project.IHitMeasurement).LineloadUnit)
+                        valueInUnit = Meas.Lineload.Convert(vValue, Meas.Lineload.kN_m, CType(locAppMeasureUnit, Project.IHitMeasurement).LineloadUnit)
                     Case "kN"
                         ' The point-load unit is derived from the user's line-load symbol by
                         ' cutting at the last "/", so "kN/m" gives "kN". When no point-load
@@ -1211,8 +1211,8 @@ Public Class PagePrintingResults
                             Dim pointUnit = (From l In Meas.Pointload.GetUnits().OfType(Of Meas.MeasurementUnit(Of Meas.Pointload))() Where l.Symbol.Equals(match.Groups("Pointload").Value)).FirstOrDefault
                             If pointUnit IsNot Nothing Then
                                 unit = pointUnit.Symbol
-                                allowedVdString = Meas.Pointload.Convert(allowedV, Meas.Pointload.kN, pointUnit)
-                                veString = Meas.Pointload.Convert(vValue, Meas.Pointload.kN, pointUnit)
+                                allowedInUnit = Meas.Pointload.Convert(allowedV, Meas.Pointload.kN, pointUnit)
+                                valueInUnit = Meas.Pointload.Convert(vValue, Meas.Pointload.kN, pointUnit)
                             End If
                         End If
                 End Select
@@ -1225,10 +1225,10 @@ Public Class PagePrintingResults
                 ' (|1.35 * 20|), with 20 in the unit's format.
                 If loadFactor <= 1.001 Then
                     varString = "</tab[{0}]/>{1}</BOT/R,d/> = {2} {3} {4} {5} {3} = {1}</BOT/E,d/> ({6}%)"
-                    .OutTextRowf(g, String.Format(varString, tabStop, Vv_small, GetAbsText(allowedVdString, AbsText), unit, minMax, GetAbsText(veString, AbsText), (utilV * 100).ToString("0.00")))
+                    .OutTextRowf(g, String.Format(varString, tabStop, Vv_small, GetAbsText(allowedInUnit, AbsText), unit, minMax, GetAbsText(valueInUnit, AbsText), (utilV * 100).ToString("0.00")))
                 Else
                     varString = "</tab[{0}]/>{1}</BOT/R,d/> = {2} {3} {4} {5} {3} (|{7} * {8}|) = {1}</BOT/E,d/> ({6}%)"
-                    .OutTextRowf(g, String.Format(varString, tabStop, Vv_small, GetAbsText(allowedVdString, AbsText), unit, minMax, (loadFactor * veString).ToString("0.00#"), (utilV * 100).ToString("0.00"), loadFactor.ToString("0.00#"), veString.ToString(AbsText)))
+                    .OutTextRowf(g, String.Format(varString, tabStop, Vv_small, GetAbsText(allowedInUnit, AbsText), unit, minMax, (loadFactor * valueInUnit).ToString("0.00#"), (utilV * 100).ToString("0.00"), loadFactor.ToString("0.00#"), valueInUnit.ToString(AbsText)))
                 End If
             End If
         End With
@@ -1240,8 +1240,8 @@ Public Class PagePrintingResults
                 Dim Vv_small As String = "m"
                 Dim minMax As String
                 Dim unit As String
-                Dim allowedVdString As Double
-                Dim veString As Double
+                Dim allowedInUnit As Double
+                Dim valueInUnit As Double
                 Dim AbsText As String
 
                 ' A moment unit without "/" gets a capital M; a moment per length keeps the
@@ -1261,14 +1261,14 @@ Public Class PagePrintingResults
                 ' Resistance and action moments are both shown with inverted sign, so an
                 ' allowedM of -30 prints as 30. Unlike the shear row, negative results keep
                 ' their minus sign and get no |...| framing.
-                allowedVdString = -allowedM
-                veString = -mValue
+                allowedInUnit = -allowedM
+                valueInUnit = -mValue
 
                 Select Case momentUnit
                     Case "kNm/m"
                         unit = CType(locAppMeasureUnit, Project.IHitMeasurement).LineMomentUnit.Symbol
-                        allowedVdString = -Meas.LineMoment.Convert(allowedM, Meas.LineMoment.kNm_m, CType(locAppMeasureUnit, Project.IHitMeasurement).LineMomentUnit)
-                        veString = -Meas.LineMoment.Convert(mValue, Meas.LineMoment.kNm_m, CType(locAppMeasureUnit, Project.IHitMeasurement).LineMomentUnit)
+                        allowedInUnit = -Meas.LineMoment.Convert(allowedM, Meas.LineMoment.kNm_m, CType(locAppMeasureUnit, Project.IHitMeasurement).LineMomentUnit)
+                        valueInUnit = -Meas.LineMoment.Convert(mValue, Meas.LineMoment.kNm_m, CType(locAppMeasureUnit, Project.IHitMeasurement).LineMomentUnit)
                     Case "kNm"
                         ' The same cut at the last "/" as for shear is applied here to the
                         ' line-moment symbol.
@@ -1277,8 +1277,8 @@ Public Class PagePrintingResults
                             Dim pointUnit = (From l In Meas.PointMoment.GetUnits().OfType(Of Meas.MeasurementUnit(Of Meas.PointMoment))() Where l.Symbol.Equals(match.Groups("Pointload").Value)).FirstOrDefault
                             If pointUnit IsNot Nothing Then
                                 unit = pointUnit.Symbol
-                                allowedVdString = -Meas.PointMoment.Convert(allowedM, Meas.PointMoment.kNm, pointUnit)
-                                veString = -Meas.PointMoment.Convert(mValue, Meas.PointMoment.kNm, pointUnit)
+                                allowedInUnit = -Meas.PointMoment.Convert(allowedM, Meas.PointMoment.kNm, pointUnit)
+                                valueInUnit = -Meas.PointMoment.Convert(mValue, Meas.PointMoment.kNm, pointUnit)
                             End If
                         End If
                 End Select
@@ -1288,10 +1288,10 @@ Public Class PagePrintingResults
 
                 If loadFactor <= 1.001 Then
                     varString = "</tab[{0}]/>{1}</BOT/R,d/> = {2} {3} {4} {5} {3} = {1}</BOT/E,d/> ({6}%)"
-                    .OutTextRowf(g, String.Format(varString, tabStop, Vv_small, allowedVdString.ToString(AbsText), unit, minMax, veString.ToString(AbsText), (utilM * 100).ToString("0.00")))
+                    .OutTextRowf(g, String.Format(varString, tabStop, Vv_small, allowedInUnit.ToString(AbsText), unit, minMax, valueInUnit.ToString(AbsText), (utilM * 100).ToString("0.00")))
                 Else
                     varString = "</tab[{0}]/>{1}</BOT/R,d/> = {2} {3} {4} {5} {3} (|{7} * {8}|) = {1}</BOT/E,d/> ({6}%)"
-                    .OutTextRowf(g, String.Format(varString, tabStop, Vv_small, allowedVdString.ToString(AbsText), unit, minMax, (loadFactor * veString).ToString(AbsText), (utilM * 100).ToString("0.00"), loadFactor.ToString("0.00#"), veString.ToString(AbsText)))
+                    .OutTextRowf(g, String.Format(varString, tabStop, Vv_small, allowedInUnit.ToString(AbsText), unit, minMax, (loadFactor * valueInUnit).ToString(AbsText), (utilM * 100).ToString("0.00"), loadFactor.ToString("0.00#"), valueInUnit.ToString(AbsText)))
                 End If
             End If
         End With

@@ -685,8 +685,7 @@ Public MustInherit Class SpecificPrintingBase
     Protected Sub printString(ByRef g As Graphics, ByRef format As String, ByRef str As String)
         If str IsNot Nothing AndAlso str.Length <> 0 Then
             With _PageFrame
-                Dim bufall As String = str
-                Dim words() As String = bufall.Split(" "c)
+                Dim words() As String = str.Split(" "c)
                 Dim span = words(0)
                 ' Estimates how many characters fit on one row from the width of ten sample
                 ' letters. For example, a client width of 170 and a sample width of 20 gives

@@ -24,7 +24,7 @@ Public Class SpecificPrintingFactory
                 Dim att() As Object = ttype.GetCustomAttributes(GetType(HitSpecificPrintingAttribute), False)
                 If att.Length > 0 Then
 
-                    Dim casungsFall As HitSpecificPrintingAttribute = att(0)
+                    Dim typeAttribute As HitSpecificPrintingAttribute = att(0)
 
                     If mAvailableCases.Count = 0 Then
                         mAvailableCases.Add(ttype)
@@ -35,7 +35,7 @@ Public Class SpecificPrintingFactory
                             ' The type is inserted before the first entry with a strictly
                             ' larger Range. Among equal Ranges, it stays after the ones
                             ' already listed, so their order follows GetTypes.
-                            If casungsFall.Range < att1.Range Then
+                            If typeAttribute.Range < att1.Range Then
                                 mAvailableCases.Insert(i, ttype)
                                 Exit For
                             End If
