@@ -1089,8 +1089,7 @@ Friend Class DBDesignCode_HIT2X_DIN1045_1
     Protected Function IsMatchHIT2(hitType As String) As Boolean
         hitType = hitType.ToUpper
 
-        Dim dmmy = GetService(Of IHitDataBase)().DataElementFactory.GetElement(hitType)
-        Dim dataElement As IHit2DataElement = CType(dmmy, IHit2DataElement)
+        Dim dataElement As IHit2DataElement = CType(GetService(Of IHitDataBase)().DataElementFactory.GetElement(hitType), IHit2DataElement)
 
         If (Not (dataElement Is Nothing)) Then
             Select Case dataElement.MainType
