@@ -1412,7 +1412,7 @@ Public Class VectorGeo
         Dim startAngleArcInDeg As Double = (startVector - centerVector).Angle Mod 360
         Dim endAngleArcInDeg As Double = (endVector - centerVector).Angle Mod 360
 
-        If endAngleArcInDeg < startAngleArcInDeg Then endAngleArcInDeg += CDbl(360)
+        If endAngleArcInDeg < startAngleArcInDeg Then endAngleArcInDeg += 360
         ' The sum of two unit vectors points into the shorter of the two arcs between start and
         ' end. It is flipped when the span in the direction of increasing angle exceeds 180
         ' degrees, so it always points into the arc that is meant. Example: start 0°, end 270°.
