@@ -112,9 +112,8 @@ namespace HIT.Graphics3D {
                             // Sweep degrees are rounded up and then truncated after dividing by 9.
                             // For example, a 90 degree sweep gives 10 steps of 9 degrees, and a
                             // 100 degree sweep gives 11 steps of about 9.09 degrees. A sweep under
-                            // 9 degrees gives 0 steps, so the division on the next line is by zero
-                            // and the loop adds no points.
-                            int Subparts = (int)(Math.Ceiling(Math.Abs(arc.ArcEnd - arc.ArcStart)) / 9);
+                            // 9 degrees uses a single step.
+                            int Subparts = Math.Max(1, (int)(Math.Ceiling(Math.Abs(arc.ArcEnd - arc.ArcStart)) / 9));
                             double Angle = (arc.ArcEnd - arc.ArcStart) / Subparts;
                             Point3D lastPoint = Point[Point.Count - 1];
                             // Here the arc centre is absolute, taken from Mx and My times 0.001,
