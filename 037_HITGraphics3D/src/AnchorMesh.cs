@@ -124,7 +124,7 @@ namespace HIT.Graphics3D
                     Point3D b = new Point3D(x, y, startz);
                     Point3D c = new Point3D(_x, _y, startz);
 
-                    createTriangel(a, b, c, true, vertices, normals, indices, textures);
+                    createTriangle(a, b, c, true, vertices, normals, indices, textures);
                 }
                 #endregion
                 #region Poly - Side Unit 1
@@ -236,7 +236,7 @@ namespace HIT.Graphics3D
                     Point3D b = new Point3D(_x, _y, startz);
                     Point3D c = new Point3D(x, y, startz);
 
-                    createTriangel(a, b, c, true, vertices, normals, indices, textures);
+                    createTriangle(a, b, c, true, vertices, normals, indices, textures);
                 }
                 #endregion
             }

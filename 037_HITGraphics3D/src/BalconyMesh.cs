@@ -218,8 +218,8 @@ namespace HIT.Graphics3D
                 var point2_2 = new Point3D(this._netGen.Points[p2].X / 1000, -Height / 2, (this._netGen.Points[p2].Y / 1000));
                 var point2_3 = new Point3D(this._netGen.Points[p3].X / 1000, -Height / 2, (this._netGen.Points[p3].Y / 1000));
 
-                MeshBase.CreateTriangel(point1_1, point1_2, point1_3, false, vertices, normals, indices, textures);
-                MeshBase.CreateTriangel(point2_1, point2_2, point2_3, true, vertices, normals, indices, textures);
+                MeshBase.CreateTriangle(point1_1, point1_2, point1_3, false, vertices, normals, indices, textures);
+                MeshBase.CreateTriangle(point2_1, point2_2, point2_3, true, vertices, normals, indices, textures);
             }
 
             for (int i = 0; i < this._netGen.Contour.Count; i++)
@@ -238,8 +238,8 @@ namespace HIT.Graphics3D
 
                 // Each edge becomes a quad of two triangles whose flags alternate to keep both
                 // facing outward.
-                MeshBase.CreateTriangel(point1_1, point1_2, point2_1, true, vertices, normals, indices, textures);
-                MeshBase.CreateTriangel(point1_2, point2_1, point2_2, false, vertices, normals, indices, textures);
+                MeshBase.CreateTriangle(point1_1, point1_2, point2_1, true, vertices, normals, indices, textures);
+                MeshBase.CreateTriangle(point1_2, point2_1, point2_2, false, vertices, normals, indices, textures);
                 // Only the bottom-face copy of each contour point is collected, in contour order.
                 _bottomSide.Add(point2_1);
             }
@@ -260,8 +260,8 @@ namespace HIT.Graphics3D
                     var point2_1 = new Point3D(point1_1.X, -Height / 2, point1_1.Z);
                     var point2_2 = new Point3D(point1_2.X, -Height / 2, point1_2.Z);
 
-                    MeshBase.CreateTriangel(point1_1, point1_2, point2_1, true, vertices, normals, indices, textures);
-                    MeshBase.CreateTriangel(point1_2, point2_1, point2_2, false, vertices, normals, indices, textures);
+                    MeshBase.CreateTriangle(point1_1, point1_2, point2_1, true, vertices, normals, indices, textures);
+                    MeshBase.CreateTriangle(point1_2, point2_1, point2_2, false, vertices, normals, indices, textures);
                 }
             }
         }

@@ -97,8 +97,8 @@ namespace HIT.Graphics3D
             var sbtp2 = new Point3D(hitx2, -hity2, -hitz2);
             // Side faces use the same point order for both sides, so opposite flags are what flip
             // them to face outward.
-            createTriangel(sbbp0, sbbp1, sbbp2, true, vertices, normals, indices, textures);
-            createTriangel(sbtp0, sbtp1, sbtp2, true, vertices, normals, indices, textures);
+            createTriangle(sbbp0, sbbp1, sbbp2, true, vertices, normals, indices, textures);
+            createTriangle(sbtp0, sbtp1, sbtp2, true, vertices, normals, indices, textures);
             //横⾯
             var stbp0 = new Point3D(-hitx2, -hity2, -hitz2);
             var stbp1 = new Point3D(-hitx2, -hity2, hitz2);
@@ -106,8 +106,8 @@ namespace HIT.Graphics3D
             var sttp0 = new Point3D(-hitx2, hity2, hitz2);
             var sttp1 = new Point3D(-hitx2, hity2, -hitz2);
             var sttp2 = new Point3D(-hitx2, -hity2, -hitz2);
-            createTriangel(stbp0, stbp1, stbp2, false, vertices, normals, indices, textures);
-            createTriangel(sttp0, sttp1, sttp2, false, vertices, normals, indices, textures);
+            createTriangle(stbp0, stbp1, stbp2, false, vertices, normals, indices, textures);
+            createTriangle(sttp0, sttp1, sttp2, false, vertices, normals, indices, textures);
             //顶部
             var tbp0 = new Point3D(-hitx2, hity2, -hitz2);
             var tbp1 = new Point3D(hitx2, hity2, -hitz2);
@@ -115,8 +115,8 @@ namespace HIT.Graphics3D
             var ttp0 = new Point3D(hitx2, hity2, hitz2);
             var ttp1 = new Point3D(-hitx2, hity2, hitz2);
             var ttp2 = new Point3D(-hitx2, hity2, -hitz2);
-            createTriangel(tbp0, tbp1, tbp2, true, vertices, normals, indices, textures);
-            createTriangel(ttp0, ttp1, ttp2, true, vertices, normals, indices, textures);
+            createTriangle(tbp0, tbp1, tbp2, true, vertices, normals, indices, textures);
+            createTriangle(ttp0, ttp1, ttp2, true, vertices, normals, indices, textures);
 
             // 底部
             var bvp0 = new Point3D(-hitx2, -hity2, -hitz2);
@@ -125,8 +125,8 @@ namespace HIT.Graphics3D
             var bcp0 = new Point3D(hitx2, -hity2, hitz2);
             var bcp1 = new Point3D(-hitx2, -hity2, hitz2);
             var bcp2 = new Point3D(-hitx2, -hity2, -hitz2);
-            createTriangel(bvp0, bvp1, bvp2, false, vertices, normals, indices, textures);
-            createTriangel(bcp0, bcp1, bcp2, false, vertices, normals, indices, textures);
+            createTriangle(bvp0, bvp1, bvp2, false, vertices, normals, indices, textures);
+            createTriangle(bcp0, bcp1, bcp2, false, vertices, normals, indices, textures);
 
             // 载重牛腿
             var u1 = ConvertMMtoLinearUnit(30);
@@ -300,7 +300,7 @@ namespace HIT.Graphics3D
             for (int i = 0; i < points.Count - 1; i++)
             {
                 // The fan passes showsFront, so the flag sets which side of the cap faces out.
-                createTriangel(tp, points[i], points[i + 1], showsFront, vertices, normals, indices, textures);
+                createTriangle(tp, points[i], points[i + 1], showsFront, vertices, normals, indices, textures);
             }
         }
 

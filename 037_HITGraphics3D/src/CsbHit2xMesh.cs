@@ -51,8 +51,8 @@ namespace HIT.Graphics3D
             Point3D left_6 = new Point3D(sideA, -sideH, -sideL);
             // The flag flips between opposite faces (+X true, -X false, top true, bottom false) so
             // each face's front points away from the body.
-            createTriangel(left_1, left_2, left_3, true, vertices, normals, indices, textures);
-            createTriangel(left_4, left_5, left_6, true, vertices, normals, indices, textures);
+            createTriangle(left_1, left_2, left_3, true, vertices, normals, indices, textures);
+            createTriangle(left_4, left_5, left_6, true, vertices, normals, indices, textures);
 
             left_1 = new Point3D(-sideA, -sideH, -sideL);
             left_2 = new Point3D(-sideA, -sideH, sideL);
@@ -60,8 +60,8 @@ namespace HIT.Graphics3D
             left_4 = new Point3D(-sideA, sideH, sideL);
             left_5 = new Point3D(-sideA, sideH, -sideL);
             left_6 = new Point3D(-sideA, -sideH, -sideL);
-            createTriangel(left_1, left_2, left_3, false, vertices, normals, indices, textures);
-            createTriangel(left_4, left_5, left_6, false, vertices, normals, indices, textures);
+            createTriangle(left_1, left_2, left_3, false, vertices, normals, indices, textures);
+            createTriangle(left_4, left_5, left_6, false, vertices, normals, indices, textures);
 
             left_1 = new Point3D(-sideA, sideH, -sideL);
             left_2 = new Point3D(sideA, sideH, -sideL);
@@ -69,8 +69,8 @@ namespace HIT.Graphics3D
             left_4 = new Point3D(sideA, sideH, sideL);
             left_5 = new Point3D(-sideA, sideH, sideL);
             left_6 = new Point3D(-sideA, sideH, -sideL);
-            createTriangel(left_1, left_2, left_3, true, vertices, normals, indices, textures);
-            createTriangel(left_4, left_5, left_6, true, vertices, normals, indices, textures);
+            createTriangle(left_1, left_2, left_3, true, vertices, normals, indices, textures);
+            createTriangle(left_4, left_5, left_6, true, vertices, normals, indices, textures);
 
             left_1 = new Point3D(-sideA, -sideH, -sideL);
             left_2 = new Point3D(sideA, -sideH, -sideL);
@@ -78,8 +78,8 @@ namespace HIT.Graphics3D
             left_4 = new Point3D(sideA, -sideH, sideL);
             left_5 = new Point3D(-sideA, -sideH, sideL);
             left_6 = new Point3D(-sideA, -sideH, -sideL);
-            createTriangel(left_1, left_2, left_3, false, vertices, normals, indices, textures);
-            createTriangel(left_4, left_5, left_6, false, vertices, normals, indices, textures);
+            createTriangle(left_1, left_2, left_3, false, vertices, normals, indices, textures);
+            createTriangle(left_4, left_5, left_6, false, vertices, normals, indices, textures);
 
             // Fixed profile sizes in millimetres, converted once; lcornercount sets how many
             // points each profile corner gets.

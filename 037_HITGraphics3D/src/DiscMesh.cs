@@ -127,8 +127,8 @@ namespace HIT.Graphics3D
 
                 // Each segment of the ring face is a quad split into two triangles between inner
                 // and outer circles.
-                CreateTriangel(actPositionIn, nextPositionIn, nextPositionOut, false, vertices, normals, indices, textures);
-                CreateTriangel(actPositionIn2, nextPositionOut2, actPositionOut, false, vertices, normals, indices, textures);
+                CreateTriangle(actPositionIn, nextPositionIn, nextPositionOut, false, vertices, normals, indices, textures);
+                CreateTriangle(actPositionIn2, nextPositionOut2, actPositionOut, false, vertices, normals, indices, textures);
 
                 ///---negativ Teil:
                 actPositionIn = new Point3D(contourIn[actPosition].X / SCALE, contourIn[actPosition].Y / SCALE, sideNeg);
@@ -139,8 +139,8 @@ namespace HIT.Graphics3D
                 actPositionOut = new Point3D(contourOut[actPosition].X / SCALE, contourOut[actPosition].Y / SCALE, sideNeg);
 
                 // The bottom face uses the opposite facing flag so it shows from below.
-                CreateTriangel(actPositionIn, nextPositionIn, nextPositionOut, true, vertices, normals, indices, textures);
-                CreateTriangel(actPositionIn2, nextPositionOut2, actPositionOut, true, vertices, normals, indices, textures);
+                CreateTriangle(actPositionIn, nextPositionIn, nextPositionOut, true, vertices, normals, indices, textures);
+                CreateTriangle(actPositionIn2, nextPositionOut2, actPositionOut, true, vertices, normals, indices, textures);
 
             }
 
@@ -159,8 +159,8 @@ namespace HIT.Graphics3D
                 Point3D nextPositionOutSideNeg2 = new Point3D(contourOut[nextPosition].X / SCALE, contourOut[nextPosition].Y / SCALE, sideNeg);
                 Point3D actPositionOutSideNeg = new Point3D(contourOut[actPosition].X / SCALE, contourOut[actPosition].Y / SCALE, sideNeg);
 
-                CreateTriangel(actPositionOut, nextPositionOut, nextPositionOutSideNeg, false, vertices, normals, indices, textures);
-                CreateTriangel(actPositionOut2, nextPositionOutSideNeg2, actPositionOutSideNeg, false, vertices, normals, indices, textures);
+                CreateTriangle(actPositionOut, nextPositionOut, nextPositionOutSideNeg, false, vertices, normals, indices, textures);
+                CreateTriangle(actPositionOut2, nextPositionOutSideNeg2, actPositionOutSideNeg, false, vertices, normals, indices, textures);
             }
         }
 

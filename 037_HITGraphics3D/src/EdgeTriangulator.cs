@@ -240,11 +240,11 @@ namespace HIT.Graphics3D
             // MeshGeneratorBase.
             if (Point3D.Equals(a, d))
             {
-                MeshGeneratorBase.createTriangel(a, b, c, showsFront, vertices, normals, indices, textures);
+                MeshGeneratorBase.createTriangle(a, b, c, showsFront, vertices, normals, indices, textures);
             }
             else if (Point3D.Equals(b, c))
             {
-                MeshGeneratorBase.createTriangel(a, b, d, showsFront, vertices, normals, indices, textures);
+                MeshGeneratorBase.createTriangle(a, b, d, showsFront, vertices, normals, indices, textures);
             }
             else
             {

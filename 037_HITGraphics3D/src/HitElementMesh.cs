@@ -99,8 +99,8 @@ namespace HIT.Graphics3D
                     var p22 = new Point3D(_netGen.Points[index2].X / SCALE, -Height / 2, _netGen.Points[index2].Y / SCALE);
                     var p23 = new Point3D(_netGen.Points[index3].X / SCALE, -Height / 2, _netGen.Points[index3].Y / SCALE);
 
-                    CreateTriangel(p11, p12, p13, false, vertices, normals, indices, textures);
-                    CreateTriangel(p21, p22, p23, true, vertices, normals, indices, textures);
+                    CreateTriangle(p11, p12, p13, false, vertices, normals, indices, textures);
+                    CreateTriangle(p21, p22, p23, true, vertices, normals, indices, textures);
                 }
                 // The side walls join each outline edge to the next one, wrapping the last back to
                 // the first, with two triangles per edge.
@@ -113,10 +113,10 @@ namespace HIT.Graphics3D
                     var l2 = new Point3D(_netGen.Contour[index2].X / SCALE, Height / 2, _netGen.Contour[index2].Y / SCALE);
 
                     var l3 = new Point3D(l1.X, -Height / 2, l1.Z);
-                    CreateTriangel(l1, l2, l3, true, vertices, normals, indices, textures);
+                    CreateTriangle(l1, l2, l3, true, vertices, normals, indices, textures);
 
                     var l4 = new Point3D(l2.X, -Height / 2, l2.Z);
-                    CreateTriangel(l2, l3, l4, false, vertices, normals, indices, textures);
+                    CreateTriangle(l2, l3, l4, false, vertices, normals, indices, textures);
                 }
             }
         }

@@ -75,7 +75,7 @@ namespace HIT.Graphics3D
             }
         }
         protected abstract void SetContour(DependencyPropertyChangedEventArgs e);
-        public static void CreateTriangel(Point3D a, Point3D b, Point3D c, bool showsFront,
+        public static void CreateTriangle(Point3D a, Point3D b, Point3D c, bool showsFront,
             Point3DCollection vertices, Vector3DCollection normals, Int32Collection indices, PointCollection textures)
         {
             // Each triangle gets its own three vertices and normals, so faces stay flat-shaded and

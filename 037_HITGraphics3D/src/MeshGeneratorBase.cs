@@ -143,7 +143,7 @@ namespace HIT.Graphics3D
         /// 建立三角形
         /// </summary>
         /// <param name="showsFront">是否面向相机</param>
-        public static MeshGeometry3D createTriangel(Point3D a, Point3D b, Point3D c, bool showsFront)
+        public static MeshGeometry3D createTriangle(Point3D a, Point3D b, Point3D c, bool showsFront)
         {
             MeshGeometry3D mesh = new MeshGeometry3D();
             mesh.Positions.Add(showsFront ? a : c);
@@ -166,7 +166,7 @@ namespace HIT.Graphics3D
         /// 建立三角形
         /// </summary>
         /// <param name="showsFront">是否面向相机</param>
-        public static void createTriangel(Point3D a, Point3D b, Point3D c, bool showsFront, Point3DCollection vertices, Vector3DCollection normals, Int32Collection indices, PointCollection textures)
+        public static void createTriangle(Point3D a, Point3D b, Point3D c, bool showsFront, Point3DCollection vertices, Vector3DCollection normals, Int32Collection indices, PointCollection textures)
         {
             // New indices are offset by the current count so they address the vertices appended
             // here, not earlier ones.
@@ -232,9 +232,9 @@ namespace HIT.Graphics3D
         public static void createRectangle(Point3D a, Point3D b, Point3D c, Point3D d, bool showsFront, Point3DCollection vertices, Vector3DCollection normals, Int32Collection indices, PointCollection textures)
         {
             // Splits along the a-c diagonal as triangles a-b-c and a-c-d, with the same winding
-            // rule as createTriangel.
-            createTriangel(a, b, c, showsFront, vertices, normals, indices, textures);
-            createTriangel(a, c, d, showsFront, vertices, normals, indices, textures);
+            // rule as createTriangle.
+            createTriangle(a, b, c, showsFront, vertices, normals, indices, textures);
+            createTriangle(a, c, d, showsFront, vertices, normals, indices, textures);
         }
 
         /// <summary>

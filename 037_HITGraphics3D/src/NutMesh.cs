@@ -231,8 +231,8 @@ namespace HIT.Graphics3D
 
 				// Top faces use false and bottom faces use true, so the two caps get opposite
 				// winding and face away from each other.
-				CreateTriangel(topPoint, topPoint2, topPoint3, false, vertices, normals, indices, textures);
-				CreateTriangel(topPoint4, topPoint5, topPoint6, false, vertices, normals, indices, textures);
+				CreateTriangle(topPoint, topPoint2, topPoint3, false, vertices, normals, indices, textures);
+				CreateTriangle(topPoint4, topPoint5, topPoint6, false, vertices, normals, indices, textures);
 
 				topPoint = new Point3D(contourIn[i].X / SCALE, contourIn[i].Y / SCALE, y);
 				topPoint2 = new Point3D(contourIn[l].X / SCALE, contourIn[l].Y / SCALE, y);
@@ -242,8 +242,8 @@ namespace HIT.Graphics3D
 				topPoint5 = new Point3D(contourOut[l].X / SCALE, contourOut[l].Y / SCALE, y);
 				topPoint6 = new Point3D(contourOut[i].X / SCALE, contourOut[i].Y / SCALE, y);
 
-				CreateTriangel(topPoint, topPoint2, topPoint3, true, vertices, normals, indices, textures);
-				CreateTriangel(topPoint4, topPoint5, topPoint6, true, vertices, normals, indices, textures);
+				CreateTriangle(topPoint, topPoint2, topPoint3, true, vertices, normals, indices, textures);
+				CreateTriangle(topPoint4, topPoint5, topPoint6, true, vertices, normals, indices, textures);
 			}
 
 			//wand wurde gezeichnet
@@ -300,8 +300,8 @@ namespace HIT.Graphics3D
 					// copy for the second triangle.
 					Point3D point6 = Point3D.Multiply(point3, isum);
 					//unten (er muss zu beginn halt selbstständig transformiert werden)
-					CreateTriangel(point, point1, point2, false, vertices, normals, indices, textures);
-					CreateTriangel(point6, point4, point5, false, vertices, normals, indices, textures);
+					CreateTriangle(point, point1, point2, false, vertices, normals, indices, textures);
+					CreateTriangle(point6, point4, point5, false, vertices, normals, indices, textures);
 				}
 
 				//jetzt die äußeren Flächen mit je 4 Dreiecken
@@ -335,15 +335,15 @@ namespace HIT.Graphics3D
 					point5 = Point3D.Multiply(point5, isum);
 					point4 = Point3D.Multiply(point4, isum);
 					Point3D point6 = Point3D.Multiply(point3, isum);
-					CreateTriangel(point, point1, point2, revert, vertices, normals, indices, textures);
-					CreateTriangel(point6, point4, point5, revert, vertices, normals, indices, textures);
+					CreateTriangle(point, point1, point2, revert, vertices, normals, indices, textures);
+					CreateTriangle(point6, point4, point5, revert, vertices, normals, indices, textures);
 
 					Point3D point7 = new Point3D(contourTopArea[seg + dir].X / SCALE, z, contourTopArea[seg + dir].Y / SCALE);
 					point4 = new Point3D(contourOutSegment[2].X / SCALE, contourOutSegment[2].Y / SCALE, h);
 					point5 = new Point3D(contourOutSegment[1].X / SCALE, contourOutSegment[1].Y / SCALE, h);
 					point5 = Point3D.Multiply(point5, isum);
 					point4 = Point3D.Multiply(point4, isum);
-					CreateTriangel(Point3D.Multiply(point7, isum), point4, point5, revert, vertices, normals, indices, textures);
+					CreateTriangle(Point3D.Multiply(point7, isum), point4, point5, revert, vertices, normals, indices, textures);
 
 					point = new Point3D(contourTopArea[seg + dir].X / SCALE, z, contourTopArea[seg + dir].Y / SCALE);
 					point1 = new Point3D(contourTopArea[seg + 2 * dir].X / SCALE, z, contourTopArea[seg + 2 * dir].Y / SCALE);
@@ -351,14 +351,14 @@ namespace HIT.Graphics3D
 					point = Point3D.Multiply(point, isum);
 					point1 = Point3D.Multiply(point1, isum);
 					point2 = Point3D.Multiply(point2, isum);
-					CreateTriangel(point, point1, point2, revert, vertices, normals, indices, textures);
+					CreateTriangle(point, point1, point2, revert, vertices, normals, indices, textures);
 
 					Point3D point8 = new Point3D(contourTopArea[seg + 2 * dir].X / SCALE, z, contourTopArea[seg + 2 * dir].Y / SCALE);
 					point4 = new Point3D(contourOutSegment[3].X / SCALE, contourOutSegment[3].Y / SCALE, h);
 					point5 = new Point3D(contourOutSegment[2].X / SCALE, contourOutSegment[2].Y / SCALE, h);
 					point5 = Point3D.Multiply(point5, isum);
 					point4 = Point3D.Multiply(point4, isum);
-					CreateTriangel(Point3D.Multiply(point8, isum), point4, point5, revert, vertices, normals, indices, textures);
+					CreateTriangle(Point3D.Multiply(point8, isum), point4, point5, revert, vertices, normals, indices, textures);
 
 					point = new Point3D(contourTopArea[seg + 2 * dir].X / SCALE, z, contourTopArea[seg + 2 * dir].Y / SCALE);
 					point1 = new Point3D(contourTopArea[seg + 3 * dir].X / SCALE, z, contourTopArea[seg + 3 * dir].Y / SCALE);
@@ -366,14 +366,14 @@ namespace HIT.Graphics3D
 					point = Point3D.Multiply(point, isum);
 					point1 = Point3D.Multiply(point1, isum);
 					point2 = Point3D.Multiply(point2, isum);
-					CreateTriangel(point, point1, point2, revert, vertices, normals, indices, textures);
+					CreateTriangle(point, point1, point2, revert, vertices, normals, indices, textures);
 
 					Point3D point9 = new Point3D(contourTopArea[seg + 3 * dir].X / SCALE, z, contourTopArea[seg + 3 * dir].Y / SCALE);
 					point4 = new Point3D(contourOutSegment[4].X / SCALE, contourOutSegment[4].Y / SCALE, h);
 					point5 = new Point3D(contourOutSegment[3].X / SCALE, contourOutSegment[3].Y / SCALE, h);
 					point5 = Point3D.Multiply(point5, isum);
 					point4 = Point3D.Multiply(point4, isum);
-					CreateTriangel(Point3D.Multiply(point9, isum), point4, point5, revert, vertices, normals, indices, textures);
+					CreateTriangle(Point3D.Multiply(point9, isum), point4, point5, revert, vertices, normals, indices, textures);
 				}
 			}
 		}

@@ -146,9 +146,9 @@ namespace HIT.Graphics3D
             // End caps: a rectangle plus a triangle close each end of the wing; the triangle uses
             // p1, so vertex order here sets facing.
             createRectangle(h1_, _p1_, _p1, h1, true, vertices, normals, indices, textures);
-            createTriangel(p1, _p1_, h1_, true, vertices, normals, indices, textures);
+            createTriangle(p1, _p1_, h1_, true, vertices, normals, indices, textures);
             createRectangle(h2_, _p2_, _p2, h2, true, vertices, normals, indices, textures);
-            createTriangel(p2, _p2_, h2_, true, vertices, normals, indices, textures);
+            createTriangle(p2, _p2_, h2_, true, vertices, normals, indices, textures);
             createRectangle(p1, p2, _p2_, _p1_, true, vertices, normals, indices, textures);
             createRectangle(_p1_, _p2_, _p2, _p1, true, vertices, normals, indices, textures);
             createRectangle(_p1, _p2, h2, h1, true, vertices, normals, indices, textures);

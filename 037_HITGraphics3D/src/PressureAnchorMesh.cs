@@ -126,7 +126,7 @@ namespace HIT.Graphics3D
                     // opposite of the top cap's, so the bottom cap faces -Y.
                     if (p00 == p10)
                     {
-                        createTriangel(p00, p11, p01, false, vertices, normals, indices, textures);
+                        createTriangle(p00, p11, p01, false, vertices, normals, indices, textures);
                     }
                     else
                     {
@@ -173,7 +173,7 @@ namespace HIT.Graphics3D
                     var p01 = new Point3D(x0, centerY, z0);
                     if (p00 == p10)
                     {
-                        createTriangel(p00, p11, p01, true, vertices, normals, indices, textures);
+                        createTriangle(p00, p11, p01, true, vertices, normals, indices, textures);
                     }
                     else
                     {
@@ -200,10 +200,10 @@ namespace HIT.Graphics3D
             var p000b = new Point3D(x - headLength / 2, y, z - headWidth / 2);
             var p110b = new Point3D(x + headLength / 2, y, z + headWidth / 2);
             var p010b = new Point3D(x - headLength / 2, y, z + headWidth / 2);
-            // showsFront is false, so CreateTriangel swaps the first and last vertex, flipping the
+            // showsFront is false, so CreateTriangle swaps the first and last vertex, flipping the
             // winding and the normal.
-            CreateTriangel(c00b, c10b, c11b, false, vertices, normals, indices, textures);
-            CreateTriangel(p000b, p110b, p010b, false, vertices, normals, indices, textures);
+            CreateTriangle(c00b, c10b, c11b, false, vertices, normals, indices, textures);
+            CreateTriangle(p000b, p110b, p010b, false, vertices, normals, indices, textures);
 
             // The top face sits HeadDepth above the shaft top.
             y = centerY + headDepth;
@@ -213,24 +213,24 @@ namespace HIT.Graphics3D
             var p000 = new Point3D(x - headLength / 2, y, z - headWidth / 2);
             var p110 = new Point3D(x + headLength / 2, y, z + headWidth / 2);
             var p010 = new Point3D(x - headLength / 2, y, z + headWidth / 2);
-            CreateTriangel(c00, c10, c11, false, vertices, normals, indices, textures);
-            CreateTriangel(p000, p110, p010, false, vertices, normals, indices, textures);
+            CreateTriangle(c00, c10, c11, false, vertices, normals, indices, textures);
+            CreateTriangle(p000, p110, p010, false, vertices, normals, indices, textures);
 
             // Side walls join bottom and top corners, two triangles each.
-            CreateTriangel(c00b, c10b, c10, false, vertices, normals, indices, textures);
-            CreateTriangel(p000b, c10, c00, false, vertices, normals, indices, textures);
-            CreateTriangel(p010b, c11b, p110, true, vertices, normals, indices, textures);
-            CreateTriangel(p010b, p110, p010, true, vertices, normals, indices, textures);
-            CreateTriangel(c00b, c00, p010, false, vertices, normals, indices, textures);
-            CreateTriangel(c00b, p010, p010b, false, vertices, normals, indices, textures);
-            CreateTriangel(c10b, c10, c11, true, vertices, normals, indices, textures);
-            CreateTriangel(c10b, c11, c11b, true, vertices, normals, indices, textures);
+            CreateTriangle(c00b, c10b, c10, false, vertices, normals, indices, textures);
+            CreateTriangle(p000b, c10, c00, false, vertices, normals, indices, textures);
+            CreateTriangle(p010b, c11b, p110, true, vertices, normals, indices, textures);
+            CreateTriangle(p010b, p110, p010, true, vertices, normals, indices, textures);
+            CreateTriangle(c00b, c00, p010, false, vertices, normals, indices, textures);
+            CreateTriangle(c00b, p010, p010b, false, vertices, normals, indices, textures);
+            CreateTriangle(c10b, c10, c11, true, vertices, normals, indices, textures);
+            CreateTriangle(c10b, c11, c11b, true, vertices, normals, indices, textures);
         }
 
         /// <summary>
         /// 创建一个三角形
         /// </summary>
-        public static void CreateTriangel(Point3D a, Point3D b, Point3D c, bool showsFront,
+        public static void CreateTriangle(Point3D a, Point3D b, Point3D c, bool showsFront,
             Point3DCollection vertices, Vector3DCollection normals, Int32Collection indices, PointCollection textures)
         {
             // Every triangle adds three new vertices with a flat normal, so no vertices are shared

@@ -111,7 +111,7 @@ namespace HIT.Graphics3D
                 {
                     for (int i = 0; i < partition; i++)
                     {
-                        createTriangel(polyLinePoints[startIndex], points[0][i], points[0][(i + 1) % partition], true, vertices, normals, indices, textures);
+                        createTriangle(polyLinePoints[startIndex], points[0][i], points[0][(i + 1) % partition], true, vertices, normals, indices, textures);
                     }
                 }
                 // An end cap is drawn likewise, only on the last segment of the whole polyline.
@@ -119,7 +119,7 @@ namespace HIT.Graphics3D
                 {
                     for (int i = 0; i < partition; i++)
                     {
-                        createTriangel(polyLinePoints[endIndex], points[1][i], points[1][(i + 1) % partition], true, vertices, normals, indices, textures);
+                        createTriangle(polyLinePoints[endIndex], points[1][i], points[1][(i + 1) % partition], true, vertices, normals, indices, textures);
                     }
                 }
 

@@ -294,10 +294,10 @@ namespace HIT.Graphics3D
                 Point3D p5 = new Point3D(_netGen.Points[index2].X / SCALE, -this.Height / 2.0, _netGen.Points[index2].Y / SCALE);
 
                 //上面
-                CreateTriangel(p0, p1, p2, false, vertices, normals, indices, textures);
+                CreateTriangle(p0, p1, p2, false, vertices, normals, indices, textures);
 
                 //下面
-                CreateTriangel(p3, p4, p5, true, vertices, normals, indices, textures);
+                CreateTriangle(p3, p4, p5, true, vertices, normals, indices, textures);
             }
 
             //輪郭線（開口を考慮する）
@@ -343,12 +343,12 @@ namespace HIT.Graphics3D
                     Point3D t2 = new Point3D(t0.X, -this.Height / 2.0, t0.Z);
 
                     //輪郭線の四角形
-                    CreateTriangel(t0, t1, t2, true, vertices, normals, indices, textures);
+                    CreateTriangle(t0, t1, t2, true, vertices, normals, indices, textures);
 
                     // Second half of the quad. t0-t1-t2 and t1-t2-t3 together cover the side wall
                     // between top and bottom.
                     Point3D t3 = new Point3D(t1.X, -this.Height / 2.0, t1.Z);
-                    CreateTriangel(t1, t2, t3, false, vertices, normals, indices, textures);
+                    CreateTriangle(t1, t2, t3, false, vertices, normals, indices, textures);
                 }
                 else
                 {
@@ -397,10 +397,10 @@ namespace HIT.Graphics3D
                     Point3D t2 = new Point3D(t0.X, -this.Height / 2.0, t0.Z);
 
                     //輪郭線の四角形
-                    CreateTriangel(t0, t1, t2, true, vertices, normals, indices, textures);
+                    CreateTriangle(t0, t1, t2, true, vertices, normals, indices, textures);
 
                     Point3D t3 = new Point3D(t1.X, -this.Height / 2.0, t1.Z);
-                    CreateTriangel(t1, t2, t3, false, vertices, normals, indices, textures);
+                    CreateTriangle(t1, t2, t3, false, vertices, normals, indices, textures);
                 }
             }
         }

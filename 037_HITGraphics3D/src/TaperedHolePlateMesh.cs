@@ -87,7 +87,7 @@ namespace HIT.Graphics3D
 
             // Builds the side walls along a polyline as two triangles per edge, spanning zB to zT.
             // An open polyline skips the closing edge from the last point back to the first.
-            Action<List<PointD>, bool, bool> createTriangels = delegate (List<PointD> points, bool closed, bool showsFront)
+            Action<List<PointD>, bool, bool> createTriangles = delegate (List<PointD> points, bool closed, bool showsFront)
             {
                 var count = closed ? points.Count : points.Count - 1;
 
@@ -104,8 +104,8 @@ namespace HIT.Graphics3D
                     var v4 = new Point3D(points[p2].X / SCALE, points[p2].Y / SCALE, zT);
                     var v6 = new Point3D(points[p2].X / SCALE, points[p2].Y / SCALE, zB);
 
-                    CreateTriangel(v1, v2, v3, showsFront, vertices, normals, indices, textures);
-                    CreateTriangel(v5, v4, v6, showsFront, vertices, normals, indices, textures);
+                    CreateTriangle(v1, v2, v3, showsFront, vertices, normals, indices, textures);
+                    CreateTriangle(v5, v4, v6, showsFront, vertices, normals, indices, textures);
                 }
             };
 
@@ -125,19 +125,19 @@ namespace HIT.Graphics3D
                 var v5 = new Point3D(_netGen.Points[p2].X / SCALE, _netGen.Points[p2].Y / SCALE, zB);
                 var v6 = new Point3D(_netGen.Points[p3].X / SCALE, _netGen.Points[p3].Y / SCALE, zB);
 
-                CreateTriangel(v1, v2, v3, false, vertices, normals, indices, textures);
-                CreateTriangel(v4, v5, v6, true, vertices, normals, indices, textures);
+                CreateTriangle(v1, v2, v3, false, vertices, normals, indices, textures);
+                CreateTriangle(v4, v5, v6, true, vertices, normals, indices, textures);
             }
 
-            createTriangels(openingLeft, true, true);
-            createTriangels(openingRight, true, true);
+            createTriangles(openingLeft, true, true);
+            createTriangles(openingRight, true, true);
             // Rotates the bottom contour so its last point comes first. The open wall strip then
             // starts at the closing edge and leaves out the edge from the second-to-last point to
             // the last.
             var posBottom = new List<PointD>(contourBottom);
             posBottom.Insert(0, posBottom.Last());
             posBottom.RemoveAt(posBottom.Count - 1);
-            createTriangels(posBottom, false, true);
+            createTriangles(posBottom, false, true);
 
             var rRound = this.Values.RadiusOfRounding;
             // The Y of the first top-contour point is the baseline: z drops by one unit for each
@@ -163,8 +163,8 @@ namespace HIT.Graphics3D
                 var v4 = new Point3D(contourTop[p1].X / SCALE, contourTop[p1].Y / SCALE, zB);
                 var v5 = new Point3D(contourTop[p2].X / SCALE, contourTop[p2].Y / SCALE, zB);
 
-                CreateTriangel(v0, v1, v2, false, vertices, normals, indices, textures);
-                CreateTriangel(v3, v4, v5, true, vertices, normals, indices, textures);
+                CreateTriangle(v0, v1, v2, false, vertices, normals, indices, textures);
+                CreateTriangle(v3, v4, v5, true, vertices, normals, indices, textures);
             }
 
             //End
@@ -184,8 +184,8 @@ namespace HIT.Graphics3D
                 var v4 = new Point3D(contourTop[p1].X / SCALE, contourTop[p1].Y / SCALE, zB);
                 var v5 = new Point3D(contourTop[p2].X / SCALE, contourTop[p2].Y / SCALE, zB);
 
-                CreateTriangel(v0, v1, v2, false, vertices, normals, indices, textures);
-                CreateTriangel(v3, v4, v5, true, vertices, normals, indices, textures);
+                CreateTriangle(v0, v1, v2, false, vertices, normals, indices, textures);
+                CreateTriangle(v3, v4, v5, true, vertices, normals, indices, textures);
             }
 
             // Two triangles on each face fill the area between the two arc fans: the first joins
@@ -196,8 +196,8 @@ namespace HIT.Graphics3D
             var v20 = new Point3D(endMiddlePoint.X / SCALE, endMiddlePoint.Y / SCALE, zB);
             var v22 = new Point3D(startMiddlePoint.X / SCALE, startMiddlePoint.Y / SCALE, zB);
             var v21 = new Point3D(contourTop[4].X / SCALE, contourTop[4].Y / SCALE, zB);
-            CreateTriangel(v17, v19, v18, false, vertices, normals, indices, textures);
-            CreateTriangel(v20, v22, v21, true, vertices, normals, indices, textures);
+            CreateTriangle(v17, v19, v18, false, vertices, normals, indices, textures);
+            CreateTriangle(v20, v22, v21, true, vertices, normals, indices, textures);
 
             // The second triangle uses the fan centres' X at contourTop[4]'s height and z.
             v17 = new Point3D(endMiddlePoint.X / SCALE, endMiddlePoint.Y / SCALE, zT);
@@ -206,8 +206,8 @@ namespace HIT.Graphics3D
             v20 = new Point3D(endMiddlePoint.X / SCALE, endMiddlePoint.Y / SCALE, zB);
             v22 = new Point3D(startMiddlePoint.X / SCALE, contourTop[4].Y / SCALE, zB);
             v21 = new Point3D(endMiddlePoint.X / SCALE, contourTop[4].Y / SCALE, zB);
-            CreateTriangel(v17, v19, v18, false, vertices, normals, indices, textures);
-            CreateTriangel(v20, v22, v21, true, vertices, normals, indices, textures);
+            CreateTriangle(v17, v19, v18, false, vertices, normals, indices, textures);
+            CreateTriangle(v20, v22, v21, true, vertices, normals, indices, textures);
 
             // This open strip of side-wall quads runs along the top contour between the sloped top
             // edge and zB.
@@ -224,8 +224,8 @@ namespace HIT.Graphics3D
                 var v4 = new Point3D(contourTop[p2].X / SCALE, contourTop[p2].Y / SCALE, zT - (contourTop[p2].Y - bottomLineY) / SCALE);
                 var v5 = new Point3D(contourTop[p2].X / SCALE, contourTop[p2].Y / SCALE, zB);
 
-                CreateTriangel(v0, v1, v2, true, vertices, normals, indices, textures);
-                CreateTriangel(v3, v4, v5, true, vertices, normals, indices, textures);
+                CreateTriangle(v0, v1, v2, true, vertices, normals, indices, textures);
+                CreateTriangle(v3, v4, v5, true, vertices, normals, indices, textures);
             }
         }
 

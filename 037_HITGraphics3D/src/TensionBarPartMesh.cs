@@ -235,7 +235,7 @@ namespace HIT.Graphics3D
                     // With an inner radius of 0, both inner points fall on the axis. The quad
                     // would then have a repeated corner, so a triangle fan is emitted instead.
                     if (pt1 == pt2)
-                        createTriangel(pt1, pt3, pt4, true, vertices, normals, indices, textures);
+                        createTriangle(pt1, pt3, pt4, true, vertices, normals, indices, textures);
                     else
                         createRectangle(pt1, pt2, pt3, pt4, true, vertices, normals, indices, textures);
                 }
@@ -284,7 +284,7 @@ namespace HIT.Graphics3D
                     pt4 = new Point3D(x1, y, z1);
 
                     if (pt1 == pt2)
-                        createTriangel(pt1, pt3, pt4, true, vertices, normals, indices, textures);
+                        createTriangle(pt1, pt3, pt4, true, vertices, normals, indices, textures);
                     else
                         createRectangle(pt1, pt2, pt3, pt4, true, vertices, normals, indices, textures);
                 }
@@ -365,7 +365,7 @@ namespace HIT.Graphics3D
                     pt4 = new Point3D(x1, y, z1);
 
                     if (pt1 == pt2)
-                        createTriangel(pt1, pt3, pt4, true, vertices, normals, indices, textures);
+                        createTriangle(pt1, pt3, pt4, true, vertices, normals, indices, textures);
                     else
                         createRectangle(pt1, pt2, pt3, pt4, true, vertices, normals, indices, textures);
                 }
@@ -1124,7 +1124,7 @@ namespace HIT.Graphics3D
                     // If t equals p1, the inner radius is 0 and the inner points collapse onto the
                     // axis, so triangles are emitted instead of quads.
                     if (pt1 == pt2)
-                        createTriangel(pt1, pt3, pt4, true, vertices, normals, indices, textures);
+                        createTriangle(pt1, pt3, pt4, true, vertices, normals, indices, textures);
                     else
                         createRectangle(pt1, pt2, pt3, pt4, true, vertices, normals, indices, textures);
                 }

@@ -104,7 +104,7 @@ namespace HIT.Graphics3D
                 {
                     for (int j = 0; j < partition; j++)
                     {
-                        createTriangel(polyLinePoints[startIndex], pointCollection[0][j], pointCollection[0][(j + 1) % partition], true, vertices, normals, indices, textures);
+                        createTriangle(polyLinePoints[startIndex], pointCollection[0][j], pointCollection[0][(j + 1) % partition], true, vertices, normals, indices, textures);
                     }
                 }
 
@@ -113,7 +113,7 @@ namespace HIT.Graphics3D
                 {
                     for (int j = 0; j < partition; j++)
                     {
-                        createTriangel(polyLinePoints[endIndex], pointCollection[1][j], pointCollection[1][(j + 1) % partition], true, vertices, normals, indices, textures);
+                        createTriangle(polyLinePoints[endIndex], pointCollection[1][j], pointCollection[1][(j + 1) % partition], true, vertices, normals, indices, textures);
                     }
                 }
 

@@ -131,7 +131,7 @@ namespace HIT.Graphics3D
                     p4 = new Point3D(x0, Y_Offset, z0);
 
                     if (p1 == p2)
-                        createTriangel(p1, p3, p4, true, vertices, normals, indices, textures);
+                        createTriangle(p1, p3, p4, true, vertices, normals, indices, textures);
                     else
                         createRectangle(p1, p2, p3, p4, true, vertices, normals, indices, textures);
                 }
@@ -176,7 +176,7 @@ namespace HIT.Graphics3D
                     p3 = new Point3D(x1, Y_Offset, z1);
                     p4 = new Point3D(x0, Y_Offset, z0);
                     if (p1 == p2)
-                        createTriangel(p1, p3, p4, true, vertices, normals, indices, textures);
+                        createTriangle(p1, p3, p4, true, vertices, normals, indices, textures);
                     else
                         createRectangle(p1, p2, p3, p4, true, vertices, normals, indices, textures);
                 }

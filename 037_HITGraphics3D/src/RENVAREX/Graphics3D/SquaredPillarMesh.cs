@@ -118,10 +118,10 @@ namespace HIT.Graphics3D
                 Point3D point5 = new Point3D(_netGen.Points[p2].X / SCALE, 0, _netGen.Points[p2].Y / SCALE);
                 Point3D point6 = new Point3D(_netGen.Points[p3].X / SCALE, 0, _netGen.Points[p3].Y / SCALE);
 
-                CreateTriangel(point1, point2, point3, false, vertices, normals, indices, textures);
+                CreateTriangle(point1, point2, point3, false, vertices, normals, indices, textures);
                 // The bottom copy is created with the opposite flag so its triangles face the
                 // other way from the top cap.
-                CreateTriangel(point4, point5, point6, true, vertices, normals, indices, textures);
+                CreateTriangle(point4, point5, point6, true, vertices, normals, indices, textures);
 
             }
 
@@ -140,8 +140,8 @@ namespace HIT.Graphics3D
 
                 // Each outline edge becomes a quad of two triangles, with opposite flags because
                 // the second triangle lists its corners in reversed order.
-                CreateTriangel(point1, point2, point3,  true, vertices, normals, indices, textures);
-                CreateTriangel(point2, point3, point4, false, vertices, normals, indices, textures);
+                CreateTriangle(point1, point2, point3,  true, vertices, normals, indices, textures);
+                CreateTriangle(point2, point3, point4, false, vertices, normals, indices, textures);
             }
 
         }
