@@ -30,13 +30,13 @@ namespace HIT.Graphics3D
 
             // Bevel width at the end caps; it is subtracted twice from the straight length so the
             // body and the two caps together span the full part.
-            double kernrand = ConvertMMtoLinearUnit(12.5); // Fase
+            double bevel = ConvertMMtoLinearUnit(12.5); // Fase
             double b = ConvertMMtoLinearUnit(30);
             double h = this.Height;
             // Straight body length: Length shortened by a fixed 52 mm (71.6 - 123.6), converted,
             // less both bevels. For Length 200 mm this is 148 mm before the two 12.5 mm bevels
             // come off.
-            double l = ConvertMMtoLinearUnit(71.6 + this.Length - 123.6) - 2 * kernrand;
+            double l = ConvertMMtoLinearUnit(71.6 + this.Length - 123.6) - 2 * bevel;
             double sideA = b / 2;
             double sideH = h / 2;
             double sideL = l / 2;
@@ -81,13 +81,12 @@ namespace HIT.Graphics3D
             createTriangle(left_1, left_2, left_3, false, vertices, normals, indices, textures);
             createTriangle(left_4, left_5, left_6, false, vertices, normals, indices, textures);
 
-            // Fixed profile sizes in millimetres, converted once; lcornercount sets how many
+            // Fixed profile sizes in millimetres, converted once; cornerPartition sets how many
             // points each profile corner gets.
-            double knruadh = ConvertMMtoLinearUnit(30);
-            double levisa = ConvertMMtoLinearUnit(13.5);
-            double knrcar = ConvertMMtoLinearUnit(52.5);
-            double kernrand2 = ConvertMMtoLinearUnit(30.5);
-            int lcornercount = 10;
+            double profileWidth = ConvertMMtoLinearUnit(30);
+            double cornerRadius = ConvertMMtoLinearUnit(13.5);
+            double straightHeight = ConvertMMtoLinearUnit(52.5);
+            int cornerPartition = 10;
 
             System.Windows.Media.Media3D.Matrix3D localMatrix;
 
@@ -95,11 +94,11 @@ namespace HIT.Graphics3D
             // Turns the profile onto the +Z end and moves it to z = sideL, so the cap meets the
             // front end of the body.
             localMatrix.Rotate(new Quaternion(new Vector3D(0, 1, 0), -90));
-            localMatrix.Translate(new System.Windows.Media.Media3D.Vector3D(knruadh / 2, 0, sideL));
+            localMatrix.Translate(new System.Windows.Media.Media3D.Vector3D(profileWidth / 2, 0, sideL));
             // Two profile rings at the same bevel offset, at heights -sideH + 52.5 and sideH -
             // 52.5; the strip between them forms the straight middle of the end face.
-            var outer = PointFactory.getDSLPathPoints3D(kernrand, knruadh, levisa, lcornercount, -sideH + knrcar, localMatrix);
-            var inner = PointFactory.getDSLPathPoints3D(kernrand, knruadh, levisa, lcornercount, sideH - knrcar, localMatrix);
+            var outer = PointFactory.getDSLPathPoints3D(bevel, profileWidth, cornerRadius, cornerPartition, -sideH + straightHeight, localMatrix);
+            var inner = PointFactory.getDSLPathPoints3D(bevel, profileWidth, cornerRadius, cornerPartition, sideH - straightHeight, localMatrix);
             // Rings have matching point counts, so point i of one ring joins point i of the next;
             // the last index has no follower, hence Count - 1.
             for (int i = 0; i < outer.Count - 1; i++)
@@ -108,15 +107,15 @@ namespace HIT.Graphics3D
             }
 
             // rand
-            int lcornerrand = 10;
+            int arcSteps = 10;
             double iR = ConvertMMtoLinearUnit(30.8);
             double phi0 = 0.8829179217022325;
-            // The arc is walked in lcornerrand equal angle steps from 0 to phi0.
-            double dphi = phi0 / lcornerrand;
+            // The arc is walked in arcSteps equal angle steps from 0 to phi0.
+            double dphi = phi0 / arcSteps;
             double x2 = 0;
             double y2 = 0;
 
-            for (int i = 1; i <= lcornerrand; i++)
+            for (int i = 1; i <= arcSteps; i++)
             {
                 // Point on a 30.8 mm arc: x grows as 1 - cos and y as sin, so each ring moves
                 // outward and upward from the previous one.
@@ -125,7 +124,7 @@ namespace HIT.Graphics3D
                 // The previous ring becomes the start of the next strip so neighbouring strips
                 // share their edges exactly.
                 outer = inner;
-                inner = PointFactory.getDSLPathPoints3D(kernrand + x2, knruadh, levisa, lcornercount, sideH - knrcar - y2, localMatrix);
+                inner = PointFactory.getDSLPathPoints3D(bevel + x2, profileWidth, cornerRadius, cornerPartition, sideH - straightHeight - y2, localMatrix);
                 for (int j = 0; j < outer.Count - 1; j++)
                 {
                     createRectangle(inner[j], inner[j + 1], outer[j + 1], outer[j], true, vertices, normals, indices, textures);
@@ -135,19 +134,19 @@ namespace HIT.Graphics3D
             // cover
             double iR_cover = ConvertMMtoLinearUnit(3.5);
             double phi0_cover = phi0;
-            double dphi_cover = phi0_cover / lcornerrand;
+            double dphi_cover = phi0_cover / arcSteps;
             // Start of the small 3.5 mm rounding: the x reached at the end of the big arc and the
             // y of the last ring, so the two arcs join without a gap.
-            double xFA0 = kernrand + x2;
+            double xFA0 = bevel + x2;
             double yFA0 = inner[0].Y;
-            for (int i = 1; i <= lcornerrand; i++)
+            for (int i = 1; i <= arcSteps; i++)
             {
                 // Offsets are measured from the end angle phi0, so at i = 0 x2 is 0 and the small
                 // arc starts at the end of the big one.
                 x2 = iR_cover * (Math.Cos(phi0_cover - i * dphi_cover) - Math.Cos(phi0_cover));
                 y2 = iR_cover * Math.Sin(i * dphi_cover);
                 outer = inner;
-                inner = PointFactory.getDSLPathPoints3D(xFA0 + x2, knruadh, levisa, lcornercount, yFA0 - y2, localMatrix);
+                inner = PointFactory.getDSLPathPoints3D(xFA0 + x2, profileWidth, cornerRadius, cornerPartition, yFA0 - y2, localMatrix);
                 for (int j = 0; j < outer.Count - 1; ++j)
                 {
                     createRectangle(inner[j], inner[j + 1], outer[j + 1], outer[j], true, vertices, normals, indices, textures);
@@ -156,7 +155,7 @@ namespace HIT.Graphics3D
             // A last strip runs down to the bottom face height -sideH before the opening is
             // closed.
             outer = inner;
-            inner = PointFactory.getDSLPathPoints3D(xFA0 + x2, knruadh, levisa, lcornercount, -sideH, localMatrix);
+            inner = PointFactory.getDSLPathPoints3D(xFA0 + x2, profileWidth, cornerRadius, cornerPartition, -sideH, localMatrix);
             for (int i = 0; i < inner.Count - 1; i++)
             {
                 createRectangle(inner[i], inner[i + 1], outer[i + 1], outer[i], true, vertices, normals, indices, textures);
@@ -168,15 +167,15 @@ namespace HIT.Graphics3D
 
             // Second half of the same cap, mirrored in Y: the ring starts at the lower straight
             // edge and the arcs move toward +sideH.
-            outer = PointFactory.getDSLPathPoints3D(kernrand, knruadh, levisa, lcornercount, -sideH + knrcar, localMatrix);
+            outer = PointFactory.getDSLPathPoints3D(bevel, profileWidth, cornerRadius, cornerPartition, -sideH + straightHeight, localMatrix);
             // Restores the big radius after iR_cover was used; the value is the same as before.
             iR = ConvertMMtoLinearUnit(30.8);
-            for (int i = 1; i <= lcornerrand; i++)
+            for (int i = 1; i <= arcSteps; i++)
             {
                 x2 = iR * (1 - Math.Cos(i * dphi));
                 y2 = iR * Math.Sin(i * dphi);
                 inner = outer;
-                outer = PointFactory.getDSLPathPoints3D(kernrand + x2, knruadh, levisa, lcornercount, -sideH + knrcar + y2, localMatrix);
+                outer = PointFactory.getDSLPathPoints3D(bevel + x2, profileWidth, cornerRadius, cornerPartition, -sideH + straightHeight + y2, localMatrix);
                 for (int j = 0; j < outer.Count - 1; j++)
                 {
                     createRectangle(inner[j], inner[j + 1], outer[j + 1], outer[j], true, vertices, normals, indices, textures);
@@ -184,14 +183,14 @@ namespace HIT.Graphics3D
             }
             // cover
             iR_cover = ConvertMMtoLinearUnit(3.5);
-            xFA0 = kernrand + x2;
+            xFA0 = bevel + x2;
             yFA0 = outer[0].Y;
-            for (int i = 1; i <= lcornerrand; i++)
+            for (int i = 1; i <= arcSteps; i++)
             {
                 x2 = iR_cover * (Math.Cos(phi0_cover - i * dphi_cover) - Math.Cos(phi0_cover));
                 y2 = iR_cover * Math.Sin(i * dphi_cover);
                 inner = outer;
-                outer = PointFactory.getDSLPathPoints3D(xFA0 + x2, knruadh, levisa, lcornercount, yFA0 + y2, localMatrix);
+                outer = PointFactory.getDSLPathPoints3D(xFA0 + x2, profileWidth, cornerRadius, cornerPartition, yFA0 + y2, localMatrix);
                 for (int j = 0; j < outer.Count - 1; j++)
                 {
                     createRectangle(inner[j], inner[j + 1], outer[j + 1], outer[j], true, vertices, normals, indices, textures);
@@ -200,7 +199,7 @@ namespace HIT.Graphics3D
             // This also sets outer to the previous ring, so inner reaches sideH as a final flat
             // strip before the top cover.
             outer = inner;
-            inner = PointFactory.getDSLPathPoints3D(xFA0 + x2, knruadh, levisa, lcornercount, sideH, localMatrix);
+            inner = PointFactory.getDSLPathPoints3D(xFA0 + x2, profileWidth, cornerRadius, cornerPartition, sideH, localMatrix);
             for (int i = 0; i < outer.Count - 1; i++)
             {
                 createRectangle(inner[i], inner[i + 1], outer[i + 1], outer[i], true, vertices, normals, indices, textures);
@@ -215,9 +214,9 @@ namespace HIT.Graphics3D
             // so it mirrors the front cap on the far end.
             localMatrix.Rotate(new Quaternion(new Vector3D(0, 1, 0), 90));
             localMatrix.Rotate(new Quaternion(new Vector3D(0, 0, 1), 180));
-            localMatrix.Translate(new System.Windows.Media.Media3D.Vector3D(knruadh / 2, 0, -sideL));
-            outer = PointFactory.getDSLPathPoints3D(kernrand, knruadh, levisa, lcornercount, -sideH + knrcar, localMatrix);
-            inner = PointFactory.getDSLPathPoints3D(kernrand, knruadh, levisa, lcornercount, sideH - knrcar, localMatrix);
+            localMatrix.Translate(new System.Windows.Media.Media3D.Vector3D(profileWidth / 2, 0, -sideL));
+            outer = PointFactory.getDSLPathPoints3D(bevel, profileWidth, cornerRadius, cornerPartition, -sideH + straightHeight, localMatrix);
+            inner = PointFactory.getDSLPathPoints3D(bevel, profileWidth, cornerRadius, cornerPartition, sideH - straightHeight, localMatrix);
             for (int i = 0; i < outer.Count - 1; i++)
             {
                 createRectangle(inner[i], inner[i + 1], outer[i + 1], outer[i], true, vertices, normals, indices, textures);
@@ -226,12 +225,12 @@ namespace HIT.Graphics3D
             // rand
 
             iR = ConvertMMtoLinearUnit(30.8);
-            for (int i = 1; i <= lcornerrand; i++)
+            for (int i = 1; i <= arcSteps; i++)
             {
                 x2 = iR * (1 - Math.Cos(i * dphi));
                 y2 = iR * Math.Sin(i * dphi);
                 outer = inner;
-                inner = PointFactory.getDSLPathPoints3D(kernrand + x2, knruadh, levisa, lcornercount, sideH - knrcar - y2, localMatrix);
+                inner = PointFactory.getDSLPathPoints3D(bevel + x2, profileWidth, cornerRadius, cornerPartition, sideH - straightHeight - y2, localMatrix);
                 for (int j = 0; j < outer.Count - 1; j++)
                 {
                     createRectangle(inner[j], inner[j + 1], outer[j + 1], outer[j], true, vertices, normals, indices, textures);
@@ -239,23 +238,23 @@ namespace HIT.Graphics3D
             }
             // cover
             iR_cover = ConvertMMtoLinearUnit(3.5);
-            xFA0 = kernrand + x2;
+            xFA0 = bevel + x2;
             // Sign flipped because the 180° Z rotation inverts Y of the local profile relative to
             // the ring's world Y.
             yFA0 = -inner[0].Y;
-            for (int i = 1; i <= lcornerrand; i++)
+            for (int i = 1; i <= arcSteps; i++)
             {
                 x2 = iR_cover * (Math.Cos(phi0_cover - i * dphi_cover) - Math.Cos(phi0_cover));
                 y2 = iR_cover * Math.Sin(i * dphi_cover);
                 outer = inner;
-                inner = PointFactory.getDSLPathPoints3D(xFA0 + x2, knruadh, levisa, lcornercount, yFA0 - y2, localMatrix);
+                inner = PointFactory.getDSLPathPoints3D(xFA0 + x2, profileWidth, cornerRadius, cornerPartition, yFA0 - y2, localMatrix);
                 for (int j = 0; j < outer.Count - 1; j++)
                 {
                     createRectangle(inner[j], inner[j + 1], outer[j + 1], outer[j], true, vertices, normals, indices, textures);
                 }
             }
             outer = inner;
-            inner = PointFactory.getDSLPathPoints3D(xFA0 + x2, knruadh, levisa, lcornercount, -sideH, localMatrix);
+            inner = PointFactory.getDSLPathPoints3D(xFA0 + x2, profileWidth, cornerRadius, cornerPartition, -sideH, localMatrix);
             for (int i = 0; i < inner.Count - 1; i++)
             {
                 createRectangle(inner[i], inner[i + 1], outer[i + 1], outer[i], true, vertices, normals, indices, textures);
@@ -263,15 +262,15 @@ namespace HIT.Graphics3D
 
             createCover(inner, false, vertices, normals, indices, textures);
 
-            // Starts at -sideH + knrcar, like the front cap's matching step.
-            inner = PointFactory.getDSLPathPoints3D(kernrand, knruadh, levisa, lcornercount, -sideH + knrcar, localMatrix);
+            // Starts at -sideH + straightHeight, like the front cap's matching step.
+            inner = PointFactory.getDSLPathPoints3D(bevel, profileWidth, cornerRadius, cornerPartition, -sideH + straightHeight, localMatrix);
             iR = ConvertMMtoLinearUnit(30.8);
-            for (int i = 1; i <= lcornerrand; i++)
+            for (int i = 1; i <= arcSteps; i++)
             {
                 x2 = iR * (1 - Math.Cos(i * dphi));
                 y2 = iR * Math.Sin(i * dphi);
                 outer = inner;
-                inner = PointFactory.getDSLPathPoints3D(kernrand + x2, knruadh, levisa, lcornercount, -sideH + knrcar + y2, localMatrix);
+                inner = PointFactory.getDSLPathPoints3D(bevel + x2, profileWidth, cornerRadius, cornerPartition, -sideH + straightHeight + y2, localMatrix);
                 for (int j = 0; j < outer.Count - 1; j++)
                 {
                     createRectangle(inner[j], inner[j + 1], outer[j + 1], outer[j], true, vertices, normals, indices, textures);
@@ -279,15 +278,15 @@ namespace HIT.Graphics3D
             }
             // cover
             iR_cover = ConvertMMtoLinearUnit(3.5);
-            xFA0 = kernrand + x2;
+            xFA0 = bevel + x2;
             // Same Y sign flip as above for the rear cap's rotated frame.
             yFA0 = -inner[0].Y;
-            for (int i = 1; i <= lcornerrand; i++)
+            for (int i = 1; i <= arcSteps; i++)
             {
                 x2 = iR_cover * (Math.Cos(phi0_cover - i * dphi_cover) - Math.Cos(phi0_cover));
                 y2 = iR_cover * Math.Sin(i * dphi_cover);
                 outer = inner;
-                inner = PointFactory.getDSLPathPoints3D(xFA0 + x2, knruadh, levisa, lcornercount, yFA0 + y2, localMatrix);
+                inner = PointFactory.getDSLPathPoints3D(xFA0 + x2, profileWidth, cornerRadius, cornerPartition, yFA0 + y2, localMatrix);
                 for (int j = 0; j < outer.Count - 1; j++)
                 {
                     createRectangle(inner[j], inner[j + 1], outer[j + 1], outer[j], true, vertices, normals, indices, textures);
@@ -296,7 +295,7 @@ namespace HIT.Graphics3D
             // inner and outer swap roles here compared with the front cap's final strip, and the
             // cover is built on outer.
             inner = outer;
-            outer = PointFactory.getDSLPathPoints3D(xFA0 + x2, knruadh, levisa, lcornercount, sideH, localMatrix);
+            outer = PointFactory.getDSLPathPoints3D(xFA0 + x2, profileWidth, cornerRadius, cornerPartition, sideH, localMatrix);
             for (int i = 0; i < outer.Count - 1; i++)
             {
                 createRectangle(inner[i], inner[i + 1], outer[i + 1], outer[i], true, vertices, normals, indices, textures);
