@@ -129,24 +129,24 @@ namespace HIT.Graphics3D
             createTriangle(bcp0, bcp1, bcp2, false, vertices, normals, indices, textures);
 
             // 载重牛腿
-            var u1 = ConvertMMtoLinearUnit(30);
-            var u12 = ConvertMMtoLinearUnit(13.5);
-            var u2 = ConvertMMtoLinearUnit(52.5 );
-            // u3 is a plain count passed to PointFactory and is not converted to a unit.
-            var u3 = 10;
+            var profileWidth = ConvertMMtoLinearUnit(30);
+            var cornerRadius = ConvertMMtoLinearUnit(13.5);
+            var straightHeight = ConvertMMtoLinearUnit(52.5 );
+            // cornerPartition is a plain count passed to PointFactory and is not converted to a unit.
+            var cornerPartition = 10;
 
             var transform = new Matrix3D();
             // The rotation is applied before the translation, so the lug profile turns first and
             // then moves to the +Z end face.
             transform.Rotate(new Quaternion(new Vector3D(0, 1, 0), -90));
-            transform.Translate(new Vector3D(u1 / 2, 0, hitz2));
+            transform.Translate(new Vector3D(profileWidth / 2, 0, hitz2));
 
             List<Point3D> before;
             List<Point3D> after;
             // The two profiles are 52.5 mm apart vertically. The strip between them forms the
             // straight upper part of the lug, and the first profile gets an end cap.
-            before = PointFactory.getDSLPathPoints3D(hitw, u1, u12, u3, hity2, transform);
-            after = PointFactory.getDSLPathPoints3D(hitw, u1, u12, u3, hity2 - u2, transform);
+            before = PointFactory.getDSLPathPoints3D(hitw, profileWidth, cornerRadius, cornerPartition, hity2, transform);
+            after = PointFactory.getDSLPathPoints3D(hitw, profileWidth, cornerRadius, cornerPartition, hity2 - straightHeight, transform);
 
             // The walls rely on before and after having equal point counts; PointFactory must
             // return the same count for every width passed in.
@@ -160,19 +160,19 @@ namespace HIT.Graphics3D
             var n1l = ConvertMMtoLinearUnit( 30.8);
 
              // Total sweep angle in radians, split into n1 equal steps.
-             var thema = 0.8829179217022325;
-            var n1angle = thema/ n1;
+             var theta = 0.8829179217022325;
+            var n1angle = theta/ n1;
             double bw = 0;
             double bh = 0;
             for (int i = 1; i <= n1; i++)
             {
 
                 // Width and drop trace a 30.8 mm radius arc. At the last step, bw equals
-                // 30.8*(1-cos thema) and bh equals 30.8*sin thema.
+                // 30.8*(1-cos theta) and bh equals 30.8*sin theta.
                 bw = n1l * (1 - Math.Cos(i * n1angle));
                 bh = n1l * Math.Sin(i * n1angle);
                 before = after;
-                after = PointFactory.getDSLPathPoints3D(hitw + bw, u1, u12, u3, hity2 - u2 - bh, transform);
+                after = PointFactory.getDSLPathPoints3D(hitw + bw, profileWidth, cornerRadius, cornerPartition, hity2 - straightHeight - bh, transform);
 
                 for (int ii = 0; ii < before.Count - 1; ii++)
                 {
@@ -192,12 +192,12 @@ namespace HIT.Graphics3D
             var pendH = after[0].Y;
             for (int i = 1; i <= n1; i++)
             {
-                // This small 3.5 mm arc grows in width by cos(thema-i*step)-cos(thema), which is
+                // This small 3.5 mm arc grows in width by cos(theta-i*step)-cos(theta), which is
                 // zero at i=0, so it joins the first arc without a jump.
-                bw = n1l * ((Math.Cos(thema - i * n1angle)) - Math.Cos(thema));
+                bw = n1l * ((Math.Cos(theta - i * n1angle)) - Math.Cos(theta));
                 bh = n1l * (Math.Sin(i * n1angle));
                 before = after;
-                after = PointFactory.getDSLPathPoints3D(pw + bw, u1, u12, u3, pendH - bh, transform);
+                after = PointFactory.getDSLPathPoints3D(pw + bw, profileWidth, cornerRadius, cornerPartition, pendH - bh, transform);
                 for (int ii = 0; ii < before.Count - 1; ii++)
                 {
                     createRectangle(after[ii], after[ii + 1], before[ii + 1], before[ii], true, vertices, normals, indices, textures);
@@ -207,7 +207,7 @@ namespace HIT.Graphics3D
             before = after;
             // The final strip drops straight to the box bottom at the last width, and its profile
             // is capped with the opposite flag.
-            after = PointFactory.getDSLPathPoints3D(pw + bw, u1, u12, u3, -hity2, transform);
+            after = PointFactory.getDSLPathPoints3D(pw + bw, profileWidth, cornerRadius, cornerPartition, -hity2, transform);
             for (int i = 0; i < before.Count - 1; i++)
             {
                 createRectangle(after[i], after[i + 1], before[i + 1], before[i], true, vertices, normals, indices, textures);
@@ -222,11 +222,11 @@ namespace HIT.Graphics3D
             transform = new Matrix3D();
             transform.Rotate(new Quaternion(new Vector3D(0, 1, 0), 90));
             transform.Rotate(new Quaternion(new Vector3D(0, 0, 1), 180));
-            transform.Translate(new Vector3D(u1 / 2, 0, -hitz2));
+            transform.Translate(new Vector3D(profileWidth / 2, 0, -hitz2));
 
            
-            before = PointFactory.getDSLPathPoints3D(hitw, u1, u12, u3, hity2, transform);
-            after = PointFactory.getDSLPathPoints3D(hitw, u1, u12, u3, hity2 - u2, transform);
+            before = PointFactory.getDSLPathPoints3D(hitw, profileWidth, cornerRadius, cornerPartition, hity2, transform);
+            after = PointFactory.getDSLPathPoints3D(hitw, profileWidth, cornerRadius, cornerPartition, hity2 - straightHeight, transform);
 
             for (int i = 0; i < before.Count - 1; i++)
             {
@@ -238,8 +238,8 @@ namespace HIT.Graphics3D
             // The same values are reassigned so this lug repeats the first one's shape.
             n1l = ConvertMMtoLinearUnit(30.8); 
 
-            thema = 0.8829179217022325;
-            n1angle = thema / n1;
+            theta = 0.8829179217022325;
+            n1angle = theta / n1;
             bw = 0;
             bh = 0;
             for (int i = 1; i <= n1; i++)
@@ -248,7 +248,7 @@ namespace HIT.Graphics3D
                 bw = n1l * (1 - Math.Cos(i * n1angle));
                 bh = n1l * Math.Sin(i * n1angle);
                 before = after;
-                after = PointFactory.getDSLPathPoints3D(hitw + bw, u1, u12, u3, hity2 - u2 - bh, transform);
+                after = PointFactory.getDSLPathPoints3D(hitw + bw, profileWidth, cornerRadius, cornerPartition, hity2 - straightHeight - bh, transform);
 
                 for (int ii = 0; ii < before.Count - 1; ii++)
                 {
@@ -262,13 +262,13 @@ namespace HIT.Graphics3D
             pw = hitw + bw;
 
 
-            pendH = hity2 - u2 - bh;
+            pendH = hity2 - straightHeight - bh;
             for (int i = 1; i <= n1; i++)
             {
-                bw = n1l * ((Math.Cos(thema - i * n1angle)) - Math.Cos(thema));
+                bw = n1l * ((Math.Cos(theta - i * n1angle)) - Math.Cos(theta));
                 bh = n1l * (Math.Sin(i * n1angle));
                 before = after;
-                after = PointFactory.getDSLPathPoints3D(pw + bw, u1, u12, u3, pendH - bh, transform);
+                after = PointFactory.getDSLPathPoints3D(pw + bw, profileWidth, cornerRadius, cornerPartition, pendH - bh, transform);
                 for (int ii = 0; ii < before.Count - 1; ii++)
                 {
                     createRectangle(after[ii], after[ii + 1], before[ii + 1], before[ii], true, vertices, normals, indices, textures);
@@ -276,7 +276,7 @@ namespace HIT.Graphics3D
             }
 
             before = after;
-            after = PointFactory.getDSLPathPoints3D(pw + bw, u1, u12, u3, -hity2, transform);
+            after = PointFactory.getDSLPathPoints3D(pw + bw, profileWidth, cornerRadius, cornerPartition, -hity2, transform);
             for (int i = 0; i < before.Count - 1; i++)
             {
                 createRectangle(after[i], after[i + 1], before[i + 1], before[i], true, vertices, normals, indices, textures);
