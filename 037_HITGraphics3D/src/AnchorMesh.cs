@@ -124,7 +124,7 @@ namespace HIT.Graphics3D
                     Point3D b = new Point3D(x, y, startz);
                     Point3D c = new Point3D(_x, _y, startz);
 
-                    createTriangel(a, b, c, true, vertices, normals, indices, textures);
+                    createTriangle(a, b, c, true, vertices, normals, indices, textures);
                 }
                 #endregion
                 #region Poly - Side Unit 1
@@ -230,13 +230,13 @@ namespace HIT.Graphics3D
                     double _x = r2 * System.Math.Cos(angle * System.Math.Min(i + istep, 360));
                     double _y = r2 * System.Math.Sin(angle * System.Math.Min(i + istep, 360));
 
-                    // The bottom cap uses the same winding as the top cap, so both faces point the
-                    // same way, +Z by the cross-product normal.
+                    // The bottom cap uses the opposite winding to the top cap, so it faces -Z by
+                    // the cross-product normal.
                     Point3D a = new Point3D(0, 0, startz);
-                    Point3D b = new Point3D(x, y, startz);
-                    Point3D c = new Point3D(_x, _y, startz);
+                    Point3D b = new Point3D(_x, _y, startz);
+                    Point3D c = new Point3D(x, y, startz);
 
-                    createTriangel(a, b, c, true, vertices, normals, indices, textures);
+                    createTriangle(a, b, c, true, vertices, normals, indices, textures);
                 }
                 #endregion
             }

@@ -97,8 +97,8 @@ namespace HIT.Graphics3D
             var sbtp2 = new Point3D(hitx2, -hity2, -hitz2);
             // Side faces use the same point order for both sides, so opposite flags are what flip
             // them to face outward.
-            createTriangel(sbbp0, sbbp1, sbbp2, true, vertices, normals, indices, textures);
-            createTriangel(sbtp0, sbtp1, sbtp2, true, vertices, normals, indices, textures);
+            createTriangle(sbbp0, sbbp1, sbbp2, true, vertices, normals, indices, textures);
+            createTriangle(sbtp0, sbtp1, sbtp2, true, vertices, normals, indices, textures);
             //横⾯
             var stbp0 = new Point3D(-hitx2, -hity2, -hitz2);
             var stbp1 = new Point3D(-hitx2, -hity2, hitz2);
@@ -106,8 +106,8 @@ namespace HIT.Graphics3D
             var sttp0 = new Point3D(-hitx2, hity2, hitz2);
             var sttp1 = new Point3D(-hitx2, hity2, -hitz2);
             var sttp2 = new Point3D(-hitx2, -hity2, -hitz2);
-            createTriangel(stbp0, stbp1, stbp2, false, vertices, normals, indices, textures);
-            createTriangel(sttp0, sttp1, sttp2, false, vertices, normals, indices, textures);
+            createTriangle(stbp0, stbp1, stbp2, false, vertices, normals, indices, textures);
+            createTriangle(sttp0, sttp1, sttp2, false, vertices, normals, indices, textures);
             //顶部
             var tbp0 = new Point3D(-hitx2, hity2, -hitz2);
             var tbp1 = new Point3D(hitx2, hity2, -hitz2);
@@ -115,8 +115,8 @@ namespace HIT.Graphics3D
             var ttp0 = new Point3D(hitx2, hity2, hitz2);
             var ttp1 = new Point3D(-hitx2, hity2, hitz2);
             var ttp2 = new Point3D(-hitx2, hity2, -hitz2);
-            createTriangel(tbp0, tbp1, tbp2, true, vertices, normals, indices, textures);
-            createTriangel(ttp0, ttp1, ttp2, true, vertices, normals, indices, textures);
+            createTriangle(tbp0, tbp1, tbp2, true, vertices, normals, indices, textures);
+            createTriangle(ttp0, ttp1, ttp2, true, vertices, normals, indices, textures);
 
             // 底部
             var bvp0 = new Point3D(-hitx2, -hity2, -hitz2);
@@ -125,28 +125,28 @@ namespace HIT.Graphics3D
             var bcp0 = new Point3D(hitx2, -hity2, hitz2);
             var bcp1 = new Point3D(-hitx2, -hity2, hitz2);
             var bcp2 = new Point3D(-hitx2, -hity2, -hitz2);
-            createTriangel(bvp0, bvp1, bvp2, false, vertices, normals, indices, textures);
-            createTriangel(bcp0, bcp1, bcp2, false, vertices, normals, indices, textures);
+            createTriangle(bvp0, bvp1, bvp2, false, vertices, normals, indices, textures);
+            createTriangle(bcp0, bcp1, bcp2, false, vertices, normals, indices, textures);
 
             // 载重牛腿
-            var u1 = ConvertMMtoLinearUnit(30);
-            var u12 = ConvertMMtoLinearUnit(13.5);
-            var u2 = ConvertMMtoLinearUnit(52.5 );
-            // u3 is a plain count passed to PointFactory and is not converted to a unit.
-            var u3 = 10;
+            var profileWidth = ConvertMMtoLinearUnit(30);
+            var cornerRadius = ConvertMMtoLinearUnit(13.5);
+            var straightHeight = ConvertMMtoLinearUnit(52.5 );
+            // cornerPartition is a plain count passed to PointFactory and is not converted to a unit.
+            var cornerPartition = 10;
 
             var transform = new Matrix3D();
             // The rotation is applied before the translation, so the lug profile turns first and
             // then moves to the +Z end face.
             transform.Rotate(new Quaternion(new Vector3D(0, 1, 0), -90));
-            transform.Translate(new Vector3D(u1 / 2, 0, hitz2));
+            transform.Translate(new Vector3D(profileWidth / 2, 0, hitz2));
 
             List<Point3D> before;
             List<Point3D> after;
             // The two profiles are 52.5 mm apart vertically. The strip between them forms the
             // straight upper part of the lug, and the first profile gets an end cap.
-            before = PointFactory.getDSLPathPoints3D(hitw, u1, u12, u3, hity2, transform);
-            after = PointFactory.getDSLPathPoints3D(hitw, u1, u12, u3, hity2 - u2, transform);
+            before = PointFactory.getDSLPathPoints3D(hitw, profileWidth, cornerRadius, cornerPartition, hity2, transform);
+            after = PointFactory.getDSLPathPoints3D(hitw, profileWidth, cornerRadius, cornerPartition, hity2 - straightHeight, transform);
 
             // The walls rely on before and after having equal point counts; PointFactory must
             // return the same count for every width passed in.
@@ -160,19 +160,19 @@ namespace HIT.Graphics3D
             var n1l = ConvertMMtoLinearUnit( 30.8);
 
              // Total sweep angle in radians, split into n1 equal steps.
-             var thema = 0.8829179217022325;
-            var n1angle = thema/ n1;
+             var theta = 0.8829179217022325;
+            var n1angle = theta/ n1;
             double bw = 0;
             double bh = 0;
             for (int i = 1; i <= n1; i++)
             {
 
                 // Width and drop trace a 30.8 mm radius arc. At the last step, bw equals
-                // 30.8*(1-cos thema) and bh equals 30.8*sin thema.
+                // 30.8*(1-cos theta) and bh equals 30.8*sin theta.
                 bw = n1l * (1 - Math.Cos(i * n1angle));
                 bh = n1l * Math.Sin(i * n1angle);
                 before = after;
-                after = PointFactory.getDSLPathPoints3D(hitw + bw, u1, u12, u3, hity2 - u2 - bh, transform);
+                after = PointFactory.getDSLPathPoints3D(hitw + bw, profileWidth, cornerRadius, cornerPartition, hity2 - straightHeight - bh, transform);
 
                 for (int ii = 0; ii < before.Count - 1; ii++)
                 {
@@ -192,12 +192,12 @@ namespace HIT.Graphics3D
             var pendH = after[0].Y;
             for (int i = 1; i <= n1; i++)
             {
-                // This small 3.5 mm arc grows in width by cos(thema-i*step)-cos(thema), which is
+                // This small 3.5 mm arc grows in width by cos(theta-i*step)-cos(theta), which is
                 // zero at i=0, so it joins the first arc without a jump.
-                bw = n1l * ((Math.Cos(thema - i * n1angle)) - Math.Cos(thema));
+                bw = n1l * ((Math.Cos(theta - i * n1angle)) - Math.Cos(theta));
                 bh = n1l * (Math.Sin(i * n1angle));
                 before = after;
-                after = PointFactory.getDSLPathPoints3D(pw + bw, u1, u12, u3, pendH - bh, transform);
+                after = PointFactory.getDSLPathPoints3D(pw + bw, profileWidth, cornerRadius, cornerPartition, pendH - bh, transform);
                 for (int ii = 0; ii < before.Count - 1; ii++)
                 {
                     createRectangle(after[ii], after[ii + 1], before[ii + 1], before[ii], true, vertices, normals, indices, textures);
@@ -207,7 +207,7 @@ namespace HIT.Graphics3D
             before = after;
             // The final strip drops straight to the box bottom at the last width, and its profile
             // is capped with the opposite flag.
-            after = PointFactory.getDSLPathPoints3D(pw + bw, u1, u12, u3, -hity2, transform);
+            after = PointFactory.getDSLPathPoints3D(pw + bw, profileWidth, cornerRadius, cornerPartition, -hity2, transform);
             for (int i = 0; i < before.Count - 1; i++)
             {
                 createRectangle(after[i], after[i + 1], before[i + 1], before[i], true, vertices, normals, indices, textures);
@@ -222,11 +222,11 @@ namespace HIT.Graphics3D
             transform = new Matrix3D();
             transform.Rotate(new Quaternion(new Vector3D(0, 1, 0), 90));
             transform.Rotate(new Quaternion(new Vector3D(0, 0, 1), 180));
-            transform.Translate(new Vector3D(u1 / 2, 0, -hitz2));
+            transform.Translate(new Vector3D(profileWidth / 2, 0, -hitz2));
 
            
-            before = PointFactory.getDSLPathPoints3D(hitw, u1, u12, u3, hity2, transform);
-            after = PointFactory.getDSLPathPoints3D(hitw, u1, u12, u3, hity2 - u2, transform);
+            before = PointFactory.getDSLPathPoints3D(hitw, profileWidth, cornerRadius, cornerPartition, hity2, transform);
+            after = PointFactory.getDSLPathPoints3D(hitw, profileWidth, cornerRadius, cornerPartition, hity2 - straightHeight, transform);
 
             for (int i = 0; i < before.Count - 1; i++)
             {
@@ -238,8 +238,8 @@ namespace HIT.Graphics3D
             // The same values are reassigned so this lug repeats the first one's shape.
             n1l = ConvertMMtoLinearUnit(30.8); 
 
-            thema = 0.8829179217022325;
-            n1angle = thema / n1;
+            theta = 0.8829179217022325;
+            n1angle = theta / n1;
             bw = 0;
             bh = 0;
             for (int i = 1; i <= n1; i++)
@@ -248,7 +248,7 @@ namespace HIT.Graphics3D
                 bw = n1l * (1 - Math.Cos(i * n1angle));
                 bh = n1l * Math.Sin(i * n1angle);
                 before = after;
-                after = PointFactory.getDSLPathPoints3D(hitw + bw, u1, u12, u3, hity2 - u2 - bh, transform);
+                after = PointFactory.getDSLPathPoints3D(hitw + bw, profileWidth, cornerRadius, cornerPartition, hity2 - straightHeight - bh, transform);
 
                 for (int ii = 0; ii < before.Count - 1; ii++)
                 {
@@ -262,13 +262,13 @@ namespace HIT.Graphics3D
             pw = hitw + bw;
 
 
-            pendH = after[0].Y;
+            pendH = hity2 - straightHeight - bh;
             for (int i = 1; i <= n1; i++)
             {
-                bw = n1l * ((Math.Cos(thema - i * n1angle)) - Math.Cos(thema));
+                bw = n1l * ((Math.Cos(theta - i * n1angle)) - Math.Cos(theta));
                 bh = n1l * (Math.Sin(i * n1angle));
                 before = after;
-                after = PointFactory.getDSLPathPoints3D(pw + bw, u1, u12, u3, pendH - bh, transform);
+                after = PointFactory.getDSLPathPoints3D(pw + bw, profileWidth, cornerRadius, cornerPartition, pendH - bh, transform);
                 for (int ii = 0; ii < before.Count - 1; ii++)
                 {
                     createRectangle(after[ii], after[ii + 1], before[ii + 1], before[ii], true, vertices, normals, indices, textures);
@@ -276,7 +276,7 @@ namespace HIT.Graphics3D
             }
 
             before = after;
-            after = PointFactory.getDSLPathPoints3D(pw + bw, u1, u12, u3, -hity2, transform);
+            after = PointFactory.getDSLPathPoints3D(pw + bw, profileWidth, cornerRadius, cornerPartition, -hity2, transform);
             for (int i = 0; i < before.Count - 1; i++)
             {
                 createRectangle(after[i], after[i + 1], before[i + 1], before[i], true, vertices, normals, indices, textures);
@@ -299,9 +299,8 @@ namespace HIT.Graphics3D
 
             for (int i = 0; i < points.Count - 1; i++)
             {
-                // The fan always passes true, so the orientation is set by the point order alone
-                // and showsFront has no effect.
-                createTriangel(tp, points[i], points[i + 1], true, vertices, normals, indices, textures);
+                // The fan passes showsFront, so the flag sets which side of the cap faces out.
+                createTriangle(tp, points[i], points[i + 1], showsFront, vertices, normals, indices, textures);
             }
         }
 

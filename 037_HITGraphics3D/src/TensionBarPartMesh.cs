@@ -235,7 +235,7 @@ namespace HIT.Graphics3D
                     // With an inner radius of 0, both inner points fall on the axis. The quad
                     // would then have a repeated corner, so a triangle fan is emitted instead.
                     if (pt1 == pt2)
-                        createTriangel(pt1, pt3, pt4, true, vertices, normals, indices, textures);
+                        createTriangle(pt1, pt3, pt4, true, vertices, normals, indices, textures);
                     else
                         createRectangle(pt1, pt2, pt3, pt4, true, vertices, normals, indices, textures);
                 }
@@ -284,7 +284,7 @@ namespace HIT.Graphics3D
                     pt4 = new Point3D(x1, y, z1);
 
                     if (pt1 == pt2)
-                        createTriangel(pt1, pt3, pt4, true, vertices, normals, indices, textures);
+                        createTriangle(pt1, pt3, pt4, true, vertices, normals, indices, textures);
                     else
                         createRectangle(pt1, pt2, pt3, pt4, true, vertices, normals, indices, textures);
                 }
@@ -365,7 +365,7 @@ namespace HIT.Graphics3D
                     pt4 = new Point3D(x1, y, z1);
 
                     if (pt1 == pt2)
-                        createTriangel(pt1, pt3, pt4, true, vertices, normals, indices, textures);
+                        createTriangle(pt1, pt3, pt4, true, vertices, normals, indices, textures);
                     else
                         createRectangle(pt1, pt2, pt3, pt4, true, vertices, normals, indices, textures);
                 }
@@ -478,8 +478,8 @@ namespace HIT.Graphics3D
             {
                 x1 = p1 * Math.Cos(radConv * i);
                 z1 = p1 * Math.Sin(radConv * i);
-                x2 = p1 * Math.Cos(radConv * Math.Min(i + j, 90 + ind2));
-                z2 = p1 * Math.Sin(radConv * Math.Min(i + j, 90 + ind2));
+                x2 = p1 * Math.Cos(radConv * Math.Min(i + w, 90 + ind2));
+                z2 = p1 * Math.Sin(radConv * Math.Min(i + w, 90 + ind2));
 
                 x3 = b / 2 * Math.Cos(radConv * k);
                 z3 = b / 2 * Math.Sin(radConv * k);
@@ -529,8 +529,8 @@ namespace HIT.Graphics3D
             {
                 x1 = p1 * Math.Cos(radConv * i);
                 z1 = p1 * Math.Sin(radConv * i);
-                x2 = p1 * Math.Cos(radConv * Math.Min(i + j, 270 + ind2));
-                z2 = p1 * Math.Sin(radConv * Math.Min(i + j, 270 + ind2));
+                x2 = p1 * Math.Cos(radConv * Math.Min(i + w, 270 + ind2));
+                z2 = p1 * Math.Sin(radConv * Math.Min(i + w, 270 + ind2));
 
                 x3 = b / 2 * Math.Cos(radConv * k);
                 z3 = b / 2 * Math.Sin(radConv * k);
@@ -828,9 +828,9 @@ namespace HIT.Graphics3D
             {
                 x1 = p1 * Math.Cos(radConv * i);
                 z1 = p1 * Math.Sin(radConv * i);
-                // This clamps with j rather than pw, matching the start-side loop.
-                x2 = p1 * Math.Cos(radConv * Math.Min(i + j, 90 + ind4));
-                z2 = p1 * Math.Sin(radConv * Math.Min(i + j, 90 + ind4));
+                // The outer edge advances by pw, in step with i.
+                x2 = p1 * Math.Cos(radConv * Math.Min(i + pw, 90 + ind4));
+                z2 = p1 * Math.Sin(radConv * Math.Min(i + pw, 90 + ind4));
 
                 x3 = b / 2 * Math.Cos(radConv * o);
                 z3 = b / 2 * Math.Sin(radConv * o);
@@ -875,8 +875,8 @@ namespace HIT.Graphics3D
             {
                 x1 = p1 * Math.Cos(radConv * i);
                 z1 = p1 * Math.Sin(radConv * i);
-                x2 = p1 * Math.Cos(radConv * Math.Min(i + j, 270 + ind4));
-                z2 = p1 * Math.Sin(radConv * Math.Min(i + j, 270 + ind4));
+                x2 = p1 * Math.Cos(radConv * Math.Min(i + pw, 270 + ind4));
+                z2 = p1 * Math.Sin(radConv * Math.Min(i + pw, 270 + ind4));
 
                 x3 = b / 2 * Math.Cos(radConv * o);
                 z3 = b / 2 * Math.Sin(radConv * o);
@@ -1124,7 +1124,7 @@ namespace HIT.Graphics3D
                     // If t equals p1, the inner radius is 0 and the inner points collapse onto the
                     // axis, so triangles are emitted instead of quads.
                     if (pt1 == pt2)
-                        createTriangel(pt1, pt3, pt4, true, vertices, normals, indices, textures);
+                        createTriangle(pt1, pt3, pt4, true, vertices, normals, indices, textures);
                     else
                         createRectangle(pt1, pt2, pt3, pt4, true, vertices, normals, indices, textures);
                 }
