@@ -23,6 +23,14 @@ namespace HIT.Data.Elements.Factories.Providers
 
         protected abstract IHitDataElement createDataElement(Match match);
 
+        /// <summary>
+        /// The pattern's optional shear bar diameter group "SbD"; a code without it gives 0.
+        /// </summary>
+        protected static double GetOptionalShearbarDiameter(Match match)
+        {
+            return match.Groups["SbD"].Success ? double.Parse(match.Groups["SbD"].Value) : 0;
+        }
+
         public bool CanProvide(string name)
         {
             // A null name makes Regex.IsMatch throw ArgumentNullException.

@@ -27,7 +27,7 @@ namespace HIT.Data.Elements.Factories.Providers
                 ConcreteCover = double.Parse(match.Groups["ConcreteCover"].Value),
                 Shearbars = int.Parse(match.Groups["SB"].Value),
                 CompoundShearBrackets = int.Parse(match.Groups["CSB"].Value),
-                ShearbarDiameter = match.Groups["SbD"].Success ? double.Parse(match.Groups["SbD"].Value) : default(double),
+                ShearbarDiameter = GetOptionalShearbarDiameter(match),
                 Length = double.Parse(match.Groups["Length"].Value) * 10,
                 Height = double.Parse(match.Groups["Height"].Value) * 10
             };

@@ -26,13 +26,10 @@ namespace HIT.Data.Elements.Factories.Providers
                 ConcreteCover = double.Parse(match.Groups["ConcreteCover"].Value),
                 Shearbars = int.Parse(match.Groups["SB"].Value),
                 CompoundShearBrackets = int.Parse(match.Groups["CSB"].Value),
+                ShearbarDiameter = GetOptionalShearbarDiameter(match),
                 Length = double.Parse(match.Groups["Length"].Value) * 10,
                 Height = double.Parse(match.Groups["Height"].Value) * 10
             };
-            if (match.Groups["SbD"].Success)
-            {
-                element.ShearbarDiameter = double.Parse(match.Groups["SbD"].Value);
-            }
             // A coded length of "33" becomes 330 mm and is stored as 333 instead.
             if (element.Length == 330)
             {

@@ -19,7 +19,7 @@ namespace HIT.Data.Elements.Factories.Providers
 
         protected override IHitDataElement createDataElement(Match match)
         {
-            var element = new Hit2DataElement()
+            return new Hit2DataElement()
             {
                 Prefix = match.Groups["Prefix"].Value,
                 MainType = match.Groups["MainType"].Value,
@@ -27,16 +27,10 @@ namespace HIT.Data.Elements.Factories.Providers
                 ConcreteCover = double.Parse(match.Groups["ConcreteCover"].Value),
                 Shearbars = int.Parse(match.Groups["SB"].Value),
                 CompoundShearBrackets = int.Parse(match.Groups["CSB"].Value),
+                ShearbarDiameter = GetOptionalShearbarDiameter(match),
                 Length = double.Parse(match.Groups["Length"].Value) * 10,
                 Height = double.Parse(match.Groups["Height"].Value) * 10
             };
-
-            if (match.Groups["SbD"].Success)
-            {
-                element.ShearbarDiameter = double.Parse(match.Groups["SbD"].Value);
-            }
-
-            return element;
         }
     }
 }
