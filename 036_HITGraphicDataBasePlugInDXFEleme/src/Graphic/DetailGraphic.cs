@@ -63,16 +63,7 @@ namespace HIT.GraphicDataBase.PlugIn.DXFElementGraphic.Graphic
                     m_graphicElement = value;
                     // The picture is rebuilt only on a real change. Setting the same element again
                     // does not redraw it.
-                    if (value == null)
-                    {
-                        Picture.Clear();
-                        Picture.Reset();
-                        m_viewPort.ZoomAll();
-                    }
-                    else
-                    {
-                        setGraphicElementForPicture(value);
-                    }
+                    setGraphicElementForPicture(value);
                 }
             }
         }
@@ -105,9 +96,7 @@ namespace HIT.GraphicDataBase.PlugIn.DXFElementGraphic.Graphic
 
         private void setGraphicElementForPicture(IGraphicElement element)
         {
-            // Setting GraphicElement to null clears the view in the setter and does not reach
-            // this point.
-            element.ThrowIfNull("element");
+            // A null element, like one without BaseInfo, leaves an empty, refitted view.
 
             this.Picture.Clear();
             if (hasValidBaseInfo(element))
