@@ -120,6 +120,11 @@ namespace HIT.Tests.FemPrint
             position.GeneralStatements.DesignCode = "DIN 1045-1 HIT2";
             position.Geometry.GeometryCase = "Case2";
             position.Geometry.GetComponentObject<Case2SlabGeometrie>()[Linear.mm] = b;
+            return CreateGraphics(position, selection);
+        }
+
+        private static List<IFemPrintGraphic> CreateGraphics(HitPosition position, IHitSelection selection)
+        {
             var factory = new FemGraphicFactory(Services);
             var parameters = factory.CreateViewportParameters(false, false, new Font(FontFamily.GenericSansSerif, 8));
             return factory.CreateGraphics(position, selection, parameters).ToList();
@@ -242,8 +247,7 @@ namespace HIT.Tests.FemPrint
             position.Geometry.GeometryCase = "Case3";
             position.Geometry.GetComponentObject<Case3SlabGeometrie>().set_L(Linear.mm, 2000);
             position.Bearing.GetComponentObject<HitBearingCase3>().set_BearingSideLength(Linear.mm, 500);
-            var factory = new FemGraphicFactory(Services);
-            var graphics = factory.CreateGraphics(position, selection, factory.CreateViewportParameters(false, false, new Font(FontFamily.GenericSansSerif, 8))).ToList();
+            var graphics = CreateGraphics(position, selection);
 
             var vz = Math.Round(Lineload.Convert(point.CombinationValueList["Vz"].Ex.get_Note(0).Max / 0.5, Lineload.kN_m, Units.LineloadUnit), 3);
             var labels = FirstCurveMaxLabels(graphics[2], line.Count + 2).Skip(line.Count).ToList();
