@@ -121,10 +121,10 @@ Public Class frmBearingWizard
         Dim dConcreteCover As Double
 
         ' Entries built for a non-cm main unit carry a "(cm)" suffix, so TryParse fails for them.
-        ' The value is then taken from the first run of digits.
+        ' The value is then taken from the first number, including its decimal part.
         If Not Double.TryParse(cover, dConcreteCover) Then
             'Es liegt keine Zahl vor: evtl eine Artikelnummer.
-            cover = Regex.Match(cover, "(?<unit>\d+).*?(?<cm>\d+)").Groups("unit").Value
+            cover = Regex.Match(cover, "(?<unit>\d+(?:" & Regex.Escape(System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator) & "\d+)?).*?(?<cm>\d+)").Groups("unit").Value
             dConcreteCover = Double.Parse(cover)
         End If
 
