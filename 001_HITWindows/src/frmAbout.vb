@@ -38,8 +38,9 @@ Public Class frmAbout
   End Sub
 
   Private Sub BtnInfo_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BtnInfo.Click
-    Dim frm As New frmLinkedAssemblies
-    Call frm.ShowDialog
+    Using frm As New frmLinkedAssemblies
+      Call frm.ShowDialog
+    End Using
   End Sub
 
   ''' <summary>
