@@ -210,6 +210,7 @@ Partial Public Class frmBearing
             If MessageBox.Show(My.Resources.InputResources.WouldYouLikeToDeleteTheMarkedSupports, My.Resources.InputResources.Delete, MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2) = System.Windows.Forms.DialogResult.Yes Then
 
                 ViewController.Enabled = False
+                Try
                 ' Get the selected Cells.
                 Dim selectedCells As DataGridViewSelectedCellCollection = XBearingDataGridView.SelectedCells
                 If selectedCells.Count <> 0 Then
@@ -244,6 +245,9 @@ Partial Public Class frmBearing
                     ViewController.Enabled = True
                     ViewController.Refresh()
                 End If
+                Finally
+                    ViewController.Enabled = True
+                End Try
             End If
         End If
 
