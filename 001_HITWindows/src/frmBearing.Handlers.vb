@@ -166,6 +166,7 @@ Partial Public Class frmBearing
 
             Dim delRows As System.Windows.Forms.DataGridViewSelectedCellCollection = Me.YBearingDataGridView.SelectedCells
             If delRows.Count = 0 Then
+                Me.ViewController.Enabled = True
                 Exit Sub
             End If
 
