@@ -162,7 +162,7 @@ Partial Public Class frmBearing
             If Not ExtraPanel.Contains(EdgeElementLengthPanel) Then
                 ' This panel is added for every piece type. Whether it shows is set in
                 ' RefreshAllValues.
-                EdgeElementLengthPanel.Location = New Point(0, ExtraPanel.Controls(0).Height + pnlNotchInput.Height)
+                EdgeElementLengthPanel.Location = New Point(0, ExtraPanel.Controls(0).Height + If(ExtraPanel.Contains(pnlNotchInput), pnlNotchInput.Height, 0))
                 EdgeElementLengthPanel.Width = ExtraPanel.ClientSize.Width
                 EdgeElementLengthPanel.Parent = ExtraPanel
             End If
