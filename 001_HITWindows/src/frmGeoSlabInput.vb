@@ -716,8 +716,11 @@ Public Class frmGeoSlabInput : Inherits frmViewBase : Implements IView : Impleme
 #End Region
 
     Private Sub frmGeoSlabInput_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
-        ' Pairs with the Attach in the constructor.
+        ' Pairs with the Attach and AddHandler in the constructor.
         ViewController.Detach(Me)
+        If m_LanguageService IsNot Nothing Then
+            RemoveHandler m_LanguageService.CultureChanged, AddressOf CultureChanged
+        End If
     End Sub
 
 #End Region
