@@ -128,7 +128,7 @@ Partial Public Class frmHhitInput
             ' rounded height minus "from".
             Dim value = CInt(Math.Round(m_hHit.hHIT(Linear.cm), 0)) - from
             If value > -1 Then
-                hHitComboBox.SelectedIndex = value
+                hHitComboBox.SelectedIndex = Math.Min(value, hHitComboBox.Items.Count - 1)
             Else
                 ' A height below the range selects the third entry (or the last, if fewer). The
                 ' handler runs so the model takes that value.
@@ -314,6 +314,9 @@ Partial Public Class frmHhitInput
 
     Private Sub frmHhitInput_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyClass.FormClosing
         ViewController.Detach(Me)
+        If Not (m_LanguageService Is Nothing) Then
+            RemoveHandler m_LanguageService.CultureChanged, AddressOf CultureChanged
+        End If
     End Sub
 
     Private Sub vNumEdit_Validating(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles vNumEdit.Validating
@@ -327,6 +330,7 @@ Partial Public Class frmHhitInput
     End Sub
 
     Public Sub Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Implements IAllControlsValidating.Validating
+        hNumEdit_Validating(Me, e)
         vNumEdit_Validating(Me, e)
     End Sub
 
