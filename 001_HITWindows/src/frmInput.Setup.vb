@@ -318,6 +318,11 @@ Partial Public Class frmInput
             Me.ConcreteSlabComboBox.SelectedIndex = IndexFound
         Else
             IndexFound = 0
+            If Me.ConcreteSlabComboBox.Items.Count > 0 Then
+                Me.ConcreteSlabComboBox.SelectedIndex = IndexFound
+                ' An unchanged index raises no SelectedIndexChanged, so the model is set here too.
+                locPosition.GeneralStatements.ConcreteSlab = CType(Me.ConcreteSlabComboBox.SelectedItem, Project.Concrete)
+            End If
         End If
 
 
