@@ -43,7 +43,7 @@ Partial Public Class frmInput
                 End If
             Next
         Else
-            If locPosition.GeneralStatements.Concrete IsNot Nothing Then
+            If locPosition.GeneralStatements.ConcreteSlab IsNot Nothing Then
                 For i As Integer = 0 To code.Concrete.Count - 1
                     If code.Concrete(i).Name = locPosition.GeneralStatements.ConcreteSlab.Name Then
                         ConcreteSlabComboBox.SelectedIndex = i
@@ -523,9 +523,11 @@ Partial Public Class frmInput
                  Sub()
                      Dim elementTab As TabControl = CType(c(0), TabControl)
 
-                     Me.specialElementsTabPage = elementTab.TabPages.Item(0)
-                     elementTab.TabPages.Remove(Me.specialElementsTabPage)
-                     TabControl1.TabPages.Add(Me.specialElementsTabPage)
+                     If elementTab.TabPages.Count > 0 Then
+                         Me.specialElementsTabPage = elementTab.TabPages.Item(0)
+                         elementTab.TabPages.Remove(Me.specialElementsTabPage)
+                         TabControl1.TabPages.Add(Me.specialElementsTabPage)
+                     End If
 
                  End Sub
                  ))
