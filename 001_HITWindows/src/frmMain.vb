@@ -1002,8 +1002,9 @@ Public Class frmMain
 
 
     Private Sub InfoToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles InfoToolStripMenuItem.Click
-        Dim wForm As New frmAbout()
-        wForm.ShowDialog()
+        Using wForm As New frmAbout()
+            wForm.ShowDialog()
+        End Using
     End Sub
 
     Private Function GetHelpFile() As String
