@@ -153,7 +153,9 @@ Public Class frmPartialSafetyFactors
                 ' either can bring another PartialSafetyFactor type.
                 Case "IModel", "GeneralStatements.DesignCode"
                     Dim Position As HitPosition = ViewController.Model
-                    RefreshAllValues(Position.Loads.GetComponent(Of PartialSafetyFactor))
+                    Dim psf As PartialSafetyFactor = Position.Loads.GetComponent(Of PartialSafetyFactor)
+                    If psf IsNot Nothing Then SetView(psf)
+                    RefreshAllValues(psf)
 
             End Select
         Catch ex As Exception
@@ -170,6 +172,7 @@ Public Class frmPartialSafetyFactors
     ''' </summary>
     ''' <remarks></remarks>
     Private Sub RefreshAllValues(ByVal data As PartialSafetyFactor)
+        Me.PSFContainerPanel.Enabled = data IsNot Nothing
         _data = data
         ' With no data, the controls keep their previous values and _data stays Nothing.
         If data Is Nothing Then Exit Sub
@@ -295,8 +298,13 @@ Public Class frmPartialSafetyFactors
         CType(_data, PartialSafetyFactor_gp).p = CType(sender, NumEditNL).Value
     End Sub
     Private Sub mueSnowComboBox_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles mueSnowComboBox.Validating
-        ' CDbl converts with the current culture, matching the check in the KeyPress handler.
-        CType(_data, PartialSafetyFactor_SWE).MueSnow = CDbl(Me.mueSnowComboBox.Text)
+        ' Double.TryParse converts with the current culture, matching the check in the KeyPress handler.
+        Dim v As Double
+        If Double.TryParse(Me.mueSnowComboBox.Text, v) Then
+            CType(_data, PartialSafetyFactor_SWE).MueSnow = v
+        Else
+            Me.mueSnowComboBox.Text = CType(_data, PartialSafetyFactor_SWE).MueSnow.ToString("0.0###")
+        End If
     End Sub
     Private Sub ggNLNumEditNL_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles ggNLNumEditNL.Validating
         CType(_data, PartialSafetyFactor_NL).gg = Me.ggNLNumEditNL.Value
