@@ -195,10 +195,9 @@ Public Class frmSpecialElements
 
                 ' The controller stays disabled while the grid and the part list are changed. It
                 ' is enabled and refreshed once, after renumbering.
-                Me.ViewController.Enabled = False
-
                 Dim selCells As DataGridViewSelectedCellCollection = XSpecialElementsDataGridView.SelectedCells
                 If selCells.Count <> 0 Then
+                    Me.ViewController.Enabled = False
 
                     Dim lstRowIndices As New List(Of Integer)
                     ' A row with several selected cells appears once per cell, so indices are
@@ -255,10 +254,9 @@ Public Class frmSpecialElements
                                 MessageBoxButtons.YesNo, MessageBoxIcon.Question,
                                 MessageBoxDefaultButton.Button2) = System.Windows.Forms.DialogResult.Yes Then
 
-                Me.ViewController.Enabled = False
-
                 Dim selCells As DataGridViewSelectedCellCollection = YSpecialElementsDataGridView.SelectedCells
                 If selCells.Count <> 0 Then
+                    Me.ViewController.Enabled = False
 
                     Dim lstRowIndices As New List(Of Integer)
                     For i As Integer = 0 To selCells.Count - 1
@@ -311,10 +309,9 @@ Public Class frmSpecialElements
                                 MessageBoxButtons.YesNo, MessageBoxIcon.Question,
                                 MessageBoxDefaultButton.Button2) = System.Windows.Forms.DialogResult.Yes Then
 
-                Me.ViewController.Enabled = False
-
                 Dim selCells As DataGridViewSelectedCellCollection = XTransportAnchorDataGridView.SelectedCells
                 If selCells.Count <> 0 Then
+                    Me.ViewController.Enabled = False
 
                     Dim lstRowIndices As New List(Of Integer)
                     For i As Integer = 0 To selCells.Count - 1
@@ -367,10 +364,9 @@ Public Class frmSpecialElements
                                 MessageBoxButtons.YesNo, MessageBoxIcon.Question,
                                 MessageBoxDefaultButton.Button2) = System.Windows.Forms.DialogResult.Yes Then
 
-                Me.ViewController.Enabled = False
-
                 Dim selCells As DataGridViewSelectedCellCollection = YTransportAnchorDataGridView.SelectedCells
                 If selCells.Count <> 0 Then
+                    Me.ViewController.Enabled = False
 
                     Dim lstRowIndices As New List(Of Integer)
                     For i As Integer = 0 To selCells.Count - 1
@@ -854,6 +850,7 @@ Public Class frmSpecialElements
         Me.YSpecialElementsDataGridView.Columns("YSpace").HeaderText = String.Format(My.Resources.InputResources.Space, CType(locAppMeasureUnit.SlabLinearUnit, MeasurementUnit).Symbol)
 
         RefreshHTElementsPartTable()
+        RefreshTransportAnchorPartTable()
     End Sub
 
     Private Sub RefreshHTElementsPartTable() 'Here 
