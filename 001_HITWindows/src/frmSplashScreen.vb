@@ -37,25 +37,35 @@ Public Class frmSplashScreen
 
         'Fügt das Logo in das Bit-Array
         Dim bg As Image = Me.BackgroundImage
-        Dim logoBitmap As New System.Drawing.Bitmap(My.Resources.DALNONO_logo)
+        Dim logoBitmap As System.Drawing.Bitmap
+        Using logoResource As System.Drawing.Image = My.Resources.DALNONO_logo
+            logoBitmap = New System.Drawing.Bitmap(logoResource)
+        End Using
         Dim g As Graphics = Graphics.FromImage(bg)
-        Dim _LogoScale As Double = 0.332
-        ' The logo is drawn into the form's background image itself. Example: a 300x150 logo at
-        ' 0.332 becomes 100x50 and sits 20 px from the left and bottom edges.
-        Dim destRect As New Rectangle(20, CInt(bg.Height - logoBitmap.Height * _LogoScale - 20), CInt(logoBitmap.Width * _LogoScale), CInt(logoBitmap.Height * _LogoScale))
-        g.DrawImage(logoBitmap, destRect, 0, 0, logoBitmap.Width, logoBitmap.Height, GraphicsUnit.Pixel)
-        'Zweites Logo zeichnen
-        logoBitmap = New System.Drawing.Bitmap(My.Resources.Meldator_logo)
-        _LogoScale = 0.332
-        ' Placed 20 px from the right edge and 32 px from the bottom.
-        destRect = New Rectangle(CInt(bg.Width - logoBitmap.Width * _LogoScale - 20), CInt(bg.Height - logoBitmap.Height * _LogoScale - 32), CInt(logoBitmap.Width * _LogoScale), CInt(logoBitmap.Height * _LogoScale))
+        Try
+            Dim _LogoScale As Double = 0.332
+            ' The logo is drawn into the form's background image itself. Example: a 300x150 logo at
+            ' 0.332 becomes 100x50 and sits 20 px from the left and bottom edges.
+            Dim destRect As New Rectangle(20, CInt(bg.Height - logoBitmap.Height * _LogoScale - 20), CInt(logoBitmap.Width * _LogoScale), CInt(logoBitmap.Height * _LogoScale))
+            g.DrawImage(logoBitmap, destRect, 0, 0, logoBitmap.Width, logoBitmap.Height, GraphicsUnit.Pixel)
+            'Zweites Logo zeichnen
+            logoBitmap.Dispose()
+            Using logoResource As System.Drawing.Image = My.Resources.Meldator_logo
+                logoBitmap = New System.Drawing.Bitmap(logoResource)
+            End Using
+            _LogoScale = 0.332
+            ' Placed 20 px from the right edge and 32 px from the bottom.
+            destRect = New Rectangle(CInt(bg.Width - logoBitmap.Width * _LogoScale - 20), CInt(bg.Height - logoBitmap.Height * _LogoScale - 32), CInt(logoBitmap.Width * _LogoScale), CInt(logoBitmap.Height * _LogoScale))
 
-        g.DrawImage(logoBitmap, destRect, 0, 0, logoBitmap.Width, logoBitmap.Height, GraphicsUnit.Pixel)
-        g.Dispose()
+            g.DrawImage(logoBitmap, destRect, 0, 0, logoBitmap.Width, logoBitmap.Height, GraphicsUnit.Pixel)
+        Finally
+            logoBitmap.Dispose()
+            g.Dispose()
+        End Try
 
         'Lädt und setzt die benutzerdefinierte Kultur
         Dim _customCulture As New System.Globalization.CultureInfo(Setting.GetValue(Of String)("Culture", "CurrentCulture", String.Empty))
-        If Not _customCulture Is Nothing Then
+        If Not _customCulture Is Nothing AndAlso _customCulture.Name.Length > 0 Then
             System.Threading.Thread.CurrentThread.CurrentCulture = _customCulture
             System.Threading.Thread.CurrentThread.CurrentUICulture = _customCulture
         End If
@@ -134,8 +144,9 @@ Public Class frmSplashScreen
 
     Private Sub Logo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Logo.Click
 
-        Dim infoForm As New frmAbout
-        infoForm.ShowDialog()
+        Using infoForm As New frmAbout
+            infoForm.ShowDialog()
+        End Using
     End Sub
 
     Private Sub FillLanguageComboBox()
@@ -173,8 +184,9 @@ Public Class frmSplashScreen
                         ' If no flag was found, put blank. Otherwise, the
                         ' sequence of flags in the image list will be messed up
                         Dim flag As New Bitmap(16, 16)
-                        Dim g As Graphics = Graphics.FromImage(flag)
-                        g.Clear(Color.White)
+                        Using g As Graphics = Graphics.FromImage(flag)
+                            g.Clear(Color.White)
+                        End Using
                         imageList.Images.Add(flag)
                     End If
                     'Add item to Language ComboBox
@@ -202,8 +214,9 @@ Public Class frmSplashScreen
                 ' If no flag was found, put blank. Otherwise, the
                 ' sequence of flags in the image list will be messed up
                 Dim flag As New Bitmap(16, 16)
-                Dim g As Graphics = Graphics.FromImage(flag)
-                g.Clear(Color.White)
+                Using g As Graphics = Graphics.FromImage(flag)
+                    g.Clear(Color.White)
+                End Using
                 imageList.Images.Add(flag)
             End If
             LanguageImageComboBox.Items.Add(New ImageComboItem(Application.CurrentCulture.NativeName, 0, Application.CurrentCulture))
