@@ -19,6 +19,7 @@ Public Class frmSpringConstantWizard
 
     Public Sub New()
         InitializeComponent()
+        SetControls_Validated(Me)
         ' The view controller's model must be a HitPosition, or CType throws here before the
         ' dialog is shown.
         Dim currentPosition As HitPosition = CType(CType(HIT.Services.ApplicationServices.GetInstance.GetService(GetType(IViewController)), IViewController).Model, HitPosition)
