@@ -122,6 +122,15 @@ Public Class frmViewBase
         End If
     End Sub
 
+    Private Sub frmViewBase_Disposed(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Disposed
+        If Not locAppMeasureUnit Is Nothing Then
+            RemoveHandler locAppMeasureUnit.MeasureUnitChanged, AddressOf locAppMeasureUnit_MeasureUnitChanged
+        End If
+        If Not TVName Is Nothing Then
+            RemoveHandler TVName.PropertyChanged, AddressOf TVName_PropertyChanged
+        End If
+    End Sub
+
     Protected Overridable Sub RefreshTVName()
 
     End Sub
