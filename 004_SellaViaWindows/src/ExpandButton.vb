@@ -51,10 +51,11 @@ Public Class ExpandButton
         Dim PushOffset As Integer = 0
         Dim rect As Rectangle
         Dim img As Image
-        ' Created on the first paint at that moment's client size; each frame is drawn here, then
-        ' copied to the screen once.
-        If _bmpOffscreen Is Nothing Then
-            _bmpOffscreen = New Bitmap(Me.ClientSize.Width, Me.ClientSize.Height)
+        ' Created again whenever the client size changes (at least 1 x 1); each frame is drawn here,
+        ' then copied to the screen once.
+        If _bmpOffscreen Is Nothing OrElse _bmpOffscreen.Size <> Me.ClientSize Then
+            If _bmpOffscreen IsNot Nothing Then _bmpOffscreen.Dispose()
+            _bmpOffscreen = New Bitmap(Math.Max(1, Me.ClientSize.Width), Math.Max(1, Me.ClientSize.Height))
         End If
 
         g = Graphics.FromImage(_bmpOffscreen)
@@ -83,7 +84,9 @@ Public Class ExpandButton
             ' The image's top-left pixel colour, exactly, becomes transparent.
             ia.SetColorKey(BackgroundImageColor(img), BackgroundImageColor(img))
             g.DrawImage(img, rect, 0, 0, img.Width, img.Height, GraphicsUnit.Pixel, ia)
+            ia.Dispose()
         End If
+        g.Dispose()
         e.Graphics.DrawImage(_bmpOffscreen, 0, 0)
         MyBase.OnPaint(e)
     End Sub
@@ -110,8 +113,9 @@ Public Class ExpandButton
 
     Private Function BackgroundImageColor(ByVal image As Image) As Color
         ' The image is copied to a Bitmap because GetPixel exists only there.
-        Dim bmp As New Bitmap(image)
-        Return bmp.GetPixel(0, 0)
+        Using bmp As New Bitmap(image)
+            Return bmp.GetPixel(0, 0)
+        End Using
     End Function
 
     Protected Sub OnExpandChanged()
