@@ -17,6 +17,7 @@ Public Class ExpandablePanel
     Private _Expandable As Boolean = True
     Private _AutoControlArrange As Boolean = False
     Private _ButtonOffset As Integer = 3
+    Private _FoldHidden As New System.Collections.Generic.List(Of System.Windows.Forms.Control)
 
     Public Event ExpandedChanged(ByVal sender As Object, ByVal e As System.EventArgs)
     Public Property Max() As Integer
@@ -52,9 +53,16 @@ Public Class ExpandablePanel
                 End If
                 Dim ctrl As System.Windows.Forms.Control
                 For Each ctrl In Me.Controls
-                    ' Children whose top lies at or below the new height are hidden, and they
-                    ' reappear on expanding.
-                    ctrl.Visible = (ctrl.Top < Me.Height)
+                    ' Children whose top lies at or below the new height are hidden, and those
+                    ' hidden here reappear on expanding. The fold button is left alone.
+                    If Not ctrl Is DropDownButton1 Then
+                        If ctrl.Top >= Me.Height Then
+                            If (ctrl.Visible OrElse Not Me.Visible) AndAlso Not _FoldHidden.Contains(ctrl) Then _FoldHidden.Add(ctrl)
+                            ctrl.Visible = False
+                        ElseIf _FoldHidden.Remove(ctrl) Then
+                            ctrl.Visible = True
+                        End If
+                    End If
                 Next
                 Me.Invalidate()
                 Me.OnExpandedChanged()
