@@ -26,8 +26,12 @@ Public Class GroupBox
         ' keeps the pen inside the client area.
         Dim borderRect As New System.Drawing.Rectangle(0, CInt(mySize.Height / 2), Me.Width - 1, CInt(Me.Height - mySize.Height / 2 - 1))
 
-        e.Graphics.FillRectangle(New SolidBrush(Me.BackColor), borderRect)
-        e.Graphics.DrawRectangle(New Pen(Me.BorderColor), borderRect)
+        Using backBrush As New SolidBrush(Me.BackColor)
+            e.Graphics.FillRectangle(backBrush, borderRect)
+        End Using
+        Using borderPen As New Pen(Me.BorderColor)
+            e.Graphics.DrawRectangle(borderPen, borderRect)
+        End Using
 
         Dim textRect As New Rectangle
         textRect.X = 6
@@ -36,8 +40,12 @@ Public Class GroupBox
         textRect.Height = CInt(mySize.Height)
 
         ' Blanks the border line behind the caption, starting 6 px in.
-        e.Graphics.FillRectangle(New SolidBrush(Me.BackColor), textRect)
-        e.Graphics.DrawString(Me.Text, Me.Font, New SolidBrush(Me.ForeColor), textRect)
+        Using textBackBrush As New SolidBrush(Me.BackColor)
+            e.Graphics.FillRectangle(textBackBrush, textRect)
+        End Using
+        Using textBrush As New SolidBrush(Me.ForeColor)
+            e.Graphics.DrawString(Me.Text, Me.Font, textBrush, textRect)
+        End Using
     End Sub
 
 End Class
