@@ -31,8 +31,12 @@ Public Class Line3D
         End Set
     End Property
     Private Sub Line3D_Paint(sender As Object, e As PaintEventArgs) Handles Me.Paint
-        e.Graphics.DrawLine(New Pen(Color1, 1), 1, 1, Me.Size.Width, 1)
-        e.Graphics.DrawLine(New Pen(Color2, 1), 1, 2, Me.Size.Width, 2)
+        Using p1 As New Pen(Color1, 1)
+            e.Graphics.DrawLine(p1, 1, 1, Me.Size.Width, 1)
+        End Using
+        Using p2 As New Pen(Color2, 1)
+            e.Graphics.DrawLine(p2, 1, 2, Me.Size.Width, 2)
+        End Using
     End Sub
 
     Private Sub Line3D_Resize(sender As Object, e As EventArgs) Handles Me.Resize
