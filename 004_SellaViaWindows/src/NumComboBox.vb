@@ -269,6 +269,7 @@ Public Class NumComboBox
                     Exit Sub
                 End If
                 Me.Text &= _NumberDecimalSeparator
+                Me.SelectionStart = Me.Text.Length
 
 
             ' Only separators are filtered; every other character passes through unchanged.
