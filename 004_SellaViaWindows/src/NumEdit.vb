@@ -213,6 +213,7 @@ Public Class NumEdit
 
            ' Hidden boxes skip all checks and raise no AfterChanged.
            If Not Visible Then Exit Sub
+           _Error = 0
 
            Try
 
@@ -497,7 +498,9 @@ Public Class NumEdit
                        e.Handled = Integer.TryParse(Me.Text + e.KeyChar, val2) = False
                        Exit Sub
                    End If
-                   e.Handled = Integer.TryParse(e.KeyChar, val2) = False
+                   If e.KeyChar <> "-" Then
+                       e.Handled = Integer.TryParse(e.KeyChar, val2) = False
+                   End If
            End Select
        End Sub
 
