@@ -43,8 +43,8 @@ Public Class TransparencyControl
     ''' transparent. Any pixel DoPaint draws in exactly that colour vanishes too.
     ''' </summary>
     Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
-        Dim b As New Bitmap(Width, Height)
-        Dim g As Graphics = Graphics.FromImage(b)
+        Using b As New Bitmap(Width, Height)
+        Using g As Graphics = Graphics.FromImage(b)
 
         g.SmoothingMode = SmoothingMode.HighQuality
         g.InterpolationMode = InterpolationMode.HighQualityBicubic
@@ -57,7 +57,8 @@ Public Class TransparencyControl
 
         e.Graphics.DrawImage(b, 0, 0)
 
-        b.Dispose()
+        End Using
+        End Using
     End Sub
 
     ''' <summary>
