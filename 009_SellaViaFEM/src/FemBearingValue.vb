@@ -386,7 +386,7 @@ Public Class FemBearingValue
 
     ''' <summary>
     ''' reaction is a key such as "Mx" or "Mx_m". When bearingNr is no index of BearingList.Bearing,
-    ''' only _BearingNr and CurrentBearing change before it returns.
+    ''' only _BearingNr, CurrentBearing and the value delegates change before it returns.
     ''' </summary>
     Public Sub Init(ByVal bearingNr As Int32, ByVal reaction As String, ByVal selection As SelectionType, caseNr As Int32, ByVal exType As FemCombinationValues.ValueType)
         _BearingNr = bearingNr
@@ -394,6 +394,9 @@ Public Class FemBearingValue
             CurrentBearing = BearingList.Bearing(_BearingNr)
         Else
             CurrentBearing = Nothing
+            GetValue = Nothing
+            GetNoteValue = Nothing
+            GetMinMaxValue = Nothing
             Exit Sub
         End If
 
