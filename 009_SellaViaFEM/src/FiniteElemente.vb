@@ -127,6 +127,7 @@ Public Class FiniteElemente
             Next l
         Next i
 
+        CheckAbsMaxLoadValue(polygonLoad.PF)
     End Sub
 
     ''' <summary>
@@ -342,6 +343,7 @@ Public Class FiniteElemente
                 With BearingList.Bearing(Lc)
                     NM = 0
                     NEr = 0
+                    NEK = 0
                     ' A corner node shared with a linked bearing is looked up in NS, so its
                     ' spring is added to the existing entry instead of adding a second
                     ' constraint on the same DOF. Only DOFs registered by earlier bearings can
