@@ -254,8 +254,12 @@ Public Class BearingGraphic
 
     Public Sub SetIntermediateValue(ByVal x As Double, ByVal value As Double)
         ' Init must have run first, since the intermediate line and text are created there. The
-        ' scale matches AddValue's nonzero-MaxValue branch.
-        _IntermediateValueLine.SetValue(x, 0, x, _MaxZOrdinate * value / mMaxWert)
+        ' scale matches AddValue's two branches.
+        If mMaxWert <> 0.0 Then
+            _IntermediateValueLine.SetValue(x, 0, x, _MaxZOrdinate * value / mMaxWert)
+        Else
+            _IntermediateValueLine.SetValue(x, 0, x, _MaxZOrdinate * value)
+        End If
 
         If value < 0.0 Then
             _IntermediateValueText.HorizontalAlignment = StringAlignment.Far
