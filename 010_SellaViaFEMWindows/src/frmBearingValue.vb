@@ -175,6 +175,7 @@ Public Class frmBearingValue
         _Printer.PrintDocument = PrintDocument1
         Dim Picture As vp_Picture = _Graphic.Picture
         Result = ScaleWindow.Display(Picture, _Printer) = System.Windows.Forms.DialogResult.OK
+        ScaleWindow.Dispose()
         _Printer.PrintDocument = BackupDocument
         Return Result
     End Function
