@@ -36,15 +36,16 @@ Public Class PartsListManager
                 If expSvc IsNot Nothing Then
                     Dim exp As IExporter = expSvc.GetExporter(Me)
                     If exp IsNot Nothing Then
-                        Dim dlg As New SaveFileDialog
-                        dlg.Filter = String.Format("Excel file ({0})|{0}", "*.xlsx")
+                        Using dlg As New SaveFileDialog
+                            dlg.Filter = String.Format("Excel file ({0})|{0}", "*.xlsx")
 
-                        ' Cancelling the save dialog writes no file.
-                        Dim dlgResult As DialogResult = dlg.ShowDialog()
-                        If dlgResult = DialogResult.OK Then
-                            Dim exportFileName As String = dlg.FileName
-                            exp.ExportTo(exportFileName)
-                        End If
+                            ' Cancelling the save dialog writes no file.
+                            Dim dlgResult As DialogResult = dlg.ShowDialog()
+                            If dlgResult = DialogResult.OK Then
+                                Dim exportFileName As String = dlg.FileName
+                                exp.ExportTo(exportFileName)
+                            End If
+                        End Using
                     End If
                 End If
             Else
