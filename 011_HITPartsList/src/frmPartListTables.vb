@@ -38,8 +38,10 @@ Public Class frmPartListTables
             Dim item As System.Windows.Forms.ImageComboItem = CType(Me.LanguageImageComboBox.SelectedItem, System.Windows.Forms.ImageComboItem)
             ' Tag holds the CountryID, the same key FillLanguageComboBox compares with the saved
             ' setting, so the choice is restored next time.
-            printing.Options.Address = item.Tag.ToString
-            Setting.SetValue("Culture", "Address", printing.Options.Address)
+            If item IsNot Nothing Then
+                printing.Options.Address = item.Tag.ToString
+                Setting.SetValue("Culture", "Address", printing.Options.Address)
+            End If
         End If
     End Sub
 
