@@ -682,7 +682,7 @@ Public Class HIT2DSLFactory
         Select Case dataElement.CompoundShearBrackets
             Case 2
                 dsls.Add(125, CDbl(rows(0)("YPosition")), HIT2GraphicElement.DSLLENGTH, CBool(rows(0)("mirrored")))
-                dsls.Add(250, CDbl(rows(0)("YPosition")), HIT2GraphicElement.DSLLENGTH, CBool(rows(1)("mirrored")))
+                dsls.Add(250, CDbl(rows(1)("YPosition")), HIT2GraphicElement.DSLLENGTH, CBool(rows(1)("mirrored")))
             Case 3
                 dsls.Add(125, CDbl(rows(0)("YPosition")), HIT2GraphicElement.DSLLENGTH, CBool(rows(0)("mirrored")))
                 dsls.Add(125, CDbl(rows(1)("YPosition")), HIT2GraphicElement.DSLLENGTH, CBool(rows(1)("mirrored")))
