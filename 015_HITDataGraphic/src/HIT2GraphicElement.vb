@@ -165,11 +165,15 @@ Public Class HIT2GraphicElement
         ' connection is created on every call.
         Me.InitDataBase()
         Me._conn.Open()
-        ' The foam body is always the first item. It reads BIso, which is why both
-        ' constructors assign BIso before calling FillItemList.
-        Me._ItemList.Add(New PolystyrolFoam(Me.m_dataElement.Length, BIso, Me.m_dataElement.Height))
-        Me.FillItemsByMaintype()
-        Me._conn.Close()
+        Try
+            ' The foam body is always the first item. It reads BIso, which is why both
+            ' constructors assign BIso before calling FillItemList.
+            Me._ItemList.Add(New PolystyrolFoam(Me.m_dataElement.Length, BIso, Me.m_dataElement.Height))
+            Me.FillItemsByMaintype()
+        Finally
+            Me._conn.Close()
+            Me._conn.Dispose()
+        End Try
     End Sub
 
     Private Sub FillItemsByMaintype()
