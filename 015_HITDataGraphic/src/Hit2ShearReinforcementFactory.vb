@@ -785,10 +785,11 @@ Public Class HIT2ShearReinforcementFactory
           "SELECT SHArrangement.Index, SHArrangement.XPosition, SHArrangement.YPosition, SHArrangement.Mirrored FROM TAB_SHEAR_REINFORCEMENT_PLAN_ARRANGEMENT AS SHArrangement, TAB_HIT_MAIN_TYPES AS MainTypes WHERE MainTypes.Name=?" &
           " AND SHArrangement.BarCount=" & dataElement.Shearbars &
           " AND SHArrangement.CSBCount= 0 AND SHArrangement.BarDiameter=" & dataElement.ShearbarDiameter &
-          " AND SHArrangement.Length=100AND MainTypes.ID=SHArrangement.MainType ORDER BY SHArrangement.Index", m_connection)
+          " AND SHArrangement.Length=? AND MainTypes.ID=SHArrangement.MainType ORDER BY SHArrangement.Index", m_connection)
         ' HT arrangements are fetched with CSBCount fixed at 0, whatever the element holds.
         shArrangementCommand.CommandType = CommandType.Text
         shArrangementCommand.Parameters.AddWithValue("@MainType", If(dataElement.MainType, String.Empty))
+        shArrangementCommand.Parameters.AddWithValue("@Length", dataElement.Length)
         Dim shArrangementTable As DataTable = execute(shArrangementCommand)
 
         If shArrangementTable Is Nothing OrElse shArrangementTable.Rows.Count = 0 Then
