@@ -84,7 +84,7 @@ Public Class HitGraphicDataBase
             Return HtGraphicElementFactory.Create(DirectCast(element, IHTElement), m_serviceProvider)
         End If
 
-        If TypeOf element Is IScElement Then
+        If ScGraphicElementFactory IsNot Nothing AndAlso TypeOf element Is IScElement Then
             Return ScGraphicElementFactory.Create(DirectCast(element, IScElement), m_serviceProvider)
         End If
 
