@@ -107,6 +107,7 @@ Public Class HTGraphicElement
     Private Sub FillItemList()
         InitDataBase()
         _conn.Open()
+        Try
 
         ' Only W120 gives a 120 insulation thickness. Every other width gives 80.
         Dim tl As Double = If(m_dataElement.InsulatingWidth = EInsulatingWidth.SP, 120, 80)
@@ -114,7 +115,10 @@ Public Class HTGraphicElement
 
         FillItemsByMaintype()
 
-        _conn.Close()
+        Finally
+            _conn.Close()
+            _conn.Dispose()
+        End Try
 
     End Sub
     Private Sub FillItemsByMaintype()
