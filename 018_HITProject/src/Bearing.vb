@@ -124,11 +124,13 @@ Public Class Bearing
 
 
         gString = gString & "<Bearing>"
-        ' Needs a filled list, and every component must implement IDataXMLValues for the
-        ' DirectCast to succeed.
-        For i As Integer = 0 To Me._Components.Count - 1
-            gString = gString & DirectCast(Me._Components(i), IDataXMLValues).GetXMLValues
-        Next
+        ' With no list an empty Bearing element is written, and every component must implement
+        ' IDataXMLValues for the DirectCast to succeed.
+        If Me._Components IsNot Nothing Then
+            For i As Integer = 0 To Me._Components.Count - 1
+                gString = gString & DirectCast(Me._Components(i), IDataXMLValues).GetXMLValues
+            Next
+        End If
         gString = gString & "</Bearing>"
 
 
@@ -149,7 +151,7 @@ Public Class Bearing
         End If
         ' Handlers move from the old components to the cloned ones, so events come from the list
         ' actually held.
-        Me._Components = Me._Components.Clone
+        If Me._Components IsNot Nothing Then Me._Components = Me._Components.Clone
 
         If Me._Components IsNot Nothing Then
             For i As Integer = 0 To Me._Components.Count - 1
