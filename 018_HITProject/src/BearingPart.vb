@@ -101,9 +101,9 @@ Public Class BearingPart
         _HeightOffsetType = XML.ParseEnum(Of HeightOffsetType)(xmlNode, "HeightOffsetType", HeightOffsetType.PositiveAtStart)
         _HeightOffsetWidth.Value(Linear.mm) = XML.GetAttributes(Of Double)(xmlNode, "HeightOffsetWidth", 200)
         ' Default cover comes from Geometry/nomC three levels above this node, falling back to
-        ' 30 mm. If there is no Geometry child there, the chained SelectSingleNode call
-        ' throws.
-        Dim nomC As Double = XML.GetAttributes(Of Double)(xmlNode.ParentNode.ParentNode.ParentNode.SelectSingleNode("Geometry").SelectSingleNode("nomC"), "value", 30)
+        ' 30 mm. If that node cannot be reached, the 30 mm fallback is used.
+        Dim nomCNode As System.Xml.XmlNode = xmlNode.ParentNode?.ParentNode?.ParentNode?.SelectSingleNode("Geometry")?.SelectSingleNode("nomC")
+        Dim nomC As Double = If(nomCNode Is Nothing, 30.0, XML.GetAttributes(Of Double)(nomCNode, "value", 30))
         m_concreteCover.Value(Linear.mm) = XML.GetAttributes(Of Double)(xmlNode, "ConcreteCover", nomC)
     End Sub
 
