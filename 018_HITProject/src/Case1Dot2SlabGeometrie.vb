@@ -58,7 +58,7 @@ Public Class Case1Dot2SlabGeometrie
         MyBase.setValues(dictionary, args)
 
         Dim key = GetType(CaseSlabGeomerie).ToString & ".mB"
-        If dictionary.Contains(key) Then mB = dictionary(key)
+        If dictionary.Contains(key) Then mB = DirectCast(dictionary(key), Linear).Clone
 
 
     End Sub
