@@ -67,7 +67,7 @@ Public Class Case1Dot3SlabGeometrie
         If dictionary.Contains(key) Then mCount = dictionary(key)
 
         key = GetType(CaseSlabGeomerie).ToString & ".mB"
-        If dictionary.Contains(key) Then mB = dictionary(key)
+        If dictionary.Contains(key) Then mB = dictionary(key).Clone
     End Sub
 #End Region
 
