@@ -98,9 +98,9 @@ Imports HIT.Contract
         If dictionary.Contains(Me.GetType.ToString & ".mhHit") Then
             dictionary.Remove(Me.GetType.ToString & ".mhHit")
         End If
-        dictionary.Add(Me.GetType.ToString & ".mh", mh)
-        dictionary.Add(Me.GetType.ToString & ".mv", mv)
-        dictionary.Add(Me.GetType.ToString & ".mhHit", mhHit)
+        dictionary.Add(Me.GetType.ToString & ".mh", MeasurementBase(Of Linear, MeasurementUnit(Of Linear)).Create(mh.Value(Linear.mm), Linear.mm))
+        dictionary.Add(Me.GetType.ToString & ".mv", MeasurementBase(Of Linear, MeasurementUnit(Of Linear)).Create(mv.Value(Linear.mm), Linear.mm))
+        dictionary.Add(Me.GetType.ToString & ".mhHit", MeasurementBase(Of Linear, MeasurementUnit(Of Linear)).Create(mhHit.Value(Linear.mm), Linear.mm))
     End Sub
 
     ''' <summary>
@@ -186,11 +186,11 @@ Public MustInherit Class CaseSlabGeomerie
             dictionary.Remove(GetType(CaseSlabGeomerie).ToString & "._nomC")
         End If
         ' Remove comes before Add because Add throws on an existing key.
-        dictionary.Add(GetType(CaseSlabGeomerie).ToString & "._nomC", Me._nomC)
+        dictionary.Add(GetType(CaseSlabGeomerie).ToString & "._nomC", MeasurementBase(Of Linear, MeasurementUnit(Of Linear)).Create(Me._nomC.Value(Linear.mm), Linear.mm))
         If dictionary.Contains(GetType(CaseSlabGeomerie).ToString & "._nomCy") Then
             dictionary.Remove(GetType(CaseSlabGeomerie).ToString & "._nomCy")
         End If
-        dictionary.Add(GetType(CaseSlabGeomerie).ToString & "._nomCy", Me._nomCy)
+        dictionary.Add(GetType(CaseSlabGeomerie).ToString & "._nomCy", MeasurementBase(Of Linear, MeasurementUnit(Of Linear)).Create(Me._nomCy.Value(Linear.mm), Linear.mm))
     End Sub
     Public Overridable Sub setValues(ByVal dictionary As IDictionary, ByVal args As System.ComponentModel.PropertyChangedEventArgs) Implements IMap.setValues
         If dictionary.Contains(GetType(CaseSlabGeomerie).ToString & "._nomC") Then
