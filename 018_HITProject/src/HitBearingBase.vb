@@ -49,15 +49,19 @@ Public MustInherit Class HitBearingBase
     Private _HeightOffsetParallelToX As New HeightOffset
 
     ''' <summary>
-    ''' The constructor subscribes only to the instance that exists at construction. An instance
-    ''' assigned here is not forwarded.
+    ''' The constructor subscribes to the instance that exists at construction. An instance
+    ''' assigned here replaces that subscription and is forwarded.
     ''' </summary>
     Public Property HeightOffsetParallelToX() As HeightOffset
         Get
             Return _HeightOffsetParallelToX
         End Get
         Set(ByVal value As HeightOffset)
+            If value Is _HeightOffsetParallelToX Then Exit Property
+            If _HeightOffsetParallelToX IsNot Nothing Then RemoveHandler _HeightOffsetParallelToX.PropertyChanged, AddressOf HeightOffsetParallelToX_PropertyChanged
             _HeightOffsetParallelToX = value
+            If _HeightOffsetParallelToX IsNot Nothing Then AddHandler _HeightOffsetParallelToX.PropertyChanged, AddressOf HeightOffsetParallelToX_PropertyChanged
+            OnPropertyChanged("HeightOffsetParallelToX")
         End Set
     End Property
 
