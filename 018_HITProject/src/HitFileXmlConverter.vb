@@ -92,7 +92,8 @@ Partial Public Class HitFileXmlConverter
         End If
         XML = XML & "</DOCUMENT>"
         ' The markup above is written with single quotes and turned into double quotes here.
-        ' Every apostrophe inside a value read from the file is changed as well.
+        ' Apostrophes in the project values are escaped beforehand; any in other values read
+        ' from the file are changed as well.
         _OuterXml = XML.Replace("'", Convert.ToChar(34).ToString())
         Return True
     End Function
@@ -117,7 +118,7 @@ Partial Public Class HitFileXmlConverter
             XML = XML & "<PrNr value=""" & GetFileValue("Projekt", "ProNr", "", _FileName) & """ />"
         End If
         XML = XML & "</Project>"
-        Return XML
+        Return XML.Replace("'", "&apos;")
     End Function
 
     Private Function PositionGetXML(ByVal posNr As Integer) As String
@@ -561,8 +562,9 @@ Partial Public Class HitFileXmlConverter
                         strXML = strXML & HD.XML.ValueString("mR", CDbl(DSF(4).Replace(","c, "."c)).ToString("0.####"))
                         strXML = strXML & HD.XML.ValueString("ExLineLoads", CDbl(DSF(5).Replace(","c, "."c)).ToString("0.####"))
                     End If
+                Case Else
+                    strXML = strXML & HD.XML.ValueString("DefaultValues", True.ToString)
             End Select
-            strXML = strXML & HD.XML.ValueString("DefaultValues", True.ToString)
             strXML = strXML & "</PartialSafetyFactor>"
             Return strXML
         End Function
