@@ -70,9 +70,11 @@ Public Class Geomentry
 
         Ausgabe &= "<Geometry>"
         Ausgabe &= XML.ValueString("GeometryCase", Me._GeometryCase)
-        For i As Integer = 0 To Me._Components.Count - 1
-            Ausgabe &= CType(Me._Components(i), IDataXMLValues).GetXMLValues
-        Next
+        If Not Me._Components Is Nothing Then
+            For i As Integer = 0 To Me._Components.Count - 1
+                Ausgabe &= CType(Me._Components(i), IDataXMLValues).GetXMLValues
+            Next
+        End If
         Ausgabe &= "</Geometry>"
         Return Ausgabe
     End Function
@@ -219,9 +221,8 @@ Public Class HitGeometryFactory
                         Exit For
                     End If
                 Next
-                ' The result is whether the trimmed case name occurs anywhere in the attribute
-                ' string. For example, with "All\-C1\-C2", "C1" is rejected and "C3" is accepted.
-                GeoCaseOK = Attrib.GeometryCases.IndexOf(geometryCase.Trim) < 0
+                ' A case is rejected only on an exact trimmed match. For example, with
+                ' "All\-C1\-C2", "C1" is rejected and "C3" is accepted.
             End If
 
             'Codetesting
