@@ -71,8 +71,6 @@ Public Class HitLoadsFactory
                             Exit For
                         End If
                     Next
-
-                    bGeometryCaseCheck = (b.GeometryCases.IndexOf(geometryCase.Trim) < 0)
                 End If
             End If
 
