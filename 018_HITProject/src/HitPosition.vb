@@ -192,6 +192,7 @@ Public Class HitPosition
             ' A user is created only in server mode and only when the node has a User element. It
             ' reads its values from the same position node.
             If ProgramProperties.ProgramMode = EProgramMode.Server AndAlso Not xmlNode.SelectSingleNode("User") Is Nothing Then
+                If m_UserFactory Is Nothing Then m_UserFactory = New UserFactory
                 MyBase.User = m_UserFactory.CreateNewUser()
                 DirectCast(MyBase.User, IDataXMLValues).SetXMLValues(xmlNode)
             End If
