@@ -82,7 +82,7 @@ Imports System.ComponentModel
         Return xmlStr
     End Function
     Public Sub SetXMLValues(xmlNode As System.Xml.XmlNode) Implements SellaVia.Data.IDataXMLValues.SetXMLValues
-        If xmlNode Is Nothing Then Return
+        If xmlNode Is Nothing OrElse Me._Components Is Nothing Then Return
         Dim parentNode As System.Xml.XmlNode = xmlNode.SelectSingleNode("Loads")
 
         'Deregister
