@@ -78,6 +78,7 @@ Public Class ResultController
     End Sub
 
     Private Sub Calculation_Cleared(sender As Object, e As EventArgs)
+        If Pos Is Nothing Then Exit Sub
         Pos.Results.Clear()
         Dim locValidationService = StaticServiceLocator.GetService(Of IValidatingController)()
         If locValidationService IsNot Nothing Then
@@ -96,6 +97,7 @@ Public Class ResultController
         RefeshPositionList()
     End Sub
     Private Sub RefeshPositionList()
+        If Pos Is Nothing Then Exit Sub
         ' Results are cleared first, so every early exit leaves them empty.
         Pos.Results.Clear()
         Dim locSelection As IHitSelection = StaticServiceLocator.GetService(Of IHitSelection)()
