@@ -107,7 +107,7 @@ Public Class TransportAnchorPart
         buildXML.Append(SellaVia.XML.ValueString("Width", Me._width.Value(Linear.mm).ToString("0.#")))
         buildXML.Append(SellaVia.XML.ValueString("No", Me._no.ToString))
         ' The element is TAName, not Name, and SetXMLValues reads the same tag.
-        buildXML.Append(SellaVia.XML.ValueString("TAName", Me._name.ToString()))
+        buildXML.Append(SellaVia.XML.ValueString("TAName", If(Me._name, String.Empty)))
         buildXML.Append("</TransportAnchorPart>")
         Return buildXML.ToString()
     End Function
