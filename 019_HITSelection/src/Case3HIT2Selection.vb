@@ -386,7 +386,7 @@ Public Class Case3HIT2Selection
         End If
         ' Takes the index ByVal, so LeftBearingStartIndex stays at the last left bearing after
         ' this call.
-        Dim secsRight = GenerateMultiPieceBearingRightY(BearingData, LeftBearingStartIndex, NoHP2CSB, "VT, BQZ, BQ", hitSortOrder)
+        Dim secsRight = GenerateMultiPieceBearingRightY(BearingData, LeftBearingStartIndex, NoHP2CSB, EleWishHIT1Type, hitSortOrder)
         m_LayingSelectionList.AddRange(secsRight)
 
         If m_LayingSelectionList.Count > iLayingSelectionListStartIndex Then
@@ -415,7 +415,7 @@ Public Class Case3HIT2Selection
                 Dim elementList = m_LayingSelectionList(i).ElementList
 
                 For ee As Integer = 0 To elementList.Count - 1
-                    If (elementList.Count > 0) Then
+                    If (elementList.Count > 0) AndAlso elementList(ee).Element IsNot Nothing Then
                         If elementList(ee).Element.MainType <> firstHitElementMainType Then
                             reCalc = True
                             Exit For
@@ -602,7 +602,7 @@ Public Class Case3HIT2Selection
                 ' 130.
                 Dim minWidth As Single = CSng(Math.Max(INFILL_MIN_LENGTH, NoCsbLength + Me.InfillCornerLength))
                 If (infillBottomSize.Width >= minWidth AndAlso infillBottomSize.Height >= minWidth) Then
-                    Dim lsEdgeInBottom As LayingSection = New LayingSection(_serviceContainer, "ECK", New PointF(CSng(Me.InfillCornerLength), outerSize.Height), New PointF(CSng(_Geo.L(mm) - Me.InfillCornerLength), -NoCsbLength))
+                    Dim lsEdgeInBottom As LayingSection = New LayingSection(_serviceContainer, "ECK", New PointF(CSng(Me.InfillCornerLength), outerSize.Height), New PointF(-NoCsbLength, CSng(_Geo.L(mm) - Me.InfillCornerLength)))
                     Dim sEdgeInBottom As InFillsCornerHIT2Strategy = New InFillsCornerHIT2Strategy(_serviceContainer, NoCsbLength + Me.InfillCornerLength) With {.Angel = Degree.Create(-180)}
                     lsEdgeInBottom.SubLayingSectionList(0).LayingStrategyList.Add(sEdgeInBottom)
                     lsEdgeInBottom.Start()
@@ -662,7 +662,7 @@ Public Class Case3HIT2Selection
                     ' skip by have corner-infill
                     heightOffset = NoCsbLength
                     Dim firstLaySecListLast = firstLaySecList(firstLaySecList.Count - 1)
-                    If (Math.Abs(firstLaySecListLast.StartPoint.Y - (firstCorner.X + NoCsbLength)) > INFILL_MIN_LENGTH) Then
+                    If (Math.Abs(firstLaySecListLast.EndPoint.X - (secondCorner.X - NoCsbLength)) > INFILL_MIN_LENGTH) Then
                         ' if vertical is infills don't show horizontal filled is to large then skip
                         widthOffset = 0 ' hack
                     End If
