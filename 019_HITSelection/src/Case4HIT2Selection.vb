@@ -323,7 +323,7 @@ Public Class Case4HIT2Selection
                     Dim layingSectionOut = New LayingSection(ServiceProvider,
                                                        "ECK",
                                                        New PointF(InfillCornerLength, bounds.Height),
-                                                       New PointF(m_geometrie.L(Linear.mm) - InfillCornerLength, -insulation))
+                                                       New PointF(-insulation, m_geometrie.L(Linear.mm) - InfillCornerLength))
                     Dim Angel = Degree.Create(-180)
                     Dim InfillCornerStrategy = New InFillsCornerHIT2Strategy(ServiceProvider, insulation + InfillCornerLength) With {.Angel = Angel}
                     layingSectionOut.SubLayingSectionList(0).LayingStrategyList.Add(InfillCornerStrategy)
