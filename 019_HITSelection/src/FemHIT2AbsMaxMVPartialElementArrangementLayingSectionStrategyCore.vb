@@ -190,6 +190,7 @@ Public Class FemHIT2AbsMaxMVPartialElementArrangementLayingSectionStrategyCore
             If partLayingSection.ElementList Is Nothing OrElse partLayingSection.ElementList.Count = 0 Then status.SetOK(False)
 
             partLayingSection.SubLayingSectionList(0).Status = status
+            If partLayingSection.ElementList IsNot Nothing Then
             partLayingSection.ElementList.ForEach(
                 Sub(i)
                     ' Positions are local to the part; StartInX shifts them onto the whole
@@ -203,6 +204,7 @@ Public Class FemHIT2AbsMaxMVPartialElementArrangementLayingSectionStrategyCore
                         tmpHTElements.Remove(i)
                     End If
                 End Sub)
+            End If
 
             ' Each call adds one SubLayingSection per part to the outer section; calling again
             ' adds them again.
@@ -416,10 +418,9 @@ Public Class FemHIT2AbsMaxMVPartialElementArrangementLayingSectionStrategyCore
     Public Sub FillFemPartsLists(tmpFemPartsLists As List(Of List(Of Double)), femPartsLists As List(Of Double),
                                  intervalLength As Double)
         If femPartsLists.Count > 0 Then femPartsLists.Clear()
-        ' tmpFemPartsLists must hold at least one list, since Max over an empty sequence
-        ' throws. Levels of all combination groups merge by position: even positions take the
-        ' largest, odd the smallest, with no reversal.
-        For i = 0 To tmpFemPartsLists.Select(Function(n) n.Count).Max - 1
+        ' An empty tmpFemPartsLists gives no levels. Levels of all combination groups merge
+        ' by position: even positions take the largest, odd the smallest, with no reversal.
+        For i = 0 To tmpFemPartsLists.Select(Function(n) n.Count).DefaultIfEmpty(0).Max - 1
             If i Mod 2 = 0 Then
                 Dim tmpValue As Double = -1
                 For t = 0 To tmpFemPartsLists.Count - 1
@@ -529,7 +530,7 @@ Public Class FemHIT2AbsMaxMVPartialElementArrangementLayingSectionStrategyCore
         ' geoLength.
         Dim tmpDelta As Double = geoPartsLists.Sum - geoLength
 
-        If Math.Abs(tmpDelta) > 0.001 Then 'Differenz muss mindestens 1mm be
+        If geoPartsLists.Count > 0 AndAlso Math.Abs(tmpDelta) > 0.001 Then 'Differenz muss mindestens 1mm be
             Dim tmpi As Integer = 0
             ' With more than two parts the change goes to part 1, leaving both end parts as
             ' rounded.
