@@ -148,7 +148,12 @@ Public Class FemHIT2CornerLayingSectionStrategy
                         End If
                     ElseIf TypeOf (cutElements(i)) Is CutOptInfills Then
                         Dim arguments As New HIT2FKDataArguments(m_Pos.GeneralStatements.InsulatingWidth, h, cutElements(i).Length)
-                        m_ElementList.Add(Db.GetSelectableElement(arguments))
+                        Dim infill As ISelectableHitElement = Db.GetSelectableElement(arguments)
+                        If infill Is Nothing Then
+                            m_ElementList = Nothing
+                            Return
+                        End If
+                        m_ElementList.Add(infill)
                     ElseIf TypeOf (cutElements(i)) Is CutOptAirGab Then
                         pos += cutElements(i).Length
                         Continue For
