@@ -84,7 +84,7 @@ Public Class FemHit2PointSupportElementWishStrategy333
                 For Each item In _wishElementHIT2Typs
                     Dim wishItem = item
                     'wir nehmen alle die was wir wozu auch immer brauchen.
-                    convenientList.AddRange((From ite In hit.ElementList Where Regex.Match(ite.Type, wishItem).Success))
+                    convenientList.AddRange((From ite In hit.ElementList Where Regex.Match(ite.Type, wishItem).Success AndAlso Not convenientList.Contains(ite)).ToList())
                 Next
                 ' convenientList is filled before the clear because it is built from
                 ' hit.ElementList.
