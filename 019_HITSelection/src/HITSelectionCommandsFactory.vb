@@ -95,7 +95,6 @@ Friend Class HITSelectionCommandsFactory
                             Exit For
                         End If
                     Next
-                    ghitcmd = (att.GeometryCases.IndexOf(geometryCase.Trim) < 0)
                 End If
 
                 ghitdesignCode = False
