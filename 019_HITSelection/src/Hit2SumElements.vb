@@ -140,10 +140,9 @@ Public Class Hit2SumElements
             If propertyInfos(i).PropertyType.IsInterface Then        'IStaticForces, IBuildingPhysics, ICosts, IHTForces , IReinforcement, IShearReinforcement
                 If propertyInfos(i).Name = "StaticForces" Then        'IStaticForces
                     Dim staticForcesNode = xmlNode.SelectSingleNode(propertyInfos(i).Name)
-                    ' unit_V may still hold its default "kN/m" here or may already come from
-                    ' XML, depending on property order. With any other unit the forces stay
-                    ' Nothing.
-                    If staticForcesNode IsNot Nothing AndAlso Me.unit_V = "kN/m" Then
+                    ' unit_V is taken from XML here, whatever the property order. With any
+                    ' other unit than "kN/m" the forces stay Nothing.
+                    If staticForcesNode IsNot Nothing AndAlso SellaVia.XML.GetAttributes(Of Object)(xmlNode.SelectSingleNode("unit_V"), "value", Me.unit_V).ToString = "kN/m" Then
                         Me._StaticForces = New Hit2StaticForcesLine
                         Dim staticForcesProperytInfos = Me.StaticForces.GetType.GetProperties()
                         For j = 0 To staticForcesProperytInfos.Length - 1
