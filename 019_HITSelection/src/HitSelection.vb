@@ -400,9 +400,9 @@ Public Class HitSelection : Implements IHitSelection
             If simpleLayingSection.Count.Equals(Me._LayingSectionList.Count) Then
                 For layingSectionID As Int32 = 0 To Me._LayingSectionList.Count - 1 Step 1
                     If Not Me._LayingSectionList(layingSectionID).ElementList.Count.Equals(simpleLayingSection.Item(layingSectionID).ElementList.Count) Then
-                        ' Exit For here leaves the section loop, so one element-count mismatch
-                        ' stops restoring this and every later section.
-                        Exit For
+                        ' A section whose element count differs keeps its current selection;
+                        ' the later sections are still restored.
+                        Continue For
                     End If
                     For selectableHitElement As Int32 = 0 To Me._LayingSectionList(layingSectionID).ElementList.Count - 1 Step 1
 
