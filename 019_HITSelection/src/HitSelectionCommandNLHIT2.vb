@@ -78,7 +78,7 @@ Public Class HitSelectionCommandNLHIT2
                 End If
                 If differentSegment Then
                     ' When the reference element is FK, no new segment is opened; the
-                    ' differing element only becomes the new reference.
+                    ' differing element joins the current segment and becomes the new reference.
                     If locElement.Element.MainType <> "FK" Then
                         locElement = layingSection.ElementList(i)
                         locSegment.xEnd = xEndSegment
@@ -88,6 +88,7 @@ Public Class HitSelectionCommandNLHIT2
                         locSegmentList.Add(locSegment)
                     Else
                         locElement = layingSection.ElementList(i)
+                        locSegment.ElementList.Add(layingSection.ElementList(i))
                     End If
 
                 Else
