@@ -108,7 +108,7 @@ Public Class LayingSection
         Dim clonedSection As ILayingSection = Nothing
 
         Dim stream As MemoryStream = New MemoryStream()
-        Dim formatter As BinaryFormatter = New BinaryFormatter()
+        Dim formatter As BinaryFormatter = New BinaryFormatter(Nothing, New StreamingContext(StreamingContextStates.All, m_serviceContainer))
         formatter.Serialize(stream, Me)
         stream.Seek(0, SeekOrigin.Begin)
         clonedSection = CType(formatter.Deserialize(stream), ILayingSection)
@@ -164,6 +164,7 @@ Public Class LayingSection
     ''' </summary>
     Public Sub Clear()
 
+        RemoveHandlerElementChanged()
         _ElementList.Clear()
         _SumElementList.Clear()
     End Sub
@@ -385,7 +386,7 @@ Public Class LayingSection
 
     ''' <summary>
     ''' Each call adds another subscription to every current element. Start calls it once per
-    ''' rebuild.
+    ''' rebuild, after Clear has taken the old subscriptions off.
     ''' </summary>
     Private Sub AddHandlerElementChanged()
         For n As Integer = 0 To Me._ElementList.Count - 1
@@ -394,7 +395,9 @@ Public Class LayingSection
     End Sub
     Private Sub RemoveHandlerElementChanged()
         For n As Integer = 0 To Me._ElementList.Count - 1
-            RemoveHandler Me._ElementList.Item(n).ElementChanged, AddressOf ElementList_ElementChanged
+            If Me._ElementList.Item(n) IsNot Nothing Then
+                RemoveHandler Me._ElementList.Item(n).ElementChanged, AddressOf ElementList_ElementChanged
+            End If
         Next
     End Sub
 
@@ -425,7 +428,9 @@ Public Class LayingSection
     Private Sub ElementList_BeforeElementChanged(ByVal sender As Object, ByVal e As ElementChangedEventArgs)
         'Since we are chaning referrence in case insert or remove, which isc done here by just assigning null
         'We need to remove attached event by hand
-        RemoveHandler _ElementList.Item(e.Index).ElementChanged, AddressOf ElementList_ElementChanged
+        If _ElementList.Item(e.Index) IsNot Nothing Then
+            RemoveHandler _ElementList.Item(e.Index).ElementChanged, AddressOf ElementList_ElementChanged
+        End If
     End Sub
     Private Sub ElementList_AfterElementChanged(ByVal sender As Object, ByVal e As ElementChangedEventArgs)
         ' The new value can be Nothing, in which case nothing is attached, but the totals are
@@ -454,11 +459,13 @@ Public Class LayingSection
         info.AddValue("SumElementList", Me._SumElementList)
         info.AddValue("Status", Me._Status)
         info.AddValue("Length", Me._Length)
+        info.AddValue("InputElementsCount", Me._inputElementsCount)
     End Sub
 
     ''' <summary>
     ''' This constructor does not chain to Me.New. The sub section list starts empty, the input
-    ''' element count is 0 and the service container stays Nothing. Element change handlers are
+    ''' element count is read when stored and is -1 otherwise, and the service container is
+    ''' taken from the streaming context when one is given there. Element change handlers are
     ''' attached only by Start.
     ''' </summary>
     Public Sub New(info As System.Runtime.Serialization.SerializationInfo, context As System.Runtime.Serialization.StreamingContext)
@@ -472,6 +479,13 @@ Public Class LayingSection
         Me._Status = info.GetValue("Status", GetType(SelectionStatus))
 
         Me._Length = info.GetDouble("Length")
+
+        Me._inputElementsCount = -1
+        For Each entry As SerializationEntry In info
+            If entry.Name = "InputElementsCount" Then Me._inputElementsCount = CInt(entry.Value)
+        Next
+
+        m_serviceContainer = TryCast(context.Context, IServiceProvider)
 
         ' List change handlers must be hooked here as well, since the other constructor is not
         ' run.
