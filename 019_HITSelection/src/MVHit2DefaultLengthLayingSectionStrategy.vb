@@ -206,7 +206,12 @@ Public Class MVHit2DefaultLengthLayingSectionStrategy
                     Dim args As HIT2FKDataArguments = New HIT2FKDataArguments(_Pos.GeneralStatements.InsulatingWidth _
                                                                          , hHit _
                                                                          , parts.Item(index).Length)
-                    _ElementList.Add(HitBasis.GetSelectableElement(args))
+                    Dim hitInfill As ISelectableHitElement = HitBasis.GetSelectableElement(args)
+                    If hitInfill Is Nothing Then
+                        _ElementList = Nothing
+                        Exit Sub
+                    End If
+                    _ElementList.Add(hitInfill)
                 ElseIf TypeOf parts.Item(index) Is CutOptAirGab Then
                     ' A gap adds no element but moves the next start. For example, 1000, gap 20,
                     ' 500 gives 0–1000 and 1020–1520.
