@@ -141,6 +141,8 @@ Public Class ResistanceCalculation
 
         m_Asreq_1M_Minus = 0.0
 
+        m_Asprov_1M_Minus = 0.0
+
         ' The first two digits after "C" become fck, with the space and slash optional:
         ' "C30/37" and "C 30/37" both give 30.
         Dim match As System.Text.RegularExpressions.Match = _
@@ -330,6 +332,8 @@ Public Class ResistanceCalculation
         m_FcRd_Minus = 0.0
 
         m_Asreq_1M_Minus = 0.0
+
+        m_Asprov_1M_Minus = 0.0
 
         Dim MVX_res As New ResistanceCalculation_MVX
         ' The callee takes dsTB before nCSB, unlike this method's order. Both runs use the
