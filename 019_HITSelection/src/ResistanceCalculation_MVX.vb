@@ -96,17 +96,19 @@ Public Class ResistanceCalculation_MVX
         As_TB_erf = m_tb_0 / fyd
 
         'Asprov_1M
-        As_TB_vorh = PI / 4 * 12 ^ 2 * b_tb
+        As_TB_vorh = PI / 4 * dsTB ^ 2 * b_tb
         'VRd
-        VRd = Math.Min(b_csb * As_TB_1Z_Min / 1000, m_tb_0 * (83 - Zb) / t_Hsp)
+        VRd = Math.Min(b_csb * As_TB_1Z_Min / 1000, m_tb_0 * (83 - Zb) / t_Hsp / 1000)
         'MRd
         MRd = mEd_KNm_m
 
-        ' VRd does not enter Beta. The provided tension area uses a fixed 12 diameter
-        ' regardless of dsTB.
+        ' VRd does not enter Beta. The provided tension area uses the diameter dsTB.
         Dim beta_Tb As Double = As_TB_erf / As_TB_vorh
         Dim beta_Cd As Double = FcEd / FcRd
         Beta = Math.Max(beta_Cd, beta_Tb)
+        If Double.IsNaN(Beta) Then
+            Beta = 9999
+        End If
 
     End Sub
 
