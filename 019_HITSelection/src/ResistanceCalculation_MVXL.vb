@@ -72,10 +72,14 @@ Public Class ResistanceCalculation_MVXL
         End If
         Dim fyd As Double = 500 / 1.15 ' N/mm²
         Dim TanAlpha As Double = Math.Tan(alpha_SB * Math.PI / 180)
-        ' There is no separate path for nCSB = 0, so rhoCSB can be zero where it divides below.
+        ' Without transverse compression bars the section carries nothing; rhoCSB must not be zero below.
         nCSB = Math.Max(0, nCSB)
         nSB = Math.Max(0, nSB)
         nTB = Math.Max(0, nTB)
+        If nCSB = 0 Then
+            Beta = Double.PositiveInfinity
+            Exit Sub
+        End If
         ' rhoCSB comes from nCSB and rhoSB from nSB.
         Dim rhoCSB As Double = nCSB / b * 1000 '1/m³
         Dim rhoTB As Double = nTB / b * 1000 ' 1/m³
@@ -110,6 +114,10 @@ Public Class ResistanceCalculation_MVXL
         VEdZV = vEd_Plus_kN_m * 1000
         ' With h' = h_cv − 21, d1 solves 2·d1·rhoCSB·FcuDiag_16·(h' − d1/2) = MEd, i.e. the
         ' compression force times its lever arm equals the moment.
+        If (h_cv - 6 - 15) ^ 2 - MEd / (rhoCSB * FcuDiag_16) < 0 Then
+            Beta = Double.PositiveInfinity
+            Exit Sub
+        End If
         Dim d1 = Math.Min(83, h_cv - 6 - 15 - ((h_cv - 6 - 15) ^ 2 - MEd / (rhoCSB * FcuDiag_16)) ^ 0.5)
         Dim FcCSD_MEd = 2 * d1 * rhoCSB * FcuDiag_16
         'QUERKRAFTANTEIL
@@ -133,7 +141,7 @@ Public Class ResistanceCalculation_MVXL
         ' the maximum.
         FcsD_gesamt = -(-FcCSD_MEd + (FcsD_vEd))
         As_TB_erf = FcsD_gesamt / fyd
-        As_TB_vorh = Math.PI / 4 * (12 ^ 2) * rhoTB
+        As_TB_vorh = Math.PI / 4 * (dsTB ^ 2) * rhoTB
         MRd = mEd_KNm_m
 
         Dim beta_MEd, beta_TB As Double
