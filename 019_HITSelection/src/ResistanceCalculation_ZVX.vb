@@ -188,9 +188,9 @@ Public Class ResistanceCalculation_ZVX
         Dim Beta_MSB As Double = 0
         'Gurtdruck 
         Dim zs2B As Double = (83 + (z_CSB) * TanAlpha) / 2
-        ' The difference of squares reduces to 83 · z_CSB · tan(alpha) · KL · nCSB. For Elem_80 at
-        ' 45° that is 157,036 × nCSB.
-        Dim Fcsd_2B As Double = (Math.Pow(zs2B, 2) - Math.Pow(zs2B - 83, 2)) * KL_Coeff * nCSB
+        ' The difference of squares reduces to 83 · z_CSB · tan(alpha) · KL · rhoSB. For Elem_80 at
+        ' 45° that is 157,036 × rhoSB.
+        Dim Fcsd_2B As Double = (Math.Pow(zs2B, 2) - Math.Pow(zs2B - 83, 2)) * KL_Coeff * rhoSB
         'Querkraft 
         Dim vrdcB As Double = (83 * (2 * rhoSB * FcuDiag_16 * TanAlpha)) + (rhoSB * vrds)
         ' Both searches stop at this bound.
@@ -202,16 +202,13 @@ Public Class ResistanceCalculation_ZVX
             ' Step up while the ratio is below 1. After an overshoot, halve the step from the last
             ' value that stayed below 1.
             If Beta_MSB < 1 Then
+                ' A step stops at the bound, which is tested like any other value; if it holds,
+                ' the search ends there.
+                If vRd_QS >= vRd_GD Then Exit Do
                 vRd_Prev = vRd_QS
-                vRd_QS = vRd_Prev + vRd_Step
-                ' The previous value is tested, so the bound is only applied once a full step has
-                ' passed it.
-                If vRd_Prev > vRd_GD Then
-                    vRd_QS = vRd_GD
-                    Exit Do
-                End If
+                vRd_QS = Math.Min(vRd_Prev + vRd_Step, vRd_GD)
             Else
-                vRd_Step = vRd_Step / 2
+                vRd_Step = (vRd_QS - vRd_Prev) / 2
                 vRd_QS = vRd_Prev + vRd_Step
             End If
             'QUERKRAFTANTEIL
@@ -229,14 +226,11 @@ Public Class ResistanceCalculation_ZVX
         'MNSCHRÄGSTAB DEN WIR SUCHEN WIR ZU BERECHNAN MIT VERSCHIEDEN Werte  
         Do
             If Beta_MSB < 1 Then
+                If vRd_MSB >= vRd_GD Then Exit Do
                 vRd_Prev = vRd_MSB
-                vRd_MSB = vRd_Prev + vRd_Step
-                If vRd_Prev > vRd_GD Then
-                    vRd_MSB = vRd_GD
-                    Exit Do
-                End If
+                vRd_MSB = Math.Min(vRd_Prev + vRd_Step, vRd_GD)
             Else
-                vRd_Step = vRd_Step / 2
+                vRd_Step = (vRd_MSB - vRd_Prev) / 2
                 vRd_MSB = vRd_Prev + vRd_Step
             End If
             'QUERKRAFTANTEIL
