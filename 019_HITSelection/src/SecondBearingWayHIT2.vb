@@ -233,6 +233,8 @@ Public Class SecondBearingWayHIT2
         ' d is the slab height minus the nominal cover, e.g. 250 - 35 = 215 mm.
         Dim d = slabHeiht - geometryCaseSlab.nomC(Linear.mm)
         tag = layingSectionSegment.Token
+        ' Without a slab concrete, the concrete chosen in Init is used for the slab as well.
+        Dim slabConcrete As String = If(m_Position.GeneralStatements.ConcreteSlab IsNot Nothing, m_Position.GeneralStatements.ConcreteSlab.Name, m_Concrete)
         'fest abgebildete Typen
         If layingSectionSegment.ElementList.Where(Function(n) n.Element.MainType = "MVX").Any() Then
             Dim compareFunc = Function(calc As ResistanceCalculation) As Boolean
@@ -257,8 +259,8 @@ Public Class SecondBearingWayHIT2
             ' VEd_n. Keep this step before compareFunc is called.
             M_n = Math.Abs(M_n)
             V_n = Math.Abs(V_n)
-            m_ResistanceCalculation1.CalculationMVX(m_Concrete, m_Position.GeneralStatements.ConcreteSlab.Name, m_Position.GeneralStatements.InsulatingWidth, layingSectionSegment.Length, d, m_nTB - 1, m_nCSB_p, 12, M_n, V_n, V_p)
-            m_ResistanceCalculation2.CalculationMVX(m_Concrete, m_Position.GeneralStatements.ConcreteSlab.Name, m_Position.GeneralStatements.InsulatingWidth, layingSectionSegment.Length, d, m_nTB, m_nCSB_p - 1, 12, M_n, V_n, V_p)
+            m_ResistanceCalculation1.CalculationMVX(m_Concrete, slabConcrete, m_Position.GeneralStatements.InsulatingWidth, layingSectionSegment.Length, d, m_nTB - 1, m_nCSB_p, 12, M_n, V_n, V_p)
+            m_ResistanceCalculation2.CalculationMVX(m_Concrete, slabConcrete, m_Position.GeneralStatements.InsulatingWidth, layingSectionSegment.Length, d, m_nTB, m_nCSB_p - 1, 12, M_n, V_n, V_p)
             ' Each run drops one bar from a different group: run 1 has one tension bar fewer,
             ' run 2 one CSB fewer. The run with the higher Beta governs. Betas are compared
             ' rounded to five decimals with a small margin, so a tie goes to run 2; e.g.
@@ -284,8 +286,8 @@ Public Class SecondBearingWayHIT2
                               End Function
 
             V_n = Math.Abs(V_n)
-            m_ResistanceCalculation1.CalculationZVX(m_Concrete, m_Position.GeneralStatements.ConcreteSlab.Name, m_Position.GeneralStatements.InsulatingWidth, layingSectionSegment.Length, m_nSB - 1, m_nCSB_p, m_dsSB, m_alphaSB, V_n)
-            m_ResistanceCalculation2.CalculationZVX(m_Concrete, m_Position.GeneralStatements.ConcreteSlab.Name, m_Position.GeneralStatements.InsulatingWidth, layingSectionSegment.Length, m_nSB, m_nCSB_p - 1, m_dsSB, m_alphaSB, V_n)
+            m_ResistanceCalculation1.CalculationZVX(m_Concrete, slabConcrete, m_Position.GeneralStatements.InsulatingWidth, layingSectionSegment.Length, m_nSB - 1, m_nCSB_p, m_dsSB, m_alphaSB, V_n)
+            m_ResistanceCalculation2.CalculationZVX(m_Concrete, slabConcrete, m_Position.GeneralStatements.InsulatingWidth, layingSectionSegment.Length, m_nSB, m_nCSB_p - 1, m_dsSB, m_alphaSB, V_n)
             If Math.Round(m_ResistanceCalculation1.Beta, 5) > Math.Round(m_ResistanceCalculation2.Beta, 5) + 0.000001 Then
                 result = compareFunc(m_ResistanceCalculation1)
             Else
@@ -315,8 +317,8 @@ Public Class SecondBearingWayHIT2
                               End Function
             ' The lambda reads V_p when it runs, so it stores this absolute value.
             V_p = Math.Abs(V_p)
-            m_ResistanceCalculation1.CalculationZDX(m_Concrete, m_Position.GeneralStatements.ConcreteSlab.Name, m_Position.GeneralStatements.InsulatingWidth, layingSectionSegment.Length, slabHeiht, m_nSB - 1, m_nCSB_p, m_dsSB, m_alphaSB, V_p, M_n)
-            m_ResistanceCalculation2.CalculationZDX(m_Concrete, m_Position.GeneralStatements.ConcreteSlab.Name, m_Position.GeneralStatements.InsulatingWidth, layingSectionSegment.Length, slabHeiht, m_nSB, m_nCSB_p - 1, m_dsSB, m_alphaSB, V_p, M_n)
+            m_ResistanceCalculation1.CalculationZDX(m_Concrete, slabConcrete, m_Position.GeneralStatements.InsulatingWidth, layingSectionSegment.Length, slabHeiht, m_nSB - 1, m_nCSB_p, m_dsSB, m_alphaSB, V_p, M_n)
+            m_ResistanceCalculation2.CalculationZDX(m_Concrete, slabConcrete, m_Position.GeneralStatements.InsulatingWidth, layingSectionSegment.Length, slabHeiht, m_nSB, m_nCSB_p - 1, m_dsSB, m_alphaSB, V_p, M_n)
             If Math.Round(m_ResistanceCalculation1.Beta, 5) > Math.Round(m_ResistanceCalculation2.Beta, 5) + 0.000001 Then
                 result = compareFunc(m_ResistanceCalculation1, m_ResistanceCalculation2)
             Else
@@ -446,9 +448,9 @@ Public Class SecondBearingWayHIT2
 
             M_n = Math.Abs(M_n)
             V_n = Math.Abs(V_n)
-            m_ResistanceCalculation1.CalculationMVXL(m_Concrete, m_Position.GeneralStatements.ConcreteSlab.Name, m_Position.GeneralStatements.InsulatingWidth, layingSectionSegment.Length, d, m_nTB - 1, 10.5, m_nCSB_p, m_nSB, m_dsSB, m_alphaSB, M_n, V_n, V_p)
-            m_ResistanceCalculation2.CalculationMVXL(m_Concrete, m_Position.GeneralStatements.ConcreteSlab.Name, m_Position.GeneralStatements.InsulatingWidth, layingSectionSegment.Length, d, m_nTB, 10.5, m_nCSB_p - 1, m_nSB, m_dsSB, m_alphaSB, M_n, V_n, V_p)
-            m_ResistanceCalculation3.CalculationMVXL(m_Concrete, m_Position.GeneralStatements.ConcreteSlab.Name, m_Position.GeneralStatements.InsulatingWidth, layingSectionSegment.Length, d, m_nTB, 10.5, m_nCSB_p, m_nSB - 1, m_dsSB, m_alphaSB, M_n, V_n, V_p)
+            m_ResistanceCalculation1.CalculationMVXL(m_Concrete, slabConcrete, m_Position.GeneralStatements.InsulatingWidth, layingSectionSegment.Length, d, m_nTB - 1, 10.5, m_nCSB_p, m_nSB, m_dsSB, m_alphaSB, M_n, V_n, V_p)
+            m_ResistanceCalculation2.CalculationMVXL(m_Concrete, slabConcrete, m_Position.GeneralStatements.InsulatingWidth, layingSectionSegment.Length, d, m_nTB, 10.5, m_nCSB_p - 1, m_nSB, m_dsSB, m_alphaSB, M_n, V_n, V_p)
+            m_ResistanceCalculation3.CalculationMVXL(m_Concrete, slabConcrete, m_Position.GeneralStatements.InsulatingWidth, layingSectionSegment.Length, d, m_nTB, 10.5, m_nCSB_p, m_nSB - 1, m_dsSB, m_alphaSB, M_n, V_n, V_p)
             ' MVXL has three runs, each with one bar fewer: tension bar, CSB or shear bar. Run
             ' 1 governs only if its Beta is above both others. Otherwise run 2 is weighed
             ' against run 3, and a tie goes to run 3.
