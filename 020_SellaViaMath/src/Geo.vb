@@ -460,6 +460,7 @@ Public Class Geo
             ' xs and ys are written only on the True path.
             t = (dy21 * (X11 - X21) - dx21 * (Y11 - Y21)) /
                     (dx21 * (Y12 - Y11) - dy21 * (X12 - X11))
+            If Double.IsNaN(t) OrElse Double.IsInfinity(t) Then Return False
             xs = X11 + t * (X12 - X11)
             ys = Y11 + t * (Y12 - Y11)
 
@@ -1201,6 +1202,7 @@ Public Class Geo
                 x = (L ^ 2 / ((LP2.X - LP1.X) ^ 2 + (LP2.Y - LP1.Y) ^ 2 + (LP2.Z - LP1.Z) ^ 2)) ^ 0.5
                 Margin_Point.X = (LP2.X - LP1.X) * x + LP1.X
                 Margin_Point.Y = (LP2.Y - LP1.Y) * x + LP1.Y
+                Margin_Point.Z = (LP2.Z - LP1.Z) * x + LP1.Z
         End Select
     End Function
 
