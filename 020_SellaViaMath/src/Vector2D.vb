@@ -236,7 +236,7 @@ Public Class Vector2D
 
     '等しい場合Trueを返す
     Public Overrides Function Equals(ByVal obj As Object) As Boolean
-        If obj Is Nothing Then
+        If Not TypeOf obj Is Vector2D Then
             Return False
         End If
 
