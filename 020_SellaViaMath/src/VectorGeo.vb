@@ -1505,13 +1505,13 @@ Public Class VectorGeo
                 Else
                     'Der zweite Schnitt (2) ist der Starte
                     'und der 1. Schnittpunkt wird der Endpunkt vom 1. Bogen
-                    If (isIntersection1OnArc) Then
+                    If (isIntersection2OnArc) Then
                         newArcVectors(0) = lineCut2
                     Else
                         newArcVectors(0) = startVector
                     End If
 
-                    If (isIntersection2OnArc) Then
+                    If (isIntersection1OnArc) Then
                         newArcVectors(1) = lineCut1
                     Else
                         newArcVectors(1) = endVector
@@ -2126,7 +2126,7 @@ Public Class VectorGeo
             Else
                 'Wenn beide Linien versucht haben zu trimmen jedoch keine Veränderung möglich -> Beide
                 'Bögen weg
-                Return isDelete And Not (leftResult And rightResult)
+                Return isDelete And (leftResult Or rightResult)
             End If
             Return True
         Else
