@@ -152,6 +152,7 @@ Friend Class cIntersectionLayers
         Loop While aLIndex < LayerFacingSlab.Count
 
         locPoly.Dispose()
+        locPath.Dispose()
         ' Drops later exact duplicates, such as a crossing that coincides with a vertex. The list
         ' instance is kept and refilled.
         Dim intList As List(Of cItem) = RemoveDoubleItems(FaceSlabListe)
@@ -221,6 +222,7 @@ Friend Class cIntersectionLayers
         Loop While bLIndex < LayerBaseSlab.Count
 
         locPoly.Dispose()
+        locPath.Dispose()
         Dim intList As List(Of cItem) = RemoveDoubleItems(BaseSlabListe)
         BaseSlabListe.Clear()
         For i As Integer = 0 To intList.Count - 1
@@ -445,7 +447,9 @@ Friend Class cIntersectionLayers
     ''' </summary>
     Private Shared Function IsPointOnOuterPath(ByVal Pu As PointF, ByVal path As GraphicsPath) As Boolean
 
-        Return path.IsOutlineVisible(Pu, New Pen(Color.Transparent, 1))
+        Using locPen As New Pen(Color.Transparent, 1)
+            Return path.IsOutlineVisible(Pu, locPen)
+        End Using
 
     End Function
     ''' <summary>
