@@ -68,9 +68,8 @@ Friend Class cPolygon
 
     Public Sub AddItem(ByVal x As Double, ByVal y As Double)
 
-        ' CInt rounds half to even, so 2.5 becomes 2. Coordinates lose their fractions before
-        ' being stored as PointF.
-        PointList.Add(New Drawing.Point(CInt(x), CInt(y)))
+        ' Coordinates keep their fractions, narrowed to Single precision for PointF.
+        PointList.Add(New PointF(CSng(x), CSng(y)))
 
     End Sub
 
@@ -103,9 +102,9 @@ Friend Class cPolygon
         Next
 
         _Area = Trapezsumme / 2.0
-        ' This only ever sets the flag to True. Only the list constructor sets both flags
-        ' explicitly.
-        If _Area < 0.0 Then _AreaNegativ = True
+        ' Both flags follow the sign of the latest area; a zero area sets neither.
+        _AreaNegativ = (_Area < 0.0)
+        _AreaPositiv = (_Area > 0.0)
 
         Area = _Area
     End Function
