@@ -55,6 +55,7 @@ Public NotInheritable Class CustomElementAdapter
         ' match the stored values exactly. Either capacity of a pair is enough to pass the filter.
         Dim list As List(Of Hit2Element) = (From data In Repository
                                             Where String.Equals(data.MainType, "MV", StringComparison.InvariantCultureIgnoreCase)
+                                            Where data.InsulatingWidth = insulatingWidth
                                             Where data.Length = l
                                             Where data.Height = h
                                             Where data.M1 >= m OrElse data.M2 >= m
@@ -82,6 +83,7 @@ Public NotInheritable Class CustomElementAdapter
 
         Dim list As List(Of Hit2Element) = (From data In Repository
                                             Where String.Equals(data.MainType, "ZV", StringComparison.InvariantCultureIgnoreCase)
+                                            Where data.InsulatingWidth = insulatingWidth
                                             Where data.Length = l
                                             Where data.Height = h
                                             Where data.M1 >= m OrElse data.M2 >= m
@@ -102,6 +104,7 @@ Public NotInheritable Class CustomElementAdapter
     Public Function GetDdElements(l As Double, h As Double, insulatingWidth As Contract.EInsulatingWidth, m1 As Double, m2 As Double, v1 As Double, v2 As Double, staticForces As Contract.IStaticForces, loadFactor As Double, concreteCover As Double) As IEnumerable(Of IHit2Element)
         Dim list As List(Of Hit2Element) = (From data In Repository
                                             Where String.Equals(data.MainType, "DD", StringComparison.InvariantCultureIgnoreCase)
+                                            Where data.InsulatingWidth = insulatingWidth
                                             Where data.Length = l
                                             Where data.Height = h
                                             Where data.M1 >= m1 OrElse data.M2 >= m2
@@ -121,6 +124,7 @@ Public NotInheritable Class CustomElementAdapter
     Public Function GetZdElements(l As Double, h As Double, insulatingWidth As Contract.EInsulatingWidth, m1 As Double, m2 As Double, v1 As Double, v2 As Double, staticForces As Contract.IStaticForces, loadFactor As Double, concreteCover As Double) As IEnumerable(Of IHit2Element)
         Dim list As List(Of Hit2Element) = (From data In Repository
                                             Where String.Equals(data.MainType, "ZD", StringComparison.InvariantCultureIgnoreCase)
+                                            Where data.InsulatingWidth = insulatingWidth
                                             Where data.Length = l
                                             Where data.Height = h
                                             Where data.M1 >= m1 OrElse data.M2 >= m2
@@ -143,6 +147,7 @@ Public NotInheritable Class CustomElementAdapter
         ' Max make the stored order of each pair irrelevant.
         Dim list As List(Of Hit2Element) = (From data In Repository
                                             Where String.Equals(data.MainType, "MD", StringComparison.InvariantCultureIgnoreCase)
+                                            Where data.InsulatingWidth = insulatingWidth
                                             Where data.Length = l
                                             Where data.Height = h
                                             Where m1.IsBetweenII(Math.Min(data.M1, data.M2), Math.Max(data.M1, data.M2)) AndAlso m2.IsBetweenII(Math.Min(data.M1, data.M2), Math.Max(data.M1, data.M2))
