@@ -138,8 +138,9 @@ Friend Class DBDesignCodeFundation
         sql.Parameters.AddWithValue("@Concrete", Concrete)
         Dim adtableConc As New OleDbDataAdapter(sql)
         Dim tableConc As New DataTable
-        adtableConc.Fill(tableConc)
         Dim _firstConc As String = Concrete
+        Try
+            adtableConc.Fill(tableConc)
         ' Tries each concrete returned by qryConcretesLower in the order the query gives them,
         ' and stops at the first one that yields resistance rows. If that query returns no
         ' rows, the method returns Nothing.
@@ -185,8 +186,10 @@ Friend Class DBDesignCodeFundation
             _table = dataset.Tables("LoadResistance")
             If _table.Rows.Count > 0 Then Exit For
         Next
-        Concrete = _firstConc
-        conn.Close()
+        Finally
+            Concrete = _firstConc
+            conn.Close()
+        End Try
         Return _table
     End Function
 
@@ -229,6 +232,7 @@ Friend Class DBDesignCodeFundation
 
     Protected Overridable Function GetLoadCapacityDataTable(ByVal mainType As String, ByVal subType As String, m As Double, v As Double, h As Double) As DataTable
         Dim _table As DataTable = Nothing
+        Dim _firstConc As String = Concrete
         Try
             If conn.State = ConnectionState.Closed Then
                 conn.Open()
@@ -239,7 +243,6 @@ Friend Class DBDesignCodeFundation
             Dim adtableConc As New OleDbDataAdapter(sql)
             Dim tableConc As New DataTable
             adtableConc.Fill(tableConc)
-            Dim _firstConc As String = Concrete
             For i As Integer = 0 To tableConc.Rows.Count - 1
                 Concrete = tableConc.Rows(i).Item("Concrete").ToString
                 Dim cmdText As String = "qryGetElements"
@@ -287,6 +290,8 @@ Friend Class DBDesignCodeFundation
             conn.Close()
         Catch ex As Exception
             Console.Error.WriteLine(ex.Message)
+            Concrete = _firstConc
+            DataBaseClose()
         End Try
         Return _table
     End Function
