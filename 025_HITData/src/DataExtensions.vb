@@ -33,7 +33,7 @@ Public Module DbExtensions
         ' instead of an exception.
         Dim result As qryDataBaseFilesResult = Nothing
 
-        Dim cmd As New OleDbCommand("qryDatabaseFiles", connection)
+        Using cmd As New OleDbCommand("qryDatabaseFiles", connection)
         cmd.CommandType = CommandType.StoredProcedure
 
         ' OLE DB binds parameters by position, not by name, so "@A" only has to be the single
@@ -57,6 +57,7 @@ Public Module DbExtensions
 
 
             End If
+        End Using
         End Using
         Return result
     End Function
