@@ -94,12 +94,13 @@ Public NotInheritable Class PocoFallback
 
 	Private Function PredicateMinMax(resistance As Hit2Resistance, minM As Double, maxM As Double, minV As Double, maxV As Double) As Boolean
 		resistance.ThrowIfNull(NameOf(resistance))
-		' M1 and V1 must reach the scaled minimum, and M2 and V2 must not exceed the scaled
-		' maximum, each within a tolerance of 0.0001.
-		Return resistance.M1.IsGreaterOrEqual(minM / m_MaximumUtilization, 0.0001) AndAlso
-			   resistance.M2.IsLowerOrEqual(maxM / m_MaximumUtilization, 0.0001) AndAlso
-			   resistance.V1.IsGreaterOrEqual(minV / m_MaximumUtilization, 0.0001) AndAlso
-			   resistance.V2.IsLowerOrEqual(maxV / m_MaximumUtilization, 0.0001)
+		' The smaller resistance of each pair must not exceed the scaled minimum, and the larger
+		' must reach the scaled maximum, each within a tolerance of 0.0001. The stored order of a
+		' pair does not matter (ZDX keeps V1 = VRd, V2 = -VRd).
+		Return Math.Min(resistance.M1, resistance.M2).IsLowerOrEqual(minM / m_MaximumUtilization, 0.0001) AndAlso
+			   Math.Max(resistance.M1, resistance.M2).IsGreaterOrEqual(maxM / m_MaximumUtilization, 0.0001) AndAlso
+			   Math.Min(resistance.V1, resistance.V2).IsLowerOrEqual(minV / m_MaximumUtilization, 0.0001) AndAlso
+			   Math.Max(resistance.V1, resistance.V2).IsGreaterOrEqual(maxV / m_MaximumUtilization, 0.0001)
 	End Function
 
 	Private Function PredicateGreater(resistance As Hit2Resistance, predicateBuilder As PocoPredicateBuilder) As Boolean
@@ -124,15 +125,16 @@ Public NotInheritable Class PocoFallback
 		Dim connection = Me.m_context.GetPocoRepository(Of Hit2Resistance)().Connection
 		Dim result As New List(Of String)
 		Try
-			Dim command = connection.CreateCommand()
-			command.CommandText = "qryConcretesLower"
-			command.CommandType = CommandType.StoredProcedure
-			command.Parameters.Add(New OleDbParameter("@Concrete", concrete))
-			connection.OpenIfNot()
-			Using data As DataTable = command.ExecuteReader.ToDataTable
-				For Each r As DataRow In data.Rows
-					result.Add(r.Field(Of String)("Concrete"))
-				Next
+			Using command = connection.CreateCommand()
+				command.CommandText = "qryConcretesLower"
+				command.CommandType = CommandType.StoredProcedure
+				command.Parameters.Add(New OleDbParameter("@Concrete", concrete))
+				connection.OpenIfNot()
+				Using reader = command.ExecuteReader(), data As DataTable = reader.ToDataTable
+					For Each r As DataRow In data.Rows
+						result.Add(r.Field(Of String)("Concrete"))
+					Next
+				End Using
 			End Using
 		Catch ex As Exception
 			' Errors are only written to standard error. The caller gets the concretes read so
