@@ -32,7 +32,7 @@ Public Module RegexExtensions
         For Each groupMatch As Match In groupCollection
             Dim matchString As String = groupMatch.ToString()
             For Each gName As String In groupNames
-                If matchString.Contains(gName) Then
+                If matchString.Contains("(?<" & gName & ">") Then
                     ' Value is the text between the first '>' and the first ')' of the piece, e.g.
                     ' "(?<fck>\d{2})" gives "\d{2}".
                     Dim groupValue As String = matchString.Substring(matchString.IndexOf(">") + 1, matchString.IndexOf(")") - matchString.IndexOf(">") - 1).Trim
