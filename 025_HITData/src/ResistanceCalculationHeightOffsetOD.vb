@@ -287,9 +287,9 @@ Public Class ResistanceCalculationHeightOffsetOD
         Dim tauRdc As Double = If(concreteStrength > 20.001, If(hpsp = EInsulatingWidth.HP, 14.488636363636363, 17 / 1.6), If(hpsp = EInsulatingWidth.HP, 12.363636363636363, 9.066666666666666))
         Dim deltaD As Double = If(hpsp = EInsulatingWidth.HP, 110, 150)
         Dim kFaktor As Double = If(hpsp = EInsulatingWidth.HP, 132, 120)
-        ' Unlike MV and ZV, s uses the per-metre counts of both arms, e.g. 4 + 4 over b = 1000
-        ' gives 8 * 137 = 1096, capped at b.
-        Dim s As Double = Math.Min((ascsp + ascsn) * 137, b)
+        ' Like MV and ZV, s uses the stirrup counts, here of both arms, e.g. 4 + 4 gives
+        ' 8 * 137 = 1096, capped at b.
+        Dim s As Double = Math.Min((nCSB_p + nCSB_n) * 137, b)
         Dim phi As Double = Math.PI / 4 * dsTB ^ 2
         Dim mEd As Double = MeasurementBase(Of PointMoment, MeasurementUnit(Of PointMoment)).Convert(mEd_KNm_m, PointMoment.kNm, PointMoment.Nmm)
         Dim vEd As Double = MeasurementBase(Of Pointload, MeasurementUnit(Of Pointload)).Convert(vEd_Plus_kN_m, Pointload.kN, Pointload.N)
