@@ -39,7 +39,7 @@ Friend Class ShearReinforcementAngleProvider
         Dim jointWidth = "HP"
         If (element.Type.Contains("SP")) Then jointWidth = "SP"
         ' Only the first matching row is used; rows come in main type ID order.
-        Dim angles = m_angles.Select($"MainType = '{element.MainType}' AND JointWidth = '{jointWidth}' AND hCv = {element.h} AND SBDiameter = {sbDiameter}")
+        Dim angles = m_angles.Select($"MainType = '{element.MainType}' AND JointWidth = '{jointWidth}' AND hCv = {element.h.ToString(CultureInfo.InvariantCulture)} AND SBDiameter = {sbDiameter.ToString(CultureInfo.InvariantCulture)}")
 
         Dim angleRotation As Double
         ' A return of 0 means no angle is stored for this type, height and diameter.
@@ -52,7 +52,7 @@ Friend Class ShearReinforcementAngleProvider
             If element.MainType = "MVXL" Then Return angleRotation
         End If
 
-        Dim variants = m_BarVariant.Select($"MainType = '{element.MainType}' AND JointWidth = '{jointWidth}' AND ElementHeight = {element.h} AND BarDiameter = {sbDiameter}")
+        Dim variants = m_BarVariant.Select($"MainType = '{element.MainType}' AND JointWidth = '{jointWidth}' AND ElementHeight = {element.h.ToString(CultureInfo.InvariantCulture)} AND BarDiameter = {sbDiameter.ToString(CultureInfo.InvariantCulture)}")
 
         If variants.Count = 0 Then
             Return 0
