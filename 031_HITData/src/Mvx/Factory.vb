@@ -358,7 +358,7 @@ Namespace Mvx
                     If SelectID IsNot Nothing Then
                         SelElement.Element = SelectID
                     Else
-                        If parameter.BearingProperties IsNot Nothing AndAlso parameter.BearingProperties.HightOffsetType <> HeightOffsetType.None Then
+                        If parameter.BearingProperties IsNot Nothing AndAlso parameter.BearingProperties.HightOffsetType <> HeightOffsetType.None AndAlso Not ReferenceEquals(parameter.DataElementFactory, Nothing) Then
                             Dim Element As IHit2DataElement
                             Element = parameter.DataElementFactory.GetElement(SelElement.Element.Type)
                             If Element IsNot Nothing Then
