@@ -223,7 +223,7 @@ Namespace Mvxl
                     End If
 
                     If parameter.BearingProperties IsNot Nothing Then
-                        If parameter.BearingProperties.HightOffsetType <> HeightOffsetType.Standard Then
+                        If parameter.BearingProperties.HightOffsetType <> HeightOffsetType.Standard AndAlso parameter.DataElementFactory IsNot Nothing Then
                             Dim dataElement As IHit2DataElement = parameter.DataElementFactory.GetElement(SelElement.Element.Type)
 
                             If dataElement IsNot Nothing AndAlso dataElement.Tensionbars > 12 Then
