@@ -313,7 +313,11 @@ End Class
             cCombi.SubLoadCaseTerms.Add(cCombi.CreateNewLoadCaseTerm(i, ELoadCaseType.Leit, 0.5))
         Next
 
-        loadCombi = New LoadCombinationObjectTree(String.Format("L1?{0}*L2", (0.5).ToString(nf)), cCombi)
+        sCombi = "L1?{0}*L2"
+        For i As Integer = 3 To Me.FEM.maxLF
+            sCombi &= "?{0}*L" & i.ToString
+        Next
+        loadCombi = New LoadCombinationObjectTree(String.Format(sCombi, (0.5).ToString(nf)), cCombi)
         BearsList.CombinationRules.Add(loadCombi)
     End Sub
 
