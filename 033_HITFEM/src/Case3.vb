@@ -82,7 +82,7 @@ Imports SellaVia.FEM
             SetPartAreaLoad(3, Loads.p(Distributedload.kN_m2), xPart, yHalf, xPart + sX, sYLeft, "Flächenverkehrslast", "p")
         End If
 
-        If Loads.mR(LineMoment.kNm_m) > FemGeneration.NullTolerance Then
+        If Math.Abs(Loads.mR(LineMoment.kNm_m)) > FemGeneration.NullTolerance Then
             SetLineLoad(4, 0, Loads.mR(LineMoment.kNm_m), 0, eLineLoadSide.Globale_Z_Richtung_g, False, 0, 0, 0, "Randmoment", "mR")
 
             If Loads.gBalSurrounding Then
