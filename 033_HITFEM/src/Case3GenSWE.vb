@@ -74,8 +74,8 @@ Public Class Case3GenSWE
         Else
             ' nKy / 2 is a Double, and Convert.ToInt32 rounds halves to even. nKy = 9 gives
             ' 4.5, so node 4; nKy = 11 gives 5.5, so node 6; an even nKy gives exactly nKy /
-            ' 2. posY is that node's absolute Y, not an offset from node 1.
-            Dim posY As Double = Me.FEM.Knoten(Convert.ToInt32(Me.FEM.nKy / 2)).Y
+            ' 2. posY is that node's Y offset from node 1, like fStriche and fHoehe.
+            Dim posY As Double = Me.FEM.Knoten(Convert.ToInt32(Me.FEM.nKy / 2)).Y - Me.FEM.Knoten(1).Y
             ' Same case numbers as the split branch, so the combination numbering does not
             ' depend on which branch ran.
             FemModeling.SetPartAreaLoad(lastLF, sw.MueSnow * snowloads.s0(Distributedload.kN_m2), XAnf, 0, XAnf + fLaenge, posY, "Schneelast", "p")
