@@ -236,7 +236,7 @@ Public MustInherit Class Case5Gen
             bear = New FemBearing
             'X-Lager
             Lo = 0
-            ' The X bearing starts after the start notch and runs Loffsetx from there.
+            ' The X bearing starts after the start notch and ends at Loffsetx.
             Lo = Lo + oBear.NotchStart(Length.m)
             If Not oBear.OnePieceSupport = SupportType.Unsupported Then
                 bears.Bearing.Add(bear)
@@ -256,7 +256,7 @@ Public MustInherit Class Case5Gen
                     bear.TYP = FemBearing.eTypeLager.Virt4
                 End If
                 LoYmin = Lo - tolerance
-                LoYmax = Lo + Loffsetx + tolerance
+                LoYmax = Loffsetx + tolerance
                 ' Scans one node per step along the X edge. The scan assumes node X grows with
                 ' Ny, so the first node past LoYmax ends it; tolerance widens the window so
                 ' nodes sitting on a boundary are still caught.
