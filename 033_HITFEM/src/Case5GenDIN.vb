@@ -129,7 +129,7 @@ Public Class Case5GenDIN
         End If
 
         'Laststellung für Plattenrandmoment-Last
-        If Loads.mR(LineMoment.kNm_m) > NullTolerance Then                          'Spannung zwischen Punkten statt Knoten
+        If Math.Abs(Loads.mR(LineMoment.kNm_m)) > NullTolerance Then                          'Spannung zwischen Punkten statt Knoten
             ' These use the same node paths as the railing load. The edge stepped by 1 passes
             ' mR one argument later than the two edges stepped by nKy1 or nKy.
             FemModeling.SetLineLoad(mld - 1,, Loads.mR(LineMoment.kNm_m),, , , 1, (Me.FEM.nKx1 - 1) * Me.FEM.nKy1 + 1, Me.FEM.nKy1, "Randmoment", "mR")
