@@ -50,9 +50,9 @@ Public Class Case6GenPL
             FemModeling.SetPartAreaLoad(4, Loads.gCover(Distributedload.kN_m2), sx, 0, sx + lx, lx_start, "Belagsgewicht", "gCover")
             FemModeling.SetPartAreaLoad(3, Loads.gCover(Distributedload.kN_m2), sx, lx_start, sx + lx, ly, "Belagsgewicht", "gCover")
         Else
-            ' Convert.ToInt32 rounds halves to even, so nKy = 7 gives node 4 (from 3.5) but nKy =
-            ' 5 gives node 2 (from 2.5). This is the node's own Y, not an offset from node 1.
-            Dim lx_middle As Double = FEM.Knoten(Convert.ToInt32(FEM.nKy / 2)).Y
+            ' Halves round away from zero, so nKy = 7 gives node 4 (from 3.5) and nKy =
+            ' 5 gives node 3 (from 2.5). This is the node's own Y, not an offset from node 1.
+            Dim lx_middle As Double = FEM.Knoten(Convert.ToInt32(Math.Round(FEM.nKy / 2, MidpointRounding.AwayFromZero))).Y
             FemModeling.SetPartAreaLoad(2, Loads.gSlab(Distributedload.kN_m2), sx, 0, sx + lx, lx_middle, "Platteneigengewicht", "gSlab")
             FemModeling.SetPartAreaLoad(1, Loads.gSlab(Distributedload.kN_m2), sx, lx_middle, sx + lx, ly, "Platteneigengewicht", "gSlab")
             FemModeling.SetPartAreaLoad(4, Loads.gCover(Distributedload.kN_m2), sx, 0, sx + lx, lx_middle, "Belagsgewicht", "gCover")
@@ -70,7 +70,7 @@ Public Class Case6GenPL
             FemModeling.SetPartAreaLoad(7, Loads.p(Distributedload.kN_m2), sx, 0, sx + lx, lx_start, "Flächenverkehrslast", "p")
             FemModeling.SetPartAreaLoad(6, Loads.p(Distributedload.kN_m2), sx, lx_start, sx + lx, ly, "Flächenverkehrslast", "p")
         Else
-            Dim lx_middle As Double = FEM.Knoten(Convert.ToInt32(FEM.nKy / 2)).Y
+            Dim lx_middle As Double = FEM.Knoten(Convert.ToInt32(Math.Round(FEM.nKy / 2, MidpointRounding.AwayFromZero))).Y
             FemModeling.SetPartAreaLoad(7, Loads.p(Distributedload.kN_m2), sx, 0, sx + lx, lx_middle, "Flächenverkehrslast", "p")
             FemModeling.SetPartAreaLoad(6, Loads.p(Distributedload.kN_m2), sx, lx_middle, sx + lx, ly, "Flächenverkehrslast", "p")
         End If
