@@ -515,9 +515,9 @@ Public Class Case6GenDIN
         End If
 
 
-        ' The moment is applied only when mR is positive, while the case choice above tests
-        ' its magnitude.
-        If Loads.mR(LineMoment.kNm_m) > NullTolerance Then
+        ' The moment is applied when |mR| exceeds NullTolerance, matching the case choice
+        ' above.
+        If System.Math.Abs(Loads.mR(LineMoment.kNm_m)) > NullTolerance Then
             'Randmoment
             FemModeling.SetLineLoad(5, 0.0, Loads.mR(LineMoment.kNm_m), 0.0, SellaVia.FEM.FemModeling.eLineLoadSide.Start,
                                     False, 0, 0, 0, "Randmoment", "mR")
