@@ -45,7 +45,7 @@ Public Class Case6GenUSHIT2
         Else
             ' Convert.ToInt32 rounds half to even, so nKy = 5 gives 2.5 and node 2, while nKy
             ' = 7 gives 3.5 and node 4.
-            Dim h_z As Double = FEM.Knoten(Convert.ToInt32(FEM.nKy / 2.0R)).Y
+            Dim h_z As Double = FEM.Knoten(Convert.ToInt32(FEM.nKy / 2.0R)).Y - FEM.Knoten(1).Y
             FemModeling.SetPartAreaLoad(li, SLoad.s0(Distributedload.kN_m2), x_z, 0.0R, x_z + B, h_z, "Schneelast", "p")
             FemModeling.SetPartAreaLoad(li + 1, SLoad.s0(Distributedload.kN_m2), x_z, h_z, x_z + B, H, "Schneelast", "p")
         End If
