@@ -130,12 +130,10 @@ Public MustInherit Class ATensionBarPart(Of PartType As ITensionBarPart, Graphic
                 Points(i) = New PointF(poly.Point(i).XDraw, poly.Point(i).YDraw)
             Next i
 
-            ' x0*(1+(xn/x0-1)/2) equals (x0+xn)/2, so the gradient ends halfway between the
-            ' first and last points. For example, x0=100 and xn=140 give 120. It divides by
-            ' the first point's drawn coordinate, so a first point at 0 on either axis gives a
-            ' non-finite end.
-            Dim p As New PointF(poly.Point(0).XDraw * (1.0F + (poly.Point(poly.Count - 1).XDraw / poly.Point(0).XDraw - 1.0F) / 2.0F),
-                    poly.Point(0).YDraw * (1.0F + (poly.Point(poly.Count - 1).YDraw / poly.Point(0).YDraw - 1.0F) / 2.0F))
+            ' (x0+xn)/2 is used, so the gradient ends halfway between the
+            ' first and last points. For example, x0=100 and xn=140 give 120.
+            Dim p As New PointF((poly.Point(0).XDraw + poly.Point(poly.Count - 1).XDraw) / 2.0F,
+                    (poly.Point(0).YDraw + poly.Point(poly.Count - 1).YDraw) / 2.0F)
 
             Dim br As New System.Drawing.Drawing2D.LinearGradientBrush(New PointF(poly.Point(0).XDraw, poly.Point(0).YDraw),
                                           p, Color1, Color2)
@@ -143,6 +141,7 @@ Public MustInherit Class ATensionBarPart(Of PartType As ITensionBarPart, Graphic
             ' Color2, Color1 across the bar, which shades it like a round section.
             br.WrapMode = System.Drawing.Drawing2D.WrapMode.TileFlipX
             g.FillPolygon(br, Points)
+            br.Dispose()
 
         End If
     End Sub
