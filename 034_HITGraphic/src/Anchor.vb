@@ -64,10 +64,11 @@ Public Class Anchor
             ' grey and the axis is light.
             Dim lgb As LinearGradientBrush = New LinearGradientBrush( _
                 New PointF(contour.Point(0).XDraw, contour.Point(0).YDraw), _
-                New PointF(contour.Point(0).XDraw * (1.0F + (contour.Point(11).XDraw / contour.Point(0).XDraw - 1.0F) / 2.0F), contour.Point(0).YDraw * (1.0F + (contour.Point(11).YDraw / contour.Point(0).YDraw - 1.0F) / 2.0F)), _
+                New PointF(contour.Point(0).XDraw + (contour.Point(11).XDraw - contour.Point(0).XDraw) / 2.0F, contour.Point(0).YDraw + (contour.Point(11).YDraw - contour.Point(0).YDraw) / 2.0F), _
                 Color1, Color2)
             lgb.WrapMode = WrapMode.TileFlipX
             objG.FillPolygon(lgb, objPoints)
+            lgb.Dispose()
         End If
         MyBase.Draw(objG)
     End Sub
