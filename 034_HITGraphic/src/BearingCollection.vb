@@ -69,7 +69,7 @@ Public Class BearingCollection
         Dim situation As BearingSituation
 
 
-        If TypeOf (geodata) Is Case2SlabGeometrie Then
+        If TypeOf (geodata) Is Case2SlabGeometrie AndAlso bearing IsNot Nothing Then
             ' A ".Piece" change always starts from an empty collection.
             If changedProperty.Contains(".Piece") Then Me.Clear()
             Select Case bearing.Piece
