@@ -120,7 +120,7 @@ Public Class CornerElement
 
     Public Sub SetValue(AX As Double, AY As Double, EX As Double, EY As Double) Implements IGraphicHitElement.SetValue
         Me._XRectangle.SetValue(AX, AY, EX, EY)
-        Me._YRectangle.SetValue(EX, EY, EX - EY, EX)
+        Me._YRectangle.SetValue(EX, EY, EX - (EY - AY), AY + (EX - AX))
     End Sub
 
     Public Sub New(viewPort As vp_Viewport)
