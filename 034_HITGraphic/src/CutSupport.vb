@@ -67,7 +67,7 @@ Public Class CutSupport
             If IsPillar Then
                 toPillar()
             ElseIf box IsNot Nothing AndAlso box.Collection.Count = 4 Then
-                toBox(box.Point(1).X, box.Point(2).Y)
+                toBox(box.Point(1).X - box.Point(0).X, box.Point(2).Y - box.Point(1).Y)
             End If
         End If
 
