@@ -119,6 +119,9 @@ Public Class CutWall
         ' until it is visible again.
         If Visible = False Then Exit Sub
 
+        wall.Clear()
+        wall.CreatePoints(7)
+
         Select Case location
             Case ELocation.LEFT
                 ' The outline runs (0,0), (0.95,0), (0.95,-0.3), (1.2,-0.3), (1.2,0), (1.2,h),
