@@ -213,12 +213,13 @@ Public Class DSLCut
             Color1 = System.Drawing.Color.Gray
             Color2 = System.Drawing.Color.LightGray
 
-            Dim br As New System.Drawing.Drawing2D.LinearGradientBrush(New PointF(_contour.Point(0).XDraw, _contour.Point(0).YDraw),
-                                          New PointF(_contour.Point(0).XDraw * (1.0F + (_contour.Point(11).XDraw / _contour.Point(0).XDraw - 1.0F) / 2.0F),
-                                                     _contour.Point(0).YDraw * (1.0F + (_contour.Point(11).YDraw / _contour.Point(0).YDraw - 1.0F) / 2.0F)),
+            Using br As New System.Drawing.Drawing2D.LinearGradientBrush(New PointF(_contour.Point(0).XDraw, _contour.Point(0).YDraw),
+                                          New PointF((_contour.Point(0).XDraw + _contour.Point(11).XDraw) / 2.0F,
+                                                     (_contour.Point(0).YDraw + _contour.Point(11).YDraw) / 2.0F),
                                           Color1, Color2)
-            br.WrapMode = System.Drawing.Drawing2D.WrapMode.TileFlipX
-            objG.FillPolygon(br, Points)
+                br.WrapMode = System.Drawing.Drawing2D.WrapMode.TileFlipX
+                objG.FillPolygon(br, Points)
+            End Using
         End If
         ' The base draw comes after the fill so outlines are drawn over it.
         MyBase.Draw(objG)
