@@ -135,8 +135,8 @@ Public Class DetailGraphicElementPlan
                     _tensionBarsPlan = New TensionBarsOuOdPlan(tbList, viewPort)
                 Else
                     _tensionBarsPlan = New TensionBarsPlan(tbList, viewPort)
-                    Me.Add(_tensionBarsPlan)
                 End If
+                Me.Add(_tensionBarsPlan)
             End If
         End If
 
@@ -289,13 +289,14 @@ Public Class LinkPlan
             ' This is the midpoint of the first and last drawn points. For example, x0 = 10 and xn
             ' = 30 give 10 * (1 + (3 - 1) / 2) = 20.
             Dim point2 As Drawing.PointF = New PointF(poly.Point(0).XDraw * (1 + (poly.Point(poly.Count - 1).XDraw / poly.Point(0).XDraw - 1) / 2), poly.Point(0).YDraw * (1 + (poly.Point(poly.Count - 1).YDraw / poly.Point(0).YDraw - 1) / 2))
-            Dim b As New Drawing.Drawing2D.LinearGradientBrush(New PointF(poly.Point(0).XDraw, poly.Point(0).YDraw),
+            Using b As New Drawing.Drawing2D.LinearGradientBrush(New PointF(poly.Point(0).XDraw, poly.Point(0).YDraw),
                                                                 point2,
                                                                 Color1, Color2)
             ' With TileFlipX the gradient mirrors past the midpoint, so the shading runs Gray to
             ' LightGray and back again.
             b.WrapMode = Drawing.Drawing2D.WrapMode.TileFlipX
             g.FillPolygon(b, points)
+            End Using
         End If
     End Sub
     Public Overrides Sub Draw(ByRef objG As Drawing.Graphics)
