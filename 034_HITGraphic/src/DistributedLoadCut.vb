@@ -303,11 +303,12 @@ Public Class DistributedLoadCut
         End If
 
         ' maxQ has to be set before ModifyGraphic, because getHeight divides every value by
-        ' it. It is taken from self-weight, finishes, live load and the edge line load.
+        ' it. It is taken from self-weight, finishes, live load, the edge line load and snow.
         maxQ = SlabLoadSlabQ
         maxQ = System.Math.Max(maxQ, SlabLoadCoverQ)
         maxQ = System.Math.Max(maxQ, SlabLoadPQ)
         maxQ = System.Math.Max(maxQ, SlabLoadBalQ)
+        maxQ = System.Math.Max(maxQ, SnowLoadQ)
         ModifyGraphic()
     End Sub
 
@@ -520,7 +521,7 @@ Public Class DistributedLoadCut
             actY += getHeight(SnowLoadQ)
             actY += margin
         End If
-        mBounds.Height = actY
+        mBounds.Height = actY - startPoint.Y
     End Sub
 
     Private Sub SetAllowEditProperies(dl As IEditable, id As String, tag As Object)

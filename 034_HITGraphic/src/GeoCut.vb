@@ -171,7 +171,7 @@ Public Class GeoCut
         End If
         ModifyLines()
         SetBounds()
-        If description IsNot Nothing Then description.MoveTo(point.X, (loads.Bounds.Height) + marginText)
+        If description IsNot Nothing Then description.MoveTo(point.X, (loads.Bounds.Y + loads.Bounds.Height) + marginText)
     End Sub
 
 #Region "CreateGraphic"
@@ -374,7 +374,7 @@ Public Class GeoCut
         ModifyLines()
 
         ' The caption is placed above the loads, so it must come after loads.Init.
-        description.SetValue(point.X, (loads.Bounds.Height) + marginText, name, Viewport.Font)
+        description.SetValue(point.X, (loads.Bounds.Y + loads.Bounds.Height) + marginText, name, Viewport.Font)
 
         setColorsAndBindings()
         SetBounds()
@@ -1223,7 +1223,7 @@ Public Class GeoCut
         ModifyGraphic()
         ModifyElements()
         ModifyLines()
-        If description IsNot Nothing Then description.MoveTo(point.X, (loads.Bounds.Height) + marginText)
+        If description IsNot Nothing Then description.MoveTo(point.X, (loads.Bounds.Y + loads.Bounds.Height) + marginText)
         SetBounds()
     End Sub
 
