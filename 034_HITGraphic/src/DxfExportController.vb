@@ -22,7 +22,7 @@ Public NotInheritable Class DxfExportController
 
     Public Sub Export()
 
-        Dim sfd As New SaveFileDialog With {
+        Using sfd As New SaveFileDialog With {
             .Filter = "DXF-Format (*.DXF)|*.DXF",
             .FileName = Regex.Replace("Position.dxf", "[\\/:*?""|<>]", Function(c) "_")
        }
@@ -36,6 +36,7 @@ Public NotInheritable Class DxfExportController
             ' A file is written only when the dialog returns OK.
             m_graphic.Picture.DXF(sfd.FileName)
         End If
+        End Using
 
     End Sub
 
