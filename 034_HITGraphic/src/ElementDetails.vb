@@ -89,6 +89,10 @@ Public Class ElementDetails
         Clear()
         Dim locInfoInterval As Double = 0.5
         Dim locPosX As Double = 0
+        If locHitSelection Is Nothing Then
+            OnPropertyChanged("RefreshGraphic")
+            Return
+        End If
         For i As Integer = 0 To (locHitSelection.PosElementList.Count - 1)
             Dim row As IHitSumElements = locHitSelection.PosElementList(i)
             Dim locElementDetailItem As New ElementDetailItem(m_serviceContainer)
