@@ -626,11 +626,11 @@ Public Class GeoCut
                                 ptVT3.Y = ptVT4.Y - Linear.Convert(22.5, Linear.mm, Linear.m) + yc
                                 ptVT2.X = ptVT3.X - yc
                                 ptVT2.Y = ptVT3.Y
-                                ptVT1.X = ptVT2.X + yc * Math.Sin(32)
-                                ptVT1.Y = ptVT2.Y + yc * Math.Cos(32)
+                                ptVT1.X = ptVT2.X + yc * Math.Sin(32 * Math.PI / 180)
+                                ptVT1.Y = ptVT2.Y + yc * Math.Cos(32 * Math.PI / 180)
 
                                 slab.NewPoint(ptVT1)
-                                slab.CreateCurve(-yc * Math.Sin(32), -yc * Math.Cos(32), -58, 20)
+                                slab.CreateCurve(-yc * Math.Sin(32 * Math.PI / 180), -yc * Math.Cos(32 * Math.PI / 180), -58, 20)
                         End Select
 
                 End Select
@@ -747,7 +747,7 @@ Public Class GeoCut
                     dimLineH.allowMouseOver = Not IsMBControled
                     dimLineH.allowEdit = Not IsMBControled
 
-                    dimLineV.SetValue(slab.Point(1).X - marginText, hHit.V(Linear.m), slab.Point(1).X - marginText, slab.Point(1).Y, "v = ")
+                    dimLineV.SetValue(slab.Point(1).X - marginText, slab.Point(1).Y + hHit.V(Linear.m), slab.Point(1).X - marginText, slab.Point(1).Y, "v = ")
                     dimLineV.ID = "v"
                     dimLineV.allowMouseOver = Not IsMBControled
                     dimLineV.allowEdit = Not IsMBControled
@@ -789,7 +789,7 @@ Public Class GeoCut
                     dimLineL.RightOpen = True
                     dimLineL.allowMouseOver = Not IsMBControled
                     dimLineL.allowEdit = Not IsMBControled
-                    dimLineHitRight.SetValue(slab.Point(1).X, point.Y - 0.2, slab.Point(1).X + elementWidth, -0.2, "", vp_Dimensional_Line.DL_TextAlign.center)
+                    dimLineHitRight.SetValue(slab.Point(1).X, point.Y - 0.2, slab.Point(1).X + elementWidth, point.Y - 0.2, "", vp_Dimensional_Line.DL_TextAlign.center)
                 Case ExtraLineLoad.DirectionType.y
                     If geoCase.Equals("Case5") Then
                         dimLineL.SetValue(slab.Point(0).X, point.Y - 0.2, slab.Point(1).X, point.Y - 0.2, "Lkx = ")
@@ -1004,6 +1004,7 @@ Public Class GeoCut
     ''' last calculation.
     ''' </summary>
     Public Sub calculation_Cleared(sender As System.Object, e As System.EventArgs)
+        If slab Is Nothing Then Exit Sub
         slab.Clear()
         slab.CreatePoints(4)
         ModifySlab()
