@@ -310,7 +310,13 @@ Public Class GeoGraphic
             Return _VisibilityController
         End Get
         Set(value As Hit2DGraphicController)
+            If _VisibilityController IsNot Nothing Then
+                RemoveHandler _VisibilityController.PropertyChanged, AddressOf VisibilityController_PropertyChanged
+            End If
             _VisibilityController = value
+            If _VisibilityController IsNot Nothing Then
+                AddHandler _VisibilityController.PropertyChanged, AddressOf VisibilityController_PropertyChanged
+            End If
         End Set
     End Property
 
@@ -323,6 +329,7 @@ Public Class GeoGraphic
 
             Case "LayingSectionVisibility"
                 _Plan.LayingSections.LayingSectionColorOnly = _VisibilityController.LayingSectionVisibility
+                _Plan.Visible = _VisibilityController.PlanVisibility Or _VisibilityController.LayingSectionVisibility
 
             Case "DetailGraphicVisibility"
                 _Plan.LayingSections.ShowDetailElement = _VisibilityController.DetailGraphicVisibility
@@ -431,6 +438,9 @@ Public Class GeoGraphic
         RemoveHandler _MeasurementController.PropertyChanged, AddressOf GraphicMeasurement_PropertyChanged
         If m_LanguageService IsNot Nothing Then
             RemoveHandler m_LanguageService.CultureChanged, AddressOf CultureChanged
+        End If
+        If m_backgroundBinding IsNot Nothing Then
+            m_backgroundBinding.Dispose()
         End If
     End Sub
 
