@@ -1092,7 +1092,10 @@ Public Class GeoPlanLineSupport
     ''' keep their own colour.
     ''' </summary>
     Private Sub setColorAndBinding()
-        ' Clearing first keeps repeated calls from adding a second binding per line.
+        ' Disposing and clearing first keeps repeated calls from adding a second binding per line.
+        For Each oldBinding In m_bindings
+            oldBinding.Dispose()
+        Next
         m_bindings.Clear()
         Dim service = m_serviceContainer.GetService(Of ColorProxyController)
 
