@@ -177,10 +177,12 @@ Public Class Hit2DMeasurementController
 
         Dim measureUnitName = String.Empty
         ' measureUnitName is set to an empty string just above, so this branch is the one
-        ' taken. _default ends True and LinearUnit takes the slab unit.
+        ' taken. _default ends True and LinearUnit takes the slab unit when the service is present.
         If (measureUnitName.Length = 0) Then
             Me._default = True
-            Me._LinearUnit = Me._AppMeasureUnit.SlabLinearUnit
+            If (Me._AppMeasureUnit IsNot Nothing) Then
+                Me._LinearUnit = Me._AppMeasureUnit.SlabLinearUnit
+            End If
         Else
             Me._default = False
             Dim myUnits = MeasurementBase(Of Linear, MeasurementUnit(Of Linear)).GetUnits()
@@ -220,14 +222,14 @@ Public Class Hit2DMeasurementController
 
     ''' <summary>
     ''' Symbols are compared rather than references, so a same-symbol unit never replaces the
-    ''' stored one. In that case the service's sender and arguments are forwarded, so listeners
+    ''' stored one. In that case LinearUnit is still raised from this controller, so listeners
     ''' still refresh.
     ''' </summary>
     Private Sub AppMeasureUnit_MeasureUnitChanged(sender As Object, e As EventArgs)
         If (Not Me._LinearUnit.Symbol.Equals(Me._AppMeasureUnit.SlabLinearUnit.Symbol)) Then
             Me.LinearUnit = _AppMeasureUnit.SlabLinearUnit
         Else
-            RaiseEvent PropertyChanged(sender, e)
+            OnPropertyChanged("LinearUnit")
         End If
     End Sub
 End Class
