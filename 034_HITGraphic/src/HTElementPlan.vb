@@ -14,7 +14,7 @@ Public Class HTElementPlan
     Private _tensionBarsPlan As TensionBarPlanBase
 
     Sub New(ByVal viewPort As vp_Viewport)
-        Viewport = viewPort
+        Me.Viewport = viewPort
     End Sub
 
     ''' <summary>
