@@ -56,6 +56,8 @@ Public Class LoadList2D
     ''' </summary>
     Public Sub Modify(ByVal changedProperty As String) Implements IHITGraphic.Modify
 
+        If dLoads Is Nothing OrElse load Is Nothing Then Return
+
         dLoads.Modify(changedProperty)
 
         If changedProperty.Contains("Load") Then
@@ -63,10 +65,11 @@ Public Class LoadList2D
             ' appended.
             If changedProperty.Contains(".Add") Then
                 'neue Last hinzufügen
-                point.Y = dLoads.Bounds.Height
-                ' Collection.Count includes dLoads. For example, with dLoads and two extra cuts
-                ' the new one starts 3 × 0.2 = 0.6 below dLoads' height.
-                point.Y += CType(IIf(Collection.Count > 0, Collection.Count * height, height), Single)
+                point.Y = dLoads.Bounds.Y + dLoads.Bounds.Height
+                ' The new cut starts directly below dLoads and all existing extra cuts.
+                For i As Integer = 0 To Collection.Count - 1
+                    If TypeOf Collection(i) Is ExtraLineLoadCut Then point.Y += CType(CType(Collection(i), ExtraLineLoadCut).H, Single)
+                Next
                 Dim extraLoad = load.ExtraLineLoadList(load.ExtraLineLoadList.Count - 1)
                 ' getHeight(0, 0) yields the 0.05 minimum height.
                 Dim extraGraphic = New ExtraLineLoadCut(m_serviceContainer, Viewport, extraLoad, direction, getHeight(0, 0), point.X, point.Y)
@@ -197,7 +200,7 @@ Public Class LoadList2D
         If x <> MyBase.Bounds.X OrElse y <> MyBase.Bounds.Y Then
             dLoads.MoveTo(x, y)
             point.X = x
-            point.Y = dLoads.Bounds.Height
+            point.Y = dLoads.Bounds.Y + dLoads.Bounds.Height
 
             For i As Integer = 0 To Collection.Count - 1
                 If TypeOf Collection(i) Is ExtraLineLoadCut Then
@@ -216,8 +219,8 @@ Public Class LoadList2D
     ''' heights.
     ''' </summary>
     Protected Overrides Sub SetBounds()
-        mBounds.X = point.X
-        mBounds.Y = point.Y
+        mBounds.X = dLoads.Bounds.X
+        mBounds.Y = dLoads.Bounds.Y
         mBounds.Width = dLoads.Bounds.Width
         Dim h As Double = dLoads.Bounds.Height
         For i As Integer = 0 To Collection.Count - 1
