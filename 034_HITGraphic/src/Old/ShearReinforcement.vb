@@ -120,7 +120,7 @@ Namespace Old
             Me.Add(bar)
 
             Me._InsertPoint = insertPoint
-            CreatePolygon(ds, l1, lm, l2, height, dBR, alfa1, beta, arcDiameter, endLength)
+            CreatePolygon(ds, l1, lm, l2, height, dBR, alfa1, beta, endLength, arcDiameter)
             Me.Move(_InsertPoint.X, _InsertPoint.Y)
 
         End Sub
@@ -528,7 +528,7 @@ Namespace Old
             l = (l2 - R) * Math.Cos(alfaRad2)
             m = (l2 - R) * Math.Sin(-alfaRad2)
 
-            bar.NewPointDelta(l2 - hookOffset, 0)
+            bar.NewPointDelta(l, m)
 
             ' The returning turns at the hook's end use the same radii less ds, which keeps the
             ' bar ds thick.
@@ -541,7 +541,7 @@ Namespace Old
             bar.CreateCurve(0, wBeta / 2 - ds, 90, w)
             bar.NewPointDelta(0, lh)
             bar.CreateCurve(-(wAlpha / 2 - ds), 0, 90, w)
-            bar.NewPointDelta(-(l2 - hookOffset), 0)
+            bar.NewPointDelta(-l, -m)
 
             l = (R - ds) * Math.Cos(3 * Math.PI / 2 - alfaRad2)
             m = (R - ds) * Math.Sin(3 * Math.PI / 2 - alfaRad2)
@@ -605,6 +605,7 @@ Namespace Old
             'This line does the actual drawing of the polygon with the brush that was passed into the method
             'You could add smoothing to make your rounded rectangle even better, but that's up to you
             g.FillPolygon(linearBrush, points)
+            linearBrush.Dispose()
 
         End Sub
 
@@ -670,9 +671,9 @@ Namespace Old
         ''' </summary>
         Protected Overridable Sub CreatePolygonLink(ByVal dBR As Double, ByVal l3 As Double,
                                                     ByVal wAlpha As Double, ByVal wBeta As Double)
-            Dim wBetaRad As Double = wAlpha / 180 * Math.PI
+            Dim wBetaRad As Double = wBeta / 180 * Math.PI
 
-            bar.CreateCurve(0, -dBR, wAlpha, wBetaRad)
+            bar.CreateCurve(0, -dBR, wAlpha, Math.Ceiling(wAlpha) / 9)
 
         End Sub
 
