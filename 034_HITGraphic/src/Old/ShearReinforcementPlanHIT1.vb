@@ -40,7 +40,7 @@ Public Class ShearReinforcementPlanHIT1
         rightBar = New vp_Rectangle()
         MyBase.Add(rightBar)
         leftBar.SetValue(0, 0, (shearReinforcement.l1 - reduction) * Cos(shearReinforcement.Alfa1 * PI / 180), shearReinforcement.ds)
-        midBar.SetValue(0, 0, shearReinforcement.lm + 2 * reduction * Cos(shearReinforcement.Alfa1 * PI / 180), shearReinforcement.ds)
+        midBar.SetValue(0, 0, (shearReinforcement.lm + 2 * reduction) * Cos(shearReinforcement.Alfa1 * PI / 180), shearReinforcement.ds)
         ' Point(1).X of each rectangle is used as the start of the next one.
         midBar.Move(leftBar.Point(1).X, 0)
         rightBar.SetValue(0, 0, (shearReinforcement.l2 - reduction) * Cos(shearReinforcement.Alfa1 * PI / 180), shearReinforcement.ds)
