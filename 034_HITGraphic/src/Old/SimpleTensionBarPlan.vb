@@ -48,6 +48,7 @@ Public Class SimpleTensionBarPlan
                                                    pp2, Color1, Color2)
             myBrush.WrapMode = WrapMode.TileFlipX
             g.FillPolygon(myBrush, pt)
+            myBrush.Dispose()
         End If
     End Sub
 
