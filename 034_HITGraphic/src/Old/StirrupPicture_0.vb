@@ -121,7 +121,7 @@ Namespace Old
             rightBar.Move(l1 * Math.Abs(Math.Cos(alfa1 * Math.PI / 180)) + lm - Math.Sin(alfa2 * Math.PI / 180) * (dBR + ds) / 2,
                 height - ds)
             If Not alfa2 = 0 Then
-                Dim p As New vp_Point(l1 * Math.Abs(Math.Cos(alfa2 * Math.PI / 180)) + lm - Math.Sin(alfa2 * Math.PI / 180) * (dBR + ds) / 2,
+                Dim p As New vp_Point(l1 * Math.Abs(Math.Cos(alfa1 * Math.PI / 180)) + lm - Math.Sin(alfa2 * Math.PI / 180) * (dBR + ds) / 2,
                 height - (dBR / 2 + ds))
                 rightBar.Drive(p, -alfa2)
             End If
@@ -180,7 +180,7 @@ Namespace Old
             rightBar = New vp_Polygon()
 
             If (Not (alfa1 = 0)) Then
-                rightBar.Move(-dxAlfa, 0)
+                bar.Move(-dxAlfa, 0)
             End If
 
         End Sub
@@ -251,6 +251,7 @@ Namespace Old
                 ' it.
                 bg.WrapMode = WrapMode.TileFlipX
                 g.FillPolygon(bg, mP)
+                bg.Dispose()
             End If
         End Sub
 
@@ -355,6 +356,12 @@ Namespace Old
                                     shear.SetValues(pRef, wShear.ds, wShear.l1, wShear.lm, wShear.l2, wShear.height, wShear.dBR, wShear.Alfa1,
                                                     wShear.Alfa2, wShear.Beta, wShear.l3, wShear.wAlpha,
                                                     wShear.wBeta)
+                                    shear.Move((1 - Math.Abs(Math.Cos((shearStandard.Alfa1 * Math.PI) / 180))) * shearStandard.l1, 0)
+                                ElseIf TypeOf shearStandard Is IQS6Typ1 Then
+                                    Dim qs6Typ1 As IQS6Typ1 = DirectCast(shearStandard, IQS6Typ1)
+                                    shear.SetValues(pRef, qs6Typ1.ds, qs6Typ1.l1, qs6Typ1.lm, qs6Typ1.l2, qs6Typ1.height, qs6Typ1.dBR, qs6Typ1.Alfa1,
+                                                    qs6Typ1.Alfa2, qs6Typ1.Beta, qs6Typ1.l3, qs6Typ1.wAlpha,
+                                                    qs6Typ1.wBeta, qs6Typ1.lh)
                                     shear.Move((1 - Math.Abs(Math.Cos((shearStandard.Alfa1 * Math.PI) / 180))) * shearStandard.l1, 0)
                                 Else
                                     shear.SetValues(pRef, shearStandard.ds, shearStandard.l1, shearStandard.lm, shearStandard.l2,
@@ -501,6 +508,7 @@ Namespace Old
                 bg = New Drawing2D.LinearGradientBrush(New PointF(poly.Point(0).XDraw, poly.Point(0).YDraw), pOut, Color1, Color2)
                 bg.WrapMode = WrapMode.TileFlipX
                 g.FillPolygon(bg, mP)
+                bg.Dispose()
             End If
         End Sub
 
