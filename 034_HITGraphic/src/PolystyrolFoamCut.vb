@@ -179,7 +179,7 @@ Public Class PolystyrolFoamCut
         ' leave it at 0.
         Select Case element.Element.h
             Case 260
-                th1 = 30
+                th1 = 10
             Case 270
                 th1 = 20
             Case 280
@@ -298,10 +298,10 @@ Public Class PolystyrolFoamCut
         p2.Y = p0.Y + 22.5 - 2.5
         p.X = p2.X - 2.5
         p.Y = p2.Y
-        p1.X = p.X + 2.5 * System.Math.Sin(32)
-        p1.Y = p.Y - 2.5 * System.Math.Cos(32)
+        p1.X = p.X + 2.5 * System.Math.Sin(32 * System.Math.PI / 180)
+        p1.Y = p.Y - 2.5 * System.Math.Cos(32 * System.Math.PI / 180)
         pgn.NewPoint(p1)
-        pgn.CreateCurve(-(2.5 * System.Math.Sin(32)), 2.5 * System.Math.Cos(32), 58, 20)
+        pgn.CreateCurve(-(2.5 * System.Math.Sin(32 * System.Math.PI / 180)), 2.5 * System.Math.Cos(32 * System.Math.PI / 180), 58, 20)
 
         pgn.NewPointDelta(0, _th + 2.5)
         ' After crossing 70 to the left, the outline comes back down with the first side's steps
@@ -326,10 +326,10 @@ Public Class PolystyrolFoamCut
         p2.Y = p0.Y - 22.5 + 2.5
         p.X = p2.X + 2.5
         p.Y = p2.Y
-        p1.X = p.X - 2.5 * System.Math.Sin(32)
-        p1.Y = p.Y + 2.5 * System.Math.Cos(32)
+        p1.X = p.X - 2.5 * System.Math.Sin(32 * System.Math.PI / 180)
+        p1.Y = p.Y + 2.5 * System.Math.Cos(32 * System.Math.PI / 180)
         pgn.NewPoint(p1)
-        pgn.CreateCurve(2.5 * System.Math.Sin(32), -(2.5 * System.Math.Cos(32)), 148, 20)
+        pgn.CreateCurve(2.5 * System.Math.Sin(32 * System.Math.PI / 180), -(2.5 * System.Math.Cos(32 * System.Math.PI / 180)), 148, 20)
 
         pgn.FillColor = Color.LightYellow
         ' Fixed shift of 60 toward negative x for the whole profile.
