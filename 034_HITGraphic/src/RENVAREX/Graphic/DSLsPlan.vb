@@ -153,6 +153,7 @@ Public Class DSLPlan
                   Color1, Color2)
             myBrush.WrapMode = Drawing2D.WrapMode.TileFlipX
             objG.FillPolygon(myBrush, dP)
+            myBrush.Dispose()
         End If
         MyBase.Draw(objG)
     End Sub
