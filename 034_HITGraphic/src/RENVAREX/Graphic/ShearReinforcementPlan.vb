@@ -78,6 +78,7 @@ Public Class ShearReinforcementPlan
         Dim fillBrush As New System.Drawing.Drawing2D.LinearGradientBrush(p5, p6, Color1, Color2)
         fillBrush.WrapMode = Drawing2D.WrapMode.TileFlipX
         g.FillPolygon(fillBrush, p)
+        fillBrush.Dispose()
     End Sub
 
 End Class
