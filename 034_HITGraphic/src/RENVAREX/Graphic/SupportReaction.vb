@@ -44,6 +44,12 @@ Public Class SupportReaction
     ListBoxRefresh()
   End Sub
 
+  Private Sub SupportReaction_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
+    If _ReactionAdapter IsNot Nothing Then
+      RemoveHandler _ReactionAdapter.PropertyChanged, AddressOf ReactionAdapter_PropertyChanged
+    End If
+  End Sub
+
   Private Sub Clear()
     ListBox2.Items.Clear()
   End Sub
@@ -130,7 +136,11 @@ Public Class SupportReaction
     ' fills ListBox2, so the index setters that follow have items to select.
     SetSelection()
     SetReaction()
-    SetCombinationIndex()
+    If CInt(_ReactionAdapter.Selection) = FemReactionController.SelectionType.LoadCases Then
+      SetLoadCaseIndex()
+    Else
+      SetCombinationIndex()
+    End If
     SetRepresentation()
     SetExtremeValue()
   End Sub
