@@ -58,6 +58,7 @@ Public Class TensionBarPart
                        New Drawing.PointF(poly.Point(0).XDraw * (1 + ((poly.Point(poly.Count - 1).XDraw / poly.Point(0).XDraw) - 1) / 2), poly.Point(0).YDraw * (1 + ((poly.Point(poly.Count - 1).YDraw / poly.Point(0).YDraw) - 1) / 2)), Color1, Color2)
         fillBrush.WrapMode = Drawing2D.WrapMode.TileFlipX
         g.FillPolygon(fillBrush, p)
+        fillBrush.Dispose()
 
 
     End Sub
