@@ -240,5 +240,6 @@ Public Class ShearReinforcement
         Dim myBrush As New LinearGradientBrush(pp1, pp2, Color1, Color2)
         myBrush.WrapMode = WrapMode.TileFlipX
         g.FillPolygon(myBrush, pt)
+        myBrush.Dispose()
     End Sub
 End Class
