@@ -169,6 +169,7 @@ Public Module ShearReinforcementCutFactory
         ' Returns Nothing when no list or an empty list is attached.
         If Not Object.ReferenceEquals(shears, Nothing) AndAlso shears.Count > 0 Then
             Dim vector = GetCutGraphic(element, viewPort)
+            If vector Is Nothing Then Return Nothing
             vector.Init(shears, polystyrol)
             Return vector
         Else
