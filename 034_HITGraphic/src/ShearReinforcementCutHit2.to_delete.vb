@@ -238,9 +238,9 @@ Public Class ShearReinforcementCutHit2
                 Dim c2 As New PointD(contoureList(index).Vector.X, contoureList(index).Vector.Y)
                 Dim s As PointD = Nothing
                 For idx As Integer = 0 To contoureList.Count - 1
-                    ' The edge end index wraps with Mod (Count - 1), so the last points pair
+                    ' The edge end index wraps with Mod Count, so the last point pairs
                     ' with the start of the list.
-                    Dim idx1 As Integer = (idx + 1) Mod (contoureList.Count - 1)
+                    Dim idx1 As Integer = (idx + 1) Mod contoureList.Count
                     If idx <> index And idx1 <> index Then
                         s = SellaVia.Math.Geo.CutLines(contoureList(idx).Vector.X, contoureList(idx).Vector.Y, contoureList(idx1).Vector.X, contoureList(idx1).Vector.Y,
                                          c1.X, c1.Y, c2.X, c2.Y, True, True)
