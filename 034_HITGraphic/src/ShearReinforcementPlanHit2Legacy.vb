@@ -97,7 +97,7 @@ Public Class ShearReinforcementPlanHit2Legacy
             ' height.
             If shearReinforcement.Mirrored AndAlso Not (variante.Equals("B") Or variante.Equals("E") Or variante.Equals("F")) AndAlso (shearReinforcement.Name.Contains("HP") Or shearReinforcement.Name.Contains("SP")) Then
                 bar.Move(0, -2 * shearReinforcement.OffsetX - bar.Bounds.Height)
-            ElseIf shearReinforcement.Mirrored = True AndAlso shearReinforcement.Name.Equals("HIT-QS-12-HP-45-E") Or shearReinforcement.Name.Equals("HIT-QS-12-SP-37.5-E") Then
+            ElseIf shearReinforcement.Mirrored = True AndAlso (shearReinforcement.Name.Equals("HIT-QS-12-HP-45-E") Or shearReinforcement.Name.Equals("HIT-QS-12-SP-37.5-E")) Then
                 bar.Move(0, -2 * shearReinforcement.OffsetX - bar.Bounds.Height)
 
             End If
@@ -168,7 +168,7 @@ Public Class ShearReinforcementPlanHit2Legacy
                     For k = 0 To contur.Count - 1
                         ' Edge k runs to the next index, wrapping to the start. Edges that touch
                         ' point i are skipped.
-                        Dim second As Integer = (k + 1) Mod (contur.Count - 1)
+                        Dim second As Integer = (k + 1) Mod contur.Count
                         If k = i Or second = i Then Continue For
                         cutPoint = SellaVia.Math.Geo.CutLines(contur(k).Vector.X, contur(k).Vector.Y, contur(second).Vector.X, contur(second).Vector.Y, PointT.X, PointT.Y, PointS.X, PointS.Y, True, True)
                         If cutPoint IsNot Nothing Then
@@ -251,6 +251,7 @@ Public Class ShearReinforcementPlanHit2Legacy
     Protected Sub CreateConturPoints(ByVal shearReinforcement As IShearReinforcement)
 
         contur = New List(Of MaterialVector2D)
+        materialChanged = False
         ' Each face lies r off the centreline; a diameter of 12 puts the faces 6 to either side.
         Dim r As Double = shearReinforcement.Diameter / 2
 
