@@ -18,7 +18,7 @@ Public Module ShearReinforcementPlanFactory
 
         If Not ReferenceEquals(sr, Nothing) AndAlso sr.Count > 0 Then
             Dim planBase = GetPlanGraphic(element, viewPort)
-            planBase.Init(sr, poly)
+            If Not ReferenceEquals(planBase, Nothing) Then planBase.Init(sr, poly)
 
             Return planBase
         End If
