@@ -216,7 +216,7 @@ Public NotInheritable Class ShearReinforcementPlanHit2
                 Dim P2 As PointD = New PointD(contourPoints(j).Vector.X, contourPoints(j).Vector.Y)
                 Dim P As PointD = Nothing
                 For i = 0 To contourPoints.Count - 1
-                    Dim i2 As Integer = (i + 1) Mod (contourPoints.Count - 1)
+                    Dim i2 As Integer = (i + 1) Mod contourPoints.Count
                     If Not (i = j) And Not (i2 = j) Then
                         P = SellaVia.Math.Geo.CutLines(contourPoints(i).Vector.X, contourPoints(i).Vector.Y, contourPoints(i2).Vector.X, contourPoints(i2).Vector.Y, P1.X, P1.Y, P2.X, P2.Y, True, True)
                         If Not (P Is Nothing) Then
