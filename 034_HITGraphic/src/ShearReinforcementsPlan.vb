@@ -131,7 +131,7 @@ Public Class ShearReinforcementsPlan
                     ' A point counts as bottom when no edge not touching it crosses its probe.
                     ' A hit within 0.0001 of the point itself is ignored.
                     For j = 0 To contur.Count - 1
-                        Dim j1 As Integer = (j + 1) Mod (contur.Count - 1)
+                        Dim j1 As Integer = (j + 1) Mod contur.Count
 
                         If j <> i And j1 <> i Then
                             minP = SellaVia.Math.Geo.CutLines(contur(j).Vector.X, contur(j).Vector.Y, contur(j1).Vector.X, contur(j1).Vector.Y, top.X, top.Y, bottom.X, bottom.Y, True, True)
