@@ -238,9 +238,10 @@ Public Class Stirrup
         ' and 10 give grey at 0, light at 5 and grey at 10.
         Dim fm As PointF = MidPoint(objPoints(0), objPoints(1))
         Dim l As PointF = MidPoint(fm, MidPoint(objPoints(2), objPoints(3)))
-        Dim lgb As LinearGradientBrush = New LinearGradientBrush(fm, l, Color1, Color2)
-        lgb.WrapMode = Drawing2D.WrapMode.TileFlipX
-        g.FillPolygon(lgb, objPoints)
+        Using lgb As LinearGradientBrush = New LinearGradientBrush(fm, l, Color1, Color2)
+            lgb.WrapMode = Drawing2D.WrapMode.TileFlipX
+            g.FillPolygon(lgb, objPoints)
+        End Using
 
     End Sub
 
