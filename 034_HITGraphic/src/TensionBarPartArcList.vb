@@ -337,5 +337,6 @@ Public Class TensionBarPartArcList
         lBrush = New System.Drawing.Drawing2D.LinearGradientBrush(pmitte1, pmitte, Color1, Color2)
         lBrush.WrapMode = System.Drawing.Drawing2D.WrapMode.TileFlipX
         g.FillPolygon(lBrush, pnts)
+        lBrush.Dispose()
     End Sub
 End Class
