@@ -43,9 +43,9 @@ Public Class TensionBarPartLength
                 Viewport.TransformPoint(poly.Point(i))
                 pnts(i) = New PointF(poly.Point(i).XDraw, poly.Point(i).YDraw)
             Next
-            ' This is the midpoint of the first and last draw points, since x0 * (1 + (xn / x0
-            ' - 1) / 2) = (x0 + xn) / 2. Example: x0 = 100 and xn = 140 give 120.
-            p1 = New PointF(poly.Point(0).XDraw * (1.0F + (poly.Point(poly.Count - 1).XDraw / poly.Point(0).XDraw - 1.0F) / 2), poly.Point(0).YDraw * (1.0F + (poly.Point(poly.Count - 1).YDraw / poly.Point(0).YDraw - 1.0F) / 2))
+            ' This is the midpoint of the first and last draw points, (x0 + xn) / 2.
+            ' Example: x0 = 100 and xn = 140 give 120.
+            p1 = New PointF((poly.Point(0).XDraw + poly.Point(poly.Count - 1).XDraw) / 2.0F, (poly.Point(0).YDraw + poly.Point(poly.Count - 1).YDraw) / 2.0F)
             p2 = New PointF(poly.Point(0).XDraw, poly.Point(0).YDraw)
 
             ' A gradient needs two distinct end points. When they lie within 0.1 of each
@@ -53,11 +53,13 @@ Public Class TensionBarPartLength
             If Geo.Distance(p2.X, p2.Y, p1.X, p1.Y) < 0.1 Then
                 Dim Brush = New SolidBrush(Color1)
                 g.FillPolygon(Brush, pnts)
+                Brush.Dispose()
             Else
                 Dim lBrush As System.Drawing.Drawing2D.LinearGradientBrush
                 lBrush = New System.Drawing.Drawing2D.LinearGradientBrush(p2, p1, Color1, Color2)
                 lBrush.WrapMode = System.Drawing.Drawing2D.WrapMode.TileFlipX
                 g.FillPolygon(lBrush, pnts)
+                lBrush.Dispose()
             End If
         End If
     End Sub
