@@ -108,6 +108,7 @@ Public Class TensionBarPartShearStud
             lBrush = New System.Drawing.Drawing2D.LinearGradientBrush(New PointF(poly.Point(0).XDraw, poly.Point(0).YDraw), p1, Color1, Color2)
             lBrush.WrapMode = System.Drawing.Drawing2D.WrapMode.TileFlipX
             g.FillPolygon(lBrush, pnts)
+            lBrush.Dispose()
         End If
     End Sub
 End Class
