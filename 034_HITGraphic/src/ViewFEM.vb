@@ -141,18 +141,21 @@ Public Class ViewFEM
     End Sub
 
     Private Sub ToolStripButton1_Click(sender As Object, e As EventArgs) Handles BearingToolStripButton.Click
-        Dim w_Window As New SellaVia.FEM.Windows.frmBearing()
-        w_Window.ShowDialog()
+        Using w_Window As New SellaVia.FEM.Windows.frmBearing()
+            w_Window.ShowDialog()
+        End Using
     End Sub
 
     Private Sub DeformationToolStripButton_Click(sender As Object, e As EventArgs) Handles DeformationDebugToolStripButton.Click
-        Dim w_Window As New SellaVia.FEM.Windows.frmDeformation()
-        w_Window.ShowDialog()
+        Using w_Window As New SellaVia.FEM.Windows.frmDeformation()
+            w_Window.ShowDialog()
+        End Using
     End Sub
 
     Private Sub ConditionOfEquilibriumToolStripButton_Click(sender As Object, e As EventArgs) Handles ConditionOfEquilibriumDebugToolStripButton.Click
-        Dim w_Window As New SellaVia.FEM.Windows.frmConditionOfEquilibrium()
-        w_Window.ShowDialog()
+        Using w_Window As New SellaVia.FEM.Windows.frmConditionOfEquilibrium()
+            w_Window.ShowDialog()
+        End Using
     End Sub
 
     Private Sub SupportReactionToolStripButton_Click(sender As Object, e As EventArgs) Handles SupportReactionToolStripButton.Click
@@ -171,13 +174,15 @@ Public Class ViewFEM
     End Sub
 
     Private Sub FemSettingToolStripButton_Click(sender As Object, e As EventArgs) Handles FemSettingToolStripButton.Click
-        Dim w_Window As New FEMGraphicSettings()
-        Call w_Window.Display(m_serviceContainer.GetService(Of FEMGraphic).Slab)
+        Using w_Window As New FEMGraphicSettings()
+            Call w_Window.Display(m_serviceContainer.GetService(Of FEMGraphic).Slab)
+        End Using
     End Sub
 
     Private Sub ConditionEquilibriumToolStripButton_Click(sender As Object, e As EventArgs) Handles ConditionOfEquilibriumToolStripButton.Click
-        Dim w_Window As New SellaVia.FEM.Windows.frmConditionOfEquilibrium()
-        w_Window.ShowDialog()
+        Using w_Window As New SellaVia.FEM.Windows.frmConditionOfEquilibrium()
+            w_Window.ShowDialog()
+        End Using
     End Sub
 
     Private Sub ReactionAdapter_PropertyChanged(sender As Object, e As PropertyChangedEventArgs)
@@ -314,11 +319,11 @@ Public Class ViewFEM
         ' Min/Max apply only to combinations and extremes, and the number list only to load cases
         ' and combinations.
         MaxToolStripButton.Visible = _ReactionAdapter.Selection <> FemReactionController.SelectionType.LoadCases
-        MinToolStripButton.Visible = MaxToolStripButton.Visible
-        MinMaxToolStripSeparator.Visible = MaxToolStripButton.Visible
+        MinToolStripButton.Visible = MaxToolStripButton.Available
+        MinMaxToolStripSeparator.Visible = MaxToolStripButton.Available
 
         NumberToolStripComboBox.Visible = _ReactionAdapter.Selection <> FemReactionController.SelectionType.Extreme
-        NumberToolStripSeparator.Visible = NumberToolStripComboBox.Visible
+        NumberToolStripSeparator.Visible = NumberToolStripComboBox.Available
 
         DefomationValuesVisibilityToolStripButton.Visible = _ReactionAdapter.Reaction = FemReactionController.ReactionType.fz
         DefomationValuesVisibilitySeparator.Visible = _ReactionAdapter.Reaction = FemReactionController.ReactionType.fz
@@ -336,9 +341,9 @@ Public Class ViewFEM
     End Sub
 
     Private Sub RefreshListBox()
-        ' Depends on the Visible value set by RefreshButtonState, so RefreshButtonState must run
+        ' Depends on the Available value set by RefreshButtonState, so RefreshButtonState must run
         ' first, as it does in Load and in ReactionAdapter_PropertyChanged.
-        If NumberToolStripComboBox.Visible Then
+        If NumberToolStripComboBox.Available Then
 
             ' --- Check if combobox needs to be repopulated
             Dim w_ControllerIndexCount As Integer = 0
