@@ -68,8 +68,8 @@ Public Class frmViewEdit
 			Dim element = GetElement(e.MouseOverObject.Tag)
 			If element IsNot Nothing Then
 				ToolTip1.SetToolTip(ViewBox, element.Element.Type)
-				selectedElement = element
 			End If
+			selectedElement = element
 		End If
 	End Sub
 
