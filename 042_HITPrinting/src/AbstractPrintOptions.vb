@@ -9,7 +9,7 @@ Public MustInherit Class AbstractPrintOptions
     Public Sub New()
         ' Takes the region part of the culture name, e.g. "de-DE" gives "DE"; SetAddressText
         ' matches this against CountryID.
-        Address = SellaVia.Setting.GetValue(Of String)("Culture", "Address", Threading.Thread.CurrentThread.CurrentCulture.Name.Substring(3))
+        Address = SellaVia.Setting.GetValue(Of String)("Culture", "Address", If(Threading.Thread.CurrentThread.CurrentCulture.Name.Length > 3, Threading.Thread.CurrentThread.CurrentCulture.Name.Substring(3), String.Empty))
 
     End Sub
 
