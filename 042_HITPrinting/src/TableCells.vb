@@ -214,7 +214,7 @@ Friend Class ColumnSpan2Cell
         If Not String.IsNullOrEmpty(LeftText) Then
 
 
-            g.DrawString(LeftText, Font, Brushes.Black, prect, MidFormat)
+            g.DrawString(LeftText, Font, Brushes.Black, prect, LeftFormat)
 
 
         End If
@@ -223,7 +223,7 @@ Friend Class ColumnSpan2Cell
             ' Text with FString markup is right-aligned by hand. Its markup-free width is
             ' subtracted from the box's right edge, and y is a third of the way down.
             If Not System.Text.RegularExpressions.Regex.IsMatch(Me.RightText, "</.*/.*/>") Then
-                g.DrawString(RightText, Font, Brushes.Black, prect, MidFormat)
+                g.DrawString(RightText, Font, Brushes.Black, prect, RightFormat)
 
             Else
                 Dim fs = New SellaVia.FString()
@@ -233,7 +233,9 @@ Friend Class ColumnSpan2Cell
 
         End If
         If MidLineVisible Then
-            g.DrawLine(New Pen(Brushes.Black, 0.25F), rect.X, rect.Y + rect.Height / 2, rect.X + rect.Width, rect.Y + rect.Height / 2)
+            Using pen As New Pen(Brushes.Black, 0.25F)
+                g.DrawLine(pen, rect.X, rect.Y + rect.Height / 2, rect.X + rect.Width, rect.Y + rect.Height / 2)
+            End Using
         End If
     End Sub
     Private Function GetPurText(text As String) As String
