@@ -211,15 +211,15 @@ Public Class LayingSectionStaticForcePrinter
 		Select Case section.Direction.ToLower()
 			Case "x"
 				startPoint.X += CSng(subSection.xStart)
-				endPoint.X = CSng(subSection.xEnd)
+				endPoint.X = section.StartPoint.X + CSng(subSection.xEnd)
 
 			Case "y"
 				startPoint.Y += CSng(subSection.xStart)
-				endPoint.Y = CSng(subSection.xEnd)
+				endPoint.Y = section.StartPoint.Y + CSng(subSection.xEnd)
 
 			Case "-y"
 				startPoint.Y -= CSng(subSection.xStart)
-				endPoint.Y = -CSng(subSection.xEnd)
+				endPoint.Y = section.StartPoint.Y - CSng(subSection.xEnd)
 		End Select
 		Me.PrintLocation(g, Page, startPoint, endPoint)
 	End Sub
