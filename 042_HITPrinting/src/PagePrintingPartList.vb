@@ -75,7 +75,9 @@ Public Class PagePrintingPartList
             If .Page = .PageOfRow(.Row) Then
                 Dim y As Single = .ClientBound.Left
                 .Row -= 1
-                g.DrawLine(New Pen(Color.Gray, 0.1), y, .Current.Y, y + .ClientBound.Width, .Current.Y)
+                Using linePen As New Pen(Color.Gray, 0.1)
+                    g.DrawLine(linePen, y, .Current.Y, y + .ClientBound.Width, .Current.Y)
+                End Using
                 .Row += 1
             End If
 
@@ -123,7 +125,9 @@ Public Class PagePrintingPartList
             If .Page = .PageOfRow(.Row) Then
                 Dim y As Single = .ClientBound.Left
                 .Row -= 1
-                g.DrawLine(New Pen(Color.Gray, 0.1), y, .Current.Y, y + .ClientBound.Width, .Current.Y)
+                Using linePen As New Pen(Color.Gray, 0.1)
+                    g.DrawLine(linePen, y, .Current.Y, y + .ClientBound.Width, .Current.Y)
+                End Using
                 .Row += 1
             End If
 
