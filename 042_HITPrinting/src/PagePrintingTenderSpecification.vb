@@ -74,6 +74,7 @@ Public Class PagePrintingTenderSpecification
                             .OutTextRowf(g, $"</bold/{tempString}/>")
                         End If
                     Else
+                        tempString = currentTsPosition.Position
                         .NewPage()
                         DrawPositionsTableHeader(tempString, g, locTenderSpecTextTabs)
                     End If
@@ -116,7 +117,9 @@ Public Class PagePrintingTenderSpecification
                 ' Row is stepped back one so that Current.Y refers to the header row. It is
                 ' then restored so output continues below.
                 .Row -= 1
-                g.DrawLine(New Pen(Color.Gray, 0.2F), xStart, .Current.Y, xStart + .ClientBound.Width, .Current.Y)
+                Using locPen As New Pen(Color.Gray, 0.2F)
+                    g.DrawLine(locPen, xStart, .Current.Y, xStart + .ClientBound.Width, .Current.Y)
+                End Using
                 .Row += 1
             End If
             .OutTextRow(False)
