@@ -212,17 +212,20 @@ Public Class Printing
         ' isPrintImagesRefresh stays True while the preview options are swapped in. Print and
         ' PreView wait on it, so they never render with these options.
         SyncLock syncObject
-            isPrintImagesRefresh = True
-            m_ResultPrintImages.Clear()
             Dim oldOption As IResultPrintOption = PrintingItem.ResultPrintOptions
-            ' Only Address is carried over into the preview options. Every other preview setting
-            ' keeps its own value.
-            Me._PreViewResultPrintOptions.Address = PrintingItem.ResultPrintOptions.Address
-            PrintingItem.ResultPrintOptions = Me._PreViewResultPrintOptions
-            m_ResultPrintImages = PrintingItem.PrintEMF(EPrintSubject.PV_RESULT, Position, m_serviceContainer)
-            ' The caller's options are put back, so the swap does not show outside this method.
-            PrintingItem.ResultPrintOptions = oldOption
-            isPrintImagesRefresh = False
+            isPrintImagesRefresh = True
+            Try
+                m_ResultPrintImages.Clear()
+                ' Only Address is carried over into the preview options. Every other preview setting
+                ' keeps its own value.
+                Me._PreViewResultPrintOptions.Address = PrintingItem.ResultPrintOptions.Address
+                PrintingItem.ResultPrintOptions = Me._PreViewResultPrintOptions
+                m_ResultPrintImages = PrintingItem.PrintEMF(EPrintSubject.PV_RESULT, Position, m_serviceContainer)
+            Finally
+                ' The caller's options are put back, so the swap does not show outside this method.
+                PrintingItem.ResultPrintOptions = oldOption
+                isPrintImagesRefresh = False
+            End Try
 
         End SyncLock
     End Sub
@@ -306,8 +309,10 @@ Public Class Printing
             If path(path.Length - 1) <> "\" Then
                 path = path & "\"
             End If
-            CopyEnhMetaFile(renameHenhmetafile, String.Format("{0}{1}{2}.emf", path, prefix, index))
+            DeleteEnhMetaFile(CopyEnhMetaFile(renameHenhmetafile, String.Format("{0}{1}{2}.emf", path, prefix, index)))
             DeleteEnhMetaFile(renameHenhmetafile)
+            mwmf.Dispose()
+            img.Dispose()
         Next
         sw.Stop()
     End Sub
@@ -321,7 +326,7 @@ Public Class Printing
             If Not System.IO.Directory.Exists(String.Format("{0}\{1}", System.Environment.CurrentDirectory, "EMF")) Then
                 System.IO.Directory.CreateDirectory(String.Format("{0}\{1}", System.Environment.CurrentDirectory, "EMF"))
             End If
-            img.Save(String.Format("{0}\{1}\{2}{3}{4}", System.Environment.CurrentDirectory, "EMF", "PrintingResults", index, ".jpg"))
+            img.Save(String.Format("{0}\{1}\{2}{3}{4}", System.Environment.CurrentDirectory, "EMF", "PrintingResults", index, ".jpg"), System.Drawing.Imaging.ImageFormat.Jpeg)
         Next
         sw.Stop()
     End Sub
@@ -336,7 +341,7 @@ Public Class Printing
             If Not System.IO.Directory.Exists(String.Format("{0}\{1}", System.Environment.CurrentDirectory, "EMF")) Then
                 System.IO.Directory.CreateDirectory(String.Format("{0}\{1}", System.Environment.CurrentDirectory, "EMF"))
             End If
-            img.Save(String.Format("{0}\{1}\{2}{3}{4}", System.Environment.CurrentDirectory, "EMF", "PrintingResults", index, ".Gif"))
+            img.Save(String.Format("{0}\{1}\{2}{3}{4}", System.Environment.CurrentDirectory, "EMF", "PrintingResults", index, ".Gif"), System.Drawing.Imaging.ImageFormat.Gif)
         Next
         sw.Stop()
     End Sub
