@@ -326,6 +326,7 @@ Public Class PrintingItem
 
                 End Try
                 ' Resets the range so the next dialog offers all pages again.
+                dlg.PrinterSettings.PrintRange = PrintRange.AllPages
                 dlg.PrinterSettings.FromPage = dlg.PrinterSettings.MinimumPage
                 dlg.PrinterSettings.ToPage = dlg.PrinterSettings.MaximumPage
             End If
