@@ -182,7 +182,7 @@ Partial Public Class ResultsPrintOptions
 
         ' Takes the region part of the culture name, e.g. "de-CH" gives "CH", when no address is
         ' stored.
-        Dim currentlanguage As String = GetValue(Of String)("Culture", "Address", Thread.CurrentThread.CurrentCulture.Name.Substring(3))
+        Dim currentlanguage As String = GetValue(Of String)("Culture", "Address", If(Thread.CurrentThread.CurrentCulture.Name.Length >= 3, Thread.CurrentThread.CurrentCulture.Name.Substring(3), String.Empty))
         Dim itemIndex = -1
         For i As Integer = 0 To listOfCountries.Count - 1
             imageList.Images.Add(listOfCountries(i).Flag)
