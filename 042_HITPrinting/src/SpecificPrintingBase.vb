@@ -355,10 +355,11 @@ Public MustInherit Class SpecificPrintingBase
             positionTable.RowsHeight(0) = rowHeight * 1.25F
             ' Cells are filled only when the current row lies on the page being printed. Draw
             ' below still runs either way.
+            Dim smallFontSpecial As Font = Nothing
             If (.Page = .PageOfRow(.Row)) Then
 
 
-                Dim smallFontSpecial As Font = New Font("Arial", 6.5F)
+                smallFontSpecial = New Font("Arial", 6.5F)
 
                 positionTable.HeaderCells(0).IsDrawCellFrame = False
                 positionTable.HeaderCells(1).IsDrawCellFrame = False
@@ -407,6 +408,9 @@ Public MustInherit Class SpecificPrintingBase
                 Next
             End If
             positionTable.Draw(g, PageFrame)
+            If smallFontSpecial IsNot Nothing Then
+                smallFontSpecial.Dispose()
+            End If
         End With
     End Sub
 
@@ -697,7 +701,7 @@ Public MustInherit Class SpecificPrintingBase
                     maxline -= 8
                 End If
                 For j As Integer = 1 To words.Length - 1
-                    If span.Length + words(j).Length < maxline Then
+                    If span.Length = 0 OrElse span.Length + words(j).Length < maxline Then
                         If span <> String.Empty Then
                             span &= " "
                         End If
@@ -705,7 +709,7 @@ Public MustInherit Class SpecificPrintingBase
                     Else
                         ' The row is printed and emptied, and j is stepped back so that the
                         ' same word is tried again at the start of the new row.
-                        If (span.Length <= maxline) Then
+                        If (span.Length > 0) Then
                             .OutTextRowf(g, String.Format(format, span))
                             span = String.Empty
                             j -= 1
