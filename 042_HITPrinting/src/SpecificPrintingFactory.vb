@@ -129,7 +129,6 @@ Public Class SpecificPrintingFactory
                         Exit For
                     End If
                 Next
-                foundGeometryCase = spa.GeometryCases.IndexOf(geometryCase.Trim) < 0
 
             End If
 
