@@ -214,10 +214,10 @@ Public Class SpecificPrinting_HIT2_SWE : Inherits SpecificPrinting_HIT2_DIN1045_
                 counterLoadCase += 1
 
                 ' Case5 derives whether a third live-load case exists from the finite element
-                ' case count. Example: maxLF 6 with an edge moment and no live extra line
-                ' loads gives 6 − 1 − 1 = 4, which equals the counter, so qk4 becomes a
-                ' live-load case.
-                Dim lastLoadCase As Integer = FiniteElemente.GetInstance().maxLF
+                ' case count, less its two load arrangement cases. Example: maxLF 8 with an
+                ' edge moment and no live extra line loads gives 8 − 2 − 1 − 1 = 4, which
+                ' equals the counter, so qk4 becomes a live-load case.
+                Dim lastLoadCase As Integer = FiniteElemente.GetInstance().maxLF - 2
                 If Math.Abs(locLoad.mR(locAppMeasureUnit.LineMomentUnit)) > 0.0001 Then lastLoadCase -= 1
                 If IsExtraLineLoadListAsLiveLoad() Then lastLoadCase -= 1
                 lastLoadCase -= 1 'Snow load
