@@ -154,6 +154,7 @@ Public Class ViewPrinting
             myCtSource = New CancellationTokenSource()
 
             myCToken = myCtSource.Token
+            Dim runToken As CancellationToken = myCToken
 
             cancel = False
 
@@ -162,19 +163,20 @@ Public Class ViewPrinting
             printPreview.StartWait()
 
             Dim tmpCt As CultureInfo = Thread.CurrentThread.CurrentCulture
+            Dim tmpUiCt As CultureInfo = Thread.CurrentThread.CurrentUICulture
 
             ' Because the task is created with the token, a cancel before Start completes it as
             ' cancelled without running the delegate.
             Dim myPreviewTask = New Task(
                 Sub()
-                    ' Both cultures are set from the caller's CurrentCulture so the pages format
-                    ' numbers as the UI thread does.
+                    ' Both cultures are set from the caller's cultures so the pages format
+                    ' numbers and load resources as the UI thread does.
                     Thread.CurrentThread.CurrentCulture = tmpCt
-                    Thread.CurrentThread.CurrentUICulture = tmpCt
+                    Thread.CurrentThread.CurrentUICulture = tmpUiCt
 
-                    If myCToken.IsCancellationRequested Then
+                    If runToken.IsCancellationRequested Then
 
-                        myCToken.ThrowIfCancellationRequested()
+                        runToken.ThrowIfCancellationRequested()
 
                     End If
 
@@ -197,7 +199,7 @@ Public Class ViewPrinting
                             ' ClearPreview may run while the task is still working, so a cleared
                             ' or cancelled run discards its result. The done event is fired on
                             ' both paths to keep it paired with the started event.
-                            If cancel Or myCToken.IsCancellationRequested Then
+                            If cancel Or runToken.IsCancellationRequested Then
 
                                 CType(printingService, Printing).fireRefreshPreviewDone()
 
