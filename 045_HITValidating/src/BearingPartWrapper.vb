@@ -145,15 +145,15 @@ Friend Class BearingPartCase3FirstY
     End Sub
 
     ''' <summary>
-    ''' Get subtracts Lk but Set stores the raw value. Example: with Lk=500, setting 1000 stores
-    ''' 1000 and reads back 500.
+    ''' Get subtracts Lk and Set adds it back. Example: with Lk=500, setting 1000 stores
+    ''' 1500 and reads back 1000.
     ''' </summary>
     Default Public Overrides Property x0(unit As MeasurementUnit(Of Linear)) As Double
         Get
             Return MyBase.x0(unit) - m_lk.Value(unit)
         End Get
         Set(value As Double)
-            MyBase.x0(unit) = value
+            MyBase.x0(unit) = value + m_lk.Value(unit)
         End Set
     End Property
 
