@@ -264,7 +264,7 @@ Public Class BearingValidation
         Else
             'check advance right
             Dim value As Double = 0.5 * 2 * Math.Min(l, nextBearingLength)
-            Dim valueByWidth As Double = 2.0 * 0.125 * width
+            Dim valueByWidth As Double = Math.Max(2.0 * 0.125 * width, 120 * 2)
 
             Dim result As Double = Math.Min(value, System.Math.Min(value, valueByWidth)) + EPS
 
@@ -315,6 +315,7 @@ Public Class BearingValidation
         part.Errors.IsLengthError = (l < oneMetre)
         If (part.Errors.IsLengthError) Then
             part.Errors.LengthErrorMin.Value(LINEAR_UNIT) = oneMetre
+            AddAll(list, IDs)
         End If
     End Sub
 
