@@ -158,6 +158,14 @@ Public Class ValidatingController : Implements IValidatingController, IDelayLoad
 
                 End If
 
+                'Language
+                Dim _language As ILanguageService = m_serviceContainer.GetService(Of ILanguageService)
+                If Not (Object.ReferenceEquals(_language, Nothing)) Then
+                    RemoveHandler _language.CultureChanged, AddressOf CultureChanged
+                    m_serviceContainer.RemoveService(Of ILanguageService)()
+
+                End If
+
                 _ValidatingKernelFactory = Nothing
 
             End If
@@ -213,6 +221,7 @@ Public Class ValidatingController : Implements IValidatingController, IDelayLoad
         Dim _language As ILanguageService = container.GetService(Of ILanguageService)
         If _language IsNot Nothing Then
             AddHandler _language.CultureChanged, AddressOf CultureChanged
+            m_serviceContainer.AddService(Of ILanguageService)(_language)
         End If
 
 
@@ -226,21 +235,22 @@ Public Class ValidatingController : Implements IValidatingController, IDelayLoad
     ''' </summary>
     Public Sub ModelPropertyChanged(sender As Object, e As System.ComponentModel.PropertyChangedEventArgs) Implements IValidatingController.ModelPropertyChanged
         locMutex.WaitOne()
-
-        ' Reset first, so that only changes made by this run raise MessageListChanged.
-        _MessageListChanged = False
-        ' The kernel is fetched again when the model itself is replaced, or on the first call.
-        If (e.PropertyName = "IModel") Or (_ValidatingKernel Is Nothing) Then
-            SetValidatingKernel()
-        End If
-        ' Needs a kernel from the factory, and the factory only exists after
-        ' OnContainerLoadFinished has run.
-        _ValidatingKernel.ToValidate(e.PropertyName)
-        ' Raised once per run, after all kernel changes, with no single message and the action
-        ' "changed".
-        If _MessageListChanged Then OnMessageListChanged(Nothing, "changed")
-
-        locMutex.ReleaseMutex()
+        Try
+            ' Reset first, so that only changes made by this run raise MessageListChanged.
+            _MessageListChanged = False
+            ' The kernel is fetched again when the model itself is replaced, or on the first call.
+            If (e.PropertyName = "IModel") Or (_ValidatingKernel Is Nothing) Then
+                SetValidatingKernel()
+            End If
+            ' Needs a kernel from the factory, and the factory only exists after
+            ' OnContainerLoadFinished has run.
+            _ValidatingKernel.ToValidate(e.PropertyName)
+            ' Raised once per run, after all kernel changes, with no single message and the action
+            ' "changed".
+            If _MessageListChanged Then OnMessageListChanged(Nothing, "changed")
+        Finally
+            locMutex.ReleaseMutex()
+        End Try
     End Sub
     Public Sub Attach(ByVal manager As IValidatingManager) Implements IValidatingController.Attach
         ' Each Attach adds one handler, so attaching the same manager twice makes it be called
@@ -327,8 +337,15 @@ Public Class ValidatingController : Implements IValidatingController, IDelayLoad
     Private Sub CultureChanged(ByVal sender As Object, ByVal e As EventArgs)
         ' Validates again under the model-change name so the messages are rebuilt after the
         ' language switch. The kernel is not replaced here.
-        _ValidatingKernel.ToValidate("IModel")
-        If _MessageListChanged Then OnMessageListChanged(Nothing, "changed")
+        locMutex.WaitOne()
+        Try
+            If _ValidatingKernel Is Nothing Then Return
+            _MessageListChanged = False
+            _ValidatingKernel.ToValidate("IModel")
+            If _MessageListChanged Then OnMessageListChanged(Nothing, "changed")
+        Finally
+            locMutex.ReleaseMutex()
+        End Try
     End Sub
 
 #End Region
