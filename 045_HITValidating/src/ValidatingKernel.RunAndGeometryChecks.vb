@@ -472,6 +472,7 @@ Private Sub Check_hHitGeometryhHit(ByVal i As Integer)
       newMessage.Token = New ValidatingMessageToken(propertyName)
     End If
 
+    RefreshMessageList(newMessage, messageID)
   End If
 
 End Sub
