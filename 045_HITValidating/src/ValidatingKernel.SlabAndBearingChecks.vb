@@ -104,7 +104,7 @@ Partial Friend Class ValidatingKernel
 
             ' The minimum shown in the message is 0.5 m. The actual value is formatted beside
             ' it, both in the slab unit.
-            If Lst < 500 + 0.0001 Then
+            If Lst < 500 - 0.0001 Then
                 Dim str1 As String
                 Dim str2 As String
                 Dim str As String
