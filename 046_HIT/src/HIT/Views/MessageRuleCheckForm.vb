@@ -48,7 +48,7 @@ Public Class MessageTextRenderer
                                        cellBounds.Height)
 
         If (e.ItemState And ListViewItemStates.Selected) = ListViewItemStates.Selected Then
-            g.DrawString(message.Text, e.Item.Font, New SolidBrush(SystemColors.HighlightText), rect, fmt)
+            g.DrawString(message.Text, e.Item.Font, SystemBrushes.HighlightText, rect, fmt)
         Else
             g.DrawString(message.Text, e.Item.Font, Brushes.Black, rect, fmt)
         End If
@@ -79,7 +79,7 @@ Public Class IdTextRenderer
                                   cellBounds.Width - 0,
                                        cellBounds.Height)
         If (e.ItemState And ListViewItemStates.Selected) = ListViewItemStates.Selected Then
-            g.DrawString(message.ID, e.Item.Font, New SolidBrush(SystemColors.HighlightText), rect, fmt)
+            g.DrawString(message.ID, e.Item.Font, SystemBrushes.HighlightText, rect, fmt)
         Else
             g.DrawString(message.ID, e.Item.Font, Brushes.Black, rect, fmt)
         End If
