@@ -175,8 +175,8 @@ Public Class frmElements
     ' Union drops exact duplicate strings and keeps the sorted entries first. Hit2 elements with
     ' no database entry follow, then plain elements by type.
     Dim fullList As List(Of String) = sorted.Union(hit2Fallbacks).Union(hit1).ToList()
-    ' All elements are counted here, including non-Hit2 ones, not just those shown by the sort.
-    If hitElements.Count > maxElementCount Then
+    ' Only the price sort cuts the list, so the placeholder stands only when it left Hit2 elements out.
+    If m_ElementSorting = ElementSorting.PriceAndBuildingPhysics AndAlso m_SortPriceAndBuildingPhysics.GetSortedList(hit2, specialSortOrder).Count > maxElementCount Then
       fullList.Add("...")
     End If
     Dim listBindingSource As New BindingSource()
@@ -357,14 +357,17 @@ Public Class frmElements
     Dim specialSortOrder As ESpecialSortOrder = GetSpecialSortOrder(selectableElement)
     ' Integer.MaxValue makes the Take in the price sort keep every element.
     Dim sortedElements As IEnumerable(Of String) = sort(hit2, database, Integer.MaxValue, specialSortOrder)
+    Dim hit1 = selectableElement.ElementList.Except(hit2).Select(Function(n) n.Type)
+    Dim hit2Fallbacks = hit2.Where(Function(e) CType(database.DataElementFactory.GetElement(e.Type), IHit2DataElement) Is Nothing).Select(Function(e) e.Type)
+    Dim fullList As List(Of String) = sortedElements.Union(hit2Fallbacks).Union(hit1).ToList()
     ' Rebinding the data source and setting SelectedIndex both raise SelectedIndexChanged. The
     ' flag keeps this handler from acting on those programmatic changes until the list is rebuilt.
     m_ComboBox_SelectedIndexChanged_Frozen = True
     editComboBox.SelectedIndex = -1
     Dim listBindingSource As New BindingSource()
-    listBindingSource.DataSource = sortedElements.ToList
+    listBindingSource.DataSource = fullList
     cell.DataSource = listBindingSource
-    editComboBox.SelectedIndex = selectableElement.ElementList.IndexOf(selectableElement.Element)
+    editComboBox.SelectedIndex = fullList.FindIndex(Function(s) selectableElement.Element IsNot Nothing AndAlso String.Equals(s.Substring(0, Math.Min(s.Length, elementTypeTextLength)).Trim(), selectableElement.Element.Type, StringComparison.InvariantCultureIgnoreCase))
     m_ComboBox_SelectedIndexChanged_Frozen = False
     ' Marks this row as showing every element. The list is indexed by grid row, so it must already
     ' hold an entry for each row.
