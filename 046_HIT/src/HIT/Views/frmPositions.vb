@@ -349,7 +349,7 @@ Public Class frmPositions
 
 
         If editComboBox IsNot Nothing Then
-            editComboBox.SelectedIndex = 1
+            editComboBox.SelectedIndex = stringList.IndexOf(selectableElement.Type)
         End If
         m_ComboBox_SelectedIndexChanged_Frozen = False
 
