@@ -46,18 +46,32 @@ Public Class frmResults
 
     End Sub
 
+    Private Sub frmResults_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
+        If _Calculation IsNot Nothing Then
+            RemoveHandler _Calculation.Cleared, AddressOf Calculation_Cleared
+            RemoveHandler _Calculation.Calculated, AddressOf Calculation_Calculated
+        End If
+        If _HitSelection IsNot Nothing Then
+            RemoveHandler _HitSelection.ElementChanged, AddressOf HitSelection_ElementChanged
+        End If
+        If m_LanguageService IsNot Nothing Then
+            RemoveHandler m_LanguageService.CultureChanged, AddressOf CultureChanged
+        End If
+    End Sub
+
 #Region "MessageSender"
 
     Private Sub ResultDataGridView_CellMouseLeave(sender As Object, e As DataGridViewCellEventArgs) Handles ResultDataGridView.CellMouseLeave
 
         ' A message with no subject and no value ends the hover report.
-        _MessageSender.SendMessage(Me, New MessageSubjectValue(Nothing, Nothing))
+        If _MessageSender IsNot Nothing Then _MessageSender.SendMessage(Me, New MessageSubjectValue(Nothing, Nothing))
 
     End Sub
 
     Private Sub ResultDataGridView_CellMouseEnter(sender As Object, e As DataGridViewCellEventArgs) Handles ResultDataGridView.CellMouseEnter
         ' Header cells report index -1 and are not sent.
         If e.RowIndex < 0 Or e.ColumnIndex < 0 Then Exit Sub
+        If _MessageSender Is Nothing Then Exit Sub
 
         If e.ColumnIndex = Position.Index Then
             _MessageSender.SendMessage(Me, New MessageSubjectValue("Position", ResultDataGridView.Rows(e.RowIndex).Cells("HitType").Value))
