@@ -811,7 +811,7 @@ namespace HIT.Windows.Host
             this.radSplitButtonHelp.DropDownMenu.Items.Add(NewRadMenuItem(Properties.Resources.Info_Header,
                 delegate()
                 {
-                    new frmAbout().ShowDialog();
+                    using (var about = new frmAbout()) about.ShowDialog();
                 }, null));
 
             this.radSplitButtonHelp.DropDownMenu.Items.Add(NewRadMenuItem(Properties.Resources.Log_Header,
