@@ -7,7 +7,7 @@ Imports System.Globalization
 Imports System.Reflection
 Imports System.Windows.Forms
 
-' The Loads tab's g Slab and the cover rows of the geometry page, in 001's shell as ClassicShellTests starts it.
+' The Loads tab's g Slab, the cover rows of the geometry page and the bearing wizard's cover, in 001's shell as ClassicShellTests starts it.
 Partial Public Class ClassicShellTests
 
     ''' <summary>
@@ -55,6 +55,23 @@ Partial Public Class ClassicShellTests
                 Dim label = Find(main, pair.Item1), field = Find(main, pair.Item2)
                 Return (label.Visible AndAlso field.Visible AndAlso label.ToString().EndsWith("[mm (cm)]") AndAlso label.Right < field.Left).ToString()
             End Function))
+        End Function)))
+    End Sub
+
+    ''' <summary>Case 2 with the main unit inch: the bearing wizard's default cover, "inch (cm)", reaches the bearing parts with its decimals.</summary>
+    <Fact>
+    Public Sub TheBearingWizardStoresTheChosenCoverWithTheMainUnitInch()
+        Assert.Equal("True", InShell(Sub() Run(Function(main)
+            DirectCast(HIT.Services.ApplicationServices.getSingletonService(Of IMeasureUnitService)(), IHitMeasurementService).MainLinearUnit = Linear.Inch
+            SelectCase("Case2")
+            Dim parts = Position.Bearing.GetComponent(Of HitBearingBase)().XBearingParts
+            Dim code = DirectCast(HIT.Services.ApplicationServices.getSingletonService(Of IDesignCodeService)().Code, DesignCode)
+            ' As frmBearing's X wizard button opens it; the user's OK once the dialog shows.
+            main.BeginInvoke(New MethodInvoker(Sub() DirectCast(Application.OpenForms.OfType(Of HIT.Windows.frmBearingWizard)().Single().Controls.Find("OKButton", True).Single(), Button).PerformClick()))
+            Using wizard As New HIT.Windows.frmBearingWizard()
+                wizard.Display(100, parts)
+            End Using
+            Return (Math.Abs(parts(0).ConcreteCover(Linear.cm) - code.ConcreteCoverDefault.Value(Linear.cm)) < 0.01).ToString()
         End Function)))
     End Sub
 
