@@ -706,12 +706,12 @@ Public Class PagePrintingResults
             ' that the same word starts the next line.
             For i As Integer = 1 To txtArray.Length - 1
                 Dim newLength As Integer = txt.Length + txtArray(i).Length
-                If newLength < length Then
+                If txt.Length = 0 OrElse newLength < length Then
                     If txt <> String.Empty Then
                         txt &= " "
                     End If
                     txt &= txtArray(i)
-                ElseIf txt.Length <= length Then
+                ElseIf txt.Length > 0 Then
                     .OutTextRowf(g, String.Format(format, txt))
                     txt = String.Empty
                     i -= 1
