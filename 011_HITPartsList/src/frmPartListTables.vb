@@ -132,7 +132,7 @@ Public Class frmPartListTables
         Dim IL As New ImageList
         Me.LanguageImageComboBox.ImageList = IL
         ' The default is the culture name from its fourth character on, e.g. "de-DE" gives "DE".
-        Dim savedCulture As String = Setting.GetValue(Of String)("Culture", "Address", System.Threading.Thread.CurrentThread.CurrentCulture.Name.Substring(3))
+        Dim savedCulture As String = Setting.GetValue(Of String)("Culture", "Address", If(System.Threading.Thread.CurrentThread.CurrentCulture.Name.Length > 3, System.Threading.Thread.CurrentThread.CurrentCulture.Name.Substring(3), String.Empty))
         Dim savedCultureIndex As Integer = -1
         For i As Integer = 0 To Countries.Count - 1
             IL.Images.Add(Countries(i).Flag)
