@@ -95,12 +95,14 @@ Partial Public Class ResultsPrintOptions
         _PrintOption.PrintSideNotation.SidePreFix = Me.ChapterTextBox.Text
         _PrintOption.PrintSideNotation.SideStartNumber = CInt(SideNumericUpDown.Value)
         _PrintOption.PrintSideNotation.SideSuffix = Me.IndexTextBox.Text
-        ' This needs a selected item; FillLanguageComboBox selects one whenever the country list
-        ' has entries.
-        _PrintOption.Address = CType(LanguageImageComboBox.SelectedItem, ImageComboItem).Tag.ToString
-        ' Saved under the same key that FillLanguageComboBox reads, so the next dialog preselects
-        ' this country.
-        SellaVia.Setting.SetValue("Culture", "Address", _PrintOption.Address)
+        ' FillLanguageComboBox selects an item whenever the country list has entries; with an
+        ' empty list the address stays as it is.
+        If LanguageImageComboBox.SelectedItem IsNot Nothing Then
+            _PrintOption.Address = CType(LanguageImageComboBox.SelectedItem, ImageComboItem).Tag.ToString
+            ' Saved under the same key that FillLanguageComboBox reads, so the next dialog preselects
+            ' this country.
+            SellaVia.Setting.SetValue("Culture", "Address", _PrintOption.Address)
+        End If
         If Not _PrintDocument Is Nothing Then
             System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
             PrintPreviewControl1.Document = _PrintDocument
