@@ -117,6 +117,14 @@ Public Class PrintingTests
         Assert.NotNull(CreatePrinting().Options)
     End Sub
 
+    ''' <summary>Under the invariant culture (as Mono gives with LANG=C) the printing service and its options are created.</summary>
+    <Fact>
+    Public Sub ThePrintingServiceIsCreatedUnderTheInvariantCulture()
+        Threading.Thread.CurrentThread.CurrentCulture = Globalization.CultureInfo.InvariantCulture
+
+        Assert.NotNull(CreatePrinting().Options)
+    End Sub
+
     ''' <summary>The results printout of a position builds and writes its first page (input and graphics left out).</summary>
     <Fact>
     Public Sub TheResultsPrintoutOfAPositionWritesItsFirstPage()
@@ -208,6 +216,20 @@ Public Class PrintingTests
         Assert.InRange(afterLabel, 5, 20)
         ' 40 mm at 200 dpi is pixel 315.
         Assert.InRange(drawn.Last(), 313, 330)
+    End Sub
+
+    ''' <summary>The US printout's site-reinforcement note on a row narrower than its first word prints every word, one row each, below its empty row and caption.</summary>
+    <Fact>
+    Public Sub ANoteOnARowNarrowerThanItsWordsPrintsEveryWord()
+        Dim frame As New SellaVia.PageFrame()
+        frame.Init(Nothing, New Font("Arial", 9))
+        frame.ClientBound = New RectangleF(0, 0, 5, 1000)
+        Dim note As New HIT.Printing.SpecificPrinting_HIT2_US(New Mock(Of IServiceProvider)().Object) With {.PageFrame = frame}
+        Dim text = GetType(HIT.Printing.PrintingFactory).Assembly.GetType("HIT.Printing.My.Resources.SpecificPrintingRes", True).GetProperty("LayingNecessarySiteReinforcement", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).GetValue(Nothing)
+
+        DarkColumns(Sub(g) note.PrintBuildingSiteReinforcement(g, 1))
+
+        Assert.Equal(1 + 2 + CStr(text).Split(" "c).Length, frame.Row)
     End Sub
 
     ''' <summary>The result printout's design-code variant: geometry and design code lists match entry by entry (trimmed); no match gives the default printing (Nothing).</summary>
