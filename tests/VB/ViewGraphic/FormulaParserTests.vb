@@ -80,6 +80,24 @@ Public Class FormulaParserTests
         End Try
     End Sub
 
+    ''' <summary>A whole-number NumEditNL whose key handling the test can run as typing would.</summary>
+    Private Class TestNumEditNL
+        Inherits NumEditNL
+        Public Function Accepts(key As Char) As Boolean
+            Dim e As New System.Windows.Forms.KeyPressEventArgs(key)
+            OnKeyPress(e)
+            Return Not e.Handled
+        End Function
+    End Class
+
+    <Fact>
+    Public Sub NumEditNL_TakesTheMinusThatStartsANegativeWholeNumber()
+        Using box As New TestNumEditNL With {.ValueType = NumEditNL.EditType.int}
+            Assert.True(box.Accepts("-"c))
+            Assert.False(box.Accepts("x"c))
+        End Using
+    End Sub
+
     <Fact>
     Public Sub NumEdit_ReadsAValueWithAUnitInItsOwnUnit()
         Dim culture = Thread.CurrentThread.CurrentCulture
