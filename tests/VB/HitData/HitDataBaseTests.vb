@@ -133,6 +133,23 @@ Public Class HitDataBaseTests
     End Sub
 
     <Fact>
+    Public Sub AnOwnElementOfTheOtherInsulatingWidthIsNotOffered()
+        Dim repository = m_container.GetService(Of ICustomHit2ElementProviderService)().CurrentRepository
+        Dim own As New HIT.Data.Custom.Elements.Hit2DataElement With {
+            .MainType = "MV", .InsulatingWidth = EInsulatingWidth.SP, .Length = 1000, .Height = 200, .Tensionbars = 10, .CompoundShearBrackets = 6,
+            .TensionbarDiameter = 12, .ShearbarDiameter = 8, .ConcreteCover = 30, .Concrete = "C20/25", .M1 = 60, .V1 = 80, .M2 = 70, .V2 = 50}
+        repository.Add(own)
+        Try
+            ' The demand is for HP; only this SP element would carry it.
+            Dim found = FindElements(-50, 45)
+
+            Assert.True(found Is Nothing OrElse found.ElementList.All(Function(e) Not DirectCast(e, IHit2Element).Type.StartsWith("HIT-SP")))
+        Finally
+            repository.Remove(own)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub EveryElementTheSelectionOffersIsDrawnWithItsShearBars()
         Dim graphics = m_container.GetService(Of HIT.Data.Graphic.IHitGraphicDataBase)()
         ' Hogging with shear, shear only, and the shear both ways of Case 3's x-line: MVX, DD, ZVX and ZDX.
