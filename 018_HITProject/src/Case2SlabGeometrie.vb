@@ -105,13 +105,13 @@ Public Class Case2SlabGeometrie
         ' Keys missing from the dictionary leave the current values. No PropertyChanged is raised.
         MyBase.setValues(dictionary, args)
         Dim key = GetType(CaseSlabGeomerie).ToString & ".mB"
-        If dictionary.Contains(key) Then mB = dictionary(key)
+        If dictionary.Contains(key) Then mB = dictionary(key).Clone
         key = GetType(CaseSlabGeomerie).ToString & ".mL"
-        If dictionary.Contains(key) Then mL = dictionary(key)
+        If dictionary.Contains(key) Then mL = dictionary(key).Clone
         key = GetType(CaseSlabGeomerie).ToString & ".mty"
-        If dictionary.Contains(key) Then mty = dictionary(key)
+        If dictionary.Contains(key) Then mty = dictionary(key).Clone
         key = GetType(CaseSlabGeomerie).ToString & ".mtx"
-        If dictionary.Contains(key) Then mtx = dictionary(key)
+        If dictionary.Contains(key) Then mtx = dictionary(key).Clone
     End Sub
 
 End Class

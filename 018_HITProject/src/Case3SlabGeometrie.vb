@@ -58,7 +58,7 @@ Public Class Case3SlabGeometrie
         MyBase.setValues(dictionary, args)
         Dim key = GetType(CaseSlabGeomerie).ToString & ".mLk"
         ' An absent key keeps the current Lk.
-        If dictionary.Contains(key) Then mLk = dictionary(key)
+        If dictionary.Contains(key) Then mLk = dictionary(key).Clone
 
     End Sub
 

@@ -75,9 +75,9 @@ Public Class Case5SlabGeometrie
 
         Dim key = GetType(CaseSlabGeomerie).ToString & ".mLkx"
         ' An absent key keeps the current length. A present one must hold a Linear.
-        If dictionary.Contains(key) Then mLkx = dictionary(key)
+        If dictionary.Contains(key) Then mLkx = dictionary(key).Clone
         key = GetType(CaseSlabGeomerie).ToString & ".mLky"
-        If dictionary.Contains(key) Then mLky = dictionary(key)
+        If dictionary.Contains(key) Then mLky = dictionary(key).Clone
 
     End Sub
 

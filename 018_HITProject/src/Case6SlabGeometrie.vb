@@ -71,7 +71,7 @@ Imports SellaVia.XML
         MyBase.setValues(dictionary, args)
 
         ' The field is assigned directly, so no PropertyChanged is raised.
-        If (dictionary.Contains(GetType(CaseSlabGeomerie).ToString() & ".mLSt")) Then Me.mLSt = CType(dictionary(GetType(CaseSlabGeomerie).ToString() & ".mLSt"), Linear)
+        If (dictionary.Contains(GetType(CaseSlabGeomerie).ToString() & ".mLSt")) Then Me.mLSt = CType(dictionary(GetType(CaseSlabGeomerie).ToString() & ".mLSt"), Linear).Clone
     End Sub
 #End Region
 
