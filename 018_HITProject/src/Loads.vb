@@ -73,11 +73,13 @@ Imports System.ComponentModel
     Public Function GetXMLValues() As String Implements SellaVia.Data.IDataXMLValues.GetXMLValues
         Dim xmlStr As String = String.Empty
         xmlStr += "<Loads>"
-        ' Needs a list, and every item must implement IDataXMLValues. Items are written in list
-        ' order.
-        For Index = 0 To Me._Components.Count - 1
-            xmlStr += CType(Me._Components.Item(Index), SellaVia.Data.IDataXMLValues).GetXMLValues
-        Next
+        ' With no list an empty Loads element is written, and every item must implement
+        ' IDataXMLValues. Items are written in list order.
+        If Me._Components IsNot Nothing Then
+            For Index = 0 To Me._Components.Count - 1
+                xmlStr += CType(Me._Components.Item(Index), SellaVia.Data.IDataXMLValues).GetXMLValues
+            Next
+        End If
         xmlStr += "</Loads>"
         Return xmlStr
     End Function
