@@ -85,9 +85,6 @@ Public Class HitBearingFactory
                         Exit For
                     End If
                 Next
-                ' The final geometry result is set here. It is valid only when the trimmed case
-                ' occurs nowhere in the attribute text, as a substring.
-                GeometryCasesValid = (attri.GeometryCases.IndexOf(geometryCase.Trim) < 0)
             End If
 
             Dim DesignCodesValid As Boolean = False '设计工况有效性检查
