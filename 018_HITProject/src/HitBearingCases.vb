@@ -55,8 +55,12 @@ Public Class HitBearingCase3 : Inherits HitBearingBase
             Return _HeightOffsetParallelToY
         End Get
         Set(value As HeightOffset)
-            ' The object is replaced without raising a change event.
+            ' A new object replaces the old one's subscription, is forwarded and raises a change.
+            If value Is _HeightOffsetParallelToY Then Exit Property
+            If _HeightOffsetParallelToY IsNot Nothing Then RemoveHandler _HeightOffsetParallelToY.PropertyChanged, AddressOf HeightOffsetParallelToY_PropertyChanged
             _HeightOffsetParallelToY = value
+            If _HeightOffsetParallelToY IsNot Nothing Then AddHandler _HeightOffsetParallelToY.PropertyChanged, AddressOf HeightOffsetParallelToY_PropertyChanged
+            OnPropertyChanged("HeightOffsetParallelToY")
         End Set
     End Property
 #End Region
