@@ -89,6 +89,36 @@ Public Class ProjectFileTests
     End Sub
 
     <Fact>
+    Public Sub AnOldHitFileWithAnApostropheInTheProjectNameIsImported()
+        Dim services = CType(HIT.Services.ApplicationServices.GetInstance(), IServiceProvider)
+        If Not mData.FileConverterList.ContainsKey("HIT") Then mData.FileConverterList.Add("HIT", New HitFileXmlConverter(services))
+        Dim file = TempFile(".HIT")
+        IO.File.WriteAllText(file, String.Join(vbCrLf,
+            "HIT V 3.1", "1", "[Projekt]", "Projekt_1=Haus O'Neill", "[Berechnung_1]", "Pos=7", "Norm=10", "Fall=Fall21"), Encoding.GetEncoding("ISO-8859-1"))
+
+        mData.Load(file)
+
+        Assert.Equal("Haus O'Neill", mData.Project.BP(0))
+        Assert.Equal("7", mData.RootComponent.List.OfType(Of HitPosition)().Single().Text)
+    End Sub
+
+    <Fact>
+    Public Sub APositionWithAnUnnamedTransportAnchorIsSavedAndLoaded()
+        Dim position = NewPosition("T1")
+        position.SpecialElements.TransportAnchors.XTransportAnchorParts.Add(New TransportAnchorPart With {.Name = Nothing})
+        StructureComponent.SpecificationForNewPosition = position
+        mData.Clear()
+        mData.AddElement(position)
+        Dim file = TempFile(".hit")
+        mData.Save(file)
+        mData.Clear()
+        mData.Load(file)
+
+        Dim loaded = mData.RootComponent.List.OfType(Of HitPosition)().Single(Function(p) p.Text = "T1")
+        Assert.Equal(1, loaded.SpecialElements.TransportAnchors.XTransportAnchorParts.Count)
+    End Sub
+
+    <Fact>
     Public Sub ChangedAfterAnInputChangeButNotAfterSaving()
         StructureComponent.SpecificationForNewPosition = NewPosition("1")
         mData.Clear()
