@@ -89,6 +89,8 @@ Public Class Geomentry
         If xmlNode Is Nothing = False Then
             xn = xmlNode.SelectSingleNode("Geometry")
             Me.GeometryCase = XML.GetAttributes(Of String)(xn.SelectSingleNode("GeometryCase"), "value", "")
+            ' Without a design code or case there is no list, and nothing more to read.
+            If _Components Is Nothing Then Exit Sub
             For i As Integer = 0 To _Components.Count - 1
                 If TypeOf _Components(i) Is IModel Then
                     RemoveHandler CType(_Components(i), IModel).PropertyChanged, AddressOf Me.Geometry_PropertyChanged
