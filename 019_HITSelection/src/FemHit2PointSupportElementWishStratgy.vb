@@ -286,7 +286,12 @@ Public Class FemHit2PointSupportStratgy
                     End If
                 ElseIf TypeOf cutOptElementList(i) Is CutOptInfills Then
                     Dim hit2FK1_x As New HIT2FKDataArguments(_Pos.GeneralStatements.InsulatingWidth, geoHIT, cutOptElementList(i).Length)
-                    _ElementList.Add(selectableHIT2DataBase.GetSelectableElement(hit2FK1_x))
+                    Dim selectableInfill As ISelectableHitElement = selectableHIT2DataBase.GetSelectableElement(hit2FK1_x)
+                    If selectableInfill Is Nothing Then
+                        _ElementList = Nothing
+                        Exit Sub
+                    End If
+                    _ElementList.Add(selectableInfill)
                 ElseIf TypeOf cutOptElementList(i) Is CutOptAirGab Then
                     ' A gap only advances the position. Example: 1000 element, 50 gap, 500 element
                     ' gives 0–1000 and 1050–1550.

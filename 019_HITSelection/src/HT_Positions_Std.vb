@@ -173,7 +173,12 @@ Public Class FemHIT2AbsMaxMVLayingSectionStrategy
                 ElseIf TypeOf CuttingResult(i) Is CutOptInfills Then
 
                     Dim args As New HIT2FKDataArguments(m_Pos.GeneralStatements.InsulatingWidth, HIT, CuttingResult(i).Length)
-                    m_ElementList.Add(hdb.GetSelectableElement(args))
+                    Dim infill As ISelectableHitElement = hdb.GetSelectableElement(args)
+                    If infill Is Nothing Then
+                        m_ElementList = Nothing
+                        Exit Sub
+                    End If
+                    m_ElementList.Add(infill)
                 Else 'Airgab
                     ' An air gap only advances X. It adds no element and does not advance k,
                     ' so the next piece starts after the gap.
