@@ -58,10 +58,10 @@ Public Class FemHIT2AbsMaxMVLayingSectionElementWishStrategy
                 Dim newElementList As New List(Of IHit2Element)()
 
                 ' The filtered list follows wish-list order; a type that matches several patterns
-                ' is added once per pattern.
+                ' is added once, for the first of them.
                 For Each wishEl As String In _wishElementHIT2Typs
                     Dim wishElement As String = wishEl
-                    newElementList.AddRange(Elem.ElementList.Where(Function(n) System.Text.RegularExpressions.Regex.Match(n.Type, wishElement).Success))
+                    newElementList.AddRange(Elem.ElementList.Where(Function(n) System.Text.RegularExpressions.Regex.Match(n.Type, wishElement).Success AndAlso Not newElementList.Contains(n)).ToList())
                 Next
                 Elem.ElementList.Clear()
                 Elem.ElementList.AddRange(newElementList)

@@ -53,11 +53,11 @@ Public Class FemHit2PointSupportElementWishStratgy
                 _ElementList = _ElementList.Where(Function(n) Not n.Element Is Nothing).ToList
                 For Each e In _ElementList
                     ' Alternatives are rebuilt in pattern order. An alternative matching several
-                    ' patterns is added once per matching pattern.
+                    ' patterns is added once, for the first of them.
                     Dim newElementList As New List(Of IHit2Element)
                     For Each t In _wishElementHIT2Typs
                         Dim tt = t
-                        newElementList.AddRange(CType(e, ISelectableHitElement(Of IHit2Element)).ElementList.Where(Function(n) Regex.Match(n.Type, tt).Success))
+                        newElementList.AddRange(CType(e, ISelectableHitElement(Of IHit2Element)).ElementList.Where(Function(n) Regex.Match(n.Type, tt).Success AndAlso Not newElementList.Contains(n)).ToList())
                     Next
                     ' The existing list is cleared and refilled in place, so any other holder of
                     ' that list sees the reduced set.
