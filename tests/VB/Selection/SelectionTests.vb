@@ -118,4 +118,27 @@ Public Class SelectionTests
 
         Assert.Equal({1000.0, 1000.0, 1000.0}, cut.Select(Function(c) c.Length))
     End Sub
+
+    <Fact>
+    Public Sub AMomentBeyondTheCompressionZoneFailsTheCheck()
+        ' 500 kNm/m is more than the compression bars can take at any lever arm.
+        Dim calc As New ResistanceCalculation()
+
+        calc.CalculationMVX("C25/30", "C25/30", EInsulatingWidth.HP, 1000, 200, 10, 4, 12, 500, 50, 50)
+        Assert.True(calc.Beta > 1, $"MVX Beta {calc.Beta}")
+
+        calc.CalculationMVXL("C25/30", "C25/30", EInsulatingWidth.HP, 1000, 200, 10, 12, 4, 8, 12, 45, 500, 50, 50)
+        Assert.True(calc.Beta > 1, $"MVXL Beta {calc.Beta}")
+    End Sub
+
+    <Fact>
+    Public Sub ShearResistanceIsPerMetreWhateverTheSegmentLength()
+        ' 2 compression and 10 slanted bars on 500 mm are the same per metre as 4 and 20 on 1000 mm.
+        Dim metre As New ResistanceCalculation()
+        metre.CalculationZVX("C25/30", "C25/30", EInsulatingWidth.SP, 1000, 20, 4, 12, 45, 100)
+        Dim half As New ResistanceCalculation()
+        half.CalculationZVX("C25/30", "C25/30", EInsulatingWidth.SP, 500, 10, 2, 12, 45, 100)
+
+        Assert.InRange(half.VRd, metre.VRd - 0.5, metre.VRd + 0.5)
+    End Sub
 End Class
