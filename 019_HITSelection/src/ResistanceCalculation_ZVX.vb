@@ -139,6 +139,10 @@ Public Class ResistanceCalculation_ZVX
             ' The resistance is searched separately and does not enter Beta.
             VRd = CalculationZVX_VRd(min_Concrete, slab_Concrete, hpsp, b, nCSB, nSB, dsSB, alpha_SB)
             Beta = Math.Max(beta1, beta2)
+            ' A shear beyond what the compression zone takes gives a NaN root.
+            If Double.IsNaN(Beta) Then
+                Beta = 9999
+            End If
 
         End If
     End Sub

@@ -120,8 +120,8 @@ Public Class SelectionTests
     End Sub
 
     <Fact>
-    Public Sub AMomentBeyondTheCompressionZoneFailsTheCheck()
-        ' 500 kNm/m is more than the compression bars can take at any lever arm.
+    Public Sub ALoadBeyondTheCompressionZoneFailsTheCheck()
+        ' 500 kNm/m, or 1000 kN/m of shear, is more than the compression bars can take.
         Dim calc As New ResistanceCalculation()
 
         calc.CalculationMVX("C25/30", "C25/30", EInsulatingWidth.HP, 1000, 200, 10, 4, 12, 500, 50, 50)
@@ -129,6 +129,9 @@ Public Class SelectionTests
 
         calc.CalculationMVXL("C25/30", "C25/30", EInsulatingWidth.HP, 1000, 200, 10, 12, 4, 8, 12, 45, 500, 50, 50)
         Assert.True(calc.Beta > 1, $"MVXL Beta {calc.Beta}")
+
+        calc.CalculationZVX("C25/30", "C25/30", EInsulatingWidth.HP, 1000, 8, 4, 12, 45, 1000)
+        Assert.True(calc.Beta > 1, $"ZVX Beta {calc.Beta}")
     End Sub
 
     <Fact>
