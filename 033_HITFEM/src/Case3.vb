@@ -75,9 +75,9 @@ Imports SellaVia.FEM
             SetPartAreaLoad(3, Loads.p(Distributedload.kN_m2), xPart, sYRight, xPart + sX, sYLeft, "Flächenverkehrslast", "p")
         Else
             ' If the left bearing gives no usable split, the traffic area is split at a node of
-            ' the first column near its middle. Convert.ToInt32 rounds half to even: nKy = 5 gives
-            ' node 2, and nKy = 7 gives node 4.
-            Dim yHalf As Double = FEM.Knoten(Convert.ToInt32((FEM.nKy / 2))).Y
+            ' the first column near its middle. Halves round away from zero: nKy = 5 gives
+            ' node 3, and nKy = 7 gives node 4.
+            Dim yHalf As Double = FEM.Knoten(Convert.ToInt32(Math.Round(FEM.nKy / 2, MidpointRounding.AwayFromZero))).Y
             SetPartAreaLoad(2, Loads.p(Distributedload.kN_m2), xPart, 0, xPart + sX, yHalf, "Flächenverkehrslast", "p")
             SetPartAreaLoad(3, Loads.p(Distributedload.kN_m2), xPart, yHalf, xPart + sX, sYLeft, "Flächenverkehrslast", "p")
         End If
@@ -234,7 +234,7 @@ Public Class Case3GenPL
             SetPartAreaLoad(4, Loads.p(Distributedload.kN_m2), xPart, 0, xPart + sX, sYRight, "Flächenverkehrslast", "p")
             SetPartAreaLoad(5, Loads.p(Distributedload.kN_m2), xPart, sYRight, xPart + sX, sYLeft, "Flächenverkehrslast", "p")
         Else
-            Dim yHalf As Double = FEM.Knoten(Convert.ToInt32((FEM.nKy / 2))).Y
+            Dim yHalf As Double = FEM.Knoten(Convert.ToInt32(Math.Round(FEM.nKy / 2, MidpointRounding.AwayFromZero))).Y
             SetPartAreaLoad(4, Loads.p(Distributedload.kN_m2), xPart, 0, xPart + sX, yHalf, "Flächenverkehrslast", "p")
             SetPartAreaLoad(5, Loads.p(Distributedload.kN_m2), xPart, yHalf, xPart + sX, sYLeft, "Flächenverkehrslast", "p")
         End If

@@ -72,10 +72,10 @@ Public Class Case3GenSWE
             ' the split line, so together they cover 0 to fHoehe.
             FemModeling.SetPartAreaLoad(lastLF + 1, sw.MueSnow * snowloads.s0(Distributedload.kN_m2), XAnf, fStriche, XAnf + fLaenge, fHoehe, "Schneelast", "p")
         Else
-            ' nKy / 2 is a Double, and Convert.ToInt32 rounds halves to even. nKy = 9 gives
-            ' 4.5, so node 4; nKy = 11 gives 5.5, so node 6; an even nKy gives exactly nKy /
+            ' nKy / 2 is a Double, rounded with halves away from zero. nKy = 9 gives
+            ' 4.5, so node 5; nKy = 11 gives 5.5, so node 6; an even nKy gives exactly nKy /
             ' 2. posY is that node's Y offset from node 1, like fStriche and fHoehe.
-            Dim posY As Double = Me.FEM.Knoten(Convert.ToInt32(Me.FEM.nKy / 2)).Y - Me.FEM.Knoten(1).Y
+            Dim posY As Double = Me.FEM.Knoten(Convert.ToInt32(Math.Round(Me.FEM.nKy / 2, MidpointRounding.AwayFromZero))).Y - Me.FEM.Knoten(1).Y
             ' Same case numbers as the split branch, so the combination numbering does not
             ' depend on which branch ran.
             FemModeling.SetPartAreaLoad(lastLF, sw.MueSnow * snowloads.s0(Distributedload.kN_m2), XAnf, 0, XAnf + fLaenge, posY, "Schneelast", "p")

@@ -68,9 +68,9 @@ Imports HIT.Project
             FemModeling.SetPartAreaLoad(LCArea + 1, PSFSWE.MueSnow * SnLoad.s0(Distributedload.kN_m2), OL, WallBearingLine, OL + LenghtX, LenghtY, "Schneelast", "p")
 
         Else
-            ' Convert.ToInt32 rounds halves to even, so nKy = 5 gives node 2 and nKy = 7 gives
-            ' node 4. The split therefore sits on a node near mid-height, not exactly at it.
-            UR = FEM.Knoten(System.Convert.ToInt32(FEM.nKy / 2)).Y
+            ' Halves round away from zero, so nKy = 5 gives node 3 and nKy = 7 gives
+            ' node 4, the middle node of the first column.
+            UR = FEM.Knoten(System.Convert.ToInt32(System.Math.Round(FEM.nKy / 2, MidpointRounding.AwayFromZero))).Y
             FemModeling.SetPartAreaLoad(LCArea, PSFSWE.MueSnow * SnLoad.s0(Distributedload.kN_m2), OL, 0.0, OL + LenghtX, UR, "Schneelast", "p")
             FemModeling.SetPartAreaLoad(LCArea + 1, PSFSWE.MueSnow * SnLoad.s0(Distributedload.kN_m2), OL, UR, OL + LenghtX, LenghtY, "Schneelast", "p")
 

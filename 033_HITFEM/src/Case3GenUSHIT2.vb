@@ -53,9 +53,9 @@ Public Class Case3GenUSHIT2
             FemModeling.SetPartAreaLoad(LoadCaseStart, GeoCase3.s0(Distributedload.kN_m2), x0, 0.0, x0 + bx, Nachbar_ly, "Schneelast", "p")
             FemModeling.SetPartAreaLoad(LoadCaseStart + 1, GeoCase3.s0(Distributedload.kN_m2), x0, Nachbar_ly, x0 + bx, ly, "Schneelast", "p")
         Else
-            ' Convert.ToInt32 rounds halves to even: nKy = 5 gives node 2, nKy = 7 gives node
+            ' Halves round away from zero: nKy = 5 gives node 3, nKy = 7 gives node
             ' 4. The node's own Y is used as the split.
-            Dim Nachbar_Ly_d2 As Double = Me.FEM.Knoten(Convert.ToInt32(Me.FEM.nKy / 2)).Y
+            Dim Nachbar_Ly_d2 As Double = Me.FEM.Knoten(Convert.ToInt32(Math.Round(Me.FEM.nKy / 2, MidpointRounding.AwayFromZero))).Y
             FemModeling.SetPartAreaLoad(LoadCaseStart, GeoCase3.s0(Distributedload.kN_m2), x0, 0.0, x0 + bx, Nachbar_Ly_d2, "Schneelast", "p")
             FemModeling.SetPartAreaLoad(LoadCaseStart + 1, GeoCase3.s0(Distributedload.kN_m2), x0, Nachbar_Ly_d2, x0 + bx, ly, "Schneelast", "p")
         End If

@@ -415,9 +415,9 @@ Public Class Case6GenDIN
                                             "Belagsgewicht",
                                             "gCover")
         Else
-            ' CInt rounds half to even, so nKy = 7 takes node 4, and nKy = 9 also takes node
-            ' 4.
-            Dim Yk As Double = Me.FEM.Knoten(CInt(Me.FEM.nKy / 2)).Y
+            ' Halves round away from zero, so nKy = 7 takes node 4, and nKy = 9 takes node
+            ' 5.
+            Dim Yk As Double = Me.FEM.Knoten(CInt(System.Math.Round(Me.FEM.nKy / 2, MidpointRounding.AwayFromZero))).Y
 
             FemModeling.SetPartAreaLoad(2,
                                             Loads.gSlab(Distributedload.kN_m2), x, 0.0,
@@ -499,7 +499,7 @@ Public Class Case6GenDIN
                                             "p")
 
         Else
-            Dim Y As Double = Me.FEM.Knoten(CInt(Me.FEM.nKy / 2)).Y
+            Dim Y As Double = Me.FEM.Knoten(CInt(System.Math.Round(Me.FEM.nKy / 2, MidpointRounding.AwayFromZero))).Y
 
             FemModeling.SetPartAreaLoad(4,
                                             Loads.p(Distributedload.kN_m2), x, 0.0,

@@ -55,9 +55,9 @@ Public Class Case6GenSWE : Inherits Case6GenDIN
             FemModeling.SetPartAreaLoad(LCSnow, PSF_SWE.MueSnow * SL.s0(Distributedload.kN_m2), X_Anfang_SnowLoad, 0.0#, X_Anfang_SnowLoad + BreiteFreieFlaeche, H_Felsloch, "Schneelast", "p")
             FemModeling.SetPartAreaLoad(LCSnow + 1, PSF_SWE.MueSnow * SL.s0(Distributedload.kN_m2), X_Anfang_SnowLoad, H_Felsloch, X_Anfang_SnowLoad + BreiteFreieFlaeche, H_SnowLoad, "Schneelast", "p")
         Else
-            ' The split node is found by rounding nKy / 2 with Convert.ToInt32, which rounds
-            ' halves to even. nKy = 7 gives node 4, and nKy = 5 gives node 2.
-            Dim H_SnowLoad2 As Double = Me.FEM.Knoten(System.Convert.ToInt32(Me.FEM.nKy / 2)).Y
+            ' The split node is found by rounding nKy / 2 with halves away from zero.
+            ' nKy = 7 gives node 4, and nKy = 5 gives node 3.
+            Dim H_SnowLoad2 As Double = Me.FEM.Knoten(System.Convert.ToInt32(System.Math.Round(Me.FEM.nKy / 2, MidpointRounding.AwayFromZero))).Y
             FemModeling.SetPartAreaLoad(LCSnow, PSF_SWE.MueSnow * SL.s0(Distributedload.kN_m2), X_Anfang_SnowLoad, 0.0#, X_Anfang_SnowLoad + BreiteFreieFlaeche, H_SnowLoad2, "Schneelast", "p")
             FemModeling.SetPartAreaLoad(LCSnow + 1, PSF_SWE.MueSnow * SL.s0(Distributedload.kN_m2), X_Anfang_SnowLoad, H_SnowLoad2, X_Anfang_SnowLoad + BreiteFreieFlaeche, H_SnowLoad, "Schneelast", "p")
         End If

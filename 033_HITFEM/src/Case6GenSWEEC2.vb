@@ -49,9 +49,9 @@ Public Class Case6GenSWEEC2
             FemModeling.SetPartAreaLoad(cGi, pSf.MueSnow * MainSnowLast.s0(Distributedload.kN_m2), X0, 0, X0 + L1, skylightHeight1, "Schneelast", "p")
             FemModeling.SetPartAreaLoad(cGi + 1, pSf.MueSnow * MainSnowLast.s0(Distributedload.kN_m2), X0, skylightHeight1, X0 + L1, L2, "Schneelast", "p")
         Else
-            ' Convert.ToInt32 rounds halves to even, so nKy = 9 picks node 4 and nKy = 11
+            ' Halves round away from zero, so nKy = 9 picks node 5 and nKy = 11
             ' picks node 6.
-            Dim mid As Double = FEM.Knoten(Convert.ToInt32(FEM.nKy / 2)).Y
+            Dim mid As Double = FEM.Knoten(Convert.ToInt32(Math.Round(FEM.nKy / 2, MidpointRounding.AwayFromZero))).Y
             FemModeling.SetPartAreaLoad(cGi, pSf.MueSnow * MainSnowLast.s0(Distributedload.kN_m2), X0, 0, X0 + L1, mid, "Schneelast", "p")
             FemModeling.SetPartAreaLoad(cGi + 1, pSf.MueSnow * MainSnowLast.s0(Distributedload.kN_m2), X0, mid, X0 + L1, L2, "Schneelast", "p")
         End If

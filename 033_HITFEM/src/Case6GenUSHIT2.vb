@@ -43,9 +43,9 @@ Public Class Case6GenUSHIT2
             FemModeling.SetPartAreaLoad(li, SLoad.s0(Distributedload.kN_m2), x_z, 0.0R, x_z + B, d_z, "Schneelast", "p")
             FemModeling.SetPartAreaLoad(li + 1, SLoad.s0(Distributedload.kN_m2), x_z, d_z, x_z + B, H, "Schneelast", "p")
         Else
-            ' Convert.ToInt32 rounds half to even, so nKy = 5 gives 2.5 and node 2, while nKy
+            ' Halves round away from zero, so nKy = 5 gives 2.5 and node 3, while nKy
             ' = 7 gives 3.5 and node 4.
-            Dim h_z As Double = FEM.Knoten(Convert.ToInt32(FEM.nKy / 2.0R)).Y - FEM.Knoten(1).Y
+            Dim h_z As Double = FEM.Knoten(Convert.ToInt32(Math.Round(FEM.nKy / 2.0R, MidpointRounding.AwayFromZero))).Y - FEM.Knoten(1).Y
             FemModeling.SetPartAreaLoad(li, SLoad.s0(Distributedload.kN_m2), x_z, 0.0R, x_z + B, h_z, "Schneelast", "p")
             FemModeling.SetPartAreaLoad(li + 1, SLoad.s0(Distributedload.kN_m2), x_z, h_z, x_z + B, H, "Schneelast", "p")
         End If
