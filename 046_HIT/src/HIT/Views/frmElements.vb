@@ -46,9 +46,22 @@ Public Class frmElements
     End If
   End Sub
 
+  Private Sub frmElements_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
+    If Not _Calculation Is Nothing Then
+      RemoveHandler _Calculation.Cleared, AddressOf Calculation_Cleared
+      RemoveHandler _Calculation.Calculated, AddressOf Calculation_Calculated
+    End If
+    If Not _HitSelection Is Nothing Then
+      RemoveHandler _HitSelection.ElementChanged, AddressOf HitSelection_ElementChanged
+    End If
+    If Not m_LanguageService Is Nothing Then
+      RemoveHandler m_LanguageService.CultureChanged, AddressOf CultureChanged
+    End If
+  End Sub
+
   Private Sub ResultDataGridView_CellMouseLeave(sender As Object, e As DataGridViewCellEventArgs) Handles ResultDataGridView.CellMouseLeave
     ' Sending Nothing for the subject and the value tells listeners that no cell is hovered.
-    _MessageSender.SendMessage(Me, New MessageSubjectValue(Nothing, Nothing))
+    If Not _MessageSender Is Nothing Then _MessageSender.SendMessage(Me, New MessageSubjectValue(Nothing, Nothing))
   End Sub
 
   Private Sub ResultDataGridView_CellMouseEnter(sender As Object, e As DataGridViewCellEventArgs) Handles ResultDataGridView.CellMouseEnter
@@ -56,6 +69,7 @@ Public Class frmElements
     If (e.RowIndex < 0) Or (e.ColumnIndex < 0) Then
       Exit Sub
     End If
+    If _MessageSender Is Nothing Then Exit Sub
     If e.ColumnIndex = Position.Index Then
       _MessageSender.SendMessage(Me, New MessageSubjectValue("Position", ResultDataGridView.Rows(e.RowIndex).Cells("HitType").Value))
     ElseIf e.ColumnIndex = LayingSection.Index Then

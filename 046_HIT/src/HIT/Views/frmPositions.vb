@@ -57,9 +57,22 @@ Public Class frmPositions
 
     End Sub
 
+    Private Sub frmPositions_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
+        If _Calculation IsNot Nothing Then
+            RemoveHandler _Calculation.Cleared, AddressOf Calculation_Cleared
+            RemoveHandler _Calculation.Calculated, AddressOf Calculation_Calculated
+        End If
+        If _HitSelection IsNot Nothing Then
+            RemoveHandler _HitSelection.ElementChanged, AddressOf HitSelection_ElementChanged
+        End If
+        If m_LanguageService IsNot Nothing Then
+            RemoveHandler m_LanguageService.CultureChanged, AddressOf CultureChanged
+        End If
+    End Sub
+
 
     Private Sub PositionDataGridView_CellMouseEnter(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles PositionDataGridView.CellMouseEnter
-        If (Not ((e.RowIndex < 0) Or (e.ColumnIndex < 0))) Then
+        If (Not ((e.RowIndex < 0) Or (e.ColumnIndex < 0))) AndAlso _MessageSender IsNot Nothing Then
             If ((e.ColumnIndex = PosPosition.Index) Or (e.ColumnIndex = PosType.Index)) Then
                 ' Hovering over the position or type column sends the row's type. CellMouseLeave
                 ' clears it with an empty subject and value.
@@ -70,7 +83,7 @@ Public Class frmPositions
 
 
     Private Sub PositionDataGridView_CellMouseLeave(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles PositionDataGridView.CellMouseLeave
-        _MessageSender.SendMessage(Me, New MessageSubjectValue(Nothing, Nothing))
+        If _MessageSender IsNot Nothing Then _MessageSender.SendMessage(Me, New MessageSubjectValue(Nothing, Nothing))
     End Sub
 
 
