@@ -175,6 +175,45 @@ Public Class ViewsTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub PickingTheMoreEntryListsEveryElementOfTheSection()
+        Dim database = Mock.Get(ApplicationServices.getSingletonService(Of IHitDataBase)())
+        Dim data As New Mock(Of IHitDataElementFactory)()
+        data.Setup(Function(f) f.GetElement(It.IsAny(Of String)())).Returns(New Mock(Of IHit2DataElement)().Object)
+        database.SetupGet(Function(d) d.DataElementFactory).Returns(data.Object)
+        Try
+            ' Eleven HIT2 elements, one more than a row shows, in price order, then a plain element: the chosen one.
+            Dim elements As New List(Of IHitElement)
+            For i = 0 To 10
+                Dim e = Element(Of IHit2Element)("HIT-MVX " & i.ToString("00"))
+                Dim costs As New Mock(Of ICosts)()
+                costs.SetupGet(Function(c) c.PercentExpensive).Returns(i)
+                Dim physics As New Mock(Of IBuildingPhysics)()
+                e.SetupGet(Function(x) x.Costs).Returns(costs.Object)
+                e.SetupGet(Function(x) x.BuildingPhysics).Returns(physics.Object)
+                elements.Add(e.Object)
+            Next
+            elements.Add(Element(Of IHitElement)("HIT-Q 01").Object)
+            Dim selectable As Mock(Of ISelectableHitElement) = Nothing
+            m_selection.SetupGet(Function(s) s.LayingSelectionList).Returns(New List(Of ILayingSection) From {Choice(selectable, elements.ToArray())})
+            selectable.Object.Element = elements(11)
+            Using form As New frmElements()
+                form.Show()
+                m_selection.Raise(Sub(s) AddHandler s.ElementChanged, Nothing, New ElementChangedEventArg(0, 0))
+                Dim grid = DirectCast(form.Controls("ResultDataGridView"), DataGridView)
+                Dim types = Function() DirectCast(DirectCast(grid("HitType", 0), DataGridViewComboBoxCell).DataSource, BindingSource).List.Cast(Of String)().Select(Function(item) item.Substring(0, Math.Min(item.Length, 35)).Trim()).ToList()
+                Assert.Equal(12, types().Count)
+                Assert.Equal({"HIT-Q 01", "..."}, types().Skip(10))
+
+                PickType(grid, "HitType", 11)
+                Assert.Equal(elements.Select(Function(e) e.Type), types())
+                Assert.Same(elements(11), selectable.Object.Element)
+            End Using
+        Finally
+            database.SetupGet(Function(d) d.DataElementFactory).Returns(CType(Nothing, IHitDataElementFactory))
+        End Try
+    End Sub
+
     ''' <summary>As 001's ViewArea does with the appSettings IViewAreaFactory.Assembly / .Class.</summary>
     Private Shared Function CreateViewArea() As IViewArea
         Return DirectCast(Activator.CreateInstance("HIT.Views", "RENVAREX.Views.ViewAreaFactory").Unwrap(), IViewArea)
