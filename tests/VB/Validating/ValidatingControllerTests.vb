@@ -82,6 +82,22 @@ Public Class ValidatingControllerTests
     End Sub
 
     <Fact>
+    Public Sub ElementHigherThan280mmIsAnErrorUnderPLHIT2()
+        ApplicationServices.getSingletonService(Of IDesignCodeService)().SetCodeAsString("PL HIT2")
+        m_position.GeneralStatements.DesignCode = "PL HIT2"
+        Dim geometry = m_position.Geometry.GetComponentObject(Of hHitGeometry)()
+
+        geometry.hHIT(Linear.mm) = 300
+        Dim msg = Message("20111")
+        Assert.NotNull(msg)
+        Assert.Equal(Status.Error, msg.Status)
+        Assert.Contains("280", msg.Text)
+
+        geometry.hHIT(Linear.mm) = 250
+        Assert.Null(Message("20111"))
+    End Sub
+
+    <Fact>
     Public Sub HIT2BearingPartOfAtMost25cmIsListedUnlessItsClassIsExempt()
         Dim bearing = m_position.Bearing.GetComponentObject(Of HitBearingCase2)()
         bearing.Piece = BearingPieceType.Multipiece
