@@ -98,6 +98,17 @@ Public Class ValidatingControllerTests
     End Sub
 
     <Fact>
+    Public Sub Case6SpanLengthOfExactly500mmIsAllowed()
+        m_position.Geometry.GeometryCase = "Case6"
+        Dim slab = m_position.Geometry.GetComponentObject(Of Case6SlabGeometrie)()
+
+        slab.LSt(Linear.mm) = 499
+        Assert.NotNull(Message("20220"))
+        slab.LSt(Linear.mm) = 500
+        Assert.Null(Message("20220"))
+    End Sub
+
+    <Fact>
     Public Sub HIT2BearingPartOfAtMost25cmIsListedUnlessItsClassIsExempt()
         Dim bearing = m_position.Bearing.GetComponentObject(Of HitBearingCase2)()
         bearing.Piece = BearingPieceType.Multipiece
