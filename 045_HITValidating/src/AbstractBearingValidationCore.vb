@@ -157,9 +157,9 @@ Public MustInherit Class AbstractBearingValidationCore
                 AddAll(list, IDs)
             End If
         Else '中间的支座
-            ' Uses the next bearing's length, and range/4 with no 240 lower term.
+            ' Uses the next bearing's length, and max(range/4, 240) as on the left.
             Dim minLeft As Double = 1.0 * Math.Min(L, nextBearingLength)
-            Dim minLeft2 As Double = 0.25 * range
+            Dim minLeft2 As Double = Math.Max(0.25 * range, 240)
             Dim maxLeft As Double = Math.Min(minLeft, Math.Min(minLeft, minLeft2)) + EPS
             maxLeft = Math.Max(maxLeft, m_spacingCaption.Value(LINEAR_UNIT))
 
@@ -214,6 +214,7 @@ Public MustInherit Class AbstractBearingValidationCore
         part.Errors.IsLengthError = L < epsL
         If part.Errors.IsLengthError Then
             part.Errors.LengthErrorMin.Value(LINEAR_UNIT) = epsL
+            AddAll(list, IDs)
         End If
     End Sub
 
