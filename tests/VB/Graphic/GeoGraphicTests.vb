@@ -106,6 +106,17 @@ Namespace Graphic
         End Sub
 
         <Fact>
+        Public Sub SectionLoadsStandOnTheSlabWithTheCaptionAboveThem()
+            Dim cut = GraphicOf(ProjectFileTests.NewPosition("G9")).Picture.Collection.OfType(Of GeoCutCollection)().Single().Collection.OfType(Of GeoCut)().First()
+            Dim slab = cut.Collection.OfType(Of SellaVia.ViewGraphic.vp_Polygon)().First()
+            Dim loads = cut.Collection.OfType(Of LoadList2D)().Single().Bounds
+            ' A-A: the load bars start at the slab's top and the caption sits above the last one.
+            Assert.Equal(slab.Point(2).Y, loads.Top, 3)
+            Assert.True(loads.Height > 0)
+            Assert.True(cut.Collection.OfType(Of SellaVia.ViewGraphic.vp_Text)().Single().InsertPoint.Y > loads.Bottom)
+        End Sub
+
+        <Fact>
         Public Sub DxfHoldsTheSlabOutlineAndFollowsAChangedWidth()
             Dim position = ProjectFileTests.NewPosition("G2")
             Dim graphic = GraphicOf(position)
