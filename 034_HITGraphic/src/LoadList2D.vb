@@ -139,13 +139,14 @@ Public Class LoadList2D
     End Sub
 
     ''' <summary>
-    ''' Largest of the slab, cover and balcony distributed loads and all extra line loads. It is the
+    ''' Largest of the slab, cover, balcony and snow loads and all extra line loads. It is the
     ''' reference for scaling bar heights.
     ''' </summary>
     Private Function MaxQ() As Double
         Dim maxValue As Double = dLoads.SlabLoadSlabQ
         maxValue = Math.Max(maxValue, dLoads.SlabLoadCoverQ)
         maxValue = Math.Max(maxValue, dLoads.SlabLoadBalQ)
+        maxValue = Math.Max(maxValue, dLoads.SnowLoadQ)
 
         For i As Integer = 0 To Collection.Count - 1
             If (TypeOf Collection(i) Is ExtraLineLoadCut) Then
