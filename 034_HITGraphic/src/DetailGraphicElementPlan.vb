@@ -287,8 +287,8 @@ Public Class LinkPlan
                 points(i) = New PointF(poly.Point(i).XDraw, poly.Point(i).YDraw)
             Next
             ' This is the midpoint of the first and last drawn points. For example, x0 = 10 and xn
-            ' = 30 give 10 * (1 + (3 - 1) / 2) = 20.
-            Dim point2 As Drawing.PointF = New PointF(poly.Point(0).XDraw * (1 + (poly.Point(poly.Count - 1).XDraw / poly.Point(0).XDraw - 1) / 2), poly.Point(0).YDraw * (1 + (poly.Point(poly.Count - 1).YDraw / poly.Point(0).YDraw - 1) / 2))
+            ' = 30 give (10 + 30) / 2 = 20.
+            Dim point2 As Drawing.PointF = New PointF((poly.Point(0).XDraw + poly.Point(poly.Count - 1).XDraw) / 2, (poly.Point(0).YDraw + poly.Point(poly.Count - 1).YDraw) / 2)
             Using b As New Drawing.Drawing2D.LinearGradientBrush(New PointF(poly.Point(0).XDraw, poly.Point(0).YDraw),
                                                                 point2,
                                                                 Color1, Color2)
