@@ -24,7 +24,7 @@ Public Class frmEditValue
         m_element = element
         m_list.Items.AddRange(element.ElementList.Select(Function(e) e.Type).ToArray())
         m_list.SelectedIndex = element.ElementList.IndexOf(element.Element)
-        Location = location
+        Me.Location = location
         Size = New Size(160, System.Math.Min(20, m_list.Items.Count + 1) * m_list.ItemHeight)
         Show(owner.FindForm())
     End Sub
