@@ -125,6 +125,7 @@ Public Class BearingSituation
         ' May be Nothing; the parts then keep their default colours and get no bindings.
         Dim pColor = ServiceContainerExtensions.GetService(Of ColorProxyController)(m_serviceContainer)
 
+        m_bindings.ForEach(Sub(b) b.Dispose())
         m_bindings.Clear()
         If TypeOf geoData Is Case2SlabGeometrie Then
 

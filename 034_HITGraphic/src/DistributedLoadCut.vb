@@ -210,6 +210,7 @@ Public Class DistributedLoadCut
     Private Sub CreateNewGraphic()
         ' Clearing first keeps repeated Init calls from piling up bindings to bars that are no
         ' longer shown.
+        m_bindings.ForEach(Sub(b) b.Dispose())
         m_bindings.Clear()
         Dim loadColorProxy As ColorProxyController = Me.m_serviceContainer.GetService(Of ColorProxyController)()
         If SlabLoad IsNot Nothing Then

@@ -160,6 +160,7 @@ Public Class ExtraLineLoadCut
         arrow = Nothing
         ' Only one graphic exists at a time, so colour bindings aimed at the previous graphic
         ' are dropped before a new one is bound.
+        m_bindings.ForEach(Sub(b) b.Dispose())
         m_bindings.Clear()
         Dim load_color = m_serviceContainer.GetService(Of ColorProxyController)()
         If loadGraphic IsNot Nothing Then
@@ -185,6 +186,7 @@ Public Class ExtraLineLoadCut
         End If
         Collection.Remove(loadGraphic)
         loadGraphic = Nothing
+        m_bindings.ForEach(Sub(b) b.Dispose())
         m_bindings.Clear()
         Dim load_color = m_serviceContainer.GetService(Of ColorProxyController)()
         If arrow IsNot Nothing Then

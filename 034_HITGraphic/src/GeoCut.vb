@@ -1276,6 +1276,7 @@ Public Class GeoCut
     ''' </summary>
     Private Sub setColorsAndBindings()
         Dim colorProxy As ColorProxyController = m_serviceContainer.GetService(Of ColorProxyController)()
+        m_bindings.ForEach(Sub(b) b.Dispose())
         m_bindings.Clear()
         If Not Object.ReferenceEquals(colorProxy, Nothing) Then
             If Not Object.ReferenceEquals(slab, Nothing) Then

@@ -693,6 +693,7 @@ Public Class GeoPlan
 
     Private Sub setColorsAndBindings()
         ' Cleared first, so repeated Init calls do not stack bindings on the same colour.
+        m_bindings.ForEach(Sub(b) b.Dispose())
         m_bindings.Clear()
         Dim fc As ColorProxyController = m_serviceContainer.GetService(Of ColorProxyController)()
         ' Without a ColorProxyController, every part keeps its default colour.

@@ -110,6 +110,7 @@ Public Class GeoPlanLayingSections
         ' Repeated Clear calls are no-ops until something has been drawn again. This keeps the
         ' shapes' mouse handling from being switched off twice.
         If _IsCleared = False Then
+            m_bindings.ForEach(Sub(b) b.Dispose())
             m_bindings.Clear()
 
             'Remove Every Handler from mouseclick
@@ -576,6 +577,7 @@ Public Class GeoPlanLayingSections
     Private Sub setColorAndBinding()
         ' Old bindings are dropped first, so the list only drives the shapes that are present
         ' now.
+        m_bindings.ForEach(Sub(b) b.Dispose())
         m_bindings.Clear()
         Dim colorController = m_serviceContainer.GetService(Of ColorProxyController)()
 

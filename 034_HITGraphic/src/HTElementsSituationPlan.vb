@@ -494,6 +494,7 @@ Public Class HTElementsSituationPlan : Inherits vp_PartPicture
         ' Old bindings are dropped first because every rebuild creates new line objects.
         ' Without a ColorProxyController, the lines keep their default colour and the list
         ' stays empty.
+        m_bindings.ForEach(Sub(b) b.Dispose())
         m_bindings.Clear()
         Dim cp = m_serviceContainer.GetService(Of ColorProxyController)()
         If Not cp Is Nothing Then

@@ -370,6 +370,7 @@ Public Class TransportAnchorSituationPlan
     ''' </summary>
     Private Sub setColorAndBinding()
 
+        m_bindings.ForEach(Sub(b) b.Dispose())
         m_bindings.Clear()
 
         'Colors setzen
