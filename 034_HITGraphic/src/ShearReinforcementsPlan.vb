@@ -11,7 +11,7 @@ Public Class ShearReinforcementsPlan
     ''' </summary>
     Dim contur As List(Of MaterialVector2D)
     ''' <summary>
-    ''' Set once any part differs in steel type. This class never sets it back to False.
+    ''' Set when any part of the current bar differs in steel type; CreateConturPoints clears it.
     ''' </summary>
     Private materialChanged As Boolean = False
     ''' <summary>
@@ -195,6 +195,7 @@ Public Class ShearReinforcementsPlan
     ''' </summary>
     Private Sub CreateConturPoints(shearReinforcement As IShearReinforcement)
         contur = New List(Of MaterialVector2D)
+        materialChanged = False
 
         Dim r As Double = shearReinforcement.Diameter / 2
         Dim v0 As New Vector2D(shearReinforcement.StartX, shearReinforcement.StartY)
