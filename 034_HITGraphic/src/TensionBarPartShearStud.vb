@@ -102,7 +102,7 @@ Public Class TensionBarPartShearStud
             Next
             ' This is the midpoint of the first and last draw points, as in
             ' TensionBarPartLength.DrawBrush.
-            p1 = New PointF(poly.Point(0).XDraw * (1.0F + (poly.Point(poly.Count - 1).XDraw / poly.Point(0).XDraw - 1.0F) / 2), poly.Point(0).YDraw * (1.0F + (poly.Point(poly.Count - 1).YDraw / poly.Point(0).YDraw - 1.0F) / 2))
+            p1 = New PointF((poly.Point(0).XDraw + poly.Point(poly.Count - 1).XDraw) / 2.0F, (poly.Point(0).YDraw + poly.Point(poly.Count - 1).YDraw) / 2.0F)
 
             Dim lBrush As System.Drawing.Drawing2D.LinearGradientBrush
             lBrush = New System.Drawing.Drawing2D.LinearGradientBrush(New PointF(poly.Point(0).XDraw, poly.Point(0).YDraw), p1, Color1, Color2)

@@ -42,8 +42,8 @@ Public Class SimpleTensionBarPlan
                 Me.Viewport.TransformPoint(poly.Point(i))
                 pt(i) = New PointF(poly.Point(i).XDraw, poly.Point(i).YDraw)
             Next
-            Dim pp2 As New PointF(poly.Point(0).XDraw * (1 + (poly.Point(poly.Count - 1).XDraw / poly.Point(0).XDraw - 1) / 2), _
-                                  poly.Point(0).YDraw * (1 + (poly.Point(poly.Count - 1).YDraw / poly.Point(0).YDraw - 1) / 2))
+            Dim pp2 As New PointF((poly.Point(0).XDraw + poly.Point(poly.Count - 1).XDraw) / 2, _
+                                  (poly.Point(0).YDraw + poly.Point(poly.Count - 1).YDraw) / 2)
             Dim myBrush As New LinearGradientBrush(New PointF(poly.Point(0).XDraw, poly.Point(0).YDraw), _
                                                    pp2, Color1, Color2)
             myBrush.WrapMode = WrapMode.TileFlipX

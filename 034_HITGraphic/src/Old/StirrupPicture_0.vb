@@ -241,10 +241,10 @@ Namespace Old
                     Viewport.TransformPoint(poly.Point(i))
                     mP(i) = New PointF(poly.Point(i).XDraw, poly.Point(i).YDraw)
                 Next
-                ' This works out to half of the last point's draw coordinate: with point 0 at X =
-                ' 100 and the last point at X = 300, pOut.X = 100 · (1 + (3 − 1)) / 2 = 150.
-                Dim pOut As New PointF((poly.Point(0).XDraw * ((1 + ((poly.Point(poly.Count - 1).XDraw / poly.Point(0).XDraw) - 1)) / 2)),
-                        (poly.Point(0).YDraw * ((1 + ((poly.Point(poly.Count - 1).YDraw / poly.Point(0).YDraw) - 1)) / 2)))
+                ' This is half of the last point's draw coordinate: with the last point at X = 300,
+                ' pOut.X = 150.
+                Dim pOut As New PointF(poly.Point(poly.Count - 1).XDraw / 2,
+                        poly.Point(poly.Count - 1).YDraw / 2)
                 Dim bg As Drawing2D.LinearGradientBrush
                 bg = New Drawing2D.LinearGradientBrush(New PointF(poly.Point(0).XDraw, poly.Point(0).YDraw), pOut, Color1, Color2)
                 ' TileFlipX mirrors the gradient outside the two end points instead of restarting
@@ -502,8 +502,8 @@ Namespace Old
                     Viewport.TransformPoint(poly.Point(i))
                     mP(i) = New PointF(poly.Point(i).XDraw, poly.Point(i).YDraw)
                 Next
-                Dim pOut As New PointF((poly.Point(0).XDraw * ((1 + ((poly.Point(poly.Count - 1).XDraw / poly.Point(0).XDraw) - 1)) / 2)),
-                                       (poly.Point(0).YDraw * ((1 + ((poly.Point(poly.Count - 1).YDraw / poly.Point(0).YDraw) - 1)) / 2)))
+                Dim pOut As New PointF(poly.Point(poly.Count - 1).XDraw / 2,
+                                       poly.Point(poly.Count - 1).YDraw / 2)
                 Dim bg As Drawing2D.LinearGradientBrush
                 bg = New Drawing2D.LinearGradientBrush(New PointF(poly.Point(0).XDraw, poly.Point(0).YDraw), pOut, Color1, Color2)
                 bg.WrapMode = WrapMode.TileFlipX

@@ -146,10 +146,10 @@ Public Class DSLPlan
             Dim Color1 As Drawing.Color = Drawing.Color.Gray
             Dim Color2 As Drawing.Color = Drawing.Color.LightGray
 
-            ' P0 * (1 + (P11/P0 - 1)/2) reduces to the midpoint of points 0 and 11. Example:
+            ' The gradient ends at the midpoint of points 0 and 11. Example:
             ' X0=100 and X11=140 give 120. The contour must have at least 12 points.
             Dim myBrush As New System.Drawing.Drawing2D.LinearGradientBrush(
-                  dP(0), New Drawing.PointF(_contour.Point(0).XDraw * (1 + (_contour.Point(11).XDraw / _contour.Point(0).XDraw - 1) / 2), _contour.Point(0).YDraw * (1 + (_contour.Point(11).YDraw / _contour.Point(0).YDraw - 1) / 2)),
+                  dP(0), New Drawing.PointF((_contour.Point(0).XDraw + _contour.Point(11).XDraw) / 2, (_contour.Point(0).YDraw + _contour.Point(11).YDraw) / 2),
                   Color1, Color2)
             myBrush.WrapMode = Drawing2D.WrapMode.TileFlipX
             objG.FillPolygon(myBrush, dP)

@@ -55,7 +55,7 @@ Public Class TensionBarPart
         ' X0=50 and Xlast=90 give 70. TileFlipX mirrors the gradient beyond that point.
         Dim fillBrush As New System.Drawing.Drawing2D.LinearGradientBrush(
                        p(0),
-                       New Drawing.PointF(poly.Point(0).XDraw * (1 + ((poly.Point(poly.Count - 1).XDraw / poly.Point(0).XDraw) - 1) / 2), poly.Point(0).YDraw * (1 + ((poly.Point(poly.Count - 1).YDraw / poly.Point(0).YDraw) - 1) / 2)), Color1, Color2)
+                       New Drawing.PointF((poly.Point(0).XDraw + poly.Point(poly.Count - 1).XDraw) / 2, (poly.Point(0).YDraw + poly.Point(poly.Count - 1).YDraw) / 2), Color1, Color2)
         fillBrush.WrapMode = Drawing2D.WrapMode.TileFlipX
         g.FillPolygon(fillBrush, p)
         fillBrush.Dispose()
