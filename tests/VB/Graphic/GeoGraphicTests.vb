@@ -206,6 +206,30 @@ Namespace Graphic
         End Sub
 
         <Fact>
+        Public Sub FemViewOpensWithMinBesideMaxOnTheExtremeValues()
+            Dim graphic = DirectCast(NewContainer(ProjectFileTests.NewPosition("G8")).GetService(GetType(FEMGraphic)), FEMGraphic)
+            Using window = DirectCast(graphic.GraphicWindow, ViewFEM)
+                window.Show()
+                Global.System.Windows.Forms.Application.DoEvents()
+                Dim strip = window.Controls.Find("WorkToolStrip", True).OfType(Of Global.System.Windows.Forms.ToolStrip)().Single()
+                Assert.True(strip.Items("MaxToolStripButton").Available)
+                Assert.True(strip.Items("MinToolStripButton").Available)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub SupportReactionOpensOnTheLoadCaseOfTheController()
+            Dim reaction As New FemReactionController() With {.LoadCasesCount = 3, .CombinationCount = 2}
+            reaction.Selection = FemReactionController.SelectionType.LoadCases
+            reaction.LoadCaseIndex = 2
+            Using window As New Global.RENVAREX.Graphic.SupportReaction(reaction)
+                window.Show()
+                Global.System.Windows.Forms.Application.DoEvents()
+                Assert.Equal(2, reaction.LoadCaseIndex)
+            End Using
+        End Sub
+
+        <Fact>
         Public Sub GraphicContainerHoldsOneGraphicAndItsWindow()
             Dim position = ProjectFileTests.NewPosition("G3")
             Dim container = NewContainer(position)
