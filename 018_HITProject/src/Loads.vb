@@ -73,16 +73,18 @@ Imports System.ComponentModel
     Public Function GetXMLValues() As String Implements SellaVia.Data.IDataXMLValues.GetXMLValues
         Dim xmlStr As String = String.Empty
         xmlStr += "<Loads>"
-        ' Needs a list, and every item must implement IDataXMLValues. Items are written in list
-        ' order.
-        For Index = 0 To Me._Components.Count - 1
-            xmlStr += CType(Me._Components.Item(Index), SellaVia.Data.IDataXMLValues).GetXMLValues
-        Next
+        ' With no list an empty Loads element is written, and every item must implement
+        ' IDataXMLValues. Items are written in list order.
+        If Me._Components IsNot Nothing Then
+            For Index = 0 To Me._Components.Count - 1
+                xmlStr += CType(Me._Components.Item(Index), SellaVia.Data.IDataXMLValues).GetXMLValues
+            Next
+        End If
         xmlStr += "</Loads>"
         Return xmlStr
     End Function
     Public Sub SetXMLValues(xmlNode As System.Xml.XmlNode) Implements SellaVia.Data.IDataXMLValues.SetXMLValues
-        If xmlNode Is Nothing Then Return
+        If xmlNode Is Nothing OrElse Me._Components Is Nothing Then Return
         Dim parentNode As System.Xml.XmlNode = xmlNode.SelectSingleNode("Loads")
 
         'Deregister

@@ -53,11 +53,11 @@ Public Class FemHit2PointSupportElementWishStratgy
                 _ElementList = _ElementList.Where(Function(n) Not n.Element Is Nothing).ToList
                 For Each e In _ElementList
                     ' Alternatives are rebuilt in pattern order. An alternative matching several
-                    ' patterns is added once per matching pattern.
+                    ' patterns is added once, for the first of them.
                     Dim newElementList As New List(Of IHit2Element)
                     For Each t In _wishElementHIT2Typs
                         Dim tt = t
-                        newElementList.AddRange(CType(e, ISelectableHitElement(Of IHit2Element)).ElementList.Where(Function(n) Regex.Match(n.Type, tt).Success))
+                        newElementList.AddRange(CType(e, ISelectableHitElement(Of IHit2Element)).ElementList.Where(Function(n) Regex.Match(n.Type, tt).Success AndAlso Not newElementList.Contains(n)).ToList())
                     Next
                     ' The existing list is cleared and refilled in place, so any other holder of
                     ' that list sees the reduced set.
@@ -286,7 +286,12 @@ Public Class FemHit2PointSupportStratgy
                     End If
                 ElseIf TypeOf cutOptElementList(i) Is CutOptInfills Then
                     Dim hit2FK1_x As New HIT2FKDataArguments(_Pos.GeneralStatements.InsulatingWidth, geoHIT, cutOptElementList(i).Length)
-                    _ElementList.Add(selectableHIT2DataBase.GetSelectableElement(hit2FK1_x))
+                    Dim selectableInfill As ISelectableHitElement = selectableHIT2DataBase.GetSelectableElement(hit2FK1_x)
+                    If selectableInfill Is Nothing Then
+                        _ElementList = Nothing
+                        Exit Sub
+                    End If
+                    _ElementList.Add(selectableInfill)
                 ElseIf TypeOf cutOptElementList(i) Is CutOptAirGab Then
                     ' A gap only advances the position. Example: 1000 element, 50 gap, 500 element
                     ' gives 0–1000 and 1050–1550.

@@ -11,7 +11,7 @@ Public Class ShearReinforcementsPlan
     ''' </summary>
     Dim contur As List(Of MaterialVector2D)
     ''' <summary>
-    ''' Set once any part differs in steel type. This class never sets it back to False.
+    ''' Set when any part of the current bar differs in steel type; CreateConturPoints clears it.
     ''' </summary>
     Private materialChanged As Boolean = False
     ''' <summary>
@@ -131,7 +131,7 @@ Public Class ShearReinforcementsPlan
                     ' A point counts as bottom when no edge not touching it crosses its probe.
                     ' A hit within 0.0001 of the point itself is ignored.
                     For j = 0 To contur.Count - 1
-                        Dim j1 As Integer = (j + 1) Mod (contur.Count - 1)
+                        Dim j1 As Integer = (j + 1) Mod contur.Count
 
                         If j <> i And j1 <> i Then
                             minP = SellaVia.Math.Geo.CutLines(contur(j).Vector.X, contur(j).Vector.Y, contur(j1).Vector.X, contur(j1).Vector.Y, top.X, top.Y, bottom.X, bottom.Y, True, True)
@@ -195,6 +195,7 @@ Public Class ShearReinforcementsPlan
     ''' </summary>
     Private Sub CreateConturPoints(shearReinforcement As IShearReinforcement)
         contur = New List(Of MaterialVector2D)
+        materialChanged = False
 
         Dim r As Double = shearReinforcement.Diameter / 2
         Dim v0 As New Vector2D(shearReinforcement.StartX, shearReinforcement.StartY)

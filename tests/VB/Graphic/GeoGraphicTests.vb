@@ -106,6 +106,17 @@ Namespace Graphic
         End Sub
 
         <Fact>
+        Public Sub SectionLoadsStandOnTheSlabWithTheCaptionAboveThem()
+            Dim cut = GraphicOf(ProjectFileTests.NewPosition("G9")).Picture.Collection.OfType(Of GeoCutCollection)().Single().Collection.OfType(Of GeoCut)().First()
+            Dim slab = cut.Collection.OfType(Of SellaVia.ViewGraphic.vp_Polygon)().First()
+            Dim loads = cut.Collection.OfType(Of LoadList2D)().Single().Bounds
+            ' A-A: the load bars start at the slab's top and the caption sits above the last one.
+            Assert.Equal(slab.Point(2).Y, loads.Top, 3)
+            Assert.True(loads.Height > 0)
+            Assert.True(cut.Collection.OfType(Of SellaVia.ViewGraphic.vp_Text)().Single().InsertPoint.Y > loads.Bottom)
+        End Sub
+
+        <Fact>
         Public Sub DxfHoldsTheSlabOutlineAndFollowsAChangedWidth()
             Dim position = ProjectFileTests.NewPosition("G2")
             Dim graphic = GraphicOf(position)
@@ -191,6 +202,30 @@ Namespace Graphic
                     Dim strip = top.Controls(name)
                     Assert.InRange(strip.Top + strip.Height \ 2, 0, top.Height)
                 Next
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub FemViewOpensWithMinBesideMaxOnTheExtremeValues()
+            Dim graphic = DirectCast(NewContainer(ProjectFileTests.NewPosition("G8")).GetService(GetType(FEMGraphic)), FEMGraphic)
+            Using window = DirectCast(graphic.GraphicWindow, ViewFEM)
+                window.Show()
+                Global.System.Windows.Forms.Application.DoEvents()
+                Dim strip = window.Controls.Find("WorkToolStrip", True).OfType(Of Global.System.Windows.Forms.ToolStrip)().Single()
+                Assert.True(strip.Items("MaxToolStripButton").Available)
+                Assert.True(strip.Items("MinToolStripButton").Available)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub SupportReactionOpensOnTheLoadCaseOfTheController()
+            Dim reaction As New FemReactionController() With {.LoadCasesCount = 3, .CombinationCount = 2}
+            reaction.Selection = FemReactionController.SelectionType.LoadCases
+            reaction.LoadCaseIndex = 2
+            Using window As New Global.RENVAREX.Graphic.SupportReaction(reaction)
+                window.Show()
+                Global.System.Windows.Forms.Application.DoEvents()
+                Assert.Equal(2, reaction.LoadCaseIndex)
             End Using
         End Sub
 
