@@ -299,30 +299,7 @@ Namespace Old
 
                     ' The first matching interface decides which SetValues overload, and therefore
                     ' which CreatePolygon, is used.
-                    If TypeOf shearStandard Is IShearReinforcementALD Then
-                        Dim alDShear As IShearReinforcementALD = DirectCast(shearStandard, IShearReinforcementALD)
-                        shear.SetValues(pRef, alDShear.ds, alDShear.l1, alDShear.lm, alDShear.l2, alDShear.height, alDShear.dBR,
-                                        alDShear.Alfa1, alDShear.Beta, alDShear.EndLength, alDShear.ArcDiameter)
-                        ' This shift is the shortening of the inclined left leg. For example,
-                        ' alfa1 = 60° and l1 = 200 give (1 − 0.5) · 200 = 100.
-                        shear.Move((1 - Math.Abs(Math.Cos((shearStandard.Alfa1 * Math.PI) / 180))) * shearStandard.l1, 0)
-                    ElseIf TypeOf shearStandard Is IShearReinforcementW Then
-                        Dim wShear As IShearReinforcementW = DirectCast(shearStandard, IShearReinforcementW)
-                        shear.SetValues(pRef, wShear.ds, wShear.l1, wShear.lm, wShear.l2, wShear.height, wShear.dBR, wShear.Alfa1,
-                                        wShear.Alfa2, wShear.Beta, wShear.l3, wShear.wAlpha,
-                                        wShear.wBeta)
-                        shear.Move((1 - Math.Abs(Math.Cos((shearStandard.Alfa1 * Math.PI) / 180))) * shearStandard.l1, 0)
-                    ElseIf TypeOf shearStandard Is IQS6Typ1 Then
-                        Dim qs6Typ1 As IQS6Typ1 = DirectCast(shearStandard, IQS6Typ1)
-                        shear.SetValues(pRef, qs6Typ1.ds, qs6Typ1.l1, qs6Typ1.lm, qs6Typ1.l2, qs6Typ1.height, qs6Typ1.dBR, qs6Typ1.Alfa1,
-                                        qs6Typ1.Alfa2, qs6Typ1.Beta, qs6Typ1.l3, qs6Typ1.wAlpha,
-                                        qs6Typ1.wBeta, qs6Typ1.lh)
-                        shear.Move((1 - Math.Abs(Math.Cos((shearStandard.Alfa1 * Math.PI) / 180))) * shearStandard.l1, 0)
-                    Else
-                        shear.SetValues(pRef, shearStandard.ds, shearStandard.l1, shearStandard.lm, shearStandard.l2, shearStandard.height,
-                                        shearStandard.dBR, shearStandard.Alfa1, shearStandard.Alfa2, shearStandard.Beta)
-                        shear.Move((1 - Math.Abs(Math.Cos((shearStandard.Alfa1 * Math.PI) / 180))) * shearStandard.l1, 0)
-                    End If
+                    SetValuesAndShift(shear, pRef, shearStandard)
 
 
                     ' Only mirrored entries at odd positions are flipped about pRef and lifted by
@@ -345,30 +322,7 @@ Namespace Old
                                 Dim pRef As New vp_Point(-shearStandard.l1 - shearStandard.lm / 2,
                                 mirroredList.dxPoint.y - shearStandard.ds / 2)
                                 Add(shear)
-                                If TypeOf shearStandard Is IShearReinforcementALD Then
-                                    Dim alDShear As IShearReinforcementALD = DirectCast(shearStandard, IShearReinforcementALD)
-                                    shear.SetValues(pRef, alDShear.ds, alDShear.l1, alDShear.lm, alDShear.l2, alDShear.height,
-                                                    alDShear.dBR,
-                                                    alDShear.Alfa1, alDShear.Beta, alDShear.EndLength, alDShear.ArcDiameter)
-                                    shear.Move((1 - Math.Abs(Math.Cos((shearStandard.Alfa1 * Math.PI) / 180))) * shearStandard.l1, 0)
-                                ElseIf TypeOf shearStandard Is IShearReinforcementW Then
-                                    Dim wShear As IShearReinforcementW = DirectCast(shearStandard, IShearReinforcementW)
-                                    shear.SetValues(pRef, wShear.ds, wShear.l1, wShear.lm, wShear.l2, wShear.height, wShear.dBR, wShear.Alfa1,
-                                                    wShear.Alfa2, wShear.Beta, wShear.l3, wShear.wAlpha,
-                                                    wShear.wBeta)
-                                    shear.Move((1 - Math.Abs(Math.Cos((shearStandard.Alfa1 * Math.PI) / 180))) * shearStandard.l1, 0)
-                                ElseIf TypeOf shearStandard Is IQS6Typ1 Then
-                                    Dim qs6Typ1 As IQS6Typ1 = DirectCast(shearStandard, IQS6Typ1)
-                                    shear.SetValues(pRef, qs6Typ1.ds, qs6Typ1.l1, qs6Typ1.lm, qs6Typ1.l2, qs6Typ1.height, qs6Typ1.dBR, qs6Typ1.Alfa1,
-                                                    qs6Typ1.Alfa2, qs6Typ1.Beta, qs6Typ1.l3, qs6Typ1.wAlpha,
-                                                    qs6Typ1.wBeta, qs6Typ1.lh)
-                                    shear.Move((1 - Math.Abs(Math.Cos((shearStandard.Alfa1 * Math.PI) / 180))) * shearStandard.l1, 0)
-                                Else
-                                    shear.SetValues(pRef, shearStandard.ds, shearStandard.l1, shearStandard.lm, shearStandard.l2,
-                                                    shearStandard.height,
-                                                    shearStandard.dBR, shearStandard.Alfa1, shearStandard.Alfa2, shearStandard.Beta)
-                                    shear.Move((1 - Math.Abs(Math.Cos((shearStandard.Alfa1 * Math.PI) / 180))) * shearStandard.l1, 0)
-                                End If
+                                SetValuesAndShift(shear, pRef, shearStandard)
 
                                 If DirectCast(shearStandard, Contract.Old.IShearReinforcement).mirrored Then
                                     shear.Mirror(pRef, 0)
@@ -383,6 +337,37 @@ Namespace Old
                         If Not mirror Then Exit For
                     Next
                 End If
+            End If
+        End Sub
+
+        ''' <summary>
+        ''' Sets the stirrup's values by the first matching interface, which decides the SetValues
+        ''' overload, and shifts it by the shortening of the inclined left leg.
+        ''' </summary>
+        Private Shared Sub SetValuesAndShift(shear As ShearReinforcement, pRef As vp_Point, shearStandard As IShearReinforcementStandard)
+            If TypeOf shearStandard Is IShearReinforcementALD Then
+                Dim alDShear As IShearReinforcementALD = DirectCast(shearStandard, IShearReinforcementALD)
+                shear.SetValues(pRef, alDShear.ds, alDShear.l1, alDShear.lm, alDShear.l2, alDShear.height, alDShear.dBR,
+                                alDShear.Alfa1, alDShear.Beta, alDShear.EndLength, alDShear.ArcDiameter)
+                ' This shift is the shortening of the inclined left leg. For example,
+                ' alfa1 = 60° and l1 = 200 give (1 − 0.5) · 200 = 100.
+                shear.Move((1 - Math.Abs(Math.Cos((shearStandard.Alfa1 * Math.PI) / 180))) * shearStandard.l1, 0)
+            ElseIf TypeOf shearStandard Is IShearReinforcementW Then
+                Dim wShear As IShearReinforcementW = DirectCast(shearStandard, IShearReinforcementW)
+                shear.SetValues(pRef, wShear.ds, wShear.l1, wShear.lm, wShear.l2, wShear.height, wShear.dBR, wShear.Alfa1,
+                                wShear.Alfa2, wShear.Beta, wShear.l3, wShear.wAlpha,
+                                wShear.wBeta)
+                shear.Move((1 - Math.Abs(Math.Cos((shearStandard.Alfa1 * Math.PI) / 180))) * shearStandard.l1, 0)
+            ElseIf TypeOf shearStandard Is IQS6Typ1 Then
+                Dim qs6Typ1 As IQS6Typ1 = DirectCast(shearStandard, IQS6Typ1)
+                shear.SetValues(pRef, qs6Typ1.ds, qs6Typ1.l1, qs6Typ1.lm, qs6Typ1.l2, qs6Typ1.height, qs6Typ1.dBR, qs6Typ1.Alfa1,
+                                qs6Typ1.Alfa2, qs6Typ1.Beta, qs6Typ1.l3, qs6Typ1.wAlpha,
+                                qs6Typ1.wBeta, qs6Typ1.lh)
+                shear.Move((1 - Math.Abs(Math.Cos((shearStandard.Alfa1 * Math.PI) / 180))) * shearStandard.l1, 0)
+            Else
+                shear.SetValues(pRef, shearStandard.ds, shearStandard.l1, shearStandard.lm, shearStandard.l2, shearStandard.height,
+                                shearStandard.dBR, shearStandard.Alfa1, shearStandard.Alfa2, shearStandard.Beta)
+                shear.Move((1 - Math.Abs(Math.Cos((shearStandard.Alfa1 * Math.PI) / 180))) * shearStandard.l1, 0)
             End If
         End Sub
 
