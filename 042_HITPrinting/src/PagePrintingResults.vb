@@ -711,7 +711,7 @@ Public Class PagePrintingResults
                         txt &= " "
                     End If
                     txt &= txtArray(i)
-                ElseIf txt.Length > 0 Then
+                Else
                     .OutTextRowf(g, String.Format(format, txt))
                     txt = String.Empty
                     i -= 1

@@ -709,11 +709,9 @@ Public MustInherit Class SpecificPrintingBase
                     Else
                         ' The row is printed and emptied, and j is stepped back so that the
                         ' same word is tried again at the start of the new row.
-                        If (span.Length > 0) Then
-                            .OutTextRowf(g, String.Format(format, span))
-                            span = String.Empty
-                            j -= 1
-                        End If
+                        .OutTextRowf(g, String.Format(format, span))
+                        span = String.Empty
+                        j -= 1
                     End If
                 Next
                 ' Prints whatever is left after the last word, including a first word that
