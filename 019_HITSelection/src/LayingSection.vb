@@ -464,8 +464,8 @@ Public Class LayingSection
 
     ''' <summary>
     ''' This constructor does not chain to Me.New. The sub section list starts empty, the input
-    ''' element count is read when stored and is -1 otherwise, and the service container is
-    ''' taken from the streaming context when one is given there. Element change handlers are
+    ''' element count is read as GetObjectData wrote it, and the service container is taken
+    ''' from the streaming context when one is given there. Element change handlers are
     ''' attached only by Start.
     ''' </summary>
     Public Sub New(info As System.Runtime.Serialization.SerializationInfo, context As System.Runtime.Serialization.StreamingContext)
@@ -480,10 +480,7 @@ Public Class LayingSection
 
         Me._Length = info.GetDouble("Length")
 
-        Me._inputElementsCount = -1
-        For Each entry As SerializationEntry In info
-            If entry.Name = "InputElementsCount" Then Me._inputElementsCount = CInt(entry.Value)
-        Next
+        Me._inputElementsCount = info.GetInt32("InputElementsCount")
 
         m_serviceContainer = TryCast(context.Context, IServiceProvider)
 
