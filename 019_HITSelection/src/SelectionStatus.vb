@@ -5,12 +5,7 @@ Public Class SelectionStatus
     ''' <summary>
     ''' Read-only to callers; only SetOK changes it.
     ''' </summary>
-    Private _OK As Boolean
     Public ReadOnly Property OK As Boolean Implements Contract.ISelectionStatus.OK
-        Get
-            Return _OK
-        End Get
-    End Property
     Public Sub SetOK(ok As Boolean) Implements Contract.ISelectionStatus.SetOK
         _OK = ok
     End Sub
