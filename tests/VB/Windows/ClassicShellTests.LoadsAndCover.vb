@@ -58,11 +58,11 @@ Partial Public Class ClassicShellTests
         End Function)))
     End Sub
 
-    ''' <summary>Case 2 with the main unit inch: the bearing wizard's default cover, "inch (cm)", reaches the bearing parts with its decimals.</summary>
+    ''' <summary>Case 2 with the main unit m: the bearing wizard's default cover, "m (cm)", reaches the bearing parts with its decimals.</summary>
     <Fact>
-    Public Sub TheBearingWizardStoresTheChosenCoverWithTheMainUnitInch()
+    Public Sub TheBearingWizardStoresTheChosenCoverWithTheMainUnitM()
         Assert.Equal("True", InShell(Sub() Run(Function(main)
-            DirectCast(HIT.Services.ApplicationServices.getSingletonService(Of IMeasureUnitService)(), IHitMeasurementService).MainLinearUnit = Linear.Inch
+            DirectCast(HIT.Services.ApplicationServices.getSingletonService(Of IMeasureUnitService)(), IHitMeasurementService).MainLinearUnit = Linear.m
             SelectCase("Case2")
             Dim parts = Position.Bearing.GetComponent(Of HitBearingBase)().XBearingParts
             Dim code = DirectCast(HIT.Services.ApplicationServices.getSingletonService(Of IDesignCodeService)().Code, DesignCode)
