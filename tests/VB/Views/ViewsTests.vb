@@ -243,4 +243,16 @@ Public Class ViewsTests
         Assert.Equal(0, tabs.SelectedIndex)
         DirectCast(view, Form).Dispose()
     End Sub
+
+    <Fact>
+    Public Sub AClosedMainViewNoLongerFollowsTheWorkplace()
+        Dim view = CreateViewArea().MainControl
+        Dim tabs = DirectCast(view.Controls("TabControl1"), TabControl)
+        view.Show()
+        tabs.SelectedIndex = 1
+        DirectCast(view, Form).Dispose()
+
+        DirectCast(ApplicationServices.getSingletonService(Of IViewController)(), IWorkPlace).WorkPlace = "Loads"
+        Assert.Equal(1, tabs.SelectedIndex)
+    End Sub
 End Class

@@ -56,6 +56,12 @@ Public Class frmTabWindow
         Next
     End Sub
 
+    Private Sub frmTabWindow_Disposed(sender As Object, e As EventArgs) Handles MyBase.Disposed
+        If _WorkPlaceManager IsNot Nothing Then
+            RemoveHandler _WorkPlaceManager.WorkPlaceChanged, AddressOf WorkPlace_WorkPlaceChanged
+        End If
+    End Sub
+
     Private Sub WorkPlace_WorkPlaceChanged(sender As Object, e As EventArgs)
         Select Case _WorkPlaceManager.WorkPlace
             Case "Geometry", "Loads", "Bearing"
