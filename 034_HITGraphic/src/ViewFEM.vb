@@ -63,6 +63,15 @@ Public Class ViewFEM
         End If
     End Sub
 
+    Private Sub ViewFEM_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
+        RemoveHandler _ReactionAdapter.PropertyChanged, AddressOf ReactionAdapter_PropertyChanged
+        RemoveHandler GraphicMeasurement.PropertyChanged, AddressOf GraphicMeasurement_PropertyChanged
+        RemoveHandler _FEMVisibilityAdapter.PropertyChanged, AddressOf FEMVisibilityAdapter_PropertyChanged
+        If m_LanguageService IsNot Nothing Then
+            RemoveHandler m_LanguageService.CultureChanged, AddressOf CultureChanged
+        End If
+    End Sub
+
     Public Overloads Property Picture As vp_Picture
         Get
             Return MyBase.Picture

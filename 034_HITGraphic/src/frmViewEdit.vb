@@ -173,9 +173,10 @@ Public Class frmViewEdit
 		LegendToolStripButton.Checked = VisibilityController.LegendDetailsVisibility
 	End Sub
 
-	Private Sub frmViewEdit_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
-		' Only the visibility handler is removed here.
+	Private Sub frmViewEdit_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
 		RemoveHandler VisibilityController.PropertyChanged, New System.ComponentModel.PropertyChangedEventHandler(AddressOf Me.VisibilityController_PropertyChanged)
+		RemoveHandler MeasurementController.PropertyChanged, New System.ComponentModel.PropertyChangedEventHandler(AddressOf GraphicMeasurement_PropertyChanged)
+		If m_LanguageService IsNot Nothing Then RemoveHandler m_LanguageService.CultureChanged, AddressOf CultureChanged
 	End Sub
 
 	Private Sub VisibilityToolStrip_ItemClicked(sender As Object, e As ToolStripItemClickedEventArgs) Handles VisibilityToolStrip.ItemClicked
