@@ -74,10 +74,20 @@ Partial Public Class frmInput
         locPosition.GeneralStatements.ConcreteSlab = CType(Me.ConcreteSlabComboBox.SelectedItem, Project.Concrete)
     End Sub
 
-    Private Sub frmInput_FormClosing(ByVal sender As System.Object, _
-                                     ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-        ' Detaching keeps the controller from calling ModelPropertyChanged on a closed form.
+    Private Sub frmInput_Disposed(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        ' Detaching keeps the controller from calling ModelPropertyChanged on a closed form; a form
+        ' docked into the main window gets no FormClosing.
         Me.ViewController.Detach(Me)
+        If Not _ValidatingController Is Nothing Then
+            RemoveHandler _ValidatingController.MessageListChanged, AddressOf ValidatingController_MessageListChanged
+        End If
+        If Not locAppMeasureUnit Is Nothing Then
+            RemoveHandler locAppMeasureUnit.MeasureUnitChanged, AddressOf locAppMeasureUnit_MeasureUnitChanged
+        End If
+        If Not m_LanguageService Is Nothing Then
+            RemoveHandler m_LanguageService.CultureChanged, AddressOf Me.CultureChanged
+        End If
+        PlusService = Nothing
     End Sub
 
 #End Region

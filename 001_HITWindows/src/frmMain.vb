@@ -569,6 +569,24 @@ Public Class frmMain
 
     End Sub
 
+    Private Sub frmMain_Disposed(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Disposed
+        If _Calculation IsNot Nothing Then
+            RemoveHandler _Calculation.Cleared, AddressOf Me.Calculation_CalculatinCleared
+            RemoveHandler _Calculation.Started, AddressOf Me.Calculation_CalculatinStarted
+            RemoveHandler _Calculation.Calculated, AddressOf Me.Calculation_IsCalculated
+            RemoveHandler _Calculation.ProgressChanged, AddressOf Me.Calculation_ProgressChanged
+        End If
+        Dim wMeasurementService As IHitMeasurementService = ApplicationServices.getSingletonService(Of IMeasureUnitService)
+        If wMeasurementService IsNot Nothing Then
+            RemoveHandler wMeasurementService.MeasureUnitChanged, AddressOf AppMeasureUnit_MeasureUnitChanged
+        End If
+        Dim hitDataBase As HIT.Contract.IHitDataBase = HIT.Services.ApplicationServices.getSingletonService(Of HIT.Contract.IHitDataBase)
+        If hitDataBase IsNot Nothing Then
+            RemoveHandler hitDataBase.PropertyChanged, AddressOf Me.hitDataBase_PropertyChanged
+        End If
+        Me.PlusService = Nothing
+    End Sub
+
 #Region "Menus & ToolStrip"
     Private Sub NewToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NewToolStripMenuItem.Click
         ' The project is cleared only after the user confirms. The new project has no file name

@@ -29,6 +29,10 @@ Public Class frmMainInput
         wProject = New frmProject(mData)
         wComponent = New frmComponent(mData)
     End Sub
+
+    Private Sub frmMainInput_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
+        mData = Nothing
+    End Sub
     ''' <summary>
     ''' All three sub-forms share InputPanel; wInput is docked last and is the only one left
     ''' visible.

@@ -18,6 +18,10 @@ Public Class frmProject
         If m_LanguageService IsNot Nothing Then AddHandler m_LanguageService.CultureChanged, AddressOf CultureChanged
     End Sub
 
+    Private Sub frmProject_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
+        If m_LanguageService IsNot Nothing Then RemoveHandler m_LanguageService.CultureChanged, AddressOf CultureChanged
+    End Sub
+
     ''' <summary>
     ''' mData stays Nothing with the parameterless constructor, yet every handler below dereferences
     ''' it.
