@@ -96,6 +96,18 @@ Namespace Data
             Next
         End Sub
 
+        Private Sub frmProjectExplorer_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
+            If mData IsNot Nothing Then RemoveElementHandlers(mData.RootComponent)
+            mData = Nothing
+        End Sub
+
+        Private Sub RemoveElementHandlers(component As StructureComponent)
+            For Each element In component.List
+                RemoveHandler element.TextChanged, AddressOf Element_TextChanged
+                If TypeOf element Is StructureComponent Then RemoveElementHandlers(DirectCast(element, StructureComponent))
+            Next
+        End Sub
+
         Private Function NewNode(element As StructureElement, text As String) As TreeNode
             Dim node As New TreeNode(text) With {.Tag = element}
             node.ImageIndex = NodeImage(element)
