@@ -109,8 +109,8 @@ namespace HIT.Graphics3D
                     return -((_layingSection.EndPoint.X - _layingSection.StartPoint.X) / 2.0 / 1000f) + (_layingSection.StartPoint.X / 1000f) + _selectableHitElement.xStart / 1000D;
                 case "Case6":
                 case "Case2":
-                    var spg = this.Position.Geometry.GetComponentObject<Case2SlabGeometrie>();
-                    return -(spg[Linear.m] / 2.0) + (_layingSection.StartPoint.X / 1000f) + _selectableHitElement.xStart / 1000D;
+                    var c2Geometry = this.Position.Geometry.GetComponentObject<Case2SlabGeometrie>();
+                    return -(c2Geometry[Linear.m] / 2.0) + (_layingSection.StartPoint.X / 1000f) + _selectableHitElement.xStart / 1000D;
                 case "Case3":
                     var c3Geometry = this.Position.Geometry.GetComponentObject<Case3SlabGeometrie>();
                     switch (_layingSection.Direction.ToLower())

@@ -127,9 +127,9 @@ namespace HIT.Graphics3D
                 case "Case5":
                     // Case5 width is the slab width minus the cut-out length Lkx minus one element
                     // depth, so it depends on GetHITElementDepth being in metres too.
-                    Case5SlabGeometrie ick = this.Position.Geometry.GetComponentObject<Case5SlabGeometrie>();
-                    result = ((Case2SlabGeometrie)ick)[Linear.m]
-                        - (ick as Case5SlabGeometrie)[Linear.m]
+                    Case5SlabGeometrie c5Geometry = this.Position.Geometry.GetComponentObject<Case5SlabGeometrie>();
+                    result = ((Case2SlabGeometrie)c5Geometry)[Linear.m]
+                        - (c5Geometry as Case5SlabGeometrie)[Linear.m]
                         - Graphic3DManager.GetHITElementDepth();
                     break;
 
@@ -338,10 +338,10 @@ namespace HIT.Graphics3D
 
                 // Loch im Front Rechteck die Tiefe = DEFAULTDEPTH und die Breite = nx+ck
                 case "Case3":
-                    Case3SlabGeometrie icd = this.Position.Geometry.GetComponentObject<Case3SlabGeometrie>();
+                    Case3SlabGeometrie c3Geometry = this.Position.Geometry.GetComponentObject<Case3SlabGeometrie>();
                     // Opening depth is slab length minus Lk plus one element depth, so an Lk
                     // larger than L plus that depth gives a negative depth.
-                    result = (icd as Case3SlabGeometrie).get_L(Linear.m) - (icd as Case3SlabGeometrie)[Linear.m] + Graphic3DManager.GetHITElementDepth();
+                    result = (c3Geometry as Case3SlabGeometrie).get_L(Linear.m) - (c3Geometry as Case3SlabGeometrie)[Linear.m] + Graphic3DManager.GetHITElementDepth();
                     break;
 
                 // Balkon die Tiefe = 2h+tk und die Breite Tk+05
