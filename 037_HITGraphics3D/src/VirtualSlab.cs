@@ -129,7 +129,7 @@ namespace HIT.Graphics3D
                     // depth, so it depends on GetHITElementDepth being in metres too.
                     Case5SlabGeometrie c5Geometry = this.Position.Geometry.GetComponentObject<Case5SlabGeometrie>();
                     result = ((Case2SlabGeometrie)c5Geometry)[Linear.m]
-                        - (c5Geometry as Case5SlabGeometrie)[Linear.m]
+                        - c5Geometry[Linear.m]
                         - Graphic3DManager.GetHITElementDepth();
                     break;
 
@@ -303,13 +303,13 @@ namespace HIT.Graphics3D
                 case "Case3":
                     // Case3 adds two element depths, one on each side of the opening; Case4 adds
                     // only one.
-                    result = ((Case2SlabGeometrie)(this.Position.Geometry.GetComponentObject<Case3SlabGeometrie>() as Case3SlabGeometrie))[Linear.m] + Graphic3DManager.GetHITElementDepth() * 2;
+                    result = ((Case2SlabGeometrie)this.Position.Geometry.GetComponentObject<Case3SlabGeometrie>())[Linear.m] + Graphic3DManager.GetHITElementDepth() * 2;
                     break;
 
 
                 // Balkon die Tiefe = 2h+tk und die Breite Tk
                 case "Case4":
-                    result = (this.Position.Geometry.GetComponentObject<Case4SlabGeometrie>() as Case4SlabGeometrie)[Linear.m] + Graphic3DManager.GetHITElementDepth();
+                    result = this.Position.Geometry.GetComponentObject<Case4SlabGeometrie>()[Linear.m] + Graphic3DManager.GetHITElementDepth();
                     break;
                    
                 default:
@@ -341,12 +341,12 @@ namespace HIT.Graphics3D
                     Case3SlabGeometrie c3Geometry = this.Position.Geometry.GetComponentObject<Case3SlabGeometrie>();
                     // Opening depth is slab length minus Lk plus one element depth, so an Lk
                     // larger than L plus that depth gives a negative depth.
-                    result = (c3Geometry as Case3SlabGeometrie).get_L(Linear.m) - (c3Geometry as Case3SlabGeometrie)[Linear.m] + Graphic3DManager.GetHITElementDepth();
+                    result = c3Geometry.get_L(Linear.m) - c3Geometry[Linear.m] + Graphic3DManager.GetHITElementDepth();
                     break;
 
                 // Balkon die Tiefe = 2h+tk und die Breite Tk+05
                 case "Case4":
-                    result = (this.Position.Geometry.GetComponentObject<Case4SlabGeometrie>() as Case4SlabGeometrie).get_L(Linear.m) + Graphic3DManager.GetHITElementDepth();
+                    result = this.Position.Geometry.GetComponentObject<Case4SlabGeometrie>().get_L(Linear.m) + Graphic3DManager.GetHITElementDepth();
                     break;
 
                 default:
