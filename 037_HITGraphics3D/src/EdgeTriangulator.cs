@@ -88,7 +88,7 @@ namespace HIT.Graphics3D
 
             // A new Random is made on each call, so every triangulation yields a different top
             // profile.
-            Random zuffi = new Random();
+            Random random = new Random();
 
             double xvalue = this.Size.X / this.Slices;
 
@@ -100,7 +100,7 @@ namespace HIT.Graphics3D
                 var prev = topVectors[i - 1];
                 var v = default(Vector3D);
                 v.X = (prev.X + xvalue);
-                int zahl3 = zuffi.Next(zahl1, zahl2);
+                int zahl3 = random.Next(zahl1, zahl2);
                 // Next(0, 100) gives 0..99, so the inner heights run from 0 up to 0.99 * Size.Y.
                 // For Size.Y = 2 and a draw of 50, Y = 1.
                 double zahl = zahl3 / 100.0;
