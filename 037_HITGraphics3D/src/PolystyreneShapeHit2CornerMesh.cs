@@ -67,8 +67,8 @@ namespace HIT.Graphics3D
 			{
 				// The unit diagonal has each component equal to 1/√3 ≈ 0.577. It is used below to
 				// scale the wing sizes and the extending wing height.
-				Vector3D _Att = new Vector3D(1.0, 1.0, 1.0);
-				_Att.Normalize();
+				Vector3D unitDiagonal = new Vector3D(1.0, 1.0, 1.0);
+				unitDiagonal.Normalize();
 
 				// original size 170x75x170
 
@@ -101,10 +101,10 @@ namespace HIT.Graphics3D
 				#region ((((((((( left and right walls of bottom plate ))))))))))
 
 				// left wing
-				wing *= _Att.Z;
+				wing *= unitDiagonal.Z;
 
 				// lower extending wing height
-				extendingWingHeight *= _Att.Y;
+				extendingWingHeight *= unitDiagonal.Y;
 
 				// The wing's top edge is raised by extendingWingHeight minus wing.Y and pushed
 				// outward by wing.Z, away from the outline. The offset sign follows the side of
