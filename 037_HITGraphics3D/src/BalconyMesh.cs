@@ -245,15 +245,15 @@ namespace HIT.Graphics3D
             }
             for (int i = 0; i < this._netGen.Openings.Count; i++)
             {
-                var curop = this._netGen.Openings[i];
-                for (int ii = 0; ii < curop.Count; ii++)
+                var opening = this._netGen.Openings[i];
+                for (int ii = 0; ii < opening.Count; ii++)
                 {
                     int p1, p0;
 
                     p0 = ii;
-                    p1 = ii + 1 < curop.Count ? ii + 1 : 0;
-                    var point1_1 = new Point3D(curop[p0].X / 1000, Height / 2, (curop[p0].Y / 1000));
-                    var point1_2 = new Point3D(curop[p1].X / 1000, Height / 2, (curop[p1].Y / 1000));
+                    p1 = ii + 1 < opening.Count ? ii + 1 : 0;
+                    var point1_1 = new Point3D(opening[p0].X / 1000, Height / 2, (opening[p0].Y / 1000));
+                    var point1_2 = new Point3D(opening[p1].X / 1000, Height / 2, (opening[p1].Y / 1000));
                     // Opening edges with equal X at both ends are skipped, so no wall is generated
                     // for them.
                     if (point1_1.X == point1_2.X) continue;
