@@ -40,12 +40,12 @@ namespace HIT.PartCommunity
             // Only HIT80 maps to the high performance folder; every other width uses superior
             // performance.
             var perDir = dataElement.InsulatingWidth == EInsulatingWidth.HP ? "high_performance" : "superior_performance";
-            var adP1 = dataElement.MainType.ToLower();
+            var mainType = dataElement.MainType.ToLower();
 
             // Type and main type appear twice in the path, for example width HIT80 and type MV
             // give "hit-hit80-mv-dalnono-isoelement-hit-hit80-mv-dalnono".
-            urlBuilder.AppendFormat("hit-{0}-{1}-dalnono-isoelement-hit-{0}-{1}-dalnono", type, adP1);
-            urlBuilder.AppendFormat("?info=dalnono/bewehrungssysteme/iso_elemente/{0}/hit_{1}_{2}_asmtab.prj", perDir, adP1, type);
+            urlBuilder.AppendFormat("hit-{0}-{1}-dalnono-isoelement-hit-{0}-{1}-dalnono", type, mainType);
+            urlBuilder.AppendFormat("?info=dalnono/bewehrungssysteme/iso_elemente/{0}/hit_{1}_{2}_asmtab.prj", perDir, mainType, type);
             urlBuilder.AppendFormat("&varset={0}", GetVarset(dataElement));
 
 
