@@ -127,12 +127,12 @@ namespace HIT.GraphicDataBase.PlugIn.DXFElementGraphic.Views
             percentNotifier.ProgressPercent = 0;
 
             //Querying dataBase
-            var qQueryDataBaseTask = PocoPredicateProvider.QueryDataBaseAsync(Path.GetFullPath(p.DataBase));
-            if (!qQueryDataBaseTask.IsCompleted)
+            var queryDataBaseTask = PocoPredicateProvider.QueryDataBaseAsync(Path.GetFullPath(p.DataBase));
+            if (!queryDataBaseTask.IsCompleted)
             {
-                qQueryDataBaseTask.Wait();
+                queryDataBaseTask.Wait();
             }
-            var records = qQueryDataBaseTask.Result;
+            var records = queryDataBaseTask.Result;
 
             var result = new List<Hit2Element>();
             for (int i = 0; i < records.Count; i++)
