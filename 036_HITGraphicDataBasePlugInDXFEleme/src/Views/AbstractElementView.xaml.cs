@@ -31,8 +31,8 @@ namespace HIT.GraphicDataBase.PlugIn.DXFElementGraphic.Views
                 foreach (var item in listView.SelectedItems)
                 {
                     // Every selected item must implement IHitElementWrapper, or this cast throws.
-                    IHitElementWrapper km = (IHitElementWrapper)item;
-                    selectedItems.Add(km.Name);
+                    IHitElementWrapper wrapper = (IHitElementWrapper)item;
+                    selectedItems.Add(wrapper.Name);
                 }
                 selectedItems.ForEach(n =>
                 {
