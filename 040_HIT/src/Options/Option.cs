@@ -57,8 +57,7 @@ namespace HIT.Options
         {
             // For reference types, the clone holds the same value instance. Both options then
             // forward that instance's changes.
-            var n = new Option<T>() { Value = Value, DefaultValue = this.DefaultValue };
-            return n;
+            return new Option<T>() { Value = Value, DefaultValue = this.DefaultValue };
         }
         private void firePropertyChangedEvent(string propertyName)
         {
