@@ -93,7 +93,7 @@ namespace HIT.Graphics3D
             double xvalue = this.Size.X / this.Slices;
 
 
-            // Die íuÎere Schicht der l‰nglichen Platte erstellen
+            // Die äußere Schicht der länglichen Platte erstellen
             topVectors.Add(new Vector3D(-this.Size.X / 2, -this.Size.Y / 2, 0));
             for (int i = 1; i <= this.Slices - 1; i++)
             {
@@ -181,7 +181,7 @@ namespace HIT.Graphics3D
             }
         }
         /// <summary>
-        /// Triangulierung der Deck- und Grundfl‰che
+        /// Triangulierung der Deck- und Grundfläche
         /// </summary>
         private void triangulateBase(Vector3DCollection topVectors, Vector3D zVector, bool showsFront,
             Point3DCollection vertices, Vector3DCollection normals, Int32Collection indices, PointCollection textures)
