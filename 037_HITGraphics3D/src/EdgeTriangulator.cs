@@ -88,19 +88,19 @@ namespace HIT.Graphics3D
 
             // A new Random is made on each call, so every triangulation yields a different top
             // profile.
-            Random zuffi = new Random();
+            Random random = new Random();
 
             double xvalue = this.Size.X / this.Slices;
 
 
-            // Die íuÎere Schicht der l‰nglichen Platte erstellen
+            // Die äußere Schicht der länglichen Platte erstellen
             topVectors.Add(new Vector3D(-this.Size.X / 2, -this.Size.Y / 2, 0));
             for (int i = 1; i <= this.Slices - 1; i++)
             {
                 var prev = topVectors[i - 1];
                 var v = default(Vector3D);
                 v.X = (prev.X + xvalue);
-                int zahl3 = zuffi.Next(zahl1, zahl2);
+                int zahl3 = random.Next(zahl1, zahl2);
                 // Next(0, 100) gives 0..99, so the inner heights run from 0 up to 0.99 * Size.Y.
                 // For Size.Y = 2 and a draw of 50, Y = 1.
                 double zahl = zahl3 / 100.0;
@@ -181,7 +181,7 @@ namespace HIT.Graphics3D
             }
         }
         /// <summary>
-        /// Triangulierung der Deck- und Grundfl‰che
+        /// Triangulierung der Deck- und Grundfläche
         /// </summary>
         private void triangulateBase(Vector3DCollection topVectors, Vector3D zVector, bool showsFront,
             Point3DCollection vertices, Vector3DCollection normals, Int32Collection indices, PointCollection textures)
