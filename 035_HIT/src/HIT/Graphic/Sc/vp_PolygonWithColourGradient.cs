@@ -67,7 +67,7 @@ namespace HIT.Graphic.Sc
 		}
 		private PointF MidPoint(PointF p1, PointF p2)
 		{
-			return new PointF((float)((p1.X + p2.X) / 2), (float)((p1.Y + p2.Y) / 2));
+			return new PointF((p1.X + p2.X) / 2, (p1.Y + p2.Y) / 2);
 		}
 	}
 }

@@ -130,7 +130,7 @@ namespace HIT.Graphic.Sc.Factories
                 var contour = ReinforcementFactory.GetContour(item);
                 contour.ForEach(n => n.Translate(length, 0));
                 contour.ForEach(n => n.Translate(bar.StartPosition.Y, bar.StartPosition.Z));
-                length += ((IScReinforcementBarPartStraight)item).Length;
+                length += item.Length;
                 contours.Add(contour);
             }
 

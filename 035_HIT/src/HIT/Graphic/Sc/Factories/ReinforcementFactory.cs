@@ -259,7 +259,7 @@ namespace HIT.Graphic.Sc.Factories
                 wayBackAngle *= -1;
                 // On the way back the centre is also turned by the whole sweep about the arc end,
                 // because walking starts from the arc's far end.
-                call *= (double)(call.Length + (double)radiusSetp) / (double)call.Length;
+                call *= (call.Length + radiusSetp) / call.Length;
                 Vector2D circleCenter = new Vector2D(call.Length, 0.0);
                 circleCenter.Rotate(arc.ArcEnd % 360);
                 Vector2D centerSetp = new Vector2D(circleCenter);
@@ -270,7 +270,7 @@ namespace HIT.Graphic.Sc.Factories
             }
             else
             {
-                call *= (double)(call.Length + (double)radiusSetp) / (double)call.Length;
+                call *= (call.Length + radiusSetp) / call.Length;
                 call += lastPoint;
             }
 

@@ -105,8 +105,7 @@ namespace HIT.Graphic.Sc.Factories
             //area
             objects.ForEach(n =>
             {
-                var temp = (vp_PolygonWithColourGradient)n;
-                temp.ColourGradient = true;
+                ((vp_PolygonWithColourGradient)n).ColourGradient = true;
                 picture.Add(n);
             });
 
@@ -199,8 +198,7 @@ namespace HIT.Graphic.Sc.Factories
             var objects = PolygonFactory.CreatePolygonWithClipping(viewport, outlines.First(), cutouts);
             objects.ForEach(n =>
             {
-                var temp = (vp_PolygonWithColourGradient)n;
-                temp.ColourGradient = true;
+                ((vp_PolygonWithColourGradient)n).ColourGradient = true;
                 picture.Add(n);
             });
 
