@@ -92,8 +92,8 @@ namespace HIT.Graphic.Sc.Factories
             // 6.93.
             double c = Math.Tan(Math.PI / 6) * a / 2;
             double m = 0.75 * r;
-            var jdA = 2 * c;
-            double angle = 2 * Math.Asin(jdA / (2 * m)) * 180 / Math.PI;
+            var chord = 2 * c;
+            double angle = 2 * Math.Asin(chord / (2 * m)) * 180 / Math.PI;
             // This is the sagitta of the 0.75·r arc over the chord 2c. It gives how far the
             // chamfer arc bulges past the flat.
             double height = 0.75 * r * (1 - Math.Cos(angle / 2 * Math.PI / 180));   //虚拟连接圆外长
@@ -145,13 +145,13 @@ namespace HIT.Graphic.Sc.Factories
             var d1 = VectorGeo.Distance(v1, v2);
             var d2 = VectorGeo.Distance(v2, v3);
             var d3 = VectorGeo.Distance(v3, v1);
-            var jimS = GetPolygonArea(new Vector2D[] { v1, v2, v3 });
+            var triangleArea = GetPolygonArea(new Vector2D[] { v1, v2, v3 });
             // This is the circumradius of the triangle v1, v2, v3, using R = abc / (4·area).
             // GetPolygonArea returns a signed area, and the vertex order here gives it a positive
             // sign. If t is zero the area is zero, and this divides by zero.
-            m = d1 * d2 * d3 / (4 * jimS);
-            jdA = c;
-            angle = 2 * Math.Asin(jdA / (2 * m)) * 180 / Math.PI;
+            m = d1 * d2 * d3 / (4 * triangleArea);
+            chord = c;
+            angle = 2 * Math.Asin(chord / (2 * m)) * 180 / Math.PI;
             StartAngle = 360 - angle / 2;
             SweepAngle = StartAngle + angle;
 

@@ -76,11 +76,11 @@ namespace HIT.Graphic.Sc.Factories
                     {
                         // This rotates the reversed ring by one, so the first point moves to the
                         // end. The shape stays the same, and only the starting vertex changes.
-                        var ss = clippedPolygon.Reverse().ToList();
-                        ss.Add(ss.First());
+                        var rotated = clippedPolygon.Reverse().ToList();
+                        rotated.Add(rotated.First());
 
-                        ss.Remove(ss.First());
-                        polys = ss.ToArray();
+                        rotated.Remove(rotated.First());
+                        polys = rotated.ToArray();
                     }
 
                     vp_Polygon newPolygon = CreatePolygon(viewport, polys);
@@ -135,11 +135,11 @@ namespace HIT.Graphic.Sc.Factories
                 {
                     if (moveOnePoint)
                     {
-                        var ss = clippedPolygon.Reverse().ToList();
-                        ss.Add(ss.First());
+                        var rotated = clippedPolygon.Reverse().ToList();
+                        rotated.Add(rotated.First());
 
-                        ss.Remove(ss.First());
-                        polys = ss.ToArray();
+                        rotated.Remove(rotated.First());
+                        polys = rotated.ToArray();
                     }
 
                     vp_Polygon newPolygon = CreatePolygon(viewport, polys);

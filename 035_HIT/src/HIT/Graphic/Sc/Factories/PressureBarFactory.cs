@@ -104,9 +104,9 @@ namespace HIT.Graphic.Sc.Factories
             theOne.Color2 = Color.DeepSkyBlue;
             part.Add(theOne);
 
-            var dd = DiscFactory.CreateDiscTopView(viewport, bar.Disc);
+            var disc = DiscFactory.CreateDiscTopView(viewport, bar.Disc);
             var nut = NutsFactory.CreateNutTopView(viewport, bar.Nut);
-            part.Add(dd);
+            part.Add(disc);
             part.Add(nut);
             return part;
         }

@@ -44,9 +44,9 @@ namespace HIT.Graphic.Sc.Factories
                     {
                         // Across the free end: perpendicular to the last straight segment, scaled
                         // by one diameter, moving from the first face to the opposite one.
-                        Vector2D tmp = (points[points.Count - 2] - nextPoint).Normal;
-                        tmp *= item.Diameter;
-                        nextPoint += tmp;
+                        Vector2D endStep = (points[points.Count - 2] - nextPoint).Normal;
+                        endStep *= item.Diameter;
+                        nextPoint += endStep;
                         points.Add(nextPoint);
                     }
 
@@ -63,10 +63,10 @@ namespace HIT.Graphic.Sc.Factories
                     {
                         // For an arc ending the bar, the step across points toward the arc's
                         // rotation centre, so it stays radial to the curve.
-                        Vector2D tmp = (midPoint - nextPoint);
-                        tmp.Normalize();
-                        tmp *= item.Diameter;
-                        nextPoint += tmp;
+                        Vector2D endStep = (midPoint - nextPoint);
+                        endStep.Normalize();
+                        endStep *= item.Diameter;
+                        nextPoint += endStep;
                         points.Add(nextPoint);
                     }
 
@@ -123,9 +123,9 @@ namespace HIT.Graphic.Sc.Factories
                 Vector2D nextPoint0 = GetNextPointFromBarPartStraigh(obj, nextPoint);
                 points.Add(nextPoint0);
                 nextPoint = nextPoint0;
-                Vector2D tmp = (points[points.Count - 2] - nextPoint).Normal;
-                tmp *= part.Diameter;
-                nextPoint += tmp;
+                Vector2D endStep = (points[points.Count - 2] - nextPoint).Normal;
+                endStep *= part.Diameter;
+                nextPoint += endStep;
                 points.Add(nextPoint);
                 
             }
@@ -135,10 +135,10 @@ namespace HIT.Graphic.Sc.Factories
                 List<Vector2D> nextPoints = GetNextPointsFromBarPartArc(obj, nextPoint, out Vector2D midPoint);
                 points.AddRange(nextPoints);
                 nextPoint = points.Last();
-                Vector2D tmp = (midPoint - nextPoint);
-                tmp.Normalize();
-                tmp *= part.Diameter;
-                nextPoint += tmp;
+                Vector2D endStep = (midPoint - nextPoint);
+                endStep.Normalize();
+                endStep *= part.Diameter;
+                nextPoint += endStep;
                 points.Add(nextPoint);
 
             }
@@ -189,11 +189,11 @@ namespace HIT.Graphic.Sc.Factories
 
         private static Vector2D GetNextPointFromBarPartStraigh(IScReinforcementBarPartStraight line, Vector2D lastPoint, bool isWayBack = false)
         {
-            Vector2D ddd = new Vector2D(line.Direction);
+            Vector2D delta = new Vector2D(line.Direction);
 
-            if (isWayBack) ddd *= -1;
-            ddd *= line.Length;
-            lastPoint += ddd;
+            if (isWayBack) delta *= -1;
+            delta *= line.Length;
+            lastPoint += delta;
             return lastPoint;
         }
 
@@ -247,7 +247,7 @@ namespace HIT.Graphic.Sc.Factories
                 radiusSetp *= -1;
             }
 
-            Vector2D call = new Vector2D(arc.Mx, arc.My);
+            Vector2D center = new Vector2D(arc.Mx, arc.My);
 
             if (isWayBack)
             {
@@ -259,19 +259,19 @@ namespace HIT.Graphic.Sc.Factories
                 wayBackAngle *= -1;
                 // On the way back the centre is also turned by the whole sweep about the arc end,
                 // because walking starts from the arc's far end.
-                call *= (call.Length + radiusSetp) / call.Length;
-                Vector2D circleCenter = new Vector2D(call.Length, 0.0);
+                center *= (center.Length + radiusSetp) / center.Length;
+                Vector2D circleCenter = new Vector2D(center.Length, 0.0);
                 circleCenter.Rotate(arc.ArcEnd % 360);
                 Vector2D centerSetp = new Vector2D(circleCenter);
                 centerSetp.Rotate(wayBackAngle);
                 centerSetp -= circleCenter;
                 centerSetp += lastPoint;
-                call += centerSetp;
+                center += centerSetp;
             }
             else
             {
-                call *= (call.Length + radiusSetp) / call.Length;
-                call += lastPoint;
+                center *= (center.Length + radiusSetp) / center.Length;
+                center += lastPoint;
             }
 
             // Each point is the previous one rotated about the shifted centre, so errors add up
@@ -279,12 +279,12 @@ namespace HIT.Graphic.Sc.Factories
             for (int i = 0; i < step; i++)
             {
                 Vector2D rotated = new Vector2D(lastPoint);
-                rotated.RotateAt(stepAngle, call);
+                rotated.RotateAt(stepAngle, center);
                 lastPoint = rotated;
                 points.Add(lastPoint);
 
             }
-            midPoint = call;
+            midPoint = center;
 
             return points;
 

@@ -90,8 +90,8 @@ namespace HIT.Graphic.Sc.Factories
                 // The disc circle is placed at the disc's own X/Z start position, independent of
                 // the plate offset.
                 var circlePoints = GetVectorPointFromDisc(discLeft, discLeft.StartPosition.X, discLeft.StartPosition.Z);
-                var polygon_temp = PolygonFactory.CreatePolygonWithClipping(viewport, points, circlePoints);
-                polygon_temp.ForEach(n =>
+                var clippedPolygons = PolygonFactory.CreatePolygonWithClipping(viewport, points, circlePoints);
+                clippedPolygons.ForEach(n =>
                 {
                     container.Add(n);
                     n.FillColor = Color.White;
@@ -116,8 +116,8 @@ namespace HIT.Graphic.Sc.Factories
             {
                 var points = GetVectorPointsFromPolygon(polygonTopRight);
                 var circlePoints = GetVectorPointFromDisc(discRight, discRight.StartPosition.X, discRight.StartPosition.Z);
-                var polygon_temp = PolygonFactory.CreatePolygonWithClipping(viewport, points, circlePoints);
-                polygon_temp.ForEach(n =>
+                var clippedPolygons = PolygonFactory.CreatePolygonWithClipping(viewport, points, circlePoints);
+                clippedPolygons.ForEach(n =>
                 {
                     container.Add(n);
                     n.FillColor = Color.White;

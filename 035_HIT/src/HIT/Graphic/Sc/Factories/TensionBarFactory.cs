@@ -110,11 +110,11 @@ namespace HIT.Graphic.Sc.Factories
             });
 
 
-            var temp2 = PolygonFactory.CreatePolygon(viewport, outlines.Last()) as vp_PolygonWithColourGradient;
-            temp2.ColourGradient = true;
-            temp2.Color1 = Color.RoyalBlue;
-            temp2.Color2 = Color.DeepSkyBlue;
-            picture.Add(temp2);
+            var lastPart = PolygonFactory.CreatePolygon(viewport, outlines.Last()) as vp_PolygonWithColourGradient;
+            lastPart.ColourGradient = true;
+            lastPart.Color1 = Color.RoyalBlue;
+            lastPart.Color2 = Color.DeepSkyBlue;
+            picture.Add(lastPart);
 
             //hardware parts
             var disc1 = DiscFactory.CreateDiscTopView(viewport, bar.Disc1);
@@ -203,11 +203,11 @@ namespace HIT.Graphic.Sc.Factories
             });
 
             //area
-            var temp2 = PolygonFactory.CreatePolygon(viewport, outlines.Last()) as vp_PolygonWithColourGradient;
-            temp2.ColourGradient = true;
-            temp2.Color1 = Color.RoyalBlue;
-            temp2.Color2 = Color.DeepSkyBlue;
-            picture.Add(temp2);
+            var lastPart = PolygonFactory.CreatePolygon(viewport, outlines.Last()) as vp_PolygonWithColourGradient;
+            lastPart.ColourGradient = true;
+            lastPart.Color1 = Color.RoyalBlue;
+            lastPart.Color2 = Color.DeepSkyBlue;
+            picture.Add(lastPart);
 
 
             //hardware parts
