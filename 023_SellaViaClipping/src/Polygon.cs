@@ -51,9 +51,8 @@ namespace SellaVia.Clipping
             List<PointF> v1 = SutherlandHodgmanOneAxis(bounds, RectangleEdge.Left, v);
             List<PointF> v2 = SutherlandHodgmanOneAxis(bounds, RectangleEdge.Right, v1);
             List<PointF> v3 = SutherlandHodgmanOneAxis(bounds, RectangleEdge.Top, v2);
-            List<PointF> v4 = SutherlandHodgmanOneAxis(bounds, RectangleEdge.Bottom, v3);
 
-            return v4;
+            return SutherlandHodgmanOneAxis(bounds, RectangleEdge.Bottom, v3);
         }
         /// <summary>
         /// Sutherland hodgman one axis.
