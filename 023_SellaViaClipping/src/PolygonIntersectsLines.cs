@@ -224,14 +224,14 @@ namespace SellaVia.Clipping
                 else
                 {
                     // both end points inside the polygon, but the line touches the polygon border
-                    List<PointF> Temp = intersectionPoints.OrderBy(n => SellaVia.Math.Geo.Distance(p1, n)).ToList();
-                    Temp.Insert(0, p1);
-                    Temp.Add(p2);
-                    SellaVia.Math.Geo.PolygonClearIdenticalPoints(Temp);
+                    List<PointF> linePoints = intersectionPoints.OrderBy(n => SellaVia.Math.Geo.Distance(p1, n)).ToList();
+                    linePoints.Insert(0, p1);
+                    linePoints.Add(p2);
+                    SellaVia.Math.Geo.PolygonClearIdenticalPoints(linePoints);
                     bool allLinesInside = true;
-                    for (int i = 0; i < Temp.Count - 1; i++)
+                    for (int i = 0; i < linePoints.Count - 1; i++)
                     {
-                        if (!SellaVia.Math.Geo.PunktInnerhalbPolygon(clippingPolygon, SellaVia.Math.Geo.MidPoint(Temp[i], Temp[i + 1])))
+                        if (!SellaVia.Math.Geo.PunktInnerhalbPolygon(clippingPolygon, SellaVia.Math.Geo.MidPoint(linePoints[i], linePoints[i + 1])))
                         {
                             allLinesInside = false;
                             break;
