@@ -341,14 +341,14 @@ Public Class FEMGraphic
                             Dim u As Integer = 1
                             kn = FEM.Knoten(bearing.KnotenNr(u))
                             bearingGraph.AddUnitValue(kn.X, kn.Y,
-                                                      DirectCast(note.Note(u - 1), SingleNoteValue).Max,
-                                                      GetUnitValue(DirectCast(note.Note(u - 1), SingleNoteValue).Max, _CurrentPointUnit), _CurrentPointUnit)
+                                                      note.Note(u - 1).Max,
+                                                      GetUnitValue(note.Note(u - 1).Max, _CurrentPointUnit), _CurrentPointUnit)
                         Else
                             For u As Integer = 1 To bearing.Count
                                 kn = FEM.Knoten(bearing.KnotenNr(u))
                                 bearingGraph.AddUnitValue(kn.X, kn.Y,
-                                                          DirectCast(note.Note(u - 1), SingleNoteValue).Max,
-                                                          GetUnitValue(DirectCast(note.Note(u - 1), SingleNoteValue).Max, _CurrentUnit), _CurrentUnit)
+                                                          note.Note(u - 1).Max,
+                                                          GetUnitValue(note.Note(u - 1).Max, _CurrentUnit), _CurrentUnit)
                             Next
                         End If
                     Else
@@ -356,14 +356,14 @@ Public Class FEMGraphic
                             Dim u As Integer = 1
                             kn = FEM.Knoten(bearing.KnotenNr(u))
                             bearingGraph.AddUnitValue(kn.X, kn.Y,
-                                                      DirectCast(note.Note(u - 1), SingleNoteValue).Min,
-                                                      GetUnitValue(DirectCast(note.Note(u - 1), SingleNoteValue).Min, _CurrentPointUnit), _CurrentPointUnit)
+                                                      note.Note(u - 1).Min,
+                                                      GetUnitValue(note.Note(u - 1).Min, _CurrentPointUnit), _CurrentPointUnit)
                         Else
                             For u As Integer = 1 To bearing.Count
                                 kn = FEM.Knoten(bearing.KnotenNr(u))
                                 bearingGraph.AddUnitValue(kn.X, kn.Y,
-                                                          DirectCast(note.Note(u - 1), SingleNoteValue).Min,
-                                                          GetUnitValue(DirectCast(note.Note(u - 1), SingleNoteValue).Min, _CurrentUnit), _CurrentUnit)
+                                                          note.Note(u - 1).Min,
+                                                          GetUnitValue(note.Note(u - 1).Min, _CurrentUnit), _CurrentUnit)
                             Next
                         End If
                     End If
@@ -379,13 +379,13 @@ Public Class FEMGraphic
                         If bearing.Count = 1 Then
                             Dim u As Integer = 1
                             kn = FEM.Knoten(bearing.KnotenNr(u))
-                            bearingGraph.AddUnitValue(kn.X, kn.Y, DirectCast(combiValue.Ex.Note(u - 1), SingleNoteValue).Max,
-                                                      GetUnitValue(DirectCast(combiValue.Ex.Note(u - 1), SingleNoteValue).Max, _CurrentPointUnit), _CurrentPointUnit)
+                            bearingGraph.AddUnitValue(kn.X, kn.Y, combiValue.Ex.Note(u - 1).Max,
+                                                      GetUnitValue(combiValue.Ex.Note(u - 1).Max, _CurrentPointUnit), _CurrentPointUnit)
                         Else
                             For u As Integer = 1 To bearing.Count
                                 kn = FEM.Knoten(bearing.KnotenNr(u))
-                                bearingGraph.AddUnitValue(kn.X, kn.Y, DirectCast(combiValue.Ex.Note(u - 1), SingleNoteValue).Max,
-                                                      GetUnitValue(DirectCast(combiValue.Ex.Note(u - 1), SingleNoteValue).Max, _CurrentUnit), _CurrentUnit)
+                                bearingGraph.AddUnitValue(kn.X, kn.Y, combiValue.Ex.Note(u - 1).Max,
+                                                      GetUnitValue(combiValue.Ex.Note(u - 1).Max, _CurrentUnit), _CurrentUnit)
                             Next
                         End If
 
@@ -393,13 +393,13 @@ Public Class FEMGraphic
                         If bearing.Count = 1 Then
                             Dim u As Integer = 1
                             kn = FEM.Knoten(bearing.KnotenNr(u))
-                            bearingGraph.AddUnitValue(kn.X, kn.Y, DirectCast(combiValue.Ex.Note(u - 1), SingleNoteValue).Min,
-                                                      GetUnitValue(DirectCast(combiValue.Ex.Note(u - 1), SingleNoteValue).Min, _CurrentPointUnit), _CurrentPointUnit)
+                            bearingGraph.AddUnitValue(kn.X, kn.Y, combiValue.Ex.Note(u - 1).Min,
+                                                      GetUnitValue(combiValue.Ex.Note(u - 1).Min, _CurrentPointUnit), _CurrentPointUnit)
                         Else
                             For u As Integer = 1 To bearing.Count
                                 kn = FEM.Knoten(bearing.KnotenNr(u))
-                                bearingGraph.AddUnitValue(kn.X, kn.Y, DirectCast(combiValue.Ex.Note(u - 1), SingleNoteValue).Min,
-                                                      GetUnitValue(DirectCast(combiValue.Ex.Note(u - 1), SingleNoteValue).Min, _CurrentUnit), _CurrentUnit)
+                                bearingGraph.AddUnitValue(kn.X, kn.Y, combiValue.Ex.Note(u - 1).Min,
+                                                      GetUnitValue(combiValue.Ex.Note(u - 1).Min, _CurrentUnit), _CurrentUnit)
                             Next
                         End If
                     End If
@@ -548,31 +548,31 @@ Public Class FEMGraphic
                 nr += 1
                 Dim e As FiniteElemente.ElementType = FEM.Element(i)
                 ' Combination node values are 0-based, so node number n reads Note(n - 1).
-                Dim pti11 As New vp_Point(FEM.Knoten(e.in_).X, FEM.Knoten(e.in_).Y, DirectCast(currentCombination.Note(e.in_ - 1), SingleNoteValue).Max * scaleFactor)
-                Dim pti12 As New vp_Point(FEM.Knoten(e.jn).X, FEM.Knoten(e.jn).Y, DirectCast(currentCombination.Note(e.jn - 1), SingleNoteValue).Max * scaleFactor)
-                Dim pti21 As New vp_Point(FEM.Knoten(e.kn).X, FEM.Knoten(e.kn).Y, DirectCast(currentCombination.Note(e.kn - 1), SingleNoteValue).Max * scaleFactor)
-                Dim pti22 As New vp_Point(FEM.Knoten(e.ln).X, FEM.Knoten(e.ln).Y, DirectCast(currentCombination.Note(e.ln - 1), SingleNoteValue).Max * scaleFactor)
+                Dim pti11 As New vp_Point(FEM.Knoten(e.in_).X, FEM.Knoten(e.in_).Y, currentCombination.Note(e.in_ - 1).Max * scaleFactor)
+                Dim pti12 As New vp_Point(FEM.Knoten(e.jn).X, FEM.Knoten(e.jn).Y, currentCombination.Note(e.jn - 1).Max * scaleFactor)
+                Dim pti21 As New vp_Point(FEM.Knoten(e.kn).X, FEM.Knoten(e.kn).Y, currentCombination.Note(e.kn - 1).Max * scaleFactor)
+                Dim pti22 As New vp_Point(FEM.Knoten(e.ln).X, FEM.Knoten(e.ln).Y, currentCombination.Note(e.ln - 1).Max * scaleFactor)
                 deformationGraph.Add(nr, pti11, pti12, pti21, pti22)
             Next
             Dim valuesGraph As DeformationNodeText(Of Linear) = _Slab.Deformation.Text
             For k As Integer = 1 To FEM.nK
-                Dim meas As Linear = MeasurementBase(Of Linear, MeasurementUnit(Of Linear)).Create(DirectCast(currentCombination.Note(k - 1), SingleNoteValue).Max, Linear.m)
-                valuesGraph.Add(FEM.Knoten(k).X, FEM.Knoten(k).Y, DirectCast(currentCombination.Note(k - 1), SingleNoteValue).Max * scaleFactor, meas)
+                Dim meas As Linear = MeasurementBase(Of Linear, MeasurementUnit(Of Linear)).Create(currentCombination.Note(k - 1).Max, Linear.m)
+                valuesGraph.Add(FEM.Knoten(k).X, FEM.Knoten(k).Y, currentCombination.Note(k - 1).Max * scaleFactor, meas)
             Next
         Else
             For i As Integer = 1 To FEM.nE
                 nr += 1
                 Dim e As FiniteElemente.ElementType = FEM.Element(i)
-                Dim pti11 As New vp_Point(FEM.Knoten(e.in_).X, FEM.Knoten(e.in_).Y, DirectCast(currentCombination.Note(e.in_ - 1), SingleNoteValue).Min * scaleFactor)
-                Dim pti12 As New vp_Point(FEM.Knoten(e.jn).X, FEM.Knoten(e.jn).Y, DirectCast(currentCombination.Note(e.jn - 1), SingleNoteValue).Min * scaleFactor)
-                Dim pti21 As New vp_Point(FEM.Knoten(e.kn).X, FEM.Knoten(e.kn).Y, DirectCast(currentCombination.Note(e.kn - 1), SingleNoteValue).Min * scaleFactor)
-                Dim pti22 As New vp_Point(FEM.Knoten(e.ln).X, FEM.Knoten(e.ln).Y, DirectCast(currentCombination.Note(e.ln - 1), SingleNoteValue).Min * scaleFactor)
+                Dim pti11 As New vp_Point(FEM.Knoten(e.in_).X, FEM.Knoten(e.in_).Y, currentCombination.Note(e.in_ - 1).Min * scaleFactor)
+                Dim pti12 As New vp_Point(FEM.Knoten(e.jn).X, FEM.Knoten(e.jn).Y, currentCombination.Note(e.jn - 1).Min * scaleFactor)
+                Dim pti21 As New vp_Point(FEM.Knoten(e.kn).X, FEM.Knoten(e.kn).Y, currentCombination.Note(e.kn - 1).Min * scaleFactor)
+                Dim pti22 As New vp_Point(FEM.Knoten(e.ln).X, FEM.Knoten(e.ln).Y, currentCombination.Note(e.ln - 1).Min * scaleFactor)
                 deformationGraph.Add(nr, pti11, pti12, pti21, pti22)
             Next
             Dim valuesGraph As DeformationNodeText(Of Linear) = _Slab.Deformation.Text
             For k As Integer = 1 To FEM.nK
-                Dim meas As Linear = MeasurementBase(Of Linear, MeasurementUnit(Of Linear)).Create(DirectCast(currentCombination.Note(k - 1), SingleNoteValue).Min, Linear.m)
-                valuesGraph.Add(FEM.Knoten(k).X, FEM.Knoten(k).Y, DirectCast(currentCombination.Note(k - 1), SingleNoteValue).Min * scaleFactor, meas)
+                Dim meas As Linear = MeasurementBase(Of Linear, MeasurementUnit(Of Linear)).Create(currentCombination.Note(k - 1).Min, Linear.m)
+                valuesGraph.Add(FEM.Knoten(k).X, FEM.Knoten(k).Y, currentCombination.Note(k - 1).Min * scaleFactor, meas)
             Next
         End If
     End Sub
