@@ -78,7 +78,7 @@ Public Class LineBearing
 
                 Me.Add(e)
                 e.SetValue(0, 0, l, 0)
-                DirectCast(e, VP_LineBase).LineWidth = DirectCast(e, VP_LineBase).LineWidth * 2
+                e.LineWidth = e.LineWidth * 2
 
                 ' One hatch stroke per 0.1 of length, rounded up and capped at 1000. Example:
                 ' l = 2.35 gives 24 strokes, dx ≈ 0.098. Past length 100 the cap widens the
@@ -101,13 +101,13 @@ Public Class LineBearing
                 e = New VP_Line
                 Me.Add(e)
                 e.SetValue(0, 0, l, 0)
-                DirectCast(e, VP_LineBase).LineWidth = DirectCast(e, VP_LineBase).LineWidth * 2
+                e.LineWidth = e.LineWidth * 2
 
                 e = New VP_Line
                 Me.Add(e)
                 ' The second thick line sits a quarter of the height above the base line.
                 e.SetValue(0, hight / 4, l, hight / 4)
-                DirectCast(e, VP_LineBase).LineWidth = DirectCast(e, VP_LineBase).LineWidth * 2
+                e.LineWidth = e.LineWidth * 2
 
             ' A free bearing adds no lines, so SetBounds gives empty bounds.
             Case Project.SupportType.Hinged
