@@ -395,7 +395,7 @@ Public Class GeoCut
         Dim availableSpace As Linear = Linear.Create(Math.Max(slabGeo.B(Linear.m), slabGeo.L(Linear.m)), SellaVia.Measurement.Linear.m)
         Dim sumLength As Double = 0
         offsetType = HeightOffsetType.Undefined
-        offsetWidth = CType(SellaVia.Measurement.Linear.Create(0, SellaVia.Measurement.Linear.m), SellaVia.Measurement.Linear)
+        offsetWidth = SellaVia.Measurement.Linear.Create(0, SellaVia.Measurement.Linear.m)
         Dim halfD = (slabGeo.B(Linear.m) / 2)
         Dim halfB = slabGeo.L(Linear.m) / 2
 
