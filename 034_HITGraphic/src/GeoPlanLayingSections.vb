@@ -363,10 +363,10 @@ Public Class GeoPlanLayingSections
             ' 45. A section with equal X values divides by zero in Double and gives ±90. Equal
             ' start and end points give NaN, which fails the test below, so no rotation is
             ' applied.
-            Dim derr As Double = Math.Atan((_HitSelection.LayingSelectionList(i).EndPoint.Y - _HitSelection.LayingSelectionList(i).StartPoint.Y) / (_HitSelection.LayingSelectionList(i).EndPoint.X - _HitSelection.LayingSelectionList(i).StartPoint.X)) * 180 / Math.PI
+            Dim sectionAngle As Double = Math.Atan((_HitSelection.LayingSelectionList(i).EndPoint.Y - _HitSelection.LayingSelectionList(i).StartPoint.Y) / (_HitSelection.LayingSelectionList(i).EndPoint.X - _HitSelection.LayingSelectionList(i).StartPoint.X)) * 180 / Math.PI
             ' Near-horizontal sections are not rotated.
-            If Math.Abs(derr) > 0.01 Then
-                element.Drive(New vp_Point(_HitSelection.LayingSelectionList(i).StartPoint.X / 1000, _HitSelection.LayingSelectionList(i).StartPoint.Y / 1000), derr)
+            If Math.Abs(sectionAngle) > 0.01 Then
+                element.Drive(New vp_Point(_HitSelection.LayingSelectionList(i).StartPoint.X / 1000, _HitSelection.LayingSelectionList(i).StartPoint.Y / 1000), sectionAngle)
             End If
 
         ElseIf TypeOf SelElement.Element Is IHit2CornerElement Then
