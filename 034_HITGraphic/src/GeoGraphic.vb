@@ -40,7 +40,7 @@ Public Class GeoGraphic
 
     Private locAppMeasureUnit As IHitMeasurementService
 
-    Private slf As String = ""
+    Private linearFormat As String = ""
     Private m_LanguageService As ILanguageService
 
     Private _VisibilityController As Hit2DGraphicController
@@ -95,13 +95,13 @@ Public Class GeoGraphic
         AddHandler _LegendDetails.PropertyChanged, AddressOf ElementDetails_PropertyChanged
         AddHandler _MeasurementController.PropertyChanged, AddressOf GraphicMeasurement_PropertyChanged
 
-        ' Labels are converted from metres into _CurrentLinearUnit and formatted with slf, so both
+        ' Labels are converted from metres into _CurrentLinearUnit and formatted with linearFormat, so both
         ' are set before the first Init.
         _Vp2D.MeasurementConverter = AddressOf MeasurementConverter
         _CurrentLinearUnit = _MeasurementController.LinearUnit
 
         _Vp2D.FormatConverter = AddressOf FormatConverter
-        slf = locAppMeasureUnit.Format(_CurrentLinearUnit)
+        linearFormat = locAppMeasureUnit.Format(_CurrentLinearUnit)
 
         ' Starting visibility; after this, VisibilityController_PropertyChanged keeps each part in
         ' step.
@@ -404,7 +404,7 @@ Public Class GeoGraphic
 
         _CurrentLinearUnit = _MeasurementController.LinearUnit
         _Picture.Viewport.SecondaryLMeasure_Str = _CurrentLinearUnit.Symbol
-        slf = locAppMeasureUnit.Format(_CurrentLinearUnit)
+        linearFormat = locAppMeasureUnit.Format(_CurrentLinearUnit)
 
         Init()
 
@@ -419,7 +419,7 @@ Public Class GeoGraphic
     End Function
 
     Private Function FormatConverter(value As Double) As String
-        Return value.ToString(slf)
+        Return value.ToString(linearFormat)
     End Function
 
     Public Sub Clear()
