@@ -143,8 +143,7 @@ Public Class DetailGraphicElementPlan
         '****  Schubbewehrung erzeugen
         Dim shearreinforcementBars = GetSpecificItem(Of HIT.Contract.Old.IShearReinforcements)(element)
         If shearreinforcementBars IsNot Nothing Then
-            Dim breCage As HIT.Graphic.Old.ShearReinforcementsPlan = New HIT.Graphic.Old.ShearReinforcementsPlan(shearreinforcementBars, poly, viewPort)
-            _ShearReinforcement = breCage
+            _ShearReinforcement = New HIT.Graphic.Old.ShearReinforcementsPlan(shearreinforcementBars, poly, viewPort)
             Me.Add(_ShearReinforcement)
         Else
             Dim bre = GetSpecificItem(Of HIT.Contract.IShearReinforcementList)(element)
