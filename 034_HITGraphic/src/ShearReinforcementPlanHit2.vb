@@ -248,8 +248,8 @@ Public NotInheritable Class ShearReinforcementPlanHit2
                 End If
             Next
             endX = contourPointList.Count - 1
-            Dim __plan As ShearReinforcementPlan = New ShearReinforcementPlan(Viewport, shearReinforcement.Diameter, contourPointList(startX).Vector.X, contourPointList(endX).Vector.X, contourPointList(endX).IsStainlessSteel)
-            bar.Add(__plan)
+            Dim lastPlan As ShearReinforcementPlan = New ShearReinforcementPlan(Viewport, shearReinforcement.Diameter, contourPointList(startX).Vector.X, contourPointList(endX).Vector.X, contourPointList(endX).IsStainlessSteel)
+            bar.Add(lastPlan)
         Else
             ' Without a material change, a single strip spans the full width in the first
             ' part's material.
