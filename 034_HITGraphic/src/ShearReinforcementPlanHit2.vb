@@ -124,13 +124,13 @@ Public NotInheritable Class ShearReinforcementPlanHit2
             End If
         Next
         endPart = reinforcement.Part.Count - 1
-        Dim __bar As ShearReinforcement = New ShearReinforcement(reinforcement, Viewport, startPart, endPart)
-        MyBase.Add(__bar)
+        Dim lastBar As ShearReinforcement = New ShearReinforcement(reinforcement, Viewport, startPart, endPart)
+        MyBase.Add(lastBar)
         ' Only the last segment is rotated and centred. For example, poly.Length 1000, bounds
         ' width 220 and diameter 20 give x = 500 + 100 = 600.
-        __bar.Drive(New vp_Point(), 90)
-        __bar.Reset()
-        __bar.Move(poly.Length / 2 + (__bar.Bounds.Width - reinforcement.Diameter) / 2, -__bar.Bounds.Height / 2, 0)
+        lastBar.Drive(New vp_Point(), 90)
+        lastBar.Reset()
+        lastBar.Move(poly.Length / 2 + (lastBar.Bounds.Width - reinforcement.Diameter) / 2, -lastBar.Bounds.Height / 2, 0)
         If mirroredYesNo Then
             ' Segments added from this index on belong to the mirrored bar, so the mirror
             ' below leaves the unmirrored segments alone.
@@ -153,20 +153,20 @@ Public NotInheritable Class ShearReinforcementPlanHit2
                         End If
                     Next
                     endPart = reinforcement.Part.Count - 1
-                    Dim ___bar As ShearReinforcement = New ShearReinforcement(reinforcement, Viewport, startPart, endPart)
-                    MyBase.Add(___bar)
+                    Dim lastMirroredBar As ShearReinforcement = New ShearReinforcement(reinforcement, Viewport, startPart, endPart)
+                    MyBase.Add(lastMirroredBar)
                     ' The mirror line is horizontal at half the height of the last segment. It
                     ' is applied to all mirrored segments before the last one is rotated.
-                    Dim p As vp_Point = New vp_Point(0, ___bar.Bounds.Height / 2)
+                    Dim p As vp_Point = New vp_Point(0, lastMirroredBar.Bounds.Height / 2)
                     For j = count To Me.Collection.Count - 1
                         CType(Me.Collection(j), vp_ViewBase).Mirror(p, 0)
                     Next
 
-                    ___bar.Drive(New vp_Point(), 90)
-                    ___bar.Reset()
+                    lastMirroredBar.Drive(New vp_Point(), 90)
+                    lastMirroredBar.Reset()
                     ' The minus sign places the mirrored bar on the opposite side of the
                     ' centre from the unmirrored one.
-                    ___bar.Move(poly.Length / 2 - (___bar.Bounds.Width - reinforcement.Diameter) / 2, -___bar.Bounds.Height / 2, 0)
+                    lastMirroredBar.Move(poly.Length / 2 - (lastMirroredBar.Bounds.Width - reinforcement.Diameter) / 2, -lastMirroredBar.Bounds.Height / 2, 0)
                     ' Only the first mirrored bar in the list is drawn.
                     mirroredYesNo = False
                     Exit For
