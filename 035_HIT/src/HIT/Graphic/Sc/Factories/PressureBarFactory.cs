@@ -104,9 +104,9 @@ namespace HIT.Graphic.Sc.Factories
             theOne.Color2 = Color.DeepSkyBlue;
             part.Add(theOne);
 
-            var dd = DiscFactory.CreateDiscTopView(viewport, bar.Disc);
+            var disc = DiscFactory.CreateDiscTopView(viewport, bar.Disc);
             var nut = NutsFactory.CreateNutTopView(viewport, bar.Nut);
-            part.Add(dd);
+            part.Add(disc);
             part.Add(nut);
             return part;
         }
@@ -130,7 +130,7 @@ namespace HIT.Graphic.Sc.Factories
                 var contour = ReinforcementFactory.GetContour(item);
                 contour.ForEach(n => n.Translate(length, 0));
                 contour.ForEach(n => n.Translate(bar.StartPosition.Y, bar.StartPosition.Z));
-                length += ((IScReinforcementBarPartStraight)item).Length;
+                length += item.Length;
                 contours.Add(contour);
             }
 

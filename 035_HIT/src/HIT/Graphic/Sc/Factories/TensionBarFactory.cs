@@ -105,17 +105,16 @@ namespace HIT.Graphic.Sc.Factories
             //area
             objects.ForEach(n =>
             {
-                var temp = (vp_PolygonWithColourGradient)n;
-                temp.ColourGradient = true;
+                ((vp_PolygonWithColourGradient)n).ColourGradient = true;
                 picture.Add(n);
             });
 
 
-            var temp2 = PolygonFactory.CreatePolygon(viewport, outlines.Last()) as vp_PolygonWithColourGradient;
-            temp2.ColourGradient = true;
-            temp2.Color1 = Color.RoyalBlue;
-            temp2.Color2 = Color.DeepSkyBlue;
-            picture.Add(temp2);
+            var lastPart = PolygonFactory.CreatePolygon(viewport, outlines.Last()) as vp_PolygonWithColourGradient;
+            lastPart.ColourGradient = true;
+            lastPart.Color1 = Color.RoyalBlue;
+            lastPart.Color2 = Color.DeepSkyBlue;
+            picture.Add(lastPart);
 
             //hardware parts
             var disc1 = DiscFactory.CreateDiscTopView(viewport, bar.Disc1);
@@ -199,17 +198,16 @@ namespace HIT.Graphic.Sc.Factories
             var objects = PolygonFactory.CreatePolygonWithClipping(viewport, outlines.First(), cutouts);
             objects.ForEach(n =>
             {
-                var temp = (vp_PolygonWithColourGradient)n;
-                temp.ColourGradient = true;
+                ((vp_PolygonWithColourGradient)n).ColourGradient = true;
                 picture.Add(n);
             });
 
             //area
-            var temp2 = PolygonFactory.CreatePolygon(viewport, outlines.Last()) as vp_PolygonWithColourGradient;
-            temp2.ColourGradient = true;
-            temp2.Color1 = Color.RoyalBlue;
-            temp2.Color2 = Color.DeepSkyBlue;
-            picture.Add(temp2);
+            var lastPart = PolygonFactory.CreatePolygon(viewport, outlines.Last()) as vp_PolygonWithColourGradient;
+            lastPart.ColourGradient = true;
+            lastPart.Color1 = Color.RoyalBlue;
+            lastPart.Color2 = Color.DeepSkyBlue;
+            picture.Add(lastPart);
 
 
             //hardware parts
