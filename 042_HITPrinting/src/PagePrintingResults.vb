@@ -116,30 +116,30 @@ Public Class PagePrintingResults
         With _PageFrame
             Dim geo As Project.Case2SlabGeometrie = _Pos.Geometry.GetComponent(Of Project.Case2SlabGeometrie)()
             .OutTextRowf(g, My.Resources.PagePrintingResultsRes.SlabDimension, False)
-            .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2} {3}; {4} = {5} {3}", TabStop, "B", locAppMeasureUnit.ValueToStringWithFormat(geo.B(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.B), CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit.Symbol, "L", locAppMeasureUnit.ValueToStringWithFormat(geo.L(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.L)))
+            .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2} {3}; {4} = {5} {3}", TabStop, "B", locAppMeasureUnit.ValueToStringWithFormat(geo.B(locAppMeasureUnit.SlabLinearUnit), Contract.EVarNameID.B), locAppMeasureUnit.SlabLinearUnit.Symbol, "L", locAppMeasureUnit.ValueToStringWithFormat(geo.L(locAppMeasureUnit.SlabLinearUnit), Contract.EVarNameID.L)))
 
             .OutTextRowf(g, My.Resources.PagePrintingResultsRes.CalculatedPointOfSupport, False)
-            .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2} {3}", TabStop, "t</bot/y/>", locAppMeasureUnit.ValueToStringWithFormat(geo.ty(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.ty), CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit.Symbol))
+            .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2} {3}", TabStop, "t</bot/y/>", locAppMeasureUnit.ValueToStringWithFormat(geo.ty(locAppMeasureUnit.SlabLinearUnit), Contract.EVarNameID.ty), locAppMeasureUnit.SlabLinearUnit.Symbol))
 
             .OutTextRowf(g, My.Resources.PagePrintingResultsRes.SystemDimensions, False)
             ' In Case2 l_x is the slab width B unchanged.
-            .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2} {3}", TabStop, "l</bot/x/>", locAppMeasureUnit.ValueToStringWithFormat(geo.B(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.B), CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit.Symbol))
+            .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2} {3}", TabStop, "l</bot/x/>", locAppMeasureUnit.ValueToStringWithFormat(geo.B(locAppMeasureUnit.SlabLinearUnit), Contract.EVarNameID.B), locAppMeasureUnit.SlabLinearUnit.Symbol))
             ' Under a code containing "HIT2" with 120 insulation, 12 cm is added; every other
             ' combination adds 8 cm. L 150, 12 and ty 10 give 150 + 12 + 10 = 172.
             If _Pos.GeneralStatements.DesignCode.Contains("HIT2") And _Pos.GeneralStatements.InsulatingWidth = Contract.EInsulatingWidth.SP Then
 
                 ' In Case 2 is the length only depends on his insultating Width
-                Dim LYAdd As Double = geo.L(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit) + Meas.Linear.Convert(12, Meas.Linear.cm, CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit) + geo.ty(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit)
+                Dim LYAdd As Double = geo.L(locAppMeasureUnit.SlabLinearUnit) + Meas.Linear.Convert(12, Meas.Linear.cm, locAppMeasureUnit.SlabLinearUnit) + geo.ty(locAppMeasureUnit.SlabLinearUnit)
                 ' The cm constant is converted to the slab unit and printed with slf, the slab
                 ' unit's format.
-                .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2}+{3}+{4} = {5} {6}", TabStop, "l</bot/y/>", locAppMeasureUnit.ValueToStringWithFormat(geo.L(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.L), Meas.Linear.Convert(12, Meas.Linear.cm, CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit).ToString(slf), locAppMeasureUnit.ValueToStringWithFormat(geo.ty(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.ty), locAppMeasureUnit.ValueToStringWithFormat(LYAdd, Contract.EVarNameID.L), CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit.Symbol))
+                .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2}+{3}+{4} = {5} {6}", TabStop, "l</bot/y/>", locAppMeasureUnit.ValueToStringWithFormat(geo.L(locAppMeasureUnit.SlabLinearUnit), Contract.EVarNameID.L), Meas.Linear.Convert(12, Meas.Linear.cm, locAppMeasureUnit.SlabLinearUnit).ToString(slf), locAppMeasureUnit.ValueToStringWithFormat(geo.ty(locAppMeasureUnit.SlabLinearUnit), Contract.EVarNameID.ty), locAppMeasureUnit.ValueToStringWithFormat(LYAdd, Contract.EVarNameID.L), locAppMeasureUnit.SlabLinearUnit.Symbol))
 
             Else
 
                 ' In Case 2 is the length only depends on his insultating Width
-                Dim LYAdd As Double = geo.L(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit) + Meas.Linear.Convert(8, Meas.Linear.cm, CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit) + geo.ty(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit)
+                Dim LYAdd As Double = geo.L(locAppMeasureUnit.SlabLinearUnit) + Meas.Linear.Convert(8, Meas.Linear.cm, locAppMeasureUnit.SlabLinearUnit) + geo.ty(locAppMeasureUnit.SlabLinearUnit)
 
-                .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2}+{3}+{4} = {5} {6}", TabStop, "l</bot/y/>", locAppMeasureUnit.ValueToStringWithFormat(geo.L(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.L), Meas.Linear.Convert(8, Meas.Linear.cm, CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit).ToString(slf), locAppMeasureUnit.ValueToStringWithFormat(geo.ty(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.ty), locAppMeasureUnit.ValueToStringWithFormat(LYAdd, Contract.EVarNameID.L), CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit.Symbol))
+                .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2}+{3}+{4} = {5} {6}", TabStop, "l</bot/y/>", locAppMeasureUnit.ValueToStringWithFormat(geo.L(locAppMeasureUnit.SlabLinearUnit), Contract.EVarNameID.L), Meas.Linear.Convert(8, Meas.Linear.cm, locAppMeasureUnit.SlabLinearUnit).ToString(slf), locAppMeasureUnit.ValueToStringWithFormat(geo.ty(locAppMeasureUnit.SlabLinearUnit), Contract.EVarNameID.ty), locAppMeasureUnit.ValueToStringWithFormat(LYAdd, Contract.EVarNameID.L), locAppMeasureUnit.SlabLinearUnit.Symbol))
 
             End If
         End With
@@ -149,7 +149,7 @@ Public Class PagePrintingResults
         With _PageFrame
             Dim geo As Project.Case3SlabGeometrie = _Pos.Geometry.GetComponent(Of Project.Case3SlabGeometrie)()
             .OutTextRowf(g, My.Resources.PagePrintingResultsRes.SlabDimension, False)
-            .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2} {3}; {4} = {5} {3}", TabStop, "B", locAppMeasureUnit.ValueToStringWithFormat(geo.B(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.B), CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit.Symbol, "L", locAppMeasureUnit.ValueToStringWithFormat(geo.L(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.L)))
+            .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2} {3}; {4} = {5} {3}", TabStop, "B", locAppMeasureUnit.ValueToStringWithFormat(geo.B(locAppMeasureUnit.SlabLinearUnit), Contract.EVarNameID.B), locAppMeasureUnit.SlabLinearUnit.Symbol, "L", locAppMeasureUnit.ValueToStringWithFormat(geo.L(locAppMeasureUnit.SlabLinearUnit), Contract.EVarNameID.L)))
 
             Dim bearing As Project.HitBearingCase3 = _Pos.Bearing.GetComponent(Of Project.HitBearingCase3)()
             Dim oneXBearing As Boolean = False
@@ -182,7 +182,7 @@ Public Class PagePrintingResults
 
             .OutTextRowf(g, My.Resources.PagePrintingResultsRes.CalculatedPointOfSupport, False)
 
-            .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2} {3}; {4} = {5} {3}", TabStop, "t</bot/x/>", locAppMeasureUnit.ValueToStringWithFormat(geo.tx(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.tx), CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit.Symbol, "t</bot/y/>", locAppMeasureUnit.ValueToStringWithFormat(geo.ty(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.ty)))
+            .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2} {3}; {4} = {5} {3}", TabStop, "t</bot/x/>", locAppMeasureUnit.ValueToStringWithFormat(geo.tx(locAppMeasureUnit.SlabLinearUnit), Contract.EVarNameID.tx), locAppMeasureUnit.SlabLinearUnit.Symbol, "t</bot/y/>", locAppMeasureUnit.ValueToStringWithFormat(geo.ty(locAppMeasureUnit.SlabLinearUnit), Contract.EVarNameID.ty)))
 
             .OutTextRowf(g, My.Resources.PagePrintingResultsRes.SystemDimensions, False)
             ' With a bearing y side the extra width counts on both sides: B + 2 * (tx + w),
@@ -190,26 +190,26 @@ Public Class PagePrintingResults
             ' 336.
             If oneYBearing = True Then
                 Dim addLineWidth As Double = CDbl(IIf(_Pos.GeneralStatements.InsulatingWidth = Contract.EInsulatingWidth.HP, 8, 12))
-                Dim LXAdd As Double = geo.B(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit) + 2 * (geo.tx(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit) + Meas.Linear.Convert(addLineWidth, Meas.Linear.cm, CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit))
-                .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2}+{3}+{4}+{3}+{2} = {5} {6}", TabStop, "l</bot/x/>", locAppMeasureUnit.ValueToStringWithFormat(geo.tx(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.tx), Meas.Linear.Convert(addLineWidth, Meas.Linear.cm, CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit).ToString(slf), locAppMeasureUnit.ValueToStringWithFormat(geo.B(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.B), locAppMeasureUnit.ValueToStringWithFormat(LXAdd, Contract.EVarNameID.B), CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit.Symbol))
+                Dim LXAdd As Double = geo.B(locAppMeasureUnit.SlabLinearUnit) + 2 * (geo.tx(locAppMeasureUnit.SlabLinearUnit) + Meas.Linear.Convert(addLineWidth, Meas.Linear.cm, locAppMeasureUnit.SlabLinearUnit))
+                .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2}+{3}+{4}+{3}+{2} = {5} {6}", TabStop, "l</bot/x/>", locAppMeasureUnit.ValueToStringWithFormat(geo.tx(locAppMeasureUnit.SlabLinearUnit), Contract.EVarNameID.tx), Meas.Linear.Convert(addLineWidth, Meas.Linear.cm, locAppMeasureUnit.SlabLinearUnit).ToString(slf), locAppMeasureUnit.ValueToStringWithFormat(geo.B(locAppMeasureUnit.SlabLinearUnit), Contract.EVarNameID.B), locAppMeasureUnit.ValueToStringWithFormat(LXAdd, Contract.EVarNameID.B), locAppMeasureUnit.SlabLinearUnit.Symbol))
             Else
                 ' Without a bearing y side, 4 cm (80 insulation) or 6 cm (otherwise) is added
                 ' to B once.
                 Dim addLineWidth As Double = CDbl(IIf(_Pos.GeneralStatements.InsulatingWidth = Contract.EInsulatingWidth.HP, 4, 6))
-                Dim LXAdd As Double = geo.B(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit) + Meas.Linear.Convert(addLineWidth, Meas.Linear.cm, CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit)
-                .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2}+{3}+{2} = {4} {5}", TabStop, "l</bot/x/>", Meas.Linear.Convert(addLineWidth, Meas.Linear.cm, CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit).ToString(slf), locAppMeasureUnit.ValueToStringWithFormat(geo.B(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.B), locAppMeasureUnit.ValueToStringWithFormat(LXAdd, Contract.EVarNameID.B), CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit.Symbol))
+                Dim LXAdd As Double = geo.B(locAppMeasureUnit.SlabLinearUnit) + Meas.Linear.Convert(addLineWidth, Meas.Linear.cm, locAppMeasureUnit.SlabLinearUnit)
+                .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2}+{3}+{2} = {4} {5}", TabStop, "l</bot/x/>", Meas.Linear.Convert(addLineWidth, Meas.Linear.cm, locAppMeasureUnit.SlabLinearUnit).ToString(slf), locAppMeasureUnit.ValueToStringWithFormat(geo.B(locAppMeasureUnit.SlabLinearUnit), Contract.EVarNameID.B), locAppMeasureUnit.ValueToStringWithFormat(LXAdd, Contract.EVarNameID.B), locAppMeasureUnit.SlabLinearUnit.Symbol))
             End If
 
             ' With a bearing x side l_y = L + ty + w, with w 8 or 12 cm, so L 150, ty 10 and w
             ' 12 give 172. Otherwise only 4 or 6 cm is added.
             If oneXBearing = True Then
                 Dim addLineWidthLow As Double = CDbl(IIf(_Pos.GeneralStatements.InsulatingWidth = Contract.EInsulatingWidth.HP, 8, 12))
-                Dim LYAdd As Double = geo.L(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit) + geo.ty(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit) + Meas.Linear.Convert(addLineWidthLow, Meas.Linear.cm, CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit)
-                .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2}+{3}+{4}  = {5} {6}", TabStop, "l</bot/y/>", locAppMeasureUnit.ValueToStringWithFormat(geo.ty(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.ty), Meas.Linear.Convert(addLineWidthLow, Meas.Linear.cm, CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit).ToString(slf), locAppMeasureUnit.ValueToStringWithFormat(geo.L(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.L), locAppMeasureUnit.ValueToStringWithFormat(LYAdd, Contract.EVarNameID.L), CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit.Symbol))
+                Dim LYAdd As Double = geo.L(locAppMeasureUnit.SlabLinearUnit) + geo.ty(locAppMeasureUnit.SlabLinearUnit) + Meas.Linear.Convert(addLineWidthLow, Meas.Linear.cm, locAppMeasureUnit.SlabLinearUnit)
+                .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2}+{3}+{4}  = {5} {6}", TabStop, "l</bot/y/>", locAppMeasureUnit.ValueToStringWithFormat(geo.ty(locAppMeasureUnit.SlabLinearUnit), Contract.EVarNameID.ty), Meas.Linear.Convert(addLineWidthLow, Meas.Linear.cm, locAppMeasureUnit.SlabLinearUnit).ToString(slf), locAppMeasureUnit.ValueToStringWithFormat(geo.L(locAppMeasureUnit.SlabLinearUnit), Contract.EVarNameID.L), locAppMeasureUnit.ValueToStringWithFormat(LYAdd, Contract.EVarNameID.L), locAppMeasureUnit.SlabLinearUnit.Symbol))
             Else
                 Dim addLineWidthLow As Double = CDbl(IIf(_Pos.GeneralStatements.InsulatingWidth = Contract.EInsulatingWidth.HP, 4, 6))
-                Dim LYAdd As Double = geo.L(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit) + Meas.Linear.Convert(addLineWidthLow, Meas.Linear.cm, CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit)
-                .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2}+{3} = {4} {5}", TabStop, "l</bot/y/>", Meas.Linear.Convert(addLineWidthLow, Meas.Linear.cm, CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit).ToString(slf), locAppMeasureUnit.ValueToStringWithFormat(geo.L(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.L), locAppMeasureUnit.ValueToStringWithFormat(LYAdd, Contract.EVarNameID.L), CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit.Symbol))
+                Dim LYAdd As Double = geo.L(locAppMeasureUnit.SlabLinearUnit) + Meas.Linear.Convert(addLineWidthLow, Meas.Linear.cm, locAppMeasureUnit.SlabLinearUnit)
+                .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2}+{3} = {4} {5}", TabStop, "l</bot/y/>", Meas.Linear.Convert(addLineWidthLow, Meas.Linear.cm, locAppMeasureUnit.SlabLinearUnit).ToString(slf), locAppMeasureUnit.ValueToStringWithFormat(geo.L(locAppMeasureUnit.SlabLinearUnit), Contract.EVarNameID.L), locAppMeasureUnit.ValueToStringWithFormat(LYAdd, Contract.EVarNameID.L), locAppMeasureUnit.SlabLinearUnit.Symbol))
             End If
         End With
     End Sub
@@ -218,7 +218,7 @@ Public Class PagePrintingResults
         With _PageFrame
             Dim geo As Project.Case4SlabGeometrie = _Pos.Geometry.GetComponent(Of Project.Case4SlabGeometrie)()
             .OutTextRowf(g, My.Resources.PagePrintingResultsRes.SlabDimension, False)
-            .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2} {3}; {4} = {5} {3}", TabStop, "B", locAppMeasureUnit.ValueToStringWithFormat(geo.B(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.B), CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit.Symbol, "L", locAppMeasureUnit.ValueToStringWithFormat(geo.L(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.L)))
+            .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2} {3}; {4} = {5} {3}", TabStop, "B", locAppMeasureUnit.ValueToStringWithFormat(geo.B(locAppMeasureUnit.SlabLinearUnit), Contract.EVarNameID.B), locAppMeasureUnit.SlabLinearUnit.Symbol, "L", locAppMeasureUnit.ValueToStringWithFormat(geo.L(locAppMeasureUnit.SlabLinearUnit), Contract.EVarNameID.L)))
 
             Dim bearing As Project.HitBearingCase4 = _Pos.Bearing.GetComponent(Of Project.HitBearingCase4)()
             Dim oneXBearing As Boolean = False
@@ -246,29 +246,29 @@ Public Class PagePrintingResults
 
             .OutTextRowf(g, My.Resources.PagePrintingResultsRes.CalculatedPointOfSupport, False)
 
-            .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2} {3}; {4} = {5} {3}", TabStop, "t</bot/x/>", locAppMeasureUnit.ValueToStringWithFormat(geo.tx(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.tx), CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit.Symbol, "t</bot/y/>", locAppMeasureUnit.ValueToStringWithFormat(geo.ty(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.ty)))
+            .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2} {3}; {4} = {5} {3}", TabStop, "t</bot/x/>", locAppMeasureUnit.ValueToStringWithFormat(geo.tx(locAppMeasureUnit.SlabLinearUnit), Contract.EVarNameID.tx), locAppMeasureUnit.SlabLinearUnit.Symbol, "t</bot/y/>", locAppMeasureUnit.ValueToStringWithFormat(geo.ty(locAppMeasureUnit.SlabLinearUnit), Contract.EVarNameID.ty)))
 
             .OutTextRowf(g, My.Resources.PagePrintingResultsRes.SystemDimensions, False)
             ' The bearing y side adds tx and w on one side only: B 300, tx 10 and w 12 give
             ' 322.
             If oneYBearing = True Then
                 Dim addLineWidth As Double = CDbl(IIf(_Pos.GeneralStatements.InsulatingWidth = Contract.EInsulatingWidth.HP, 8, 12))
-                Dim LXAdd As Double = geo.B(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit) + geo.tx(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit) + Meas.Linear.Convert(addLineWidth, Meas.Linear.cm, CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit)
-                .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2}+{3}+{4} = {5} {6}", TabStop, "l</bot/x/>", locAppMeasureUnit.ValueToStringWithFormat(geo.tx(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.tx), Meas.Linear.Convert(addLineWidth, Meas.Linear.cm, CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit).ToString(slf), locAppMeasureUnit.ValueToStringWithFormat(geo.B(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.B), locAppMeasureUnit.ValueToStringWithFormat(LXAdd, Contract.EVarNameID.B), CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit.Symbol))
+                Dim LXAdd As Double = geo.B(locAppMeasureUnit.SlabLinearUnit) + geo.tx(locAppMeasureUnit.SlabLinearUnit) + Meas.Linear.Convert(addLineWidth, Meas.Linear.cm, locAppMeasureUnit.SlabLinearUnit)
+                .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2}+{3}+{4} = {5} {6}", TabStop, "l</bot/x/>", locAppMeasureUnit.ValueToStringWithFormat(geo.tx(locAppMeasureUnit.SlabLinearUnit), Contract.EVarNameID.tx), Meas.Linear.Convert(addLineWidth, Meas.Linear.cm, locAppMeasureUnit.SlabLinearUnit).ToString(slf), locAppMeasureUnit.ValueToStringWithFormat(geo.B(locAppMeasureUnit.SlabLinearUnit), Contract.EVarNameID.B), locAppMeasureUnit.ValueToStringWithFormat(LXAdd, Contract.EVarNameID.B), locAppMeasureUnit.SlabLinearUnit.Symbol))
             Else
                 Dim addLineWidth As Double = CDbl(IIf(_Pos.GeneralStatements.InsulatingWidth = Contract.EInsulatingWidth.HP, 4, 6))
-                Dim LXAdd As Double = geo.B(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit) + Meas.Linear.Convert(addLineWidth, Meas.Linear.cm, CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit)
-                .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2}+{3} = {4} {5}", TabStop, "l</bot/x/>", Meas.Linear.Convert(addLineWidth, Meas.Linear.cm, CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit).ToString(slf), locAppMeasureUnit.ValueToStringWithFormat(geo.B(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.B), locAppMeasureUnit.ValueToStringWithFormat(LXAdd, Contract.EVarNameID.B), CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit.Symbol))
+                Dim LXAdd As Double = geo.B(locAppMeasureUnit.SlabLinearUnit) + Meas.Linear.Convert(addLineWidth, Meas.Linear.cm, locAppMeasureUnit.SlabLinearUnit)
+                .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2}+{3} = {4} {5}", TabStop, "l</bot/x/>", Meas.Linear.Convert(addLineWidth, Meas.Linear.cm, locAppMeasureUnit.SlabLinearUnit).ToString(slf), locAppMeasureUnit.ValueToStringWithFormat(geo.B(locAppMeasureUnit.SlabLinearUnit), Contract.EVarNameID.B), locAppMeasureUnit.ValueToStringWithFormat(LXAdd, Contract.EVarNameID.B), locAppMeasureUnit.SlabLinearUnit.Symbol))
             End If
 
             If oneXBearing = True Then
                 Dim addLineWidthLow As Double = CDbl(IIf(_Pos.GeneralStatements.InsulatingWidth = Contract.EInsulatingWidth.HP, 8, 12))
-                Dim LYAdd As Double = geo.L(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit) + geo.ty(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit) + Meas.Linear.Convert(addLineWidthLow, Meas.Linear.cm, CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit)
-                .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2}+{3}+{4}  = {5} {6}", TabStop, "l</bot/y/>", locAppMeasureUnit.ValueToStringWithFormat(geo.ty(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.ty), Meas.Linear.Convert(addLineWidthLow, Meas.Linear.cm, CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit).ToString(slf), locAppMeasureUnit.ValueToStringWithFormat(geo.L(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.L), locAppMeasureUnit.ValueToStringWithFormat(LYAdd, Contract.EVarNameID.L), CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit.Symbol))
+                Dim LYAdd As Double = geo.L(locAppMeasureUnit.SlabLinearUnit) + geo.ty(locAppMeasureUnit.SlabLinearUnit) + Meas.Linear.Convert(addLineWidthLow, Meas.Linear.cm, locAppMeasureUnit.SlabLinearUnit)
+                .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2}+{3}+{4}  = {5} {6}", TabStop, "l</bot/y/>", locAppMeasureUnit.ValueToStringWithFormat(geo.ty(locAppMeasureUnit.SlabLinearUnit), Contract.EVarNameID.ty), Meas.Linear.Convert(addLineWidthLow, Meas.Linear.cm, locAppMeasureUnit.SlabLinearUnit).ToString(slf), locAppMeasureUnit.ValueToStringWithFormat(geo.L(locAppMeasureUnit.SlabLinearUnit), Contract.EVarNameID.L), locAppMeasureUnit.ValueToStringWithFormat(LYAdd, Contract.EVarNameID.L), locAppMeasureUnit.SlabLinearUnit.Symbol))
             Else
                 Dim addLineWidthLow As Double = CDbl(IIf(_Pos.GeneralStatements.InsulatingWidth = Contract.EInsulatingWidth.HP, 4, 6))
-                Dim LYAdd As Double = geo.L(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit) + Meas.Linear.Convert(addLineWidthLow, Meas.Linear.cm, CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit)
-                .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2}+{3} = {4} {5}", TabStop, "l</bot/y/>", Meas.Linear.Convert(addLineWidthLow, Meas.Linear.cm, CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit).ToString(slf), locAppMeasureUnit.ValueToStringWithFormat(geo.L(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.L), locAppMeasureUnit.ValueToStringWithFormat(LYAdd, Contract.EVarNameID.L), CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit.Symbol))
+                Dim LYAdd As Double = geo.L(locAppMeasureUnit.SlabLinearUnit) + Meas.Linear.Convert(addLineWidthLow, Meas.Linear.cm, locAppMeasureUnit.SlabLinearUnit)
+                .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2}+{3} = {4} {5}", TabStop, "l</bot/y/>", Meas.Linear.Convert(addLineWidthLow, Meas.Linear.cm, locAppMeasureUnit.SlabLinearUnit).ToString(slf), locAppMeasureUnit.ValueToStringWithFormat(geo.L(locAppMeasureUnit.SlabLinearUnit), Contract.EVarNameID.L), locAppMeasureUnit.ValueToStringWithFormat(LYAdd, Contract.EVarNameID.L), locAppMeasureUnit.SlabLinearUnit.Symbol))
             End If
         End With
     End Sub
@@ -278,14 +278,14 @@ Public Class PagePrintingResults
 
             Dim geo As Project.Case5SlabGeometrie = _Pos.Geometry.GetComponent(Of Project.Case5SlabGeometrie)()
             .OutTextRowf(g, My.Resources.PagePrintingResultsRes.SlabDimension, False)
-            .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2} {3}; {4} = {5} {3}", TabStop, "B", locAppMeasureUnit.ValueToStringWithFormat(geo.B(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.B), CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit.Symbol, "L", locAppMeasureUnit.ValueToStringWithFormat(geo.L(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.L)))
+            .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2} {3}; {4} = {5} {3}", TabStop, "B", locAppMeasureUnit.ValueToStringWithFormat(geo.B(locAppMeasureUnit.SlabLinearUnit), Contract.EVarNameID.B), locAppMeasureUnit.SlabLinearUnit.Symbol, "L", locAppMeasureUnit.ValueToStringWithFormat(geo.L(locAppMeasureUnit.SlabLinearUnit), Contract.EVarNameID.L)))
 
             .OutTextRowf(g, My.Resources.PagePrintingResultsRes.SlabCantilever, False)
-            .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2} {3}; {4} = {5} {3}", TabStop, "L</bot/k,x/>", locAppMeasureUnit.ValueToStringWithFormat(geo.Lkx(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.Lkx), CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit.Symbol, "L</bot/k,y/>", locAppMeasureUnit.ValueToStringWithFormat(geo.Lky(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.Lky)))
+            .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2} {3}; {4} = {5} {3}", TabStop, "L</bot/k,x/>", locAppMeasureUnit.ValueToStringWithFormat(geo.Lkx(locAppMeasureUnit.SlabLinearUnit), Contract.EVarNameID.Lkx), locAppMeasureUnit.SlabLinearUnit.Symbol, "L</bot/k,y/>", locAppMeasureUnit.ValueToStringWithFormat(geo.Lky(locAppMeasureUnit.SlabLinearUnit), Contract.EVarNameID.Lky)))
 
             .OutTextRowf(g, My.Resources.PagePrintingResultsRes.CalculatedPointOfSupport, False)
 
-            .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2} {3}; {4} = {5} {3}", TabStop, "t</bot/x/>", locAppMeasureUnit.ValueToStringWithFormat(geo.tx(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.tx), CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit.Symbol, "t</bot/y/>", locAppMeasureUnit.ValueToStringWithFormat(geo.ty(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.ty)))
+            .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2} {3}; {4} = {5} {3}", TabStop, "t</bot/x/>", locAppMeasureUnit.ValueToStringWithFormat(geo.tx(locAppMeasureUnit.SlabLinearUnit), Contract.EVarNameID.tx), locAppMeasureUnit.SlabLinearUnit.Symbol, "t</bot/y/>", locAppMeasureUnit.ValueToStringWithFormat(geo.ty(locAppMeasureUnit.SlabLinearUnit), Contract.EVarNameID.ty)))
 
             Dim bearing As Project.HitBearingCase5 = _Pos.Bearing.GetComponent(Of Project.HitBearingCase5)()
             Dim oneXBearing As Boolean = False
@@ -315,22 +315,22 @@ Public Class PagePrintingResults
             ' This is the same one-sided rule as in Case4: B + tx + w.
             If oneYBearing = True Then
                 Dim addLineWidth As Double = CDbl(IIf(_Pos.GeneralStatements.InsulatingWidth = Contract.EInsulatingWidth.HP, 8, 12))
-                Dim LXAdd As Double = geo.B(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit) + geo.tx(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit) + Meas.Linear.Convert(addLineWidth, Meas.Linear.cm, CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit)
-                .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2}+{3}+{4} = {5} {6}", TabStop, "l</bot/x/>", locAppMeasureUnit.ValueToStringWithFormat(geo.tx(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.tx), Meas.Linear.Convert(addLineWidth, Meas.Linear.cm, CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit).ToString(slf), locAppMeasureUnit.ValueToStringWithFormat(geo.B(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.B), locAppMeasureUnit.ValueToStringWithFormat(LXAdd, Contract.EVarNameID.B), CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit.Symbol))
+                Dim LXAdd As Double = geo.B(locAppMeasureUnit.SlabLinearUnit) + geo.tx(locAppMeasureUnit.SlabLinearUnit) + Meas.Linear.Convert(addLineWidth, Meas.Linear.cm, locAppMeasureUnit.SlabLinearUnit)
+                .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2}+{3}+{4} = {5} {6}", TabStop, "l</bot/x/>", locAppMeasureUnit.ValueToStringWithFormat(geo.tx(locAppMeasureUnit.SlabLinearUnit), Contract.EVarNameID.tx), Meas.Linear.Convert(addLineWidth, Meas.Linear.cm, locAppMeasureUnit.SlabLinearUnit).ToString(slf), locAppMeasureUnit.ValueToStringWithFormat(geo.B(locAppMeasureUnit.SlabLinearUnit), Contract.EVarNameID.B), locAppMeasureUnit.ValueToStringWithFormat(LXAdd, Contract.EVarNameID.B), locAppMeasureUnit.SlabLinearUnit.Symbol))
             Else
                 Dim addLineWidth As Double = CDbl(IIf(_Pos.GeneralStatements.InsulatingWidth = Contract.EInsulatingWidth.HP, 4, 6))
-                Dim LXAdd As Double = geo.B(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit) + Meas.Linear.Convert(addLineWidth, Meas.Linear.cm, CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit)
-                .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2}+{3} = {4} {5}", TabStop, "l</bot/x/>", Meas.Linear.Convert(addLineWidth, Meas.Linear.cm, CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit).ToString(slf), locAppMeasureUnit.ValueToStringWithFormat(geo.B(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.B), locAppMeasureUnit.ValueToStringWithFormat(LXAdd, Contract.EVarNameID.B), CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit.Symbol))
+                Dim LXAdd As Double = geo.B(locAppMeasureUnit.SlabLinearUnit) + Meas.Linear.Convert(addLineWidth, Meas.Linear.cm, locAppMeasureUnit.SlabLinearUnit)
+                .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2}+{3} = {4} {5}", TabStop, "l</bot/x/>", Meas.Linear.Convert(addLineWidth, Meas.Linear.cm, locAppMeasureUnit.SlabLinearUnit).ToString(slf), locAppMeasureUnit.ValueToStringWithFormat(geo.B(locAppMeasureUnit.SlabLinearUnit), Contract.EVarNameID.B), locAppMeasureUnit.ValueToStringWithFormat(LXAdd, Contract.EVarNameID.B), locAppMeasureUnit.SlabLinearUnit.Symbol))
             End If
 
             If oneXBearing = True Then
                 Dim addLineWidthLow As Double = CDbl(IIf(_Pos.GeneralStatements.InsulatingWidth = Contract.EInsulatingWidth.HP, 8, 12))
-                Dim LYAdd As Double = geo.L(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit) + geo.ty(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit) + Meas.Linear.Convert(addLineWidthLow, Meas.Linear.cm, CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit)
-                .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2}+{3}+{4}  = {5} {6}", TabStop, "l</bot/y/>", locAppMeasureUnit.ValueToStringWithFormat(geo.ty(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.ty), Meas.Linear.Convert(addLineWidthLow, Meas.Linear.cm, CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit).ToString(slf), locAppMeasureUnit.ValueToStringWithFormat(geo.L(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.L), locAppMeasureUnit.ValueToStringWithFormat(LYAdd, Contract.EVarNameID.L), CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit.Symbol))
+                Dim LYAdd As Double = geo.L(locAppMeasureUnit.SlabLinearUnit) + geo.ty(locAppMeasureUnit.SlabLinearUnit) + Meas.Linear.Convert(addLineWidthLow, Meas.Linear.cm, locAppMeasureUnit.SlabLinearUnit)
+                .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2}+{3}+{4}  = {5} {6}", TabStop, "l</bot/y/>", locAppMeasureUnit.ValueToStringWithFormat(geo.ty(locAppMeasureUnit.SlabLinearUnit), Contract.EVarNameID.ty), Meas.Linear.Convert(addLineWidthLow, Meas.Linear.cm, locAppMeasureUnit.SlabLinearUnit).ToString(slf), locAppMeasureUnit.ValueToStringWithFormat(geo.L(locAppMeasureUnit.SlabLinearUnit), Contract.EVarNameID.L), locAppMeasureUnit.ValueToStringWithFormat(LYAdd, Contract.EVarNameID.L), locAppMeasureUnit.SlabLinearUnit.Symbol))
             Else
                 Dim addLineWidthLow As Double = CDbl(IIf(_Pos.GeneralStatements.InsulatingWidth = Contract.EInsulatingWidth.HP, 4, 6))
-                Dim LYAdd As Double = geo.L(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit) + Meas.Linear.Convert(addLineWidthLow, Meas.Linear.cm, CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit)
-                .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2}+{3} = {4} {5}", TabStop, "l</bot/y/>", Meas.Linear.Convert(addLineWidthLow, Meas.Linear.cm, CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit).ToString(slf), locAppMeasureUnit.ValueToStringWithFormat(geo.L(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.L), locAppMeasureUnit.ValueToStringWithFormat(LYAdd, Contract.EVarNameID.L), CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit.Symbol))
+                Dim LYAdd As Double = geo.L(locAppMeasureUnit.SlabLinearUnit) + Meas.Linear.Convert(addLineWidthLow, Meas.Linear.cm, locAppMeasureUnit.SlabLinearUnit)
+                .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2}+{3} = {4} {5}", TabStop, "l</bot/y/>", Meas.Linear.Convert(addLineWidthLow, Meas.Linear.cm, locAppMeasureUnit.SlabLinearUnit).ToString(slf), locAppMeasureUnit.ValueToStringWithFormat(geo.L(locAppMeasureUnit.SlabLinearUnit), Contract.EVarNameID.L), locAppMeasureUnit.ValueToStringWithFormat(LYAdd, Contract.EVarNameID.L), locAppMeasureUnit.SlabLinearUnit.Symbol))
             End If
         End With
     End Sub
@@ -339,7 +339,7 @@ Public Class PagePrintingResults
         With _PageFrame
             Dim geo As Project.Case6SlabGeometrie = _Pos.Geometry.GetComponent(Of Project.Case6SlabGeometrie)()
             .OutTextRowf(g, My.Resources.PagePrintingResultsRes.SlabDimension, False)
-            .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2} {3}; {4} = {5} {3}", TabStop, "B", locAppMeasureUnit.ValueToStringWithFormat(geo.B(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.B), CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit.Symbol, "L", locAppMeasureUnit.ValueToStringWithFormat(geo.L(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.L)))
+            .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2} {3}; {4} = {5} {3}", TabStop, "B", locAppMeasureUnit.ValueToStringWithFormat(geo.B(locAppMeasureUnit.SlabLinearUnit), Contract.EVarNameID.B), locAppMeasureUnit.SlabLinearUnit.Symbol, "L", locAppMeasureUnit.ValueToStringWithFormat(geo.L(locAppMeasureUnit.SlabLinearUnit), Contract.EVarNameID.L)))
 
             Dim bearing As Project.HitBearingCase6 = _Pos.Bearing.GetComponent(Of Project.HitBearingCase6)()
             Dim oneXBearing As Boolean = False
@@ -362,24 +362,24 @@ Public Class PagePrintingResults
 
             .OutTextRowf(g, My.Resources.PagePrintingResultsRes.CalculatedPointOfSupport, False)
 
-            .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2} {3}", TabStop, "t</bot/y/>", locAppMeasureUnit.ValueToStringWithFormat(geo.ty(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.ty), CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit.Symbol))
+            .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2} {3}", TabStop, "t</bot/y/>", locAppMeasureUnit.ValueToStringWithFormat(geo.ty(locAppMeasureUnit.SlabLinearUnit), Contract.EVarNameID.ty), locAppMeasureUnit.SlabLinearUnit.Symbol))
 
             .OutTextRowf(g, My.Resources.PagePrintingResultsRes.SystemDimensions, False)
-            .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2} {3}", TabStop, "l</bot/x/>", locAppMeasureUnit.ValueToStringWithFormat(geo.B(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.B), CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit.Symbol))
+            .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2} {3}", TabStop, "l</bot/x/>", locAppMeasureUnit.ValueToStringWithFormat(geo.B(locAppMeasureUnit.SlabLinearUnit), Contract.EVarNameID.B), locAppMeasureUnit.SlabLinearUnit.Symbol))
 
             ' l_y follows the same rule as in the other cases: L + ty + 8 or 12 cm when
             ' bearing, otherwise L + 4 or 6 cm.
             If oneXBearing = True Then
                 Dim addLineWidthLow As Double = CDbl(IIf(_Pos.GeneralStatements.InsulatingWidth = Contract.EInsulatingWidth.HP, 8, 12))
-                Dim LYAdd As Double = geo.L(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit) + geo.ty(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit) + Meas.Linear.Convert(addLineWidthLow, Meas.Linear.cm, CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit)
-                .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2}+{3}+{4}  = {5} {6}", TabStop, "l</bot/y/>", locAppMeasureUnit.ValueToStringWithFormat(geo.ty(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.ty), Meas.Linear.Convert(addLineWidthLow, Meas.Linear.cm, CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit).ToString(slf), locAppMeasureUnit.ValueToStringWithFormat(geo.L(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.L), locAppMeasureUnit.ValueToStringWithFormat(LYAdd, Contract.EVarNameID.B), CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit.Symbol))
+                Dim LYAdd As Double = geo.L(locAppMeasureUnit.SlabLinearUnit) + geo.ty(locAppMeasureUnit.SlabLinearUnit) + Meas.Linear.Convert(addLineWidthLow, Meas.Linear.cm, locAppMeasureUnit.SlabLinearUnit)
+                .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2}+{3}+{4}  = {5} {6}", TabStop, "l</bot/y/>", locAppMeasureUnit.ValueToStringWithFormat(geo.ty(locAppMeasureUnit.SlabLinearUnit), Contract.EVarNameID.ty), Meas.Linear.Convert(addLineWidthLow, Meas.Linear.cm, locAppMeasureUnit.SlabLinearUnit).ToString(slf), locAppMeasureUnit.ValueToStringWithFormat(geo.L(locAppMeasureUnit.SlabLinearUnit), Contract.EVarNameID.L), locAppMeasureUnit.ValueToStringWithFormat(LYAdd, Contract.EVarNameID.B), locAppMeasureUnit.SlabLinearUnit.Symbol))
             Else
                 Dim addLineWidthLow As Double = CDbl(IIf(_Pos.GeneralStatements.InsulatingWidth = Contract.EInsulatingWidth.HP, 4, 6))
-                Dim LYAdd As Double = geo.L(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit) + Meas.Linear.Convert(addLineWidthLow, Meas.Linear.cm, CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit)
-                .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2}+{3} = {4} {5}", TabStop, "l</bot/y/>", Meas.Linear.Convert(addLineWidthLow, Meas.Linear.cm, CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit).ToString(slf), locAppMeasureUnit.ValueToStringWithFormat(geo.L(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.L), locAppMeasureUnit.ValueToStringWithFormat(LYAdd, Contract.EVarNameID.L), CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit.Symbol))
+                Dim LYAdd As Double = geo.L(locAppMeasureUnit.SlabLinearUnit) + Meas.Linear.Convert(addLineWidthLow, Meas.Linear.cm, locAppMeasureUnit.SlabLinearUnit)
+                .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2}+{3} = {4} {5}", TabStop, "l</bot/y/>", Meas.Linear.Convert(addLineWidthLow, Meas.Linear.cm, locAppMeasureUnit.SlabLinearUnit).ToString(slf), locAppMeasureUnit.ValueToStringWithFormat(geo.L(locAppMeasureUnit.SlabLinearUnit), Contract.EVarNameID.L), locAppMeasureUnit.ValueToStringWithFormat(LYAdd, Contract.EVarNameID.L), locAppMeasureUnit.SlabLinearUnit.Symbol))
             End If
             .OutTextRowf(g, My.Resources.PagePrintingResultsRes.SpanLength, False)
-            .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2} {3}", TabStop, "l</bot/St/>", locAppMeasureUnit.ValueToStringWithFormat(geo.LSt(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.LSt), CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit.Symbol))
+            .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2} {3}", TabStop, "l</bot/St/>", locAppMeasureUnit.ValueToStringWithFormat(geo.LSt(locAppMeasureUnit.SlabLinearUnit), Contract.EVarNameID.LSt), locAppMeasureUnit.SlabLinearUnit.Symbol))
         End With
     End Sub
 
@@ -456,7 +456,7 @@ Public Class PagePrintingResults
                     Case "Case2", "Case3", "Case4", "Case5", "Case6"
                         ' The case description is a format string whose {0} takes the slab
                         ' length unit symbol.
-                        .OutTextRowf(g, String.Format("</UNL/{0} {1}/> - {2}", My.Resources.PagePrintingResultsRes.CaseText, CaseText, String.Format(CaseDescription, CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit.Symbol)))
+                        .OutTextRowf(g, String.Format("</UNL/{0} {1}/> - {2}", My.Resources.PagePrintingResultsRes.CaseText, CaseText, String.Format(CaseDescription, locAppMeasureUnit.SlabLinearUnit.Symbol)))
                         heigth = 50
                         ' The geometry picture is painted only when the row is on the page
                         ' being rendered. The 50 units are reserved on every pass, so the rows
@@ -498,26 +498,26 @@ Public Class PagePrintingResults
                 .OutTextRowf(g, String.Format("</UNL/{0}/>", My.Resources.PagePrintingResultsRes.SlabGeometrySystem))
 
                 Dim geo As Project.hHitGeometry = _Pos.Geometry.GetComponent(Of Project.hHitGeometry)()
-                Dim lengthUnitString As String = locAppMeasureUnit.Format(CType(locAppMeasureUnit, Project.IHitMeasurement).MainLinearUnit)
+                Dim lengthUnitString As String = locAppMeasureUnit.Format(locAppMeasureUnit.MainLinearUnit)
                 ' This is the format of the slab unit. The case methods receive it as slf and
                 ' use it to print the converted insulation widths.
-                Dim lengthAthSlab As String = locAppMeasureUnit.Format(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit)
+                Dim lengthAthSlab As String = locAppMeasureUnit.Format(locAppMeasureUnit.SlabLinearUnit)
 
                 'Druck die Case _Pos abhängigen Werte
 
                 If _Pos.Geometry.GeometryCase <> "Case1_3" Then ' Die dicke spielt dort keine Rolle
                     .OutTextRowf(g, My.Resources.PagePrintingResultsRes.SlabThickness, False)
-                    .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2} {3}", _TabStop, "h", locAppMeasureUnit.ValueToStringWithFormat(geo.h(CType(locAppMeasureUnit, Project.IHitMeasurement).MainLinearUnit), Contract.EVarNameID.h), CType(locAppMeasureUnit, Project.IHitMeasurement).MainLinearUnit.Symbol))
+                    .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2} {3}", _TabStop, "h", locAppMeasureUnit.ValueToStringWithFormat(geo.h(locAppMeasureUnit.MainLinearUnit), Contract.EVarNameID.h), locAppMeasureUnit.MainLinearUnit.Symbol))
                 End If
 
                 .OutTextRowf(g, My.Resources.PagePrintingResultsRes.ElementHeight, False)
-                .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2} {3}", _TabStop, "h</bot/HIT/>", locAppMeasureUnit.ValueToStringWithFormat(geo.hHIT(CType(locAppMeasureUnit, Project.IHitMeasurement).hHITLinearUnit), Contract.EVarNameID.hHIT), CType(locAppMeasureUnit, Project.IHitMeasurement).hHITLinearUnit.Symbol))
+                .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2} {3}", _TabStop, "h</bot/HIT/>", locAppMeasureUnit.ValueToStringWithFormat(geo.hHIT(locAppMeasureUnit.hHITLinearUnit), Contract.EVarNameID.hHIT), locAppMeasureUnit.hHITLinearUnit.Symbol))
 
                 Select Case _Pos.Geometry.GeometryCase
                     Case "Case1_2"
                         Dim c1d2sg As Project.Case1Dot2SlabGeometrie = _Pos.Geometry.GetComponent(Of Project.Case1Dot2SlabGeometrie)()
                         .OutTextRowf(g, My.Resources.PagePrintingResultsRes.SlabWidth, False)
-                        .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2} {3}", _TabStop, "B", locAppMeasureUnit.ValueToStringWithFormat(c1d2sg.B(CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit), Contract.EVarNameID.B), CType(locAppMeasureUnit, Project.IHitMeasurement).SlabLinearUnit.Symbol))
+                        .OutTextRowf(g, String.Format("</tab[{0}]/>{1} = {2} {3}", _TabStop, "B", locAppMeasureUnit.ValueToStringWithFormat(c1d2sg.B(locAppMeasureUnit.SlabLinearUnit), Contract.EVarNameID.B), locAppMeasureUnit.SlabLinearUnit.Symbol))
                     Case "Case1_3"
                         Dim c1d3sg As Project.Case1Dot3SlabGeometrie = _Pos.Geometry.GetComponent(Of Project.Case1Dot3SlabGeometrie)()
                     Case "Case2"
@@ -539,13 +539,13 @@ Public Class PagePrintingResults
                     Case "Case3", "Case4", "Case5"
                         Dim caseSG As Project.CaseSlabGeomerie = _Pos.Geometry.GetComponent(Of Project.CaseSlabGeomerie)()
                         .OutTextRowf(g, My.Resources.PagePrintingResultsRes.ConcreteCover, False)
-                        .OutTextRowf(g, String.Format("</tab[{0}]/>{1} {2}", _TabStop, locAppMeasureUnit.ValueToStringWithFormat(caseSG.nomC(CType(locAppMeasureUnit, Project.IHitMeasurement).MainLinearUnit), Contract.EVarNameID.nomCx), CType(locAppMeasureUnit, Project.IHitMeasurement).MainLinearUnit.Symbol))
+                        .OutTextRowf(g, String.Format("</tab[{0}]/>{1} {2}", _TabStop, locAppMeasureUnit.ValueToStringWithFormat(caseSG.nomC(locAppMeasureUnit.MainLinearUnit), Contract.EVarNameID.nomCx), locAppMeasureUnit.MainLinearUnit.Symbol))
                         .OutTextRowf(g, My.Resources.PagePrintingResultsRes.ConcreteCover, False)
-                        .OutTextRowf(g, String.Format("</tab[{0}]/>{1} {2}", _TabStop, locAppMeasureUnit.ValueToStringWithFormat(caseSG.nomCy(CType(locAppMeasureUnit, Project.IHitMeasurement).MainLinearUnit), Contract.EVarNameID.nomCy), CType(locAppMeasureUnit, Project.IHitMeasurement).MainLinearUnit.Symbol))
+                        .OutTextRowf(g, String.Format("</tab[{0}]/>{1} {2}", _TabStop, locAppMeasureUnit.ValueToStringWithFormat(caseSG.nomCy(locAppMeasureUnit.MainLinearUnit), Contract.EVarNameID.nomCy), locAppMeasureUnit.MainLinearUnit.Symbol))
                     Case Else
                         Dim caseSG As Project.CaseSlabGeomerie = _Pos.Geometry.GetComponent(Of Project.CaseSlabGeomerie)()
                         .OutTextRowf(g, My.Resources.PagePrintingResultsRes.ConcreteCover, False)
-                        .OutTextRowf(g, String.Format("</tab[{0}]/>{1} {2}", _TabStop, locAppMeasureUnit.ValueToStringWithFormat(caseSG.nomC(CType(locAppMeasureUnit, Project.IHitMeasurement).MainLinearUnit), Contract.EVarNameID.nomC), CType(locAppMeasureUnit, Project.IHitMeasurement).MainLinearUnit.Symbol))
+                        .OutTextRowf(g, String.Format("</tab[{0}]/>{1} {2}", _TabStop, locAppMeasureUnit.ValueToStringWithFormat(caseSG.nomC(locAppMeasureUnit.MainLinearUnit), Contract.EVarNameID.nomC), locAppMeasureUnit.MainLinearUnit.Symbol))
                 End Select
 
                 Dim ele As List(Of Contract.IValidatingMessage) = _Validating.MessageList
@@ -575,10 +575,10 @@ Public Class PagePrintingResults
 
                         ' "{1:0}" rounds the stiffness to a whole number, so 12345.6 prints
                         ' 12346.
-                        .OutTextRowf(g, String.Format("</tab[{0}]/>{1:0} {2}", _TabStop, spr.Cvz(CType(locAppMeasureUnit, Project.IHitMeasurement).CvzSpringStiffnessUnit), CType(locAppMeasureUnit, Project.IHitMeasurement).CvzSpringStiffnessUnit.Symbol))
+                        .OutTextRowf(g, String.Format("</tab[{0}]/>{1:0} {2}", _TabStop, spr.Cvz(locAppMeasureUnit.CvzSpringStiffnessUnit), locAppMeasureUnit.CvzSpringStiffnessUnit.Symbol))
 
                         .OutTextRowf(g, String.Format("</tab[{0}]/>{1}", _Tabstop2, String.Format("{0} {1}</BOT/{2}/>", My.Resources.PagePrintingResultsRes.TorsionSpringWithCph, TVName.getName("Cm"), TVName.getIndex("Cm"))), False)
-                        .OutTextRowf(g, String.Format("</tab[{0}]/>{1:0} {2}", _TabStop, spr.Cm(CType(locAppMeasureUnit, Project.IHitMeasurement).CmTorsionalStiffnessUnit), CType(locAppMeasureUnit, Project.IHitMeasurement).CmTorsionalStiffnessUnit.Symbol))
+                        .OutTextRowf(g, String.Format("</tab[{0}]/>{1:0} {2}", _TabStop, spr.Cm(locAppMeasureUnit.CmTorsionalStiffnessUnit), locAppMeasureUnit.CmTorsionalStiffnessUnit.Symbol))
                     Case Else
                 End Select
                 ele = _Validating.MessageList
@@ -1040,40 +1040,40 @@ Public Class PagePrintingResults
                                                        End If
                                                    End Function
         Dim staticF As Contract.IHTForces = element.StaticForces
-        Dim lineUnit As String = locAppMeasureUnit.Format(CType(locAppMeasureUnit, Project.IHitMeasurement).LineloadUnit, Contract.EVarNameID.fx)
+        Dim lineUnit As String = locAppMeasureUnit.Format(locAppMeasureUnit.LineloadUnit, Contract.EVarNameID.fx)
 
         ' Types containing HT2 skip the parallel check and types containing HT1 skip the
         ' perpendicular one; only HT4 and HT5 add a moment check. All tests are substring
         ' matches on Type.
         If element.Type.Contains("HT2") = False Then
-            Dim HSd As Double = staticF.HSd_parallel.Value(CType(locAppMeasureUnit, Project.IHitMeasurement).PointloadUnit)
-            Dim HRd As Double = element.HRdParallel.Value(CType(locAppMeasureUnit, Project.IHitMeasurement).PointloadUnit)
+            Dim HSd As Double = staticF.HSd_parallel.Value(locAppMeasureUnit.PointloadUnit)
+            Dim HRd As Double = element.HRdParallel.Value(locAppMeasureUnit.PointloadUnit)
             Dim utiliz As Double = element.utiliz_HII
 
             ' "{6:0.00%}" multiplies by 100, so a utilisation of 0.853 prints 85.30%.
             _PageFrame.OutTextRowf(g, String.Format("</tab[{0}]/>H</BOT/R,d/>|| = {1} {2} {3} {4} {5} = H</BOT/E,d/>|| ({6:0.00%})",
                                           tabStop,
-                                          GetAbsText(HRd, lineUnit), CType(locAppMeasureUnit, Project.IHitMeasurement).PointloadUnit.Symbol, utilizStr(utiliz), GetAbsText(HSd, lineUnit), CType(locAppMeasureUnit, Project.IHitMeasurement).PointloadUnit.Symbol, utiliz))
+                                          GetAbsText(HRd, lineUnit), locAppMeasureUnit.PointloadUnit.Symbol, utilizStr(utiliz), GetAbsText(HSd, lineUnit), locAppMeasureUnit.PointloadUnit.Symbol, utiliz))
         End If
 
         If element.Type.Contains("HT1") = False Then
-            Dim HSd As Double = staticF.HSd_perpendicular.Value(CType(locAppMeasureUnit, Project.IHitMeasurement).PointloadUnit)
-            Dim HRd As Double = element.HRdPerpendicular.Value(CType(locAppMeasureUnit, Project.IHitMeasurement).PointloadUnit)
+            Dim HSd As Double = staticF.HSd_perpendicular.Value(locAppMeasureUnit.PointloadUnit)
+            Dim HRd As Double = element.HRdPerpendicular.Value(locAppMeasureUnit.PointloadUnit)
             Dim utiliz As Double = element.utiliz_HL
 
             _PageFrame.OutTextRowf(g, String.Format("</tab[{0}]/>H</BOT/R,d/></SYM/#94/> = {1} {2} {3} {4} {5} = H</BOT/E,d/></SYM/#94/> ({6:0.00%})",
                                           tabStop,
-                                          GetAbsText(HRd, lineUnit), CType(locAppMeasureUnit, Project.IHitMeasurement).PointloadUnit.Symbol, utilizStr(utiliz), GetAbsText(HSd, lineUnit), CType(locAppMeasureUnit, Project.IHitMeasurement).PointloadUnit.Symbol, utiliz))
+                                          GetAbsText(HRd, lineUnit), locAppMeasureUnit.PointloadUnit.Symbol, utilizStr(utiliz), GetAbsText(HSd, lineUnit), locAppMeasureUnit.PointloadUnit.Symbol, utiliz))
         End If
 
         If element.Type.Contains("HT4") Or element.Type.Contains("HT5") Then
-            Dim MSd As Double = staticF.MSd.Value(CType(locAppMeasureUnit, Project.IHitMeasurement).PointMomentUnit)
-            Dim MRd As Double = element.MRd.Value(CType(locAppMeasureUnit, Project.IHitMeasurement).PointMomentUnit)
+            Dim MSd As Double = staticF.MSd.Value(locAppMeasureUnit.PointMomentUnit)
+            Dim MRd As Double = element.MRd.Value(locAppMeasureUnit.PointMomentUnit)
             Dim utiliz As Double = element.utiliz_M
 
             _PageFrame.OutTextRowf(g, String.Format("</tab[{0}]/>M</BOT/R,d/> = {1} {2} {3} {4} {5} = M</BOT/E,d/> ({6:0.00%})",
                                           tabStop,
-                                          GetAbsText(MRd, lineUnit), CType(locAppMeasureUnit, Project.IHitMeasurement).PointMomentUnit.Symbol, utilizStr(utiliz), GetAbsText(MSd, lineUnit), CType(locAppMeasureUnit, Project.IHitMeasurement).PointMomentUnit.Symbol, utiliz))
+                                          GetAbsText(MRd, lineUnit), locAppMeasureUnit.PointMomentUnit.Symbol, utilizStr(utiliz), GetAbsText(MSd, lineUnit), locAppMeasureUnit.PointMomentUnit.Symbol, utiliz))
         End If
 
     End Sub
@@ -1091,34 +1091,34 @@ Public Class PagePrintingResults
 
         Dim staticF As Contract.Sc.IScForces = element.StaticForces
 
-        Dim pointUnit As String = locAppMeasureUnit.Format(CType(locAppMeasureUnit, Project.IHitMeasurement).PointloadUnit, Contract.EVarNameID.fx)
-        Dim maxVRd As Double = element.allow_Vplus.Value(CType(locAppMeasureUnit, Project.IHitMeasurement).PointloadUnit)
-        Dim maxVEd As Double = staticF.maxVEd.Value(CType(locAppMeasureUnit, Project.IHitMeasurement).PointloadUnit)
+        Dim pointUnit As String = locAppMeasureUnit.Format(locAppMeasureUnit.PointloadUnit, Contract.EVarNameID.fx)
+        Dim maxVRd As Double = element.allow_Vplus.Value(locAppMeasureUnit.PointloadUnit)
+        Dim maxVEd As Double = staticF.maxVEd.Value(locAppMeasureUnit.PointloadUnit)
         Dim utiliz As Double = element.utiliz_Vplus
         ' The shear row always prints. SDV types add the positive moment row, and every type
         ' except SZV adds the negative one.
         _PageFrame.OutTextRowf(g, String.Format("</tab[{0}]/>max V</BOT/Rd/> = {1} {2} {3} {4} {5} = max V</BOT/Ed/> ({6:0.00%})",
                                       tabStop,
-                                      GetAbsText(maxVRd, pointUnit), CType(locAppMeasureUnit, Project.IHitMeasurement).PointloadUnit.Symbol, utilizStr(utiliz), GetAbsText(maxVEd, pointUnit), CType(locAppMeasureUnit, Project.IHitMeasurement).PointloadUnit.Symbol, utiliz))
+                                      GetAbsText(maxVRd, pointUnit), locAppMeasureUnit.PointloadUnit.Symbol, utilizStr(utiliz), GetAbsText(maxVEd, pointUnit), locAppMeasureUnit.PointloadUnit.Symbol, utiliz))
 
         If element.Type.Contains("SDV") Then
-            pointUnit = locAppMeasureUnit.Format(CType(locAppMeasureUnit, Project.IHitMeasurement).PointMomentUnit, Contract.EVarNameID.m)
-            maxVRd = element.allow_Mplus.Value(CType(locAppMeasureUnit, Project.IHitMeasurement).PointMomentUnit)
-            maxVEd = staticF.maxMEd.Value(CType(locAppMeasureUnit, Project.IHitMeasurement).PointMomentUnit)
+            pointUnit = locAppMeasureUnit.Format(locAppMeasureUnit.PointMomentUnit, Contract.EVarNameID.m)
+            maxVRd = element.allow_Mplus.Value(locAppMeasureUnit.PointMomentUnit)
+            maxVEd = staticF.maxMEd.Value(locAppMeasureUnit.PointMomentUnit)
             utiliz = element.utiliz_Mplus
             _PageFrame.OutTextRowf(g, String.Format("</tab[{0}]/>max M</BOT/Rd/> = {1} {2} {3} {4} {5} = max M</BOT/Ed/> ({6:0.00%})",
                                           tabStop,
-                                          GetAbsText(maxVRd, pointUnit), CType(locAppMeasureUnit, Project.IHitMeasurement).PointMomentUnit.Symbol, utilizStr(utiliz), GetAbsText(maxVEd, pointUnit), CType(locAppMeasureUnit, Project.IHitMeasurement).PointMomentUnit.Symbol, utiliz))
+                                          GetAbsText(maxVRd, pointUnit), locAppMeasureUnit.PointMomentUnit.Symbol, utilizStr(utiliz), GetAbsText(maxVEd, pointUnit), locAppMeasureUnit.PointMomentUnit.Symbol, utiliz))
         End If
 
         If element.Type.Contains("SZV") = False Then
-            pointUnit = locAppMeasureUnit.Format(CType(locAppMeasureUnit, Project.IHitMeasurement).PointMomentUnit, Contract.EVarNameID.m)
-            maxVRd = element.allow_Mminus.Value(CType(locAppMeasureUnit, Project.IHitMeasurement).PointMomentUnit)
-            maxVEd = staticF.minMEd.Value(CType(locAppMeasureUnit, Project.IHitMeasurement).PointMomentUnit)
+            pointUnit = locAppMeasureUnit.Format(locAppMeasureUnit.PointMomentUnit, Contract.EVarNameID.m)
+            maxVRd = element.allow_Mminus.Value(locAppMeasureUnit.PointMomentUnit)
+            maxVEd = staticF.minMEd.Value(locAppMeasureUnit.PointMomentUnit)
             utiliz = element.utiliz_Mminus
             _PageFrame.OutTextRowf(g, String.Format("</tab[{0}]/>min M</BOT/Rd/> = {1} {2} {3} {4} {5} = min M</BOT/Ed/> ({6:0.00%})",
                                           tabStop,
-                                          GetAbsText(maxVRd, pointUnit), CType(locAppMeasureUnit, Project.IHitMeasurement).PointMomentUnit.Symbol, utilizStr(utiliz), GetAbsText(maxVEd, pointUnit), CType(locAppMeasureUnit, Project.IHitMeasurement).PointMomentUnit.Symbol, utiliz))
+                                          GetAbsText(maxVRd, pointUnit), locAppMeasureUnit.PointMomentUnit.Symbol, utilizStr(utiliz), GetAbsText(maxVEd, pointUnit), locAppMeasureUnit.PointMomentUnit.Symbol, utiliz))
         End If
 
     End Sub
@@ -1198,15 +1198,15 @@ Public Class PagePrintingResults
                 ' conversion.
                 Select Case shearUnit
                     Case "kN/m"
-                        unit = CType(locAppMeasureUnit, Project.IHitMeasurement).LineloadUnit.Symbol
-                        allowedInUnit = Meas.Lineload.Convert(allowedV, Meas.Lineload.kN_m, CType(locAppMeasureUnit, Project.IHitMeasurement).LineloadUnit)
-                        valueInUnit = Meas.Lineload.Convert(vValue, Meas.Lineload.kN_m, CType(locAppMeasureUnit, Project.IHitMeasurement).LineloadUnit)
+                        unit = locAppMeasureUnit.LineloadUnit.Symbol
+                        allowedInUnit = Meas.Lineload.Convert(allowedV, Meas.Lineload.kN_m, locAppMeasureUnit.LineloadUnit)
+                        valueInUnit = Meas.Lineload.Convert(vValue, Meas.Lineload.kN_m, locAppMeasureUnit.LineloadUnit)
                     Case "kN"
                         ' The point-load unit is derived from the user's line-load symbol by
                         ' cutting at the last "/", so "kN/m" gives "kN". When no point-load
                         ' unit has that symbol, the values stay in kN and the unit text stays
                         ' as it was passed in.
-                        Dim match As System.Text.RegularExpressions.Match = System.Text.RegularExpressions.Regex.Match(CType(locAppMeasureUnit, Project.IHitMeasurement).LineloadUnit.Symbol, "(?<Pointload>.*)\/.*")
+                        Dim match As System.Text.RegularExpressions.Match = System.Text.RegularExpressions.Regex.Match(locAppMeasureUnit.LineloadUnit.Symbol, "(?<Pointload>.*)\/.*")
                         If match.Success Then
                             Dim pointUnit = (From l In Meas.Pointload.GetUnits().OfType(Of Meas.MeasurementUnit(Of Meas.Pointload))() Where l.Symbol.Equals(match.Groups("Pointload").Value)).FirstOrDefault
                             If pointUnit IsNot Nothing Then
@@ -1216,7 +1216,7 @@ Public Class PagePrintingResults
                             End If
                         End If
                 End Select
-                AbsText = locAppMeasureUnit.Format(CType(locAppMeasureUnit, Project.IHitMeasurement).LineloadUnit, Contract.EVarNameID.fx)
+                AbsText = locAppMeasureUnit.Format(locAppMeasureUnit.LineloadUnit, Contract.EVarNameID.fx)
 
                 Dim varString As String
 
@@ -1266,13 +1266,13 @@ Public Class PagePrintingResults
 
                 Select Case momentUnit
                     Case "kNm/m"
-                        unit = CType(locAppMeasureUnit, Project.IHitMeasurement).LineMomentUnit.Symbol
-                        allowedInUnit = -Meas.LineMoment.Convert(allowedM, Meas.LineMoment.kNm_m, CType(locAppMeasureUnit, Project.IHitMeasurement).LineMomentUnit)
-                        valueInUnit = -Meas.LineMoment.Convert(mValue, Meas.LineMoment.kNm_m, CType(locAppMeasureUnit, Project.IHitMeasurement).LineMomentUnit)
+                        unit = locAppMeasureUnit.LineMomentUnit.Symbol
+                        allowedInUnit = -Meas.LineMoment.Convert(allowedM, Meas.LineMoment.kNm_m, locAppMeasureUnit.LineMomentUnit)
+                        valueInUnit = -Meas.LineMoment.Convert(mValue, Meas.LineMoment.kNm_m, locAppMeasureUnit.LineMomentUnit)
                     Case "kNm"
                         ' The same cut at the last "/" as for shear is applied here to the
                         ' line-moment symbol.
-                        Dim match As System.Text.RegularExpressions.Match = System.Text.RegularExpressions.Regex.Match(CType(locAppMeasureUnit, Project.IHitMeasurement).LineMomentUnit.Symbol, "(?<Pointload>.*)\/.*")
+                        Dim match As System.Text.RegularExpressions.Match = System.Text.RegularExpressions.Regex.Match(locAppMeasureUnit.LineMomentUnit.Symbol, "(?<Pointload>.*)\/.*")
                         If match.Success Then
                             Dim pointUnit = (From l In Meas.PointMoment.GetUnits().OfType(Of Meas.MeasurementUnit(Of Meas.PointMoment))() Where l.Symbol.Equals(match.Groups("Pointload").Value)).FirstOrDefault
                             If pointUnit IsNot Nothing Then
@@ -1282,7 +1282,7 @@ Public Class PagePrintingResults
                             End If
                         End If
                 End Select
-                AbsText = locAppMeasureUnit.Format(CType(locAppMeasureUnit, Project.IHitMeasurement).LineMomentUnit, Contract.EVarNameID.m)
+                AbsText = locAppMeasureUnit.Format(locAppMeasureUnit.LineMomentUnit, Contract.EVarNameID.m)
 
                 Dim varString As String
 
@@ -1537,19 +1537,19 @@ Public Class PagePrintingResults
 
                                 If reactionType = Graphic.FemReactionController.ReactionType.M And y = 1 Then
                                     ' Schreibe Label
-                                    g.DrawString($"min M - {My.Resources.PagePrintingResultsRes.MinMoments} - [{CType(locAppMeasureUnit, Project.IHitMeasurement).LineMomentUnit.Symbol}]", Gr.Picture.Viewport.Font, Brushes.Black, grafic.X, grafic.Y + grafic.Height - g.MeasureString("A", Gr.Picture.Viewport.Font).Height)
+                                    g.DrawString($"min M - {My.Resources.PagePrintingResultsRes.MinMoments} - [{locAppMeasureUnit.LineMomentUnit.Symbol}]", Gr.Picture.Viewport.Font, Brushes.Black, grafic.X, grafic.Y + grafic.Height - g.MeasureString("A", Gr.Picture.Viewport.Font).Height)
                                 End If
                                 If reactionType = Graphic.FemReactionController.ReactionType.M And y = 2 Then
                                     ' Schreibe Label
-                                    g.DrawString($"max M - {My.Resources.PagePrintingResultsRes.MaxMoments} - [{CType(locAppMeasureUnit, Project.IHitMeasurement).LineMomentUnit.Symbol}]", Gr.Picture.Viewport.Font, Brushes.Black, grafic.X, grafic.Y + grafic.Height - g.MeasureString("A", Gr.Picture.Viewport.Font).Height)
+                                    g.DrawString($"max M - {My.Resources.PagePrintingResultsRes.MaxMoments} - [{locAppMeasureUnit.LineMomentUnit.Symbol}]", Gr.Picture.Viewport.Font, Brushes.Black, grafic.X, grafic.Y + grafic.Height - g.MeasureString("A", Gr.Picture.Viewport.Font).Height)
                                 End If
                                 If reactionType = Graphic.FemReactionController.ReactionType.Vz And y = 1 Then
                                     ' Schreibe Label
-                                    g.DrawString($"min Vz - {My.Resources.PagePrintingResultsRes.MinShearForces} - [{CType(locAppMeasureUnit, Project.IHitMeasurement).LineloadUnit.Symbol}]", Gr.Picture.Viewport.Font, Brushes.Black, grafic.X, grafic.Y + grafic.Height - g.MeasureString("A", Gr.Picture.Viewport.Font).Height)
+                                    g.DrawString($"min Vz - {My.Resources.PagePrintingResultsRes.MinShearForces} - [{locAppMeasureUnit.LineloadUnit.Symbol}]", Gr.Picture.Viewport.Font, Brushes.Black, grafic.X, grafic.Y + grafic.Height - g.MeasureString("A", Gr.Picture.Viewport.Font).Height)
                                 End If
                                 If reactionType = Graphic.FemReactionController.ReactionType.Vz And y = 2 Then
                                     ' Schreibe Label
-                                    g.DrawString($"max Vz - {My.Resources.PagePrintingResultsRes.MaxShearForces} - [{CType(locAppMeasureUnit, Project.IHitMeasurement).LineloadUnit.Symbol}]", Gr.Picture.Viewport.Font, Brushes.Black, grafic.X, grafic.Y + grafic.Height - g.MeasureString("A", Gr.Picture.Viewport.Font).Height)
+                                    g.DrawString($"max Vz - {My.Resources.PagePrintingResultsRes.MaxShearForces} - [{locAppMeasureUnit.LineloadUnit.Symbol}]", Gr.Picture.Viewport.Font, Brushes.Black, grafic.X, grafic.Y + grafic.Height - g.MeasureString("A", Gr.Picture.Viewport.Font).Height)
                                 End If
 
                             Next

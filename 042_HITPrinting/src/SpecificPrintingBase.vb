@@ -82,8 +82,8 @@ Public MustInherit Class SpecificPrintingBase
             .OutTextRow(False)
             .OutTextRowf(g, String.Format("</UNL/{0}/>", My.Resources.SpecificPrintingRes.LoadingCcharacteristicValues))
             .OutTextRow(g, My.Resources.SpecificPrintingRes.LoadsAccordingToNationalRegulations)
-            .OutTextRowf(g, String.Format("{6}</TAB/{0}/>{1} = {2} {3}, {4} = {5}", _TabStop, String.Format("{0}</BOT/{1}/>", TVName.getName("gPL"), TVName.getIndex("gPL")), locAppMeasureUnit.ValueToStringWithFormat(locLoadsCase4To6.gSlab(CType(locAppMeasureUnit, HIT.Project.IHitMeasurement).DistributedloadUnit), EVarNameID.gPL), CType(locAppMeasureUnit, HIT.Project.IHitMeasurement).DistributedloadUnit.Symbol, "</SYM/g/></BOT/F/>", locPartialSafetyFactor.g.ToString("0.0##"), My.Resources.SpecificPrintingRes.SlabWeight))
-            .OutTextRowf(g, String.Format("{6}</TAB/{0}/>{1} = {2} {3}, {4} = {5}", _TabStop, String.Format("{0}</BOT/{1}/>", TVName.getName("p"), TVName.getIndex("p")), locAppMeasureUnit.ValueToStringWithFormat(locLoadsCase4To6.p(CType(locAppMeasureUnit, HIT.Project.IHitMeasurement).DistributedloadUnit), EVarNameID.p), CType(locAppMeasureUnit, HIT.Project.IHitMeasurement).DistributedloadUnit.Symbol, "</SYM/g/></BOT/F/>", locPartialSafetyFactor.p.ToString("0.0##"), My.Resources.SpecificPrintingRes.LiveLoad))
+            .OutTextRowf(g, String.Format("{6}</TAB/{0}/>{1} = {2} {3}, {4} = {5}", _TabStop, String.Format("{0}</BOT/{1}/>", TVName.getName("gPL"), TVName.getIndex("gPL")), locAppMeasureUnit.ValueToStringWithFormat(locLoadsCase4To6.gSlab(locAppMeasureUnit.DistributedloadUnit), EVarNameID.gPL), locAppMeasureUnit.DistributedloadUnit.Symbol, "</SYM/g/></BOT/F/>", locPartialSafetyFactor.g.ToString("0.0##"), My.Resources.SpecificPrintingRes.SlabWeight))
+            .OutTextRowf(g, String.Format("{6}</TAB/{0}/>{1} = {2} {3}, {4} = {5}", _TabStop, String.Format("{0}</BOT/{1}/>", TVName.getName("p"), TVName.getIndex("p")), locAppMeasureUnit.ValueToStringWithFormat(locLoadsCase4To6.p(locAppMeasureUnit.DistributedloadUnit), EVarNameID.p), locAppMeasureUnit.DistributedloadUnit.Symbol, "</SYM/g/></BOT/F/>", locPartialSafetyFactor.p.ToString("0.0##"), My.Resources.SpecificPrintingRes.LiveLoad))
 
             Dim strCirculation As String = String.Empty
             Select Case Me.Pos.Geometry.GeometryCase
@@ -95,9 +95,9 @@ Public MustInherit Class SpecificPrintingBase
                     End If
             End Select
 
-            .OutTextRowf(g, String.Format("{7}{6}</TAB/{0}/>{1} = {2} {3}, {4} = {5}", _TabStop, String.Format("{0}</BOT/{1}/>", TVName.getName("gGel"), TVName.getIndex("gGel")), locAppMeasureUnit.ValueToStringWithFormat(locLoadsCase4To6.gBal(CType(locAppMeasureUnit, HIT.Project.IHitMeasurement).LineloadUnit), EVarNameID.gGel), CType(locAppMeasureUnit, HIT.Project.IHitMeasurement).LineloadUnit.Symbol, "</SYM/g/></BOT/F/>", locPartialSafetyFactor.g.ToString("0.0##"), strCirculation, My.Resources.SpecificPrintingRes.BalustradeLoad))
-            .OutTextRowf(g, String.Format("{6}</TAB/{0}/>{1} = {2} {3}, {4} = {5}", _TabStop, String.Format("{0}</BOT/{1}/>", TVName.getName("mR"), TVName.getIndex("mR")), locAppMeasureUnit.ValueToStringWithFormat(locLoadsCase4To6.mR(CType(locAppMeasureUnit, HIT.Project.IHitMeasurement).LineMomentUnit), EVarNameID.mR), CType(locAppMeasureUnit, HIT.Project.IHitMeasurement).LineMomentUnit.Symbol, "</SYM/g/></BOT/F/>", locPartialSafetyFactor.p.ToString("0.0##"), My.Resources.SpecificPrintingRes.EdgeMoment))
-            .OutTextRowf(g, String.Format("{6}</TAB/{0}/>{1} = {2} {3}, {4} = {5}", _TabStop, String.Format("{0}</BOT/{1}/>", TVName.getName("gBel"), TVName.getIndex("gBel")), locAppMeasureUnit.ValueToStringWithFormat(locLoadsCase4To6.gCover(CType(locAppMeasureUnit, HIT.Project.IHitMeasurement).DistributedloadUnit), EVarNameID.gBel), CType(locAppMeasureUnit, HIT.Project.IHitMeasurement).DistributedloadUnit.Symbol, "</SYM/g/></BOT/F/>", locPartialSafetyFactor.g.ToString("0.0##"), My.Resources.SpecificPrintingRes.WeightOfCovering))
+            .OutTextRowf(g, String.Format("{7}{6}</TAB/{0}/>{1} = {2} {3}, {4} = {5}", _TabStop, String.Format("{0}</BOT/{1}/>", TVName.getName("gGel"), TVName.getIndex("gGel")), locAppMeasureUnit.ValueToStringWithFormat(locLoadsCase4To6.gBal(locAppMeasureUnit.LineloadUnit), EVarNameID.gGel), locAppMeasureUnit.LineloadUnit.Symbol, "</SYM/g/></BOT/F/>", locPartialSafetyFactor.g.ToString("0.0##"), strCirculation, My.Resources.SpecificPrintingRes.BalustradeLoad))
+            .OutTextRowf(g, String.Format("{6}</TAB/{0}/>{1} = {2} {3}, {4} = {5}", _TabStop, String.Format("{0}</BOT/{1}/>", TVName.getName("mR"), TVName.getIndex("mR")), locAppMeasureUnit.ValueToStringWithFormat(locLoadsCase4To6.mR(locAppMeasureUnit.LineMomentUnit), EVarNameID.mR), locAppMeasureUnit.LineMomentUnit.Symbol, "</SYM/g/></BOT/F/>", locPartialSafetyFactor.p.ToString("0.0##"), My.Resources.SpecificPrintingRes.EdgeMoment))
+            .OutTextRowf(g, String.Format("{6}</TAB/{0}/>{1} = {2} {3}, {4} = {5}", _TabStop, String.Format("{0}</BOT/{1}/>", TVName.getName("gBel"), TVName.getIndex("gBel")), locAppMeasureUnit.ValueToStringWithFormat(locLoadsCase4To6.gCover(locAppMeasureUnit.DistributedloadUnit), EVarNameID.gBel), locAppMeasureUnit.DistributedloadUnit.Symbol, "</SYM/g/></BOT/F/>", locPartialSafetyFactor.g.ToString("0.0##"), My.Resources.SpecificPrintingRes.WeightOfCovering))
             ' Each additional line load prints three rows: its g and p values with the
             ' direction as subscript, then its length and x/y position, then its partial
             ' safety factors.
@@ -107,8 +107,8 @@ Public MustInherit Class SpecificPrintingBase
                     ' The lower-case direction name becomes part of the subscript, after the
                     ' index.
                     Dim direc As String = locLoadsCase4To6.ExtraLineLoadList(i).Direction.ToString.ToLower
-                    .OutTextRowf(g, String.Format("</TAB/{0}/>{1} = {2} {3}, {4} = {5} {6}", _TabStop, String.Format("{0}</BOT/{1},{2}/>", TVName.getName("addLineLoad"), TVName.getIndex("addLineLoad"), direc), locAppMeasureUnit.ValueToStringWithFormat(locLoadsCase4To6.ExtraLineLoadList(i).g(CType(locAppMeasureUnit, HIT.Project.IHitMeasurement).LineloadUnit), EVarNameID.gGelExtra), CType(locAppMeasureUnit, HIT.Project.IHitMeasurement).LineloadUnit.Symbol, String.Format("{0}</BOT/{1},{2}/>", TVName.getName("addLineLoad_p"), TVName.getIndex("addLineLoad_p"), direc), locAppMeasureUnit.ValueToStringWithFormat(locLoadsCase4To6.ExtraLineLoadList(i).p(CType(locAppMeasureUnit, HIT.Project.IHitMeasurement).LineloadUnit), EVarNameID.pExtra), CType(locAppMeasureUnit, HIT.Project.IHitMeasurement).LineloadUnit.Symbol))
-                    .OutTextRowf(g, String.Format("</TAB/{0}/>{1} = {2} {3}, {4} = {5} {3}, {6} = {7} {3}", _TabStop, "l", locAppMeasureUnit.ValueToStringWithFormat(locLoadsCase4To6.ExtraLineLoadList(i).l(CType(locAppMeasureUnit, HIT.Project.IHitMeasurement).SlabLinearUnit), EVarNameID.lExtra), CType(locAppMeasureUnit, HIT.Project.IHitMeasurement).SlabLinearUnit.Symbol, "x", locAppMeasureUnit.ValueToStringWithFormat(locLoadsCase4To6.ExtraLineLoadList(i).x(CType(locAppMeasureUnit, HIT.Project.IHitMeasurement).SlabLinearUnit), EVarNameID.xExtra), "y", locAppMeasureUnit.ValueToStringWithFormat(locLoadsCase4To6.ExtraLineLoadList(i).y(CType(locAppMeasureUnit, HIT.Project.IHitMeasurement).SlabLinearUnit), EVarNameID.yExtra)))
+                    .OutTextRowf(g, String.Format("</TAB/{0}/>{1} = {2} {3}, {4} = {5} {6}", _TabStop, String.Format("{0}</BOT/{1},{2}/>", TVName.getName("addLineLoad"), TVName.getIndex("addLineLoad"), direc), locAppMeasureUnit.ValueToStringWithFormat(locLoadsCase4To6.ExtraLineLoadList(i).g(locAppMeasureUnit.LineloadUnit), EVarNameID.gGelExtra), locAppMeasureUnit.LineloadUnit.Symbol, String.Format("{0}</BOT/{1},{2}/>", TVName.getName("addLineLoad_p"), TVName.getIndex("addLineLoad_p"), direc), locAppMeasureUnit.ValueToStringWithFormat(locLoadsCase4To6.ExtraLineLoadList(i).p(locAppMeasureUnit.LineloadUnit), EVarNameID.pExtra), locAppMeasureUnit.LineloadUnit.Symbol))
+                    .OutTextRowf(g, String.Format("</TAB/{0}/>{1} = {2} {3}, {4} = {5} {3}, {6} = {7} {3}", _TabStop, "l", locAppMeasureUnit.ValueToStringWithFormat(locLoadsCase4To6.ExtraLineLoadList(i).l(locAppMeasureUnit.SlabLinearUnit), EVarNameID.lExtra), locAppMeasureUnit.SlabLinearUnit.Symbol, "x", locAppMeasureUnit.ValueToStringWithFormat(locLoadsCase4To6.ExtraLineLoadList(i).x(locAppMeasureUnit.SlabLinearUnit), EVarNameID.xExtra), "y", locAppMeasureUnit.ValueToStringWithFormat(locLoadsCase4To6.ExtraLineLoadList(i).y(locAppMeasureUnit.SlabLinearUnit), EVarNameID.yExtra)))
                     .OutTextRowf(g, String.Format("</TAB/{0}/>{1} = {2}, {3} = {4}", _TabStop, String.Format("</SYM/g/></BOT/F,{0}/>", GetTVNameOrDefault("gExtra", "g")), locPartialSafetyFactor.g.ToString("0.0##"), String.Format("</SYM/g/></BOT/F,{0}/>", GetTVNameOrDefault("pExtra", "p")), locPartialSafetyFactor.p.ToString("0.0##")))
                 Next
             End If
@@ -159,7 +159,7 @@ Public MustInherit Class SpecificPrintingBase
                     ' This reads locAppMeasureUnit without assigning it, so PrintLoads or
                     ' PrintPreCamper must have run first. The edge moment gets its own load
                     ' case only when its size is above 0.0001.
-                    If Math.Abs(LCase2.mR(CType(locAppMeasureUnit, HIT.Project.IHitMeasurement).LineMomentUnit)) > 0.0001 Then
+                    If Math.Abs(LCase2.mR(locAppMeasureUnit.LineMomentUnit)) > 0.0001 Then
                         .OutTextRow(g, String.Format("{0}{2} = {1}", strINITIAL, My.Resources.SpecificPrintingRes.EdgeMoment, count))
                         count += 1
                     End If
@@ -179,7 +179,7 @@ Public MustInherit Class SpecificPrintingBase
                     .OutTextRow(g, String.Format("{0}2 = {1}", strINITIAL, My.Resources.SpecificPrintingRes.DistributedLiveLoad))
                     .OutTextRow(g, String.Format("{0}3 = {1}", strINITIAL, My.Resources.SpecificPrintingRes.DistributedLiveLoad))
                     Dim count As Integer = 4
-                    If Math.Abs(LCase3.mR(CType(locAppMeasureUnit, HIT.Project.IHitMeasurement).LineMomentUnit)) > 0.0001 Then
+                    If Math.Abs(LCase3.mR(locAppMeasureUnit.LineMomentUnit)) > 0.0001 Then
                         .OutTextRow(g, String.Format("{0}4 = {1}", strINITIAL, My.Resources.SpecificPrintingRes.EdgeMoment))
                         count += 1
                     End If
@@ -199,7 +199,7 @@ Public MustInherit Class SpecificPrintingBase
                     count += 1
                     .OutTextRow(g, String.Format("{0}{2} = {1}", strINITIAL, My.Resources.SpecificPrintingRes.DistributedLiveLoad, count))
                     count += 1
-                    If Math.Abs(LCase4.mR(CType(locAppMeasureUnit, HIT.Project.IHitMeasurement).LineMomentUnit)) > 0.0001 Then
+                    If Math.Abs(LCase4.mR(locAppMeasureUnit.LineMomentUnit)) > 0.0001 Then
                         .OutTextRow(g, String.Format("{0}{2} = {1}", strINITIAL, My.Resources.SpecificPrintingRes.EdgeMoment, count))
                         count += 1
                     End If
@@ -225,7 +225,7 @@ Public MustInherit Class SpecificPrintingBase
                     ' whether the model has a third live-load case.
                     Dim numberOfLoadCasesInt As Integer = SellaVia.FEM.FiniteElemente.GetInstance.maxLF
 
-                    If Math.Abs(LCase5.mR(CType(locAppMeasureUnit, HIT.Project.IHitMeasurement).LineMomentUnit)) > 0.0001 Then
+                    If Math.Abs(LCase5.mR(locAppMeasureUnit.LineMomentUnit)) > 0.0001 Then
                         numberOfLoadCasesInt -= 1
                     End If
 
@@ -242,7 +242,7 @@ Public MustInherit Class SpecificPrintingBase
                         count += 1
                     End If
 
-                    If Math.Abs(LCase5.mR(CType(locAppMeasureUnit, HIT.Project.IHitMeasurement).LineMomentUnit)) > 0.0001 Then
+                    If Math.Abs(LCase5.mR(locAppMeasureUnit.LineMomentUnit)) > 0.0001 Then
                         .OutTextRow(g, String.Format("{0}{2} = {1}", strINITIAL, My.Resources.SpecificPrintingRes.EdgeMoment, count))
                         count += 1
                     End If
@@ -266,7 +266,7 @@ Public MustInherit Class SpecificPrintingBase
                     .OutTextRow(g, String.Format("{0}3 = {1}", strINITIAL, My.Resources.SpecificPrintingRes.DistributedLiveLoad))
                     .OutTextRow(g, String.Format("{0}4 = {1}", strINITIAL, My.Resources.SpecificPrintingRes.DistributedLiveLoad))
                     Dim count As Integer = 5
-                    If Math.Abs(LCase6.mR(CType(locAppMeasureUnit, HIT.Project.IHitMeasurement).LineMomentUnit)) > 0.0001 Then
+                    If Math.Abs(LCase6.mR(locAppMeasureUnit.LineMomentUnit)) > 0.0001 Then
                         .OutTextRow(g, String.Format("{0}5 = {1}", strINITIAL, My.Resources.SpecificPrintingRes.EdgeMoment))
                         count += 1
                     End If
