@@ -1170,7 +1170,7 @@ Public Class PagePrintingResults
         With _PageFrame
             ' A value of exactly 0 prints no row.
             If vValue <> 0 Then
-                Dim Vv_small As String = "v"
+                Dim letter As String = "v"
                 Dim minMax As String
                 Dim unit As String
                 Dim allowedInUnit As Double
@@ -1179,7 +1179,7 @@ Public Class PagePrintingResults
                 ' A shear unit without "/" is a point load and is shown with a capital V; a
                 ' line load keeps the lower-case v.
                 If shearUnit.IndexOf("/") < 0 Then
-                    Vv_small = Vv_small.ToUpper
+                    letter = letter.ToUpper
                 End If
 
                 ' A utilisation up to 1.01 still prints "=", so 100.5 % counts as met. Only
@@ -1225,10 +1225,10 @@ Public Class PagePrintingResults
                 ' (|1.35 * 20|), with 20 in the unit's format.
                 If loadFactor <= 1.001 Then
                     varString = "</tab[{0}]/>{1}</BOT/R,d/> = {2} {3} {4} {5} {3} = {1}</BOT/E,d/> ({6}%)"
-                    .OutTextRowf(g, String.Format(varString, tabStop, Vv_small, GetAbsText(allowedInUnit, AbsText), unit, minMax, GetAbsText(valueInUnit, AbsText), (utilV * 100).ToString("0.00")))
+                    .OutTextRowf(g, String.Format(varString, tabStop, letter, GetAbsText(allowedInUnit, AbsText), unit, minMax, GetAbsText(valueInUnit, AbsText), (utilV * 100).ToString("0.00")))
                 Else
                     varString = "</tab[{0}]/>{1}</BOT/R,d/> = {2} {3} {4} {5} {3} (|{7} * {8}|) = {1}</BOT/E,d/> ({6}%)"
-                    .OutTextRowf(g, String.Format(varString, tabStop, Vv_small, GetAbsText(allowedInUnit, AbsText), unit, minMax, (loadFactor * valueInUnit).ToString("0.00#"), (utilV * 100).ToString("0.00"), loadFactor.ToString("0.00#"), valueInUnit.ToString(AbsText)))
+                    .OutTextRowf(g, String.Format(varString, tabStop, letter, GetAbsText(allowedInUnit, AbsText), unit, minMax, (loadFactor * valueInUnit).ToString("0.00#"), (utilV * 100).ToString("0.00"), loadFactor.ToString("0.00#"), valueInUnit.ToString(AbsText)))
                 End If
             End If
         End With
@@ -1237,7 +1237,7 @@ Public Class PagePrintingResults
     Private Sub DrawHit2ElementsStaticForces_M(ByVal g As System.Drawing.Graphics, ByVal tabStop As Integer, ByVal momentUnit As String, ByVal allowedM As Double, ByVal utilM As Double, ByVal mValue As Double, ByVal loadFactor As Double)
         With _PageFrame
             If mValue <> 0 Then
-                Dim Vv_small As String = "m"
+                Dim letter As String = "m"
                 Dim minMax As String
                 Dim unit As String
                 Dim allowedInUnit As Double
@@ -1247,7 +1247,7 @@ Public Class PagePrintingResults
                 ' A moment unit without "/" gets a capital M; a moment per length keeps the
                 ' lower-case m.
                 If momentUnit.IndexOf("/") < 0 Then
-                    Vv_small = Vv_small.ToUpper
+                    letter = letter.ToUpper
                 End If
 
                 Select Case utilM
@@ -1288,10 +1288,10 @@ Public Class PagePrintingResults
 
                 If loadFactor <= 1.001 Then
                     varString = "</tab[{0}]/>{1}</BOT/R,d/> = {2} {3} {4} {5} {3} = {1}</BOT/E,d/> ({6}%)"
-                    .OutTextRowf(g, String.Format(varString, tabStop, Vv_small, allowedInUnit.ToString(AbsText), unit, minMax, valueInUnit.ToString(AbsText), (utilM * 100).ToString("0.00")))
+                    .OutTextRowf(g, String.Format(varString, tabStop, letter, allowedInUnit.ToString(AbsText), unit, minMax, valueInUnit.ToString(AbsText), (utilM * 100).ToString("0.00")))
                 Else
                     varString = "</tab[{0}]/>{1}</BOT/R,d/> = {2} {3} {4} {5} {3} (|{7} * {8}|) = {1}</BOT/E,d/> ({6}%)"
-                    .OutTextRowf(g, String.Format(varString, tabStop, Vv_small, allowedInUnit.ToString(AbsText), unit, minMax, (loadFactor * valueInUnit).ToString(AbsText), (utilM * 100).ToString("0.00"), loadFactor.ToString("0.00#"), valueInUnit.ToString(AbsText)))
+                    .OutTextRowf(g, String.Format(varString, tabStop, letter, allowedInUnit.ToString(AbsText), unit, minMax, (loadFactor * valueInUnit).ToString(AbsText), (utilM * 100).ToString("0.00"), loadFactor.ToString("0.00#"), valueInUnit.ToString(AbsText)))
                 End If
             End If
         End With
