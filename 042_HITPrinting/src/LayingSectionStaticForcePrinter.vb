@@ -49,12 +49,10 @@ Public Class LayingSectionStaticForcePrinter
 	Public Sub Print(g As Graphics, Page As Integer)
 		Dim srv As IHitSelection = Me.m_serviceProvider.GetService(Of IHitSelection)()
 		' Without a selection service or a selection list, nothing is printed.
-		Dim flag As Boolean = srv Is Nothing
-		If Not flag Then
+		If srv IsNot Nothing Then
 
 			Dim selectionList As List(Of ILayingSection) = srv.LayingSelectionList
-			Dim flag2 As Boolean = selectionList Is Nothing
-			If Not flag2 Then
+			If selectionList IsNot Nothing Then
 
 				' A mode other than PrintAll or PrintFailed leaves the Boolean at False, so no
 				' section is printed.
