@@ -79,8 +79,8 @@ Public Class LayingSectionStaticForcePrinter
 					' The letter comes from the position in the full selection list, not the
 					' filtered one. Labels therefore stay the same when PrintFailed hides
 					' sections: index 0 gives "A", index 2 gives "C".
-					Dim i As String = ChrW(selectionList.IndexOf(layingSection) + 65)
-					Me.m_pageFrame.OutTextRowf(g, String.Format("{0} {1}", My.Resources.SpecificPrintingRes.Layingsection, i), False)
+					Dim letter As String = ChrW(selectionList.IndexOf(layingSection) + 65)
+					Me.m_pageFrame.OutTextRowf(g, String.Format("{0} {1}", My.Resources.SpecificPrintingRes.Layingsection, letter), False)
 					Me.PrintLocation(g, Page, layingSection.StartPoint, layingSection.EndPoint)
 					' The status closes the heading row (crLf True); heading and location are
 					' written on the same row.
