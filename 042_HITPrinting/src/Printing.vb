@@ -300,7 +300,7 @@ Public Class Printing
             End Using
             ' After GetHenhmetafile the Metafile object can no longer be used. The returned handle
             ' belongs to this code and is freed below once it has been copied to disk.
-            Dim renameHenhmetafile As IntPtr = mwmf.GetHenhmetafile()
+            Dim enhMetafileHandle As IntPtr = mwmf.GetHenhmetafile()
             If Not System.IO.Directory.Exists(path) Then
                 System.IO.Directory.CreateDirectory(path)
             End If
@@ -309,8 +309,8 @@ Public Class Printing
             If path(path.Length - 1) <> "\" Then
                 path = path & "\"
             End If
-            DeleteEnhMetaFile(CopyEnhMetaFile(renameHenhmetafile, String.Format("{0}{1}{2}.emf", path, prefix, index)))
-            DeleteEnhMetaFile(renameHenhmetafile)
+            DeleteEnhMetaFile(CopyEnhMetaFile(enhMetafileHandle, String.Format("{0}{1}{2}.emf", path, prefix, index)))
+            DeleteEnhMetaFile(enhMetafileHandle)
             mwmf.Dispose()
             img.Dispose()
         Next
