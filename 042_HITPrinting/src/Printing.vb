@@ -260,8 +260,7 @@ Public Class Printing
     ''' starting at 1, so each export overwrites the files of the same page numbers.
     ''' </summary>
     Public Sub PrintEmf(ByVal subject As EPrintSubject) Implements IPrinting.PrintEmf
-        Dim datafilename As String = String.Format("{0}\{1}", System.Environment.CurrentDirectory, "EMF")
-        Me.PrintEmf(subject, datafilename, "PrintingResults")
+        Me.PrintEmf(subject, String.Format("{0}\{1}", System.Environment.CurrentDirectory, "EMF"), "PrintingResults")
     End Sub
     Public Sub PrintEmf(ByVal subject As EPrintSubject, ByVal path As String, ByVal prefix As String) Implements IPrinting.PrintEmf
         path = path.Trim()
