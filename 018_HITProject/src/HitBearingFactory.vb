@@ -68,9 +68,9 @@ Public Class HitBearingFactory
             ElseIf (attri.GeometryCases.IndexOf("All") < 0 And attri.GeometryCases.IndexOf("\-") < 0) Then
                 ' Entries are trimmed and compared whole. For example, "A, B" matches "B" but not
                 ' "AB".
-                Dim designCodeArray() As String = attri.GeometryCases.Split(",")
-                For k As Integer = 0 To designCodeArray.GetUpperBound(0)
-                    If geometryCase.Equals(designCodeArray(k).Trim) Then
+                Dim geometryCaseArray() As String = attri.GeometryCases.Split(",")
+                For k As Integer = 0 To geometryCaseArray.GetUpperBound(0)
+                    If geometryCase.Equals(geometryCaseArray(k).Trim) Then
                         GeometryCasesValid = True
                         Exit For
                     End If
@@ -78,9 +78,9 @@ Public Class HitBearingFactory
 
             Else
                 GeometryCasesValid = True
-                Dim designCodeArray() As String = attri.GeometryCases.Replace("\-", "^").Split("^")
-                For k As Integer = 0 To designCodeArray.GetUpperBound(0)
-                    If geometryCase.Equals(designCodeArray(k).Trim) Then
+                Dim geometryCaseArray() As String = attri.GeometryCases.Replace("\-", "^").Split("^")
+                For k As Integer = 0 To geometryCaseArray.GetUpperBound(0)
+                    If geometryCase.Equals(geometryCaseArray(k).Trim) Then
                         GeometryCasesValid = False
                         Exit For
                     End If
