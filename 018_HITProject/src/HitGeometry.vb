@@ -194,7 +194,7 @@ Public Class HitGeometryFactory
     ''' </summary>
     Shared Function FillList(designCode As String, geometryCase As String) As CloneList(Of IGeoData)
         Dim newList As New CloneList(Of IGeoData)
-        Dim DesecnOK As Boolean
+        Dim DesignCodeOK As Boolean
         Dim GeoCaseOK As Boolean
         If geometryCase.Length = 0 Or designCode.Length = 0 Then
             Return Nothing
@@ -228,30 +228,30 @@ Public Class HitGeometryFactory
             End If
 
             'Codetesting
-            DesecnOK = False
+            DesignCodeOK = False
             If Attrib.DesignCodes.Trim.Equals("All") Then
-                DesecnOK = True
+                DesignCodeOK = True
             ElseIf Attrib.DesignCodes.IndexOf("All") < 0 And Attrib.DesignCodes.IndexOf("\-") < 0 Then
                 For Each strTestItem As String In Attrib.DesignCodes.Split(CType(",", Char))
                     If (designCode.Equals(strTestItem.Trim)) Then
-                        DesecnOK = True
+                        DesignCodeOK = True
                         Exit For
                     End If
                 Next
             Else
-                DesecnOK = True
+                DesignCodeOK = True
                 ' Splits on "\-". A code is rejected only on an exact trimmed match. For example,
                 ' with "All\-BS HIT2", "BS HIT2" is rejected and "NL HIT2" is accepted.
                 Dim item = Attrib.DesignCodes.Replace("\-", "^").Split(CType("^", Char))
                 For Each strTestItem As String In item
                     If (designCode.Equals(strTestItem.Trim)) Then
-                        DesecnOK = False
+                        DesignCodeOK = False
                         Exit For
                     End If
                 Next
             End If
 
-            If DesecnOK And GeoCaseOK = True Then
+            If DesignCodeOK And GeoCaseOK = True Then
                 newList.Add(HitGeometryFactory.mAvailableCases(i))
             End If
         Next
