@@ -54,10 +54,10 @@ Public Class HitLoadsFactory
                 'Prüfen ob Ausnahme
                 If b.GeometryCases.IndexOf("All") < 0 And b.GeometryCases.IndexOf("\-") < 0 Then
                     'Prüfen ob enthalten
-                    For Each strHohl As String In b.GeometryCases.Split(",")
+                    For Each strTestItem As String In b.GeometryCases.Split(",")
                         ' Entries are trimmed but the input is not. The match is exact and
                         ' case-sensitive.
-                        If geometryCase.Equals(strHohl.Trim) = True Then
+                        If geometryCase.Equals(strTestItem.Trim) = True Then
                             bGeometryCaseCheck = True
                             Exit For
                         End If
@@ -65,8 +65,8 @@ Public Class HitLoadsFactory
                 Else
                     bGeometryCaseCheck = True
                     'Prüfen ob Ausnahme
-                    For Each strHohl As String In b.GeometryCases.Replace("\-", "^").Split("^")
-                        If geometryCase.Equals(strHohl.Trim) = True Then
+                    For Each strTestItem As String In b.GeometryCases.Replace("\-", "^").Split("^")
+                        If geometryCase.Equals(strTestItem.Trim) = True Then
                             bGeometryCaseCheck = False
                             Exit For
                         End If
@@ -82,8 +82,8 @@ Public Class HitLoadsFactory
                 'Prüfen ob Ausnahme
                 If b.DesignCodes.IndexOf("All") < 0 And b.DesignCodes.IndexOf("\-") < 0 Then
                     'Prüfen ob enthalten
-                    For Each strHohl As String In b.DesignCodes.Split(",")
-                        If designCode.Equals(strHohl.Trim) = True Then
+                    For Each strTestItem As String In b.DesignCodes.Split(",")
+                        If designCode.Equals(strTestItem.Trim) = True Then
                             bDesignCodeCheck = True
                             Exit For
                         End If
@@ -91,8 +91,8 @@ Public Class HitLoadsFactory
                 Else
                     bDesignCodeCheck = True
                     'Prüfen ob Ausnahme
-                    For Each strHohl As String In b.DesignCodes.Replace("\-", "^").Split("^")
-                        If designCode.Equals(strHohl.Trim) = True Then
+                    For Each strTestItem As String In b.DesignCodes.Replace("\-", "^").Split("^")
+                        If designCode.Equals(strTestItem.Trim) = True Then
                             bDesignCodeCheck = False
                             Exit For
                         End If
