@@ -43,28 +43,28 @@ Public Class MapController
                 ' While disabled, the controller raises no change notifications, so components
                 ' can read or write values without triggering views. It is enabled again at
                 ' the end.
-                CType(ViewController, IController).Enabled = False
+                ViewController.Enabled = False
             Case Else
                 Exit Sub
         End Select
         ' A component list may be Nothing and is then skipped. Lists are processed in the
         ' order geometry, bearing, loads.
-        If CType(CType(ViewController, IController).Model, HitPosition).Geometry.Components IsNot Nothing Then
-            For Each value As IMap In CType(CType(ViewController, IController).Model, HitPosition).Geometry.Components
+        If CType(ViewController.Model, HitPosition).Geometry.Components IsNot Nothing Then
+            For Each value As IMap In CType(ViewController.Model, HitPosition).Geometry.Components
                 fillDictionaryByObject(value, e)
             Next
         End If
-        If CType(CType(ViewController, IController).Model, HitPosition).Bearing.Components IsNot Nothing Then
-            For Each value As IMap In CType(CType(ViewController, IController).Model, HitPosition).Bearing.Components
+        If CType(ViewController.Model, HitPosition).Bearing.Components IsNot Nothing Then
+            For Each value As IMap In CType(ViewController.Model, HitPosition).Bearing.Components
                 fillDictionaryByObject(value, e)
             Next
         End If
-        If CType(CType(ViewController, IController).Model, HitPosition).Loads.Components IsNot Nothing Then
-            For Each value As IMap In CType(CType(ViewController, IController).Model, HitPosition).Loads.Components
+        If CType(ViewController.Model, HitPosition).Loads.Components IsNot Nothing Then
+            For Each value As IMap In CType(ViewController.Model, HitPosition).Loads.Components
                 fillDictionaryByObject(value, e)
             Next
         End If
-        CType(ViewController, IController).Enabled = True
+        ViewController.Enabled = True
     End Sub
     Public Sub fillDictionaryByObject(ByRef map As IMap, ByRef e As System.ComponentModel.PropertyChangedEventArgs)
         If map Is Nothing Then Exit Sub
