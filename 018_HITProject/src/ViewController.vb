@@ -237,7 +237,7 @@ Public Class ViewController
     ''' <remarks></remarks>
     Public Sub OnContainerLoadFinished(container As System.IServiceProvider) Implements IDelayLoadService.OnContainerLoadFinished
         ' From here StaticServiceLocator resolves services from this container.
-        StaticServiceLocator.ServiceProvider = CType(container, IServiceProvider)
+        StaticServiceLocator.ServiceProvider = container
         AppData = HitData.GetInstance
 
         ' Registered only once. Repeated calls keep the existing "HIT" converter.
