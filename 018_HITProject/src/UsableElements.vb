@@ -93,7 +93,7 @@ Public Class UsableElements
     ''' Can be delete
     ''' </summary>
     <Obsolete>
-    Private m_case3HIT1Preselection As HIT.Contract.ECase3HIT1Preselection = CType(0, HIT.Contract.ECase3HIT1Preselection)
+    Private m_case3HIT1Preselection As HIT.Contract.ECase3HIT1Preselection = HIT.Contract.ECase3HIT1Preselection.Undefined
 
     <Obsolete>
     Public Property Case3HIT1Preselection As HIT.Contract.ECase3HIT1Preselection
