@@ -693,7 +693,7 @@ namespace HIT.MergedPrinting.Services
                 ICalculation service = this.Runtime.GetService<ICalculation>();
                 IDesignCodeService designSevice = this.Runtime.GetService<IDesignCodeService>();
 
-                var v = this.Runtime.GetService<IValidatingController>();
+                var validatingController = this.Runtime.GetService<IValidatingController>();
 
                 controller.Enabled = true;
 
@@ -750,7 +750,7 @@ namespace HIT.MergedPrinting.Services
                     this.PrintingObject.Position = modelPosition;
                     // The watermark is shown when either the calculation status or the validation
                     // status fails, and the flag is set again for each position.
-                    this.PrintingObject.PageFrame.WaterMarkVisible = service.Status.OK == false || v.Status == Status.NotOK ? true : false;
+                    this.PrintingObject.PageFrame.WaterMarkVisible = service.Status.OK == false || validatingController.Status == Status.NotOK ? true : false;
 
                     MergedPrintingService.DoEvents();
                     while (this.PrintingObject.IsPrinting == true)
