@@ -409,7 +409,7 @@ namespace HIT.MergedPrinting.Services
 
                 if (this.m_WithPreview)
                 {
-                    ((Window)new WPFPrintPreviewDialog()
+                    (new WPFPrintPreviewDialog()
                     {
                         Document = controler.PrintDocument,
                         Zoom = 1
