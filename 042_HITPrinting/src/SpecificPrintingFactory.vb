@@ -106,10 +106,9 @@ Public Class SpecificPrintingFactory
                 foundGeometryCase = True
             ElseIf spa.GeometryCases.IndexOf("All") < 0 And spa.GeometryCases.IndexOf("\-") < 0 Then
 
-                Dim temp As String = spa.GeometryCases
                 ' A comma list matches only an exact, case-sensitive entry. Entries are
                 ' trimmed, but the incoming code is not.
-                Dim temps() As String = temp.Split(","c)
+                Dim temps() As String = spa.GeometryCases.Split(","c)
                 For s As Integer = 0 To temps.GetUpperBound(0)
                     If geometryCase.Equals(temps(s).Trim) Then
                         foundGeometryCase = True
@@ -121,8 +120,7 @@ Public Class SpecificPrintingFactory
                 ' A pattern that contains "\-" is split on that marker, and its parts name
                 ' cases to exclude.
                 foundGeometryCase = True
-                Dim temp As String = spa.GeometryCases
-                Dim temps() As String = temp.Replace("\-", "^").Split("^"c)
+                Dim temps() As String = spa.GeometryCases.Replace("\-", "^").Split("^"c)
                 For s As Integer = 0 To temps.GetUpperBound(0)
                     If geometryCase.Equals(temps(s).Trim) Then
                         foundGeometryCase = False
@@ -136,8 +134,7 @@ Public Class SpecificPrintingFactory
                 foundDesignCode = True
             ElseIf spa.DesignCodes.IndexOf("All") < 0 And spa.DesignCodes.IndexOf("\-") < 0 Then
 
-                Dim temp As String = spa.DesignCodes
-                Dim temps() As String = temp.Split(","c)
+                Dim temps() As String = spa.DesignCodes.Split(","c)
                 For s As Integer = 0 To temps.GetUpperBound(0)
                     If designCode.Equals(temps(s).Trim) Then
                         foundDesignCode = True
@@ -147,8 +144,7 @@ Public Class SpecificPrintingFactory
             Else
 
                 foundDesignCode = True
-                Dim temp As String = spa.DesignCodes
-                Dim temps() As String = temp.Replace("\-", "^").Split("^"c)
+                Dim temps() As String = spa.DesignCodes.Replace("\-", "^").Split("^"c)
                 For s As Integer = 0 To temps.GetUpperBound(0)
                     If designCode.Equals(temps(s).Trim) Then
                         foundDesignCode = False
