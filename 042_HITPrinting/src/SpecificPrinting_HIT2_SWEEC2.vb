@@ -77,11 +77,11 @@ Public Class SpecificPrinting_HIT2_SWEEC2 : Inherits SpecificPrinting_HIT2_DIN10
 
         ' The suffix is set only for Case2, Case3, Case5 and Case6 with a surrounding
         ' balustrade. Case4 and all other geometries keep it empty.
-        Dim _s As String = String.Empty
+        Dim suffix As String = String.Empty
         Select Case Pos.Geometry.GeometryCase
             Case "Case2", "Case3", "Case5", "Case6"
                 If CType(Pos.Loads.GetComponent(Of LoadsCase4To6)(), LoadsCase4To6).gBalSurrounding Then
-                    _s = String.Format(" ({0})", SpecificPrintingRes.Circulating)
+                    suffix = String.Format(" ({0})", SpecificPrintingRes.Circulating)
                 End If
         End Select
 
@@ -92,7 +92,7 @@ Public Class SpecificPrinting_HIT2_SWEEC2 : Inherits SpecificPrinting_HIT2_DIN10
                                            String.Format("{0}</BOT/{1}/>", TVName.getName("gGel"), TVName.getIndex("gGel")),
                                            locAppMeasureUnit.ValueToStringWithFormat(cs.gBal(locAppMeasureUnit.LineloadUnit), EVarNameID.e_gBal),
                                            locAppMeasureUnit.LineloadUnit.Symbol,
-                                           "</SYM/g/></BOT/F/>", psf.g.ToString("0.0##"), _s, SpecificPrintingRes.BalustradeLoad))
+                                           "</SYM/g/></BOT/F/>", psf.g.ToString("0.0##"), suffix, SpecificPrintingRes.BalustradeLoad))
 
 
         ' The edge moment uses the live-load factor p, while the dead-load rows around it use
