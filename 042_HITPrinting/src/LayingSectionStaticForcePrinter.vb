@@ -49,12 +49,10 @@ Public Class LayingSectionStaticForcePrinter
 	Public Sub Print(g As Graphics, Page As Integer)
 		Dim srv As IHitSelection = Me.m_serviceProvider.GetService(Of IHitSelection)()
 		' Without a selection service or a selection list, nothing is printed.
-		Dim flag As Boolean = srv Is Nothing
-		If Not flag Then
+		If srv IsNot Nothing Then
 
 			Dim selectionList As List(Of ILayingSection) = srv.LayingSelectionList
-			Dim flag2 As Boolean = selectionList Is Nothing
-			If Not flag2 Then
+			If selectionList IsNot Nothing Then
 
 				' A mode other than PrintAll or PrintFailed leaves the Boolean at False, so no
 				' section is printed.
@@ -81,8 +79,8 @@ Public Class LayingSectionStaticForcePrinter
 					' The letter comes from the position in the full selection list, not the
 					' filtered one. Labels therefore stay the same when PrintFailed hides
 					' sections: index 0 gives "A", index 2 gives "C".
-					Dim i As String = ChrW(selectionList.IndexOf(layingSection) + 65)
-					Me.m_pageFrame.OutTextRowf(g, String.Format("{0} {1}", My.Resources.SpecificPrintingRes.Layingsection, i), False)
+					Dim letter As String = ChrW(selectionList.IndexOf(layingSection) + 65)
+					Me.m_pageFrame.OutTextRowf(g, String.Format("{0} {1}", My.Resources.SpecificPrintingRes.Layingsection, letter), False)
 					Me.PrintLocation(g, Page, layingSection.StartPoint, layingSection.EndPoint)
 					' The status closes the heading row (crLf True); heading and location are
 					' written on the same row.

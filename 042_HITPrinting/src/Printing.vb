@@ -260,8 +260,7 @@ Public Class Printing
     ''' starting at 1, so each export overwrites the files of the same page numbers.
     ''' </summary>
     Public Sub PrintEmf(ByVal subject As EPrintSubject) Implements IPrinting.PrintEmf
-        Dim datafilename As String = String.Format("{0}\{1}", System.Environment.CurrentDirectory, "EMF")
-        Me.PrintEmf(subject, datafilename, "PrintingResults")
+        Me.PrintEmf(subject, String.Format("{0}\{1}", System.Environment.CurrentDirectory, "EMF"), "PrintingResults")
     End Sub
     Public Sub PrintEmf(ByVal subject As EPrintSubject, ByVal path As String, ByVal prefix As String) Implements IPrinting.PrintEmf
         path = path.Trim()
@@ -300,7 +299,7 @@ Public Class Printing
             End Using
             ' After GetHenhmetafile the Metafile object can no longer be used. The returned handle
             ' belongs to this code and is freed below once it has been copied to disk.
-            Dim renameHenhmetafile As IntPtr = mwmf.GetHenhmetafile()
+            Dim enhMetafileHandle As IntPtr = mwmf.GetHenhmetafile()
             If Not System.IO.Directory.Exists(path) Then
                 System.IO.Directory.CreateDirectory(path)
             End If
@@ -309,8 +308,8 @@ Public Class Printing
             If path(path.Length - 1) <> "\" Then
                 path = path & "\"
             End If
-            DeleteEnhMetaFile(CopyEnhMetaFile(renameHenhmetafile, String.Format("{0}{1}{2}.emf", path, prefix, index)))
-            DeleteEnhMetaFile(renameHenhmetafile)
+            DeleteEnhMetaFile(CopyEnhMetaFile(enhMetafileHandle, String.Format("{0}{1}{2}.emf", path, prefix, index)))
+            DeleteEnhMetaFile(enhMetafileHandle)
             mwmf.Dispose()
             img.Dispose()
         Next
