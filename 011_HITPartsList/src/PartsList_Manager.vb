@@ -27,8 +27,7 @@ Public Class PartsListManager
     ''' </summary>
     Public Sub Show() Implements IPartsListManager.Show
         Dim frmWizard As New frmPartListWizard()
-        Dim wizRc As DialogResult = frmWizard.ShowDialog
-        If wizRc = DialogResult.OK Then
+        If frmWizard.ShowDialog = DialogResult.OK Then
             If frmWizard.Result = EWizardResult.ExcelExport Then
                 Dim expSvc As IExportService = HIT.Services.ApplicationServices.getSingletonService(Of IExportService)()
                 ' Without an export service or an exporter for this manager, the export ends
@@ -40,10 +39,8 @@ Public Class PartsListManager
                             dlg.Filter = String.Format("Excel file ({0})|{0}", "*.xlsx")
 
                             ' Cancelling the save dialog writes no file.
-                            Dim dlgResult As DialogResult = dlg.ShowDialog()
-                            If dlgResult = DialogResult.OK Then
-                                Dim exportFileName As String = dlg.FileName
-                                exp.ExportTo(exportFileName)
+                            If dlg.ShowDialog() = DialogResult.OK Then
+                                exp.ExportTo(dlg.FileName)
                             End If
                         End Using
                     End If
