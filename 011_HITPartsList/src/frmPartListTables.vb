@@ -96,7 +96,7 @@ Public Class frmPartListTables
     ''' </summary>
     ''' <param name="sender">The source of the event.</param>
     ''' <param name="e">The <see cref="System.EventArgs"/> instance containing the event data.</param>
-    Private Sub TextBox1_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles SideNumericUpDown.Enter, ChapterTextBox.Enter, IndexTextBox.Enter
+    Private Sub SideNotationInput_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles SideNumericUpDown.Enter, ChapterTextBox.Enter, IndexTextBox.Enter
         If TypeOf (sender) Is TextBox Then
             CType(sender, TextBox).SelectAll()
         Else

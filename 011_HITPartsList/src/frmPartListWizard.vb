@@ -98,7 +98,7 @@ Public Class frmPartListWizard
         _WizardController.SetContinue()
     End Sub
 
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles BackButton.Click
+    Private Sub BackButton_Click(sender As Object, e As EventArgs) Handles BackButton.Click
         _WizardController.SetBack()
     End Sub
 
