@@ -161,7 +161,7 @@ Public Class frmTreeViewSelection
     ''' </summary>
     Private Sub AddPositionAtPartList(node As DataTreeNode)
         If node.NodeDataElement IsNot Nothing Then
-            If TreeView1.GetTreeNodeState(DirectCast(node, TreeNode)) = CheckBoxState.Checked Then
+            If TreeView1.GetTreeNodeState(node) = CheckBoxState.Checked Then
                 _PartsListy.AddPosition(node.FullPath, DirectCast(node.NodeDataElement, HitPosition))
             End If
         Else
