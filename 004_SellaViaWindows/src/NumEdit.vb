@@ -137,7 +137,7 @@ Public Class NumEdit
 
        ReadOnly Property NotError As Boolean
            Get
-               Return _Error = 0
+               Return _Error = ErrorCode.Success
            End Get
        End Property
 
@@ -197,14 +197,14 @@ Public Class NumEdit
        Private Sub NumEdit_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Enter
 
            Me.Select(0, Text.Length)
-           _Error = 0
+           _Error = ErrorCode.Success
            _PreText = Text
 
        End Sub
 
        Private Sub NumEdit_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Click
 
-           _Error = 0
+           _Error = ErrorCode.Success
            _PreText = Text
 
        End Sub
@@ -213,7 +213,7 @@ Public Class NumEdit
 
            ' Hidden boxes skip all checks and raise no AfterChanged.
            If Not Visible Then Exit Sub
-           _Error = 0
+           _Error = ErrorCode.Success
 
            Try
 
@@ -239,7 +239,7 @@ Public Class NumEdit
                    val = ADFormularParser.Obj.Result
                    If ADFormularParser.Obj.IsError Then
                        e.Cancel = True
-                       _Error = 130
+                       _Error = ErrorCode.ParserError
                        Exit Sub
                    End If
 
@@ -271,16 +271,16 @@ Public Class NumEdit
 
                If val < _Min Then
                    MsgBox(Text + " < " + _Min.ToString + " !", MsgBoxStyle.Critical, "Eingabefehler")
-                   _Error = 110
+                   _Error = ErrorCode.NumberToSmall
                End If
 
                ' Both limit checks run. When both fail, the code from the Max check is the one
                ' kept.
                If val > _Max Then
                    MsgBox(Text + " > " + _Max.ToString + " !", MsgBoxStyle.Critical, "Eingabefehler")
-                   _Error = 120
+                   _Error = ErrorCode.NumberToBig
                End If
-               If _Error <> 0 Then
+               If _Error <> ErrorCode.Success Then
                    e.Cancel = True
                Else
                    ' This compares against the text stored on Enter or Click, after any formula
@@ -319,7 +319,7 @@ Public Class NumEdit
                ' Comma and period are refused for integer kinds. The culture's separator passes.
                ' The other key is swallowed, and the separator is appended at the end only if the
                ' text has none yet.
-               Case 44, 46
+               Case KeyCode.Comma, KeyCode.Point
 
                    If (RangeOfValue = RangeValue.Num_Integer) Or (RangeOfValue = RangeValue.Num_IntegerPlus) Then
                        e.Handled = True
@@ -335,7 +335,7 @@ Public Class NumEdit
                    End If
 
                Case 45
-               Case 48 To 57
+               Case KeyCode.Key0 To KeyCode.Key9
 
            End Select
 
@@ -477,7 +477,7 @@ Public Class NumEdit
            Select Case _ValueType
                Case EditType.float
                    ' Either comma or period is entered as the culture's separator.
-                   If Asc(e.KeyChar) = 44 OrElse Asc(e.KeyChar) = 46 Then
+                   If Asc(e.KeyChar) = NumEdit.KeyCode.Comma OrElse Asc(e.KeyChar) = NumEdit.KeyCode.Point Then
                        If e.KeyChar.Equals(_NumberDecimalSeparator) = False Then
                            e.KeyChar = _NumberDecimalSeparator
                        End If
