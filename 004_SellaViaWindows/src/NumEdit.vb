@@ -228,13 +228,13 @@ Public Class NumEdit
 
                Dim val As Double
 
-               Dim uit As Boolean = False
+               Dim isMeasurement As Boolean = False
                If _RangeOfValue = RangeValue.Varia Then
-                   uit = IsMeasurementUnit()
+                   isMeasurement = IsMeasurementUnit()
                End If
                ' The formula is evaluated unless a Varia text parses as one of the measurement
                ' types.
-               If uit = False Then
+               If isMeasurement = False Then
                    ADFormularParser.Obj.Formular = Text
                    val = ADFormularParser.Obj.Result
                    If ADFormularParser.Obj.IsError Then
