@@ -466,7 +466,7 @@ Public Class NumEdit
        ''' Control characters such as Backspace always pass. The separator is re-read on every key,
        ''' so a culture change takes effect.
        ''' </summary>
-       Private Sub NumEdit2_KeyPress(ByVal sender As Object, ByVal e As KeyPressEventArgs) Handles Me.KeyPress
+       Private Sub NumEditNL_KeyPress(ByVal sender As Object, ByVal e As KeyPressEventArgs) Handles Me.KeyPress
            If Char.IsControl(e.KeyChar) = True Then Exit Sub
            Dim val As Decimal
            _NumberDecimalSeparator = System.Globalization.NumberFormatInfo.CurrentInfo.NumberDecimalSeparator
