@@ -27,14 +27,14 @@ Public Class IndexLabel
     ''' The labels auto-size, so any text change resizes one of them and re-lays out all four.
     ''' </summary>
     Private Sub TextLabel_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles TextLabel.Resize, NotationLabel.Resize, Index_Label.Resize, MeasureLabel.Resize
-        Dim lKey As Integer = IndexOverlap()
+        Dim overlap As Integer = IndexOverlap()
 
         NotationLabel.Location = New Point(TextLabel.Width, 0)
 
         ' The index sits a quarter of the text label's height lower. A height of 13 gives 13 \ 4 =
         ' 3 pixels.
-        Index_Label.Location = New Point(TextLabel.Width + NotationLabel.Width - lKey, TextLabel.Height \ 4)
-        MeasureLabel.Location = New Point(TextLabel.Width + NotationLabel.Width - lKey + Index_Label.Width, 0)
+        Index_Label.Location = New Point(TextLabel.Width + NotationLabel.Width - overlap, TextLabel.Height \ 4)
+        MeasureLabel.Location = New Point(TextLabel.Width + NotationLabel.Width - overlap + Index_Label.Width, 0)
         ' Raises this control's own Resize so IndexLabel_Resize shrinks or grows the outer size to
         ' fit.
         Me.OnResize(EventArgs.Empty)
@@ -46,11 +46,11 @@ Public Class IndexLabel
     End Function
 
     Private Sub IndexLabel_Resize(sender As Object, e As EventArgs) Handles Me.Resize
-        Dim lKey As Integer = IndexOverlap()
+        Dim overlap As Integer = IndexOverlap()
 
         ' Width is the sum of the four widths minus the overlap. Height ends at the bottom of the
         ' index label because it sits lowest.
-        Me.Size = New Size(TextLabel.Width + NotationLabel.Width + Index_Label.Width + MeasureLabel.Width - lKey, Index_Label.Top + Index_Label.Height)
+        Me.Size = New Size(TextLabel.Width + NotationLabel.Width + Index_Label.Width + MeasureLabel.Width - overlap, Index_Label.Top + Index_Label.Height)
     End Sub
 
     <Browsable(True), DesignerSerializationVisibility(DesignerSerializationVisibility.Visible)>
