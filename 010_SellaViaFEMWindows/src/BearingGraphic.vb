@@ -274,8 +274,8 @@ Public Class BearingGraphic
         properties = _IntermediateValueLine.Tag
         ' Fraction of the straight span from the first to the last node. For example, x = 3 on a
         ' 12 long span gives 0.25, which places the absolute point a quarter of the way.
-        Dim index As Double = x / System.Math.Sqrt((mLastNote.X - mFirstNote.X) ^ 2 + (mLastNote.Y - mFirstNote.Y) ^ 2)
-        properties.SetNewValues(New PointF(mFirstNote.X + index * (mLastNote.X - mFirstNote.X), mFirstNote.Y + index * (mLastNote.Y - mFirstNote.Y)), New PointF(x, 0.0), value)
+        Dim fraction As Double = x / System.Math.Sqrt((mLastNote.X - mFirstNote.X) ^ 2 + (mLastNote.Y - mFirstNote.Y) ^ 2)
+        properties.SetNewValues(New PointF(mFirstNote.X + fraction * (mLastNote.X - mFirstNote.X), mFirstNote.Y + fraction * (mLastNote.Y - mFirstNote.Y)), New PointF(x, 0.0), value)
 
     End Sub
 #End Region
