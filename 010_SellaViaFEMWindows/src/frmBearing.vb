@@ -125,11 +125,11 @@ Public Class frmBearing
             End Select
             LoadCaseValuesDataGridView.Rows.Clear()
             If Not loadValues Is Nothing Then
-                Dim yn As Integer = loadValues.GetUpperBound(1)
+                Dim upperBound As Integer = loadValues.GetUpperBound(1)
                 LoadCaseValuesDataGridView.Columns("Values").HeaderText = (InternalForcesTyp.SelectedItem.ToString()).Trim
                 ' Index 0 of the second dimension is skipped. With an upper bound of 4, rows 1 to
                 ' 4 are shown.
-                For i As Integer = 1 To yn
+                For i As Integer = 1 To upperBound
                     LoadCaseValuesDataGridView.Rows.Add(i, loadValues(Lf, i))
                 Next
             End If
