@@ -63,7 +63,7 @@ Public Class frmDeformation
 
             ' Items hold "1" to maxLF in order, so index 0 maps to load case 1 and the first
             ' dimension of fz is read from 1.
-            Dim LoadCase As Integer = CInt(LoadCaseNr.SelectedIndex + 1)
+            Dim LoadCase As Integer = LoadCaseNr.SelectedIndex + 1
             '-------------------------------------------------------
             Dim fz(,) As Double = Nothing
             '-------------------------------------------------------
