@@ -173,8 +173,7 @@ Public Class frmBearingValue
         ' window is open, then put back.
         Dim BackupDocument As Printing.PrintDocument = _Printer.PrintDocument
         _Printer.PrintDocument = PrintDocument1
-        Dim Picture As vp_Picture = _Graphic.Picture
-        Result = ScaleWindow.Display(Picture, _Printer) = System.Windows.Forms.DialogResult.OK
+        Result = ScaleWindow.Display(_Graphic.Picture, _Printer) = System.Windows.Forms.DialogResult.OK
         ScaleWindow.Dispose()
         _Printer.PrintDocument = BackupDocument
         Return Result
