@@ -50,14 +50,14 @@ Partial Public Class frmHhitInput
     ''' selects the entry matching m_hHit, so m_hHit must be set before this runs.
     ''' </summary>
     Private Sub FillhHitComboBox()
-        Dim hz As HitPosition = ViewController.Model
+        Dim position As HitPosition = ViewController.Model
 
         ' Without a design code or case there is no range to ask for, so the list keeps its
         ' previous entries.
-        If (hz.GeneralStatements.DesignCode.Length = 0) Or (hz.Geometry.GeometryCase.Length = 0) Then Exit Sub
+        If (position.GeneralStatements.DesignCode.Length = 0) Or (position.Geometry.GeometryCase.Length = 0) Then Exit Sub
         Dim stepsize As Integer = 1
         Dim from As Integer, _to As Integer
-        m_ValidatingValues.GetRange("hHIT", hz.GeneralStatements.DesignCode, hz.Geometry.GeometryCase, from, _to)
+        m_ValidatingValues.GetRange("hHIT", position.GeneralStatements.DesignCode, position.Geometry.GeometryCase, from, _to)
 
         ' The range comes back at ten times the cm value the list is built on. For example,
         ' 160..280 becomes 16..28, giving 13 entries. CInt rounds halves to even, so 185 becomes
@@ -67,7 +67,7 @@ Partial Public Class frmHhitInput
         _to = CInt(_to / 10)
 
         ' This case ignores the queried range and always offers 18, 20, …, 28 cm, six entries.
-        If hz.Geometry.GeometryCase = "Case1_3" Then
+        If position.Geometry.GeometryCase = "Case1_3" Then
             from = 18
             _to = 28
             stepsize = 2
@@ -109,7 +109,7 @@ Partial Public Class frmHhitInput
             ' DoNotRefresh is cleared here, so the selection change runs the handler and writes
             ' the snapped height back to h and hHIT. For example, 23 cm gives (23 - 18) \ 2 = 2,
             ' which selects 22.
-            If hz.Geometry.GeometryCase = "Case1_3" Then
+            If position.Geometry.GeometryCase = "Case1_3" Then
                 Dim old = DoNotRefresh
                 DoNotRefresh = False
                 Dim val As Integer = CInt(Math.Round(m_hHit.hHIT(Linear.cm), 0))
@@ -164,9 +164,9 @@ Partial Public Class frmHhitInput
 
     Private Sub RefreshAllValues(ByVal data As IGeoData)
         If data Is Nothing Then Exit Sub
-        Dim hz As HitPosition = ViewController.Model
+        Dim position As HitPosition = ViewController.Model
 
-        Dim hide As Boolean = hz.Geometry.GeometryCase = "Case1_3"
+        Dim hide As Boolean = position.Geometry.GeometryCase = "Case1_3"
 
         If TypeOf data Is hHitGeometry Then
             ' Keeps the selection handler from writing back to the model while the controls are
@@ -192,14 +192,14 @@ Partial Public Class frmHhitInput
         ViewController.Enabled = False
         Dim stepsize As Integer = 1
         Dim from As Integer, _to As Integer
-        Dim hz As HitPosition = ViewController.Model
-        m_ValidatingValues.GetRange("hHIT", hz.GeneralStatements.DesignCode, hz.Geometry.GeometryCase, from, _to)
+        Dim position As HitPosition = ViewController.Model
+        m_ValidatingValues.GetRange("hHIT", position.GeneralStatements.DesignCode, position.Geometry.GeometryCase, from, _to)
 
         from = CInt(from / 10)
 
         _to = CInt(_to / 10)
 
-        If hz.Geometry.GeometryCase = "Case1_3" Then
+        If position.Geometry.GeometryCase = "Case1_3" Then
             from = 18
             _to = 28
             stepsize = 2
@@ -273,8 +273,8 @@ Partial Public Class frmHhitInput
                 ' Any of these triggers a full refresh. Units are refreshed only on the first one,
                 ' while m_IsInit is still set.
                 Case "IModel", "Geomentry.GeometryCase", "GeneralStatements.DesignCode"
-                    Dim hz As HitPosition = ViewController.Model
-                    RefreshAllValues(hz.Geometry.GetComponent(Of hHitGeometry))
+                    Dim position As HitPosition = ViewController.Model
+                    RefreshAllValues(position.Geometry.GetComponent(Of hHitGeometry))
                     If m_IsInit Then
                         RefreshMearsureUnits()
                     End If
@@ -337,16 +337,16 @@ Partial Public Class frmHhitInput
     Private Sub CultureChanged(ByVal sender As Object, ByVal e As EventArgs)
         ' Reapplying resources can reset the control texts, so the values are refilled afterwards.
         m_LanguageService.ApplyResources(New ComponentResourceManager(Me.GetType), hHitPanel, m_LanguageService.Culture, True)
-        Dim hz As HitPosition = ViewController.Model
-        RefreshAllValues(hz.Geometry.GetComponent(Of hHitGeometry))
+        Dim position As HitPosition = ViewController.Model
+        RefreshAllValues(position.Geometry.GetComponent(Of hHitGeometry))
     End Sub
 
     Private Sub SetDeadLoad()
-        Dim hz As HitPosition = ViewController.Model
-        Dim loads As LoadsCase2To3 = hz.Loads.GetComponent(Of LoadsCase2To3)
+        Dim position As HitPosition = ViewController.Model
+        Dim loads As LoadsCase2To3 = position.Loads.GetComponent(Of LoadsCase2To3)
         If Not loads Is Nothing Then
             If loads.gSlabAuto Then
-                Dim geometry As hHitGeometry = CType(hz.Geometry.GetComponent(Of hHitGeometry), hHitGeometry)
+                Dim geometry As hHitGeometry = CType(position.Geometry.GetComponent(Of hHitGeometry), hHitGeometry)
                 ' Runs only while the slab load is automatic and a LoadsCase2To3 exists. The load
                 ' is the thickness in m times 25, so 0.20 m gives 5.0 kN/m².
                 loads.gSlab(SellaVia.Measurement.Distributedload.kN_m2) = geometry.h(SellaVia.Measurement.Linear.m) * 25
