@@ -544,14 +544,14 @@ Public Class frmSpecialElements
             Dim data As HitPosition = CType(ViewController, IController).Model
             ' Looked up by row index, like the HT element parts, so grid rows and
             ' XTransportAnchorParts must stay in the same order.
-            Dim hitsp As ITransportAnchorPart = CType(m_specialElements, HITSpecialElements).TransportAnchors.XTransportAnchorParts(e.RowIndex)
+            Dim transportAnchorPart As ITransportAnchorPart = CType(m_specialElements, HITSpecialElements).TransportAnchors.XTransportAnchorParts(e.RowIndex)
             Select Case XTransportAnchorDataGridView.Columns(e.ColumnIndex).Name
                 Case "XTransportAnchorSpace"
-                    hitsp.Margin(locAppMeasureUnit.SlabLinearUnit) = CDbl(XTransportAnchorDataGridView.CurrentCell.Value)
+                    transportAnchorPart.Margin(locAppMeasureUnit.SlabLinearUnit) = CDbl(XTransportAnchorDataGridView.CurrentCell.Value)
                 Case "XTransportAnchorWidth"
-                    hitsp.Width(locAppMeasureUnit.SlabLinearUnit) = CDbl(XTransportAnchorDataGridView.CurrentCell.Value)
+                    transportAnchorPart.Width(locAppMeasureUnit.SlabLinearUnit) = CDbl(XTransportAnchorDataGridView.CurrentCell.Value)
                 Case "XTransportAnchorName"
-                    hitsp.Name = CType(XTransportAnchorDataGridView.CurrentCell.Value, String)
+                    transportAnchorPart.Name = CType(XTransportAnchorDataGridView.CurrentCell.Value, String)
             End Select
         End If
     End Sub
@@ -600,14 +600,14 @@ Public Class frmSpecialElements
 
         If _YTransportAnchorCellBeginEdit Then
             Dim data As HitPosition = CType(ViewController, IController).Model
-            Dim hitsp As ITransportAnchorPart = CType(m_specialElements, HITSpecialElements).TransportAnchors.YTransportAnchorParts(e.RowIndex)
+            Dim transportAnchorPart As ITransportAnchorPart = CType(m_specialElements, HITSpecialElements).TransportAnchors.YTransportAnchorParts(e.RowIndex)
             Select Case YTransportAnchorDataGridView.Columns(e.ColumnIndex).Name
                 Case "YTransportAnchorSpace"
-                    hitsp.Margin(locAppMeasureUnit.SlabLinearUnit) = CDbl(YTransportAnchorDataGridView.CurrentCell.Value)
+                    transportAnchorPart.Margin(locAppMeasureUnit.SlabLinearUnit) = CDbl(YTransportAnchorDataGridView.CurrentCell.Value)
                 Case "YTransportAnchorWidth"
-                    hitsp.Width(locAppMeasureUnit.SlabLinearUnit) = CDbl(YTransportAnchorDataGridView.CurrentCell.Value)
+                    transportAnchorPart.Width(locAppMeasureUnit.SlabLinearUnit) = CDbl(YTransportAnchorDataGridView.CurrentCell.Value)
                 Case "YTransportAnchorName"
-                    hitsp.Name = CType(YTransportAnchorDataGridView.CurrentCell.Value, String)
+                    transportAnchorPart.Name = CType(YTransportAnchorDataGridView.CurrentCell.Value, String)
             End Select
 
         End If
