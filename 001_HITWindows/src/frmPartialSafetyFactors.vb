@@ -336,15 +336,15 @@ Public Class frmPartialSafetyFactors
 
     Private Sub TSFBackButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TSFBackButton.Click
         ' PSFTabPage must sit in a TabControl; the wizard steps are that control's pages.
-        Dim tbcCtrlC As TabControl = CType(Me.PSFTabPage.Parent, TabControl)
-        If tbcCtrlC.SelectedIndex > 0 Then tbcCtrlC.SelectedIndex -= 1
+        Dim tabControl As TabControl = CType(Me.PSFTabPage.Parent, TabControl)
+        If tabControl.SelectedIndex > 0 Then tabControl.SelectedIndex -= 1
     End Sub
 
     Private Sub PSFContinueButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PSFContinueButton.Click
-        Dim tbcCtrlC As TabControl = CType(Me.PSFTabPage.Parent, TabControl)
+        Dim tabControl As TabControl = CType(Me.PSFTabPage.Parent, TabControl)
         ' On the last page Continue starts the calculation instead of moving on.
-        If tbcCtrlC.SelectedIndex < tbcCtrlC.TabCount - 1 Then
-            tbcCtrlC.SelectedIndex += 1
+        If tabControl.SelectedIndex < tabControl.TabCount - 1 Then
+            tabControl.SelectedIndex += 1
         Else
             ' Repaints the button before the calculation starts.
             DirectCast(sender, Button).Refresh()
