@@ -444,22 +444,22 @@ Public Class frmGeoSlabInput : Inherits frmViewBase : Implements IView : Impleme
             Next
 
         Else
-            Dim Shours As New List(Of Tuple(Of String, String))
+            Dim coverTexts As New List(Of Tuple(Of String, String))
             For i As Integer = 0 To m_DesignCode.ConcreteCovers.Count - 1
                 ' The displayed text is in the main unit, and the bracketed part holds the cm
                 ' value.
                 Dim value1 As String = locAppMeasureUnit.ValueToStringWithFormat(MeasurementBase(Of SellaVia.Measurement.Linear, MeasurementUnit(Of SellaVia.Measurement.Linear)).Convert(m_DesignCode.ConcreteCovers(i).Value(SellaVia.Measurement.Linear.cm), SellaVia.Measurement.Linear.cm, locAppMeasureUnit.MainLinearUnit), EVarNameID.nomC)
                 Dim value2 As Double = m_DesignCode.ConcreteCovers(i).Value(SellaVia.Measurement.Linear.cm)
                 Dim value2S As String = value2.ToString
-                Shours.Add(New Tuple(Of String, String)(value1, value2S))
+                coverTexts.Add(New Tuple(Of String, String)(value1, value2S))
                 If Math.Abs(m_DesignCode.ConcreteCovers(i).Value(SellaVia.Measurement.Linear.mm) - selectValue) < 0.001 Then
                     selIndex = i
                 End If
             Next
 
             ' Needs at least one cover, because Max over an empty list throws.
-            Dim maxLengh As Integer = Shours.Max(Function(t) t.Item1.Length)
-            For Each t In Shours
+            Dim maxLengh As Integer = coverTexts.Max(Function(t) t.Item1.Length)
+            For Each t In coverTexts
                 ' Each character shorter than the longest entry is made up with two leading
                 ' spaces. Example: longest 5, this 3 gives PadLeft(7), i.e. 4 spaces, and
                 ' PadRight(9) adds 2 trailing spaces before the bracket.
@@ -505,19 +505,19 @@ Public Class frmGeoSlabInput : Inherits frmViewBase : Implements IView : Impleme
             Next
 
         Else
-            Dim Shours As New List(Of Tuple(Of String, String))
+            Dim coverTexts As New List(Of Tuple(Of String, String))
             For i As Integer = 0 To m_DesignCode.ConcreteCovers.Count - 1
                 Dim value1 As String = locAppMeasureUnit.ValueToStringWithFormat(MeasurementBase(Of SellaVia.Measurement.Linear, MeasurementUnit(Of SellaVia.Measurement.Linear)).Convert(m_DesignCode.ConcreteCovers(i).Value(SellaVia.Measurement.Linear.cm), SellaVia.Measurement.Linear.cm, locAppMeasureUnit.MainLinearUnit), EVarNameID.nomC)
                 Dim value2 As Double = m_DesignCode.ConcreteCovers(i).Value(SellaVia.Measurement.Linear.cm)
                 Dim value2S As String = value2.ToString
-                Shours.Add(New Tuple(Of String, String)(value1, value2S))
+                coverTexts.Add(New Tuple(Of String, String)(value1, value2S))
                 If Math.Abs(m_DesignCode.ConcreteCovers(i).Value(SellaVia.Measurement.Linear.mm) - selectValue) < 0.001 Then
                     selIndex = i
                 End If
             Next
 
-            Dim maxLengh As Integer = Shours.Max(Function(t) t.Item1.Length)
-            For Each t In Shours
+            Dim maxLengh As Integer = coverTexts.Max(Function(t) t.Item1.Length)
+            For Each t In coverTexts
                 Dim padLeft As Integer = t.Item1.Length + (maxLengh - t.Item1.Length) * 2
                 Dim padright As Integer = padLeft + 2
                 nomCyComboBox.Items.Add(String.Format("{0} ({1})", t.Item1.PadLeft(padLeft).PadRight(padright), t.Item2))
