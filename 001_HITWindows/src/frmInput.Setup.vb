@@ -330,36 +330,36 @@ Partial Public Class frmInput
 
         ' Assumes an item is already selected. A Nothing SelectedItem would fail on .Value.
         If CInt(CType(TypeOfSlabComboBox.SelectedItem, SellaVia.ValueListItem).Value) <> locPosition.GeneralStatements.SlabType Then
-            Dim lFound As Boolean = True
+            Dim notFound As Boolean = True
             For mIndex As Integer = 0 To Me.TypeOfSlabComboBox.Items.Count - 1 Step 1
                 If CInt(CType(Me.TypeOfSlabComboBox.Items(mIndex), SellaVia.ValueListItem).Value) = locPosition.GeneralStatements.SlabType Then
                     Me.TypeOfSlabComboBox.SelectedIndex = mIndex
-                    lFound = False
+                    notFound = False
                     Exit For
                 End If
             Next mIndex
 
-            ' lFound stays True when no item matched. The form then shows the first entry and
+            ' notFound stays True when no item matched. The form then shows the first entry and
             ' the model is reset to PrefabricatedSlab.
-            If lFound AndAlso Me.TypeOfSlabComboBox.Items.Count > 0 Then
+            If notFound AndAlso Me.TypeOfSlabComboBox.Items.Count > 0 Then
                 Me.TypeOfSlabComboBox.SelectedIndex = 0
                 locPosition.GeneralStatements.SlabType = SlabType.PrefabricatedSlab
             End If
         End If
         If CInt(CType(Me.CutOptimizingComboBox.SelectedItem, SellaVia.ValueListItem).Value) <> locPosition.GeneralStatements.CuttingType Then
 
-            Dim lFound As Boolean = True
+            Dim notFound As Boolean = True
 
             For mIndex As Integer = 0 To Me.CutOptimizingComboBox.Items.Count - 1 Step 1
                 If CInt(CType(Me.CutOptimizingComboBox.Items(mIndex), SellaVia.ValueListItem).Value) = locPosition.GeneralStatements.CuttingType Then
                     Me.CutOptimizingComboBox.SelectedIndex = mIndex
-                    lFound = False
+                    notFound = False
                     Exit For
                 End If
             Next mIndex
 
             ' Same fallback as for the slab type, with the model reset to I_MeterElements.
-            If lFound AndAlso Me.CutOptimizingComboBox.Items.Count > 0 Then
+            If notFound AndAlso Me.CutOptimizingComboBox.Items.Count > 0 Then
                 Me.CutOptimizingComboBox.SelectedIndex = 0
                 locPosition.GeneralStatements.CuttingType = Project.CuttingType.I_MeterElements
             End If
@@ -425,15 +425,15 @@ Partial Public Class frmInput
         ' Searches only when the selection differs. If no item matches, the first is shown but
         ' the model value is left unchanged.
         If CInt(CType(Me.FireProtectionComboBox.SelectedItem, SellaVia.ValueListItem).Value) <> locPosition.GeneralStatements.FireProtection Then
-            Dim lFound As Boolean = True
+            Dim notFound As Boolean = True
             For mIndex As Integer = 0 To FireProtectionComboBox.Items.Count - 1 Step 1
                 If CInt(CType(Me.FireProtectionComboBox.Items(mIndex), SellaVia.ValueListItem).Value) = locPosition.GeneralStatements.FireProtection Then
                     Me.FireProtectionComboBox.SelectedIndex = mIndex
-                    lFound = False
+                    notFound = False
                     Exit For
                 End If
             Next mIndex
-            If lFound Then
+            If notFound Then
                 Me.FireProtectionComboBox.SelectedIndex = 0
             End If
         End If
