@@ -455,12 +455,12 @@ Partial Public Class frmInput
 
     Private Sub ReceivePositionButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ReceivePositionButton.Click
         ' The text in the position box identifies an existing element.
-        Dim dblel As SellaVia.Data.StructureElement = mData.CurrentComponentContains(PositionTextBox.Text)
-        If Not dblel Is Nothing Then
+        Dim existingElement As SellaVia.Data.StructureElement = mData.CurrentComponentContains(PositionTextBox.Text)
+        If Not existingElement Is Nothing Then
 
             ' Answering No leaves the project unchanged.
             If MessageBox.Show(My.Resources.InputResources.PositionExists, My.Resources.InputResources.InfoText, MessageBoxButtons.YesNo, MessageBoxIcon.Information) = System.Windows.Forms.DialogResult.Yes Then
-                mData.ReplaceElement(dblel, locPosition, True)
+                mData.ReplaceElement(existingElement, locPosition, True)
             End If
 
         Else
