@@ -28,9 +28,9 @@ Partial Public Class frmHhitInput
             Me.m_ValidatingValues = controller.ValidatingValues
         End If
 
-        hHITLabel.TextMeasure = String.Format("[{0}]", CType(locAppMeasureUnit, IHitMeasurement).hHITLinearUnit.Symbol)
-        hLabel.TextMeasure = String.Format("[{0}]", CType(locAppMeasureUnit, IHitMeasurement).MainLinearUnit.Symbol)
-        vLabel.TextMeasure = String.Format("[{0}]", CType(locAppMeasureUnit, IHitMeasurement).MainLinearUnit.Symbol)
+        hHITLabel.TextMeasure = String.Format("[{0}]", locAppMeasureUnit.hHITLinearUnit.Symbol)
+        hLabel.TextMeasure = String.Format("[{0}]", locAppMeasureUnit.MainLinearUnit.Symbol)
+        vLabel.TextMeasure = String.Format("[{0}]", locAppMeasureUnit.MainLinearUnit.Symbol)
 
         m_LanguageService = CType(HIT.Services.ApplicationServices.GetInstance().GetService(GetType(ILanguageService)), ILanguageService)
         If Not (m_LanguageService Is Nothing) Then
@@ -75,9 +75,9 @@ Partial Public Class frmHhitInput
 
 
         hHitComboBox.Items.Clear()
-        If CType(locAppMeasureUnit, IHitMeasurement).hHITLinearUnit.Symbol = Linear.cm.Symbol Then
+        If locAppMeasureUnit.hHITLinearUnit.Symbol = Linear.cm.Symbol Then
             For i As Integer = from To _to Step stepsize
-                hHitComboBox.Items.Add(locAppMeasureUnit.ValueToStringWithFormat(MeasurementBase(Of Linear, MeasurementUnit(Of Linear)).Convert(i, Linear.cm, CType(locAppMeasureUnit, IHitMeasurement).hHITLinearUnit), EVarNameID.hHIT))
+                hHitComboBox.Items.Add(locAppMeasureUnit.ValueToStringWithFormat(MeasurementBase(Of Linear, MeasurementUnit(Of Linear)).Convert(i, Linear.cm, locAppMeasureUnit.hHITLinearUnit), EVarNameID.hHIT))
             Next
         Else
             ' In a non-cm unit each entry shows the converted value followed by the cm value in
@@ -86,7 +86,7 @@ Partial Public Class frmHhitInput
 
 
             For i As Integer = from To _to Step stepsize
-                Dim str As String = locAppMeasureUnit.ValueToStringWithFormat(MeasurementBase(Of Linear, MeasurementUnit(Of Linear)).Convert(i, Linear.cm, CType(locAppMeasureUnit, IHitMeasurement).hHITLinearUnit), EVarNameID.hHIT)
+                Dim str As String = locAppMeasureUnit.ValueToStringWithFormat(MeasurementBase(Of Linear, MeasurementUnit(Of Linear)).Convert(i, Linear.cm, locAppMeasureUnit.hHITLinearUnit), EVarNameID.hHIT)
                 Dim str1 As String = i.ToString("0")
                 lst.Add(New Tuple(Of String, String)(str, str1))
             Next
@@ -174,9 +174,9 @@ Partial Public Class frmHhitInput
             DoNotRefresh = True
             m_hHit = CType(data, hHitGeometry)
             FillhHitComboBox()
-            hHitComboBox.Text = locAppMeasureUnit.ValueToStringWithFormat(m_hHit.hHIT(CType(locAppMeasureUnit, IHitMeasurement).hHITLinearUnit), EVarNameID.hHIT)
-            hNumEdit.Text = locAppMeasureUnit.ValueToStringWithFormat(m_hHit.h(CType(locAppMeasureUnit, IHitMeasurement).MainLinearUnit), EVarNameID.h)
-            vNumEdit.Text = locAppMeasureUnit.ValueToStringWithFormat(m_hHit.v(CType(locAppMeasureUnit, IHitMeasurement).MainLinearUnit), EVarNameID.v)
+            hHitComboBox.Text = locAppMeasureUnit.ValueToStringWithFormat(m_hHit.hHIT(locAppMeasureUnit.hHITLinearUnit), EVarNameID.hHIT)
+            hNumEdit.Text = locAppMeasureUnit.ValueToStringWithFormat(m_hHit.h(locAppMeasureUnit.MainLinearUnit), EVarNameID.h)
+            vNumEdit.Text = locAppMeasureUnit.ValueToStringWithFormat(m_hHit.v(locAppMeasureUnit.MainLinearUnit), EVarNameID.v)
 
             hContainerPanel.Visible = Not hide
             vContainerPanel.Visible = Not hide
@@ -211,14 +211,14 @@ Partial Public Class frmHhitInput
         ' The slab thickness is set to the chosen height before the dead load is recomputed from
         ' it.
         m_hHit.h(Linear.cm) = v
-        hNumEdit.Text = locAppMeasureUnit.ValueToStringWithFormat(m_hHit.h(CType(locAppMeasureUnit, IHitMeasurement).MainLinearUnit), EVarNameID.h)
+        hNumEdit.Text = locAppMeasureUnit.ValueToStringWithFormat(m_hHit.h(locAppMeasureUnit.MainLinearUnit), EVarNameID.h)
         SetDeadLoad()
         ' If the formatted thickness, read back, is below the stored value, h is rounded up at one
         ' decimal fewer so the display never shows less. For example, "7.87" becomes 7.9.
-        If MeasurementBase(Of Linear, MeasurementUnit(Of Linear)).Convert(CDbl(hNumEdit.Text), CType(locAppMeasureUnit, IHitMeasurement).MainLinearUnit, Linear.cm) < m_hHit.h(Linear.cm) Then
+        If MeasurementBase(Of Linear, MeasurementUnit(Of Linear)).Convert(CDbl(hNumEdit.Text), locAppMeasureUnit.MainLinearUnit, Linear.cm) < m_hHit.h(Linear.cm) Then
             Dim decimals As Integer = GetDecimals(hNumEdit.Text)
-            m_hHit.h(CType(locAppMeasureUnit, IHitMeasurement).MainLinearUnit) = SellaVia.Math.MathPlus.RoundUp(CDbl(hNumEdit.Text), decimals - 1)
-            hNumEdit.Text = locAppMeasureUnit.ValueToStringWithFormat(m_hHit.h(CType(locAppMeasureUnit, IHitMeasurement).MainLinearUnit), EVarNameID.h)
+            m_hHit.h(locAppMeasureUnit.MainLinearUnit) = SellaVia.Math.MathPlus.RoundUp(CDbl(hNumEdit.Text), decimals - 1)
+            hNumEdit.Text = locAppMeasureUnit.ValueToStringWithFormat(m_hHit.h(locAppMeasureUnit.MainLinearUnit), EVarNameID.h)
         End If
 
         ViewController.Enabled = oldEnable
@@ -238,7 +238,7 @@ Partial Public Class frmHhitInput
         If Double.TryParse(hNumEdit.Text, d) = False Then
             e.Cancel = True
         Else
-            m_hHit.h(CType(locAppMeasureUnit, IHitMeasurement).MainLinearUnit) = CDbl(hNumEdit.Text)
+            m_hHit.h(locAppMeasureUnit.MainLinearUnit) = CDbl(hNumEdit.Text)
         End If
     End Sub
 
@@ -246,17 +246,17 @@ Partial Public Class frmHhitInput
     Protected Overrides Sub RefreshMearsureUnits()
         FillhHitComboBox()
 
-        If CType(locAppMeasureUnit, IHitMeasurement).hHITLinearUnit.Symbol = Linear.cm.Symbol Then
-            hHITLabel.TextMeasure = String.Format("[{0}]", CType(locAppMeasureUnit, IHitMeasurement).hHITLinearUnit.Symbol)
+        If locAppMeasureUnit.hHITLinearUnit.Symbol = Linear.cm.Symbol Then
+            hHITLabel.TextMeasure = String.Format("[{0}]", locAppMeasureUnit.hHITLinearUnit.Symbol)
         Else
-            hHITLabel.TextMeasure = String.Format("[{0} ({1})]", CType(locAppMeasureUnit, IHitMeasurement).hHITLinearUnit.Symbol, Linear.cm.Symbol)
+            hHITLabel.TextMeasure = String.Format("[{0} ({1})]", locAppMeasureUnit.hHITLinearUnit.Symbol, Linear.cm.Symbol)
         End If
 
 
         ' h and v are only converted when the main unit really changed.
-        If CurrentMainLinearUnit.Symbol <> CType(locAppMeasureUnit, IHitMeasurement).MainLinearUnit.Symbol Then
-            ControlRefreshLinealUnit(hLabel, hNumEdit, CurrentMainLinearUnit, CType(locAppMeasureUnit, IHitMeasurement).MainLinearUnit, EVarNameID.h)
-            ControlRefreshLinealUnit(vLabel, vNumEdit, CurrentMainLinearUnit, CType(locAppMeasureUnit, IHitMeasurement).MainLinearUnit, EVarNameID.v)
+        If CurrentMainLinearUnit.Symbol <> locAppMeasureUnit.MainLinearUnit.Symbol Then
+            ControlRefreshLinealUnit(hLabel, hNumEdit, CurrentMainLinearUnit, locAppMeasureUnit.MainLinearUnit, EVarNameID.h)
+            ControlRefreshLinealUnit(vLabel, vNumEdit, CurrentMainLinearUnit, locAppMeasureUnit.MainLinearUnit, EVarNameID.v)
         End If
     End Sub
     Protected Overrides Sub RefreshTVName()
@@ -304,9 +304,9 @@ Partial Public Class frmHhitInput
             ' refreshes the field.
             Select Case names(names.Length - 1)
                 Case "h"
-                    hNumEdit.Text = locAppMeasureUnit.ValueToStringWithFormat(m_hHit.h(CType(locAppMeasureUnit, IHitMeasurement).MainLinearUnit), EVarNameID.h)
+                    hNumEdit.Text = locAppMeasureUnit.ValueToStringWithFormat(m_hHit.h(locAppMeasureUnit.MainLinearUnit), EVarNameID.h)
                 Case "v"
-                    vNumEdit.Text = locAppMeasureUnit.ValueToStringWithFormat(m_hHit.v(CType(locAppMeasureUnit, IHitMeasurement).MainLinearUnit), EVarNameID.v)
+                    vNumEdit.Text = locAppMeasureUnit.ValueToStringWithFormat(m_hHit.v(locAppMeasureUnit.MainLinearUnit), EVarNameID.v)
                 Case Else
             End Select
         End If
@@ -325,7 +325,7 @@ Partial Public Class frmHhitInput
         If Double.TryParse(vNumEdit.Text, d) = False Then
             e.Cancel = True
         Else
-            m_hHit.v(CType(locAppMeasureUnit, IHitMeasurement).MainLinearUnit) = CDbl(vNumEdit.Text)
+            m_hHit.v(locAppMeasureUnit.MainLinearUnit) = CDbl(vNumEdit.Text)
         End If
     End Sub
 

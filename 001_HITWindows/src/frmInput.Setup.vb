@@ -390,8 +390,8 @@ Partial Public Class frmInput
 
         Case3PreselectionContainerPanel.Visible = False
 
-        Me.CvzIndexLabel.TextMeasure = String.Format("[{0}]", CType(Me.locAppMeasureUnit, IHitMeasurement).CvzSpringStiffnessUnit.Symbol)
-        Me.CmIndexLabel.TextMeasure = String.Format("[{0}]", CType(Me.locAppMeasureUnit, IHitMeasurement).CmTorsionalStiffnessUnit.Symbol)
+        Me.CvzIndexLabel.TextMeasure = String.Format("[{0}]", Me.locAppMeasureUnit.CvzSpringStiffnessUnit.Symbol)
+        Me.CmIndexLabel.TextMeasure = String.Format("[{0}]", Me.locAppMeasureUnit.CmTorsionalStiffnessUnit.Symbol)
 
         ' The spring constant is optional. Without it, the radio buttons and values keep their
         ' current state.
@@ -401,8 +401,8 @@ Partial Public Class frmInput
             SpringConstantFreeRadioButton.Checked = Not mSoilConstant.DefaultValues
             ' Values are converted to the current unit and shown without decimals, e.g. 12.6
             ' shows as "13".
-            CvzNumEditNL.Text = mSoilConstant.Cvz(CType(Me.locAppMeasureUnit, IHitMeasurement).CvzSpringStiffnessUnit).ToString("0")
-            CmNumEditNL.Text = mSoilConstant.Cm(CType(Me.locAppMeasureUnit, IHitMeasurement).CmTorsionalStiffnessUnit).ToString("0")
+            CvzNumEditNL.Text = mSoilConstant.Cvz(Me.locAppMeasureUnit.CvzSpringStiffnessUnit).ToString("0")
+            CmNumEditNL.Text = mSoilConstant.Cm(Me.locAppMeasureUnit.CmTorsionalStiffnessUnit).ToString("0")
         End If
 
 
