@@ -40,7 +40,7 @@ Public Class frmSpecialElements
     Public Sub New()
         InitializeComponent()
         ' The view attaches to the controller before anything reads ViewController.Model.
-        CType(ViewController, IController).Attach(Me)
+        ViewController.Attach(Me)
         m_LanguageService = CType(CType(ApplicationServices.GetInstance(), IApplicationServices).GetService(GetType(ILanguageService)), ILanguageService)
         ' The handler is added only when the service exists. CultureChanged uses m_LanguageService
         ' and is raised only through this handler.
@@ -66,7 +66,7 @@ Public Class frmSpecialElements
                      "HitBearingCase2.Piece", "HitBearingCase3.Piece", "HitBearingCase4.Piece", "HitBearingCase5.Piece", "HitBearingCase6.Piece",
                      "HTElementPart.Margin"
 
-                    Dim hitpos As HitPosition = CType(ViewController, IController).Model
+                    Dim hitpos As HitPosition = ViewController.Model
                     Dim bearingData As HitBearingBase = hitpos.Bearing.GetComponent(Of HitBearingBase)()
 
                     Dim specialElements As HITSpecialElements = hitpos.SpecialElements
@@ -473,7 +473,7 @@ Public Class frmSpecialElements
         ' set in CellBeginEdit and cleared in CellEndEdit, so only cells the user has edited are
         ' written to the model.
         If _XHTElementCellBeginEdit Then
-            Dim data As HitPosition = CType(ViewController, IController).Model
+            Dim data As HitPosition = ViewController.Model
             ' The part is looked up by e.RowIndex. This holds only while the grid rows and
             ' XHTElementsParts have the same order and count.
             Dim part As IHTElementPart = CType(m_specialElements, HITSpecialElements).HTElements.XHTElementsParts(e.RowIndex)
@@ -504,7 +504,7 @@ Public Class frmSpecialElements
     Private Sub YSpecialElementsDataGridView_CellValidated(sender As Object, e As DataGridViewCellEventArgs) _
         Handles YSpecialElementsDataGridView.CellValidated
         If _YHTElementCellBeginEdit Then
-            Dim data As HitPosition = CType(ViewController, IController).Model
+            Dim data As HitPosition = ViewController.Model
             Dim part As IHTElementPart = CType(m_specialElements, HITSpecialElements).HTElements.YHTElementsParts(e.RowIndex)
             Select Case YSpecialElementsDataGridView.Columns(e.ColumnIndex).Name
                 Case "YSpace"
@@ -541,7 +541,7 @@ Public Class frmSpecialElements
     Private Sub XTransportAnchorDataGridView_CellValidated(sender As Object, e As DataGridViewCellEventArgs) _
         Handles XTransportAnchorDataGridView.CellValidated
         If _XTransportAnchorCellBeginEdit Then
-            Dim data As HitPosition = CType(ViewController, IController).Model
+            Dim data As HitPosition = ViewController.Model
             ' Looked up by row index, like the HT element parts, so grid rows and
             ' XTransportAnchorParts must stay in the same order.
             Dim transportAnchorPart As ITransportAnchorPart = CType(m_specialElements, HITSpecialElements).TransportAnchors.XTransportAnchorParts(e.RowIndex)
@@ -599,7 +599,7 @@ Public Class frmSpecialElements
         Handles YTransportAnchorDataGridView.CellValidated
 
         If _YTransportAnchorCellBeginEdit Then
-            Dim data As HitPosition = CType(ViewController, IController).Model
+            Dim data As HitPosition = ViewController.Model
             Dim transportAnchorPart As ITransportAnchorPart = CType(m_specialElements, HITSpecialElements).TransportAnchors.YTransportAnchorParts(e.RowIndex)
             Select Case YTransportAnchorDataGridView.Columns(e.ColumnIndex).Name
                 Case "YTransportAnchorSpace"
@@ -669,7 +669,7 @@ Public Class frmSpecialElements
     End Sub
 
     Private Sub RefreshHTEnabled()
-        Dim hitpos As HitPosition = CType(ViewController, IController).Model
+        Dim hitpos As HitPosition = ViewController.Model
         ' For geometry cases "Case1_1", "Case1_2" and "Case5", and for design code "US HIT2", HT
         ' elements are forced off and the checkbox is locked.
         If hitpos.Geometry.GeometryCase = "Case1_1" Or hitpos.Geometry.GeometryCase = "Case1_2" Or
@@ -779,7 +779,7 @@ Public Class frmSpecialElements
     ''' Panel按照雪橇长度做Cellvisiable
     ''' </summary>
     Private Sub SetXYSpecialElementsPanelVisibility(bearingData As HitBearingBase)
-        Dim hitpos As HitPosition = CType(ViewController, IController).Model
+        Dim hitpos As HitPosition = ViewController.Model
         ' The lifting moment controls are hidden here for every bearing case.
         lblLiftingMomentsX.Visible = False
         txtLiftingMomentsX.Visible = False
