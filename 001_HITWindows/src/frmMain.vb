@@ -669,7 +669,7 @@ Public Class frmMain
         Dim wLinearUnitSymbol As String = DirectCast(sender, ToolStripMenuItem).Text
 
         For i As Integer = 0 To wLinearUnits.GetUpperBound(0)
-            If DirectCast(wLinearUnits(i), MeasurementUnit).Symbol = wLinearUnitSymbol Then
+            If wLinearUnits(i).Symbol = wLinearUnitSymbol Then
                 ' EditLinearUnit is compared by reference to find which unit the menu was opened
                 ' for. If the slab and main units are the same instance, the slab unit is the one
                 ' changed.
@@ -894,7 +894,7 @@ Public Class frmMain
             ' Only Case1_1 to Case6 switch the workplace to "Calculated". Case7 keeps its current
             ' workplace.
             Case "Case1_1", "Case1_2", "Case2", "Case3", "Case4", "Case5", "Case6"
-                DirectCast(ViewController, IWorkPlace).WorkPlace = "Calculated"
+                ViewController.WorkPlace = "Calculated"
         End Select
 
         Me.PrintToolStripButton.Enabled = True
