@@ -191,7 +191,7 @@ Partial Public Class frmBearing
             'Rearrange Nr column
             Dim differenceIndex As Integer = lstIndex(0)
             For iX As Integer = differenceIndex To YBearingDataGridView.Rows.Count - 1
-                Me.YBearingDataGridView.Rows(iX).Cells("Y_Nr").Value = CObj(iX + 1)
+                Me.YBearingDataGridView.Rows(iX).Cells("Y_Nr").Value = iX + 1
             Next
 
 
