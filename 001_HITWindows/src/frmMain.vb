@@ -1079,7 +1079,7 @@ Public Class frmMain
         System.Diagnostics.Process.Start("http://www.ausschreiben.de/online/katalog/dalnono/dalnono.php")
     End Sub
 
-    Private Sub DownloadToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles UpdateToolStripMenuItem.Click
+    Private Sub UpdateToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles UpdateToolStripMenuItem.Click
         ' The version of the running program is passed to the update dialog.
         Dim version = Assembly.GetEntryAssembly.GetName.Version
         Dim updateWindow As New SellaVia.Update.WpfDialog.UpdateWindow()
