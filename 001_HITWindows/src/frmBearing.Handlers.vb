@@ -441,7 +441,7 @@ Partial Public Class frmBearing
         End If
     End Sub
 
-    Private Sub cbxHeightOffsetType_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbxHeightOffsetTypeX.SelectedIndexChanged
+    Private Sub cbxHeightOffsetTypeX_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbxHeightOffsetTypeX.SelectedIndexChanged
         Dim myBearing As HitBearingBase
 
         myBearing = TryCast(m_BearingData, HitBearingBase)
