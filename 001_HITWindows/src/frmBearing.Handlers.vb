@@ -191,7 +191,7 @@ Partial Public Class frmBearing
             'Rearrange Nr column
             Dim differenceIndex As Integer = lstIndex(0)
             For iX As Integer = differenceIndex To YBearingDataGridView.Rows.Count - 1
-                Me.YBearingDataGridView.Rows(iX).Cells("Y_Nr").Value = CObj(iX + 1)
+                Me.YBearingDataGridView.Rows(iX).Cells("Y_Nr").Value = iX + 1
             Next
 
 
@@ -441,7 +441,7 @@ Partial Public Class frmBearing
         End If
     End Sub
 
-    Private Sub cbxHeightOffsetType_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbxHeightOffsetTypeX.SelectedIndexChanged
+    Private Sub cbxHeightOffsetTypeX_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbxHeightOffsetTypeX.SelectedIndexChanged
         Dim myBearing As HitBearingBase
 
         myBearing = TryCast(m_BearingData, HitBearingBase)

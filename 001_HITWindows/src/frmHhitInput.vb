@@ -28,9 +28,9 @@ Partial Public Class frmHhitInput
             Me.m_ValidatingValues = controller.ValidatingValues
         End If
 
-        hHITLabel.TextMeasure = String.Format("[{0}]", CType(locAppMeasureUnit, IHitMeasurement).hHITLinearUnit.Symbol)
-        hLabel.TextMeasure = String.Format("[{0}]", CType(locAppMeasureUnit, IHitMeasurement).MainLinearUnit.Symbol)
-        vLabel.TextMeasure = String.Format("[{0}]", CType(locAppMeasureUnit, IHitMeasurement).MainLinearUnit.Symbol)
+        hHITLabel.TextMeasure = String.Format("[{0}]", locAppMeasureUnit.hHITLinearUnit.Symbol)
+        hLabel.TextMeasure = String.Format("[{0}]", locAppMeasureUnit.MainLinearUnit.Symbol)
+        vLabel.TextMeasure = String.Format("[{0}]", locAppMeasureUnit.MainLinearUnit.Symbol)
 
         m_LanguageService = CType(HIT.Services.ApplicationServices.GetInstance().GetService(GetType(ILanguageService)), ILanguageService)
         If Not (m_LanguageService Is Nothing) Then
@@ -50,14 +50,14 @@ Partial Public Class frmHhitInput
     ''' selects the entry matching m_hHit, so m_hHit must be set before this runs.
     ''' </summary>
     Private Sub FillhHitComboBox()
-        Dim hz As HitPosition = ViewController.Model
+        Dim position As HitPosition = ViewController.Model
 
         ' Without a design code or case there is no range to ask for, so the list keeps its
         ' previous entries.
-        If (hz.GeneralStatements.DesignCode.Length = 0) Or (hz.Geometry.GeometryCase.Length = 0) Then Exit Sub
+        If (position.GeneralStatements.DesignCode.Length = 0) Or (position.Geometry.GeometryCase.Length = 0) Then Exit Sub
         Dim stepsize As Integer = 1
         Dim from As Integer, _to As Integer
-        m_ValidatingValues.GetRange("hHIT", hz.GeneralStatements.DesignCode, hz.Geometry.GeometryCase, from, _to)
+        m_ValidatingValues.GetRange("hHIT", position.GeneralStatements.DesignCode, position.Geometry.GeometryCase, from, _to)
 
         ' The range comes back at ten times the cm value the list is built on. For example,
         ' 160..280 becomes 16..28, giving 13 entries. CInt rounds halves to even, so 185 becomes
@@ -67,7 +67,7 @@ Partial Public Class frmHhitInput
         _to = CInt(_to / 10)
 
         ' This case ignores the queried range and always offers 18, 20, …, 28 cm, six entries.
-        If hz.Geometry.GeometryCase = "Case1_3" Then
+        If position.Geometry.GeometryCase = "Case1_3" Then
             from = 18
             _to = 28
             stepsize = 2
@@ -75,9 +75,9 @@ Partial Public Class frmHhitInput
 
 
         hHitComboBox.Items.Clear()
-        If CType(locAppMeasureUnit, IHitMeasurement).hHITLinearUnit.Symbol = Linear.cm.Symbol Then
+        If locAppMeasureUnit.hHITLinearUnit.Symbol = Linear.cm.Symbol Then
             For i As Integer = from To _to Step stepsize
-                hHitComboBox.Items.Add(locAppMeasureUnit.ValueToStringWithFormat(MeasurementBase(Of Linear, MeasurementUnit(Of Linear)).Convert(i, Linear.cm, CType(locAppMeasureUnit, IHitMeasurement).hHITLinearUnit), EVarNameID.hHIT))
+                hHitComboBox.Items.Add(locAppMeasureUnit.ValueToStringWithFormat(MeasurementBase(Of Linear, MeasurementUnit(Of Linear)).Convert(i, Linear.cm, locAppMeasureUnit.hHITLinearUnit), EVarNameID.hHIT))
             Next
         Else
             ' In a non-cm unit each entry shows the converted value followed by the cm value in
@@ -86,7 +86,7 @@ Partial Public Class frmHhitInput
 
 
             For i As Integer = from To _to Step stepsize
-                Dim str As String = locAppMeasureUnit.ValueToStringWithFormat(MeasurementBase(Of Linear, MeasurementUnit(Of Linear)).Convert(i, Linear.cm, CType(locAppMeasureUnit, IHitMeasurement).hHITLinearUnit), EVarNameID.hHIT)
+                Dim str As String = locAppMeasureUnit.ValueToStringWithFormat(MeasurementBase(Of Linear, MeasurementUnit(Of Linear)).Convert(i, Linear.cm, locAppMeasureUnit.hHITLinearUnit), EVarNameID.hHIT)
                 Dim str1 As String = i.ToString("0")
                 lst.Add(New Tuple(Of String, String)(str, str1))
             Next
@@ -109,7 +109,7 @@ Partial Public Class frmHhitInput
             ' DoNotRefresh is cleared here, so the selection change runs the handler and writes
             ' the snapped height back to h and hHIT. For example, 23 cm gives (23 - 18) \ 2 = 2,
             ' which selects 22.
-            If hz.Geometry.GeometryCase = "Case1_3" Then
+            If position.Geometry.GeometryCase = "Case1_3" Then
                 Dim old = DoNotRefresh
                 DoNotRefresh = False
                 Dim val As Integer = CInt(Math.Round(m_hHit.hHIT(Linear.cm), 0))
@@ -164,9 +164,9 @@ Partial Public Class frmHhitInput
 
     Private Sub RefreshAllValues(ByVal data As IGeoData)
         If data Is Nothing Then Exit Sub
-        Dim hz As HitPosition = ViewController.Model
+        Dim position As HitPosition = ViewController.Model
 
-        Dim hide As Boolean = hz.Geometry.GeometryCase = "Case1_3"
+        Dim hide As Boolean = position.Geometry.GeometryCase = "Case1_3"
 
         If TypeOf data Is hHitGeometry Then
             ' Keeps the selection handler from writing back to the model while the controls are
@@ -174,9 +174,9 @@ Partial Public Class frmHhitInput
             DoNotRefresh = True
             m_hHit = CType(data, hHitGeometry)
             FillhHitComboBox()
-            hHitComboBox.Text = locAppMeasureUnit.ValueToStringWithFormat(m_hHit.hHIT(CType(locAppMeasureUnit, IHitMeasurement).hHITLinearUnit), EVarNameID.hHIT)
-            hNumEdit.Text = locAppMeasureUnit.ValueToStringWithFormat(m_hHit.h(CType(locAppMeasureUnit, IHitMeasurement).MainLinearUnit), EVarNameID.h)
-            vNumEdit.Text = locAppMeasureUnit.ValueToStringWithFormat(m_hHit.v(CType(locAppMeasureUnit, IHitMeasurement).MainLinearUnit), EVarNameID.v)
+            hHitComboBox.Text = locAppMeasureUnit.ValueToStringWithFormat(m_hHit.hHIT(locAppMeasureUnit.hHITLinearUnit), EVarNameID.hHIT)
+            hNumEdit.Text = locAppMeasureUnit.ValueToStringWithFormat(m_hHit.h(locAppMeasureUnit.MainLinearUnit), EVarNameID.h)
+            vNumEdit.Text = locAppMeasureUnit.ValueToStringWithFormat(m_hHit.v(locAppMeasureUnit.MainLinearUnit), EVarNameID.v)
 
             hContainerPanel.Visible = Not hide
             vContainerPanel.Visible = Not hide
@@ -192,14 +192,14 @@ Partial Public Class frmHhitInput
         ViewController.Enabled = False
         Dim stepsize As Integer = 1
         Dim from As Integer, _to As Integer
-        Dim hz As HitPosition = ViewController.Model
-        m_ValidatingValues.GetRange("hHIT", hz.GeneralStatements.DesignCode, hz.Geometry.GeometryCase, from, _to)
+        Dim position As HitPosition = ViewController.Model
+        m_ValidatingValues.GetRange("hHIT", position.GeneralStatements.DesignCode, position.Geometry.GeometryCase, from, _to)
 
         from = CInt(from / 10)
 
         _to = CInt(_to / 10)
 
-        If hz.Geometry.GeometryCase = "Case1_3" Then
+        If position.Geometry.GeometryCase = "Case1_3" Then
             from = 18
             _to = 28
             stepsize = 2
@@ -211,14 +211,14 @@ Partial Public Class frmHhitInput
         ' The slab thickness is set to the chosen height before the dead load is recomputed from
         ' it.
         m_hHit.h(Linear.cm) = v
-        hNumEdit.Text = locAppMeasureUnit.ValueToStringWithFormat(m_hHit.h(CType(locAppMeasureUnit, IHitMeasurement).MainLinearUnit), EVarNameID.h)
+        hNumEdit.Text = locAppMeasureUnit.ValueToStringWithFormat(m_hHit.h(locAppMeasureUnit.MainLinearUnit), EVarNameID.h)
         SetDeadLoad()
         ' If the formatted thickness, read back, is below the stored value, h is rounded up at one
         ' decimal fewer so the display never shows less. For example, "7.87" becomes 7.9.
-        If MeasurementBase(Of Linear, MeasurementUnit(Of Linear)).Convert(CDbl(hNumEdit.Text), CType(locAppMeasureUnit, IHitMeasurement).MainLinearUnit, Linear.cm) < m_hHit.h(Linear.cm) Then
+        If MeasurementBase(Of Linear, MeasurementUnit(Of Linear)).Convert(CDbl(hNumEdit.Text), locAppMeasureUnit.MainLinearUnit, Linear.cm) < m_hHit.h(Linear.cm) Then
             Dim decimals As Integer = GetDecimals(hNumEdit.Text)
-            m_hHit.h(CType(locAppMeasureUnit, IHitMeasurement).MainLinearUnit) = SellaVia.Math.MathPlus.RoundUp(CDbl(hNumEdit.Text), decimals - 1)
-            hNumEdit.Text = locAppMeasureUnit.ValueToStringWithFormat(m_hHit.h(CType(locAppMeasureUnit, IHitMeasurement).MainLinearUnit), EVarNameID.h)
+            m_hHit.h(locAppMeasureUnit.MainLinearUnit) = SellaVia.Math.MathPlus.RoundUp(CDbl(hNumEdit.Text), decimals - 1)
+            hNumEdit.Text = locAppMeasureUnit.ValueToStringWithFormat(m_hHit.h(locAppMeasureUnit.MainLinearUnit), EVarNameID.h)
         End If
 
         ViewController.Enabled = oldEnable
@@ -238,7 +238,7 @@ Partial Public Class frmHhitInput
         If Double.TryParse(hNumEdit.Text, d) = False Then
             e.Cancel = True
         Else
-            m_hHit.h(CType(locAppMeasureUnit, IHitMeasurement).MainLinearUnit) = CDbl(hNumEdit.Text)
+            m_hHit.h(locAppMeasureUnit.MainLinearUnit) = CDbl(hNumEdit.Text)
         End If
     End Sub
 
@@ -246,17 +246,17 @@ Partial Public Class frmHhitInput
     Protected Overrides Sub RefreshMearsureUnits()
         FillhHitComboBox()
 
-        If CType(locAppMeasureUnit, IHitMeasurement).hHITLinearUnit.Symbol = Linear.cm.Symbol Then
-            hHITLabel.TextMeasure = String.Format("[{0}]", CType(locAppMeasureUnit, IHitMeasurement).hHITLinearUnit.Symbol)
+        If locAppMeasureUnit.hHITLinearUnit.Symbol = Linear.cm.Symbol Then
+            hHITLabel.TextMeasure = String.Format("[{0}]", locAppMeasureUnit.hHITLinearUnit.Symbol)
         Else
-            hHITLabel.TextMeasure = String.Format("[{0} ({1})]", CType(locAppMeasureUnit, IHitMeasurement).hHITLinearUnit.Symbol, Linear.cm.Symbol)
+            hHITLabel.TextMeasure = String.Format("[{0} ({1})]", locAppMeasureUnit.hHITLinearUnit.Symbol, Linear.cm.Symbol)
         End If
 
 
         ' h and v are only converted when the main unit really changed.
-        If CurrentMainLinearUnit.Symbol <> CType(locAppMeasureUnit, IHitMeasurement).MainLinearUnit.Symbol Then
-            ControlRefreshLinealUnit(hLabel, hNumEdit, CurrentMainLinearUnit, CType(locAppMeasureUnit, IHitMeasurement).MainLinearUnit, EVarNameID.h)
-            ControlRefreshLinealUnit(vLabel, vNumEdit, CurrentMainLinearUnit, CType(locAppMeasureUnit, IHitMeasurement).MainLinearUnit, EVarNameID.v)
+        If CurrentMainLinearUnit.Symbol <> locAppMeasureUnit.MainLinearUnit.Symbol Then
+            ControlRefreshLinealUnit(hLabel, hNumEdit, CurrentMainLinearUnit, locAppMeasureUnit.MainLinearUnit, EVarNameID.h)
+            ControlRefreshLinealUnit(vLabel, vNumEdit, CurrentMainLinearUnit, locAppMeasureUnit.MainLinearUnit, EVarNameID.v)
         End If
     End Sub
     Protected Overrides Sub RefreshTVName()
@@ -273,8 +273,8 @@ Partial Public Class frmHhitInput
                 ' Any of these triggers a full refresh. Units are refreshed only on the first one,
                 ' while m_IsInit is still set.
                 Case "IModel", "Geomentry.GeometryCase", "GeneralStatements.DesignCode"
-                    Dim hz As HitPosition = ViewController.Model
-                    RefreshAllValues(hz.Geometry.GetComponent(Of hHitGeometry))
+                    Dim position As HitPosition = ViewController.Model
+                    RefreshAllValues(position.Geometry.GetComponent(Of hHitGeometry))
                     If m_IsInit Then
                         RefreshMearsureUnits()
                     End If
@@ -304,9 +304,9 @@ Partial Public Class frmHhitInput
             ' refreshes the field.
             Select Case names(names.Length - 1)
                 Case "h"
-                    hNumEdit.Text = locAppMeasureUnit.ValueToStringWithFormat(m_hHit.h(CType(locAppMeasureUnit, IHitMeasurement).MainLinearUnit), EVarNameID.h)
+                    hNumEdit.Text = locAppMeasureUnit.ValueToStringWithFormat(m_hHit.h(locAppMeasureUnit.MainLinearUnit), EVarNameID.h)
                 Case "v"
-                    vNumEdit.Text = locAppMeasureUnit.ValueToStringWithFormat(m_hHit.v(CType(locAppMeasureUnit, IHitMeasurement).MainLinearUnit), EVarNameID.v)
+                    vNumEdit.Text = locAppMeasureUnit.ValueToStringWithFormat(m_hHit.v(locAppMeasureUnit.MainLinearUnit), EVarNameID.v)
                 Case Else
             End Select
         End If
@@ -325,7 +325,7 @@ Partial Public Class frmHhitInput
         If Double.TryParse(vNumEdit.Text, d) = False Then
             e.Cancel = True
         Else
-            m_hHit.v(CType(locAppMeasureUnit, IHitMeasurement).MainLinearUnit) = CDbl(vNumEdit.Text)
+            m_hHit.v(locAppMeasureUnit.MainLinearUnit) = CDbl(vNumEdit.Text)
         End If
     End Sub
 
@@ -337,16 +337,16 @@ Partial Public Class frmHhitInput
     Private Sub CultureChanged(ByVal sender As Object, ByVal e As EventArgs)
         ' Reapplying resources can reset the control texts, so the values are refilled afterwards.
         m_LanguageService.ApplyResources(New ComponentResourceManager(Me.GetType), hHitPanel, m_LanguageService.Culture, True)
-        Dim hz As HitPosition = ViewController.Model
-        RefreshAllValues(hz.Geometry.GetComponent(Of hHitGeometry))
+        Dim position As HitPosition = ViewController.Model
+        RefreshAllValues(position.Geometry.GetComponent(Of hHitGeometry))
     End Sub
 
     Private Sub SetDeadLoad()
-        Dim hz As HitPosition = ViewController.Model
-        Dim loads As LoadsCase2To3 = hz.Loads.GetComponent(Of LoadsCase2To3)
+        Dim position As HitPosition = ViewController.Model
+        Dim loads As LoadsCase2To3 = position.Loads.GetComponent(Of LoadsCase2To3)
         If Not loads Is Nothing Then
             If loads.gSlabAuto Then
-                Dim geometry As hHitGeometry = CType(hz.Geometry.GetComponent(Of hHitGeometry), hHitGeometry)
+                Dim geometry As hHitGeometry = CType(position.Geometry.GetComponent(Of hHitGeometry), hHitGeometry)
                 ' Runs only while the slab load is automatic and a LoadsCase2To3 exists. The load
                 ' is the thickness in m times 25, so 0.20 m gives 5.0 kN/m².
                 loads.gSlab(SellaVia.Measurement.Distributedload.kN_m2) = geometry.h(SellaVia.Measurement.Linear.m) * 25
