@@ -533,7 +533,7 @@ namespace HIT.Windows.Host
                      item.Click += new EventHandler((sender, e) =>
                       {
                           var m = (sender as RadMenuItem);
-                          designCodeService.SetCodeAsString(((RadMenuItem)m).Tag.ToString());
+                          designCodeService.SetCodeAsString(m.Tag.ToString());
                           (this.viewController.Model as HitPosition).GeneralStatements.DesignCode = this.designCodeService.Code.ID;
                       });
 
@@ -596,7 +596,7 @@ namespace HIT.Windows.Host
                 this.radDropDownButtonElementDesignCode.DropDownMenu.Items.OfType<RadMenuItem>().ToList()
                     .ForEach(n =>
                         {
-                            var file = dataBaseService.GetDataBaseFileInfo(((RadMenuItem)n).Tag.ToString());
+                            var file = dataBaseService.GetDataBaseFileInfo(n.Tag.ToString());
                             n.Enabled = (file != null) && file.Exists;
                         });
             }
@@ -1019,12 +1019,12 @@ namespace HIT.Windows.Host
 
             this.radButtonElementPartsList.Click += delegate(object sender, EventArgs e)
             {
-                (ApplicationServices.getSingletonService<IPartsListManager>() as IPartsListManager).Show();
+                ApplicationServices.getSingletonService<IPartsListManager>().Show();
             };
 
             this.radButtonElement_QuickAccessPartsList.Click += delegate(object sender, EventArgs e)
             {
-                (ApplicationServices.getSingletonService<IPartsListManager>() as IPartsListManager).Show();
+                ApplicationServices.getSingletonService<IPartsListManager>().Show();
             };
             this.radButtonElement_QuickAccessPartsList.ToolTipText = this.radButtonElementPartsList.Text;
 
@@ -1246,7 +1246,7 @@ namespace HIT.Windows.Host
 
                     var Pos = this.viewController.Model as HitPosition;
 
-                    geometryCaseService.SetGeometryCaseAsString(((RadToggleButtonElement)btn).Tag.ToString());
+                    geometryCaseService.SetGeometryCaseAsString(btn.Tag.ToString());
                     // The geometry service is updated at once, but the model update is deferred
                     // until the toggle element has finished its own click handling. If the model
                     // already holds this case, nothing is assigned, so the buttons are reset here
@@ -1416,7 +1416,7 @@ namespace HIT.Windows.Host
                             // application.
                             try
                             {
-                                (((RadMenuItem)item).Tag as PlugInProxy).PlugIn.Activate(ApplicationServices.getSingletonService<IApplicationServices>());
+                                (item.Tag as PlugInProxy).PlugIn.Activate(ApplicationServices.getSingletonService<IApplicationServices>());
                             }
                             catch (Exception ex)
                             {
@@ -1618,26 +1618,26 @@ namespace HIT.Windows.Host
 
             Action<BackstageButtonItem> SetTabPageButtonsByResources = button =>
                         {
-                            var resourceName = ((RadElement)button).Name + ".Text";
+                            var resourceName = button.Name + ".Text";
                             string txt = resManager.GetString(resourceName);
                             button.Text = txt;
                         };
 
             Action<RibbonTab> SetTabPagesByResources = tab =>
             {
-                var resourceName = ((RadElement)tab).Name + ".Text";
+                var resourceName = tab.Name + ".Text";
                 var txt = resManager.GetString(resourceName);
                 tab.Text = txt;
 
                 Action<RadRibbonBarGroup> SetTabItemsTabByResources = n =>
                     {
-                        resourceName = ((RadElement)n).Name + ".Text";
+                        resourceName = n.Name + ".Text";
                         txt = resManager.GetString(resourceName);
                         n.Text = txt;
 
                         Action<RadItem> SetItemTabByResources = m =>
                             {
-                                resourceName = ((RadElement)m).Name + ".Text";
+                                resourceName = m.Name + ".Text";
                                 txt = resManager.GetString(resourceName);
                                 m.Text = txt;
                             };
