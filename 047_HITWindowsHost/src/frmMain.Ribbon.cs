@@ -258,12 +258,12 @@ namespace HIT.Windows.Host
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
         private void ShowRecentFiles()
         {
-            ElementHost e1 = new ElementHost();
-            e1.Dock = DockStyle.Fill;
-            this.recentFilePanel.Controls.Add(e1);
-            RecentControl wpfLabel = new RecentControl();
-            wpfLabel.InitializeComponent();
-            e1.Child = wpfLabel;
+            ElementHost host = new ElementHost();
+            host.Dock = DockStyle.Fill;
+            this.recentFilePanel.Controls.Add(host);
+            RecentControl recentControl = new RecentControl();
+            recentControl.InitializeComponent();
+            host.Child = recentControl;
         }
 
         /// <summary>
