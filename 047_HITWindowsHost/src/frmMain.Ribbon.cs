@@ -347,10 +347,10 @@ namespace HIT.Windows.Host
         /// </summary>
         private void SetWindowTitle()
         {
-            String el = HITGlobal.ProductName();
+            String title = HITGlobal.ProductName();
             if( this.loadSaveService != null &&  loadSaveService.FileName.Length > 0)
-               el +=  " - " + new System.IO.FileInfo(loadSaveService.FileName).Name;
-            this.Text = el;
+               title +=  " - " + new System.IO.FileInfo(loadSaveService.FileName).Name;
+            this.Text = title;
         }
 
         /// <summary>
