@@ -323,12 +323,12 @@ Public Class frmPositions
         Dim c As DataGridViewComboBoxCell = CType(Me.PositionDataGridView.Item("PosType", row), DataGridViewComboBoxCell)
 
         Dim stringList As List(Of String) = GetStringList(sumElement.Type)
-        Dim indexC3 As Integer = stringList.IndexOf(sumElement.Type)
+        Dim currentTypeIndex As Integer = stringList.IndexOf(sumElement.Type)
 
         ' Raise the limit so the row's current type is always within the visible part. For
         ' example, with 15 alternatives, the current type at index 12 and a limit of 10, the limit
         ' becomes 13, so 13 types plus "..." are shown.
-        maxElementCount = Math.Max(maxElementCount, indexC3 + 1)
+        maxElementCount = Math.Max(maxElementCount, currentTypeIndex + 1)
         ' "..." is appended only when entries were cut off. Picking it makes SelectNewElement load
         ' the full list instead of swapping an element.
         If stringList.Count > maxElementCount Then
