@@ -194,7 +194,7 @@ Public Class frmPositions
 
                                 Me.Cursor = Cursors.WaitCursor
                                 ' Column 6 is the PosSync checkbox column.
-                                Dim checkedRows = GetCheckedRows(Me.PositionDataGridView, 6)
+                                Dim checkedRows = GetCheckedRows(Me.PositionDataGridView, PosSync.Index)
                                 Dim comboboxes As List(Of DataGridViewComboBoxCell) = New List(Of DataGridViewComboBoxCell)
 
                                 ' A bulk change applies only when more than one row is checked and
@@ -426,7 +426,7 @@ Public Class frmPositions
 
 
     Private Sub RefreshSyncState()
-        Dim checkedRows = GetCheckedRows(Me.PositionDataGridView, 6)
+        Dim checkedRows = GetCheckedRows(Me.PositionDataGridView, PosSync.Index)
 
         Dim selectedTypes As List(Of String) = New List(Of String)
 
@@ -522,7 +522,7 @@ Public Class frmPositions
 
     Private Sub PositionDataGridView_CellValueChanged(sender As Object, e As DataGridViewCellEventArgs) Handles PositionDataGridView.CellValueChanged
         ' Column 6 is PosSync, the seventh column added to the grid.
-        If Me.PositionDataGridView.Rows.Count > 0 And e.ColumnIndex = 6 Then
+        If Me.PositionDataGridView.Rows.Count > 0 And e.ColumnIndex = PosSync.Index Then
             RefreshSyncState()
         End If
     End Sub
