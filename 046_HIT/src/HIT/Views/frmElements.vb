@@ -269,10 +269,9 @@ Public Class frmElements
 
     Dim result As IEnumerable(Of String) = From element As IHit2Element In hit2
                                            Let data = CType(database.DataElementFactory.GetElement(element.Type), IHit2DataElement)
-                                           Let element2 = element
                                            Where data IsNot Nothing
                                            Order By mainTypeIndex(element), (data.CompoundShearBrackets = 0), data.ShearbarDiameter, data.CompoundShearBrackets, data.Shearbars
-                                           Select ElementText(element2)
+                                           Select ElementText(element)
 
     Return result
 
