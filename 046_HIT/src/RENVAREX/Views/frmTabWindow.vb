@@ -24,11 +24,11 @@ Public Class frmTabWindow
             AddHandler _WorkPlaceManager.WorkPlaceChanged, AddressOf WorkPlace_WorkPlaceChanged
         End If
 
-        Dim app As IGraphicService = CType(HIT.Services.ApplicationServices.GetInstance().GetService(GetType(IGraphicService)), IGraphicService)
+        Dim graphicService As IGraphicService = CType(HIT.Services.ApplicationServices.GetInstance().GetService(GetType(IGraphicService)), IGraphicService)
 
         ' If the graphic service is missing, Graphic stays Nothing and Load docks no windows.
-        If app IsNot Nothing Then
-            Me.Graphic = app.GraphicWindows
+        If graphicService IsNot Nothing Then
+            Me.Graphic = graphicService.GraphicWindows
         End If
     End Sub
 
