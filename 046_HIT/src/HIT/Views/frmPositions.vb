@@ -194,7 +194,7 @@ Public Class frmPositions
 
                                 Me.Cursor = Cursors.WaitCursor
                                 ' Column 6 is the PosSync checkbox column.
-                                Dim checkedRows = GetCheckedRows(Me.PositionDataGridView, 6)
+                                Dim checkedRows = GetCheckedRows(Me.PositionDataGridView, PosSync.Index)
                                 Dim comboboxes As List(Of DataGridViewComboBoxCell) = New List(Of DataGridViewComboBoxCell)
 
                                 ' A bulk change applies only when more than one row is checked and
@@ -323,12 +323,12 @@ Public Class frmPositions
         Dim c As DataGridViewComboBoxCell = CType(Me.PositionDataGridView.Item("PosType", row), DataGridViewComboBoxCell)
 
         Dim stringList As List(Of String) = GetStringList(sumElement.Type)
-        Dim indexC3 As Integer = stringList.IndexOf(sumElement.Type)
+        Dim currentTypeIndex As Integer = stringList.IndexOf(sumElement.Type)
 
         ' Raise the limit so the row's current type is always within the visible part. For
         ' example, with 15 alternatives, the current type at index 12 and a limit of 10, the limit
         ' becomes 13, so 13 types plus "..." are shown.
-        maxElementCount = Math.Max(maxElementCount, indexC3 + 1)
+        maxElementCount = Math.Max(maxElementCount, currentTypeIndex + 1)
         ' "..." is appended only when entries were cut off. Picking it makes SelectNewElement load
         ' the full list instead of swapping an element.
         If stringList.Count > maxElementCount Then
@@ -426,7 +426,7 @@ Public Class frmPositions
 
 
     Private Sub RefreshSyncState()
-        Dim checkedRows = GetCheckedRows(Me.PositionDataGridView, 6)
+        Dim checkedRows = GetCheckedRows(Me.PositionDataGridView, PosSync.Index)
 
         Dim selectedTypes As List(Of String) = New List(Of String)
 
@@ -522,7 +522,7 @@ Public Class frmPositions
 
     Private Sub PositionDataGridView_CellValueChanged(sender As Object, e As DataGridViewCellEventArgs) Handles PositionDataGridView.CellValueChanged
         ' Column 6 is PosSync, the seventh column added to the grid.
-        If Me.PositionDataGridView.Rows.Count > 0 And e.ColumnIndex = 6 Then
+        If Me.PositionDataGridView.Rows.Count > 0 And e.ColumnIndex = PosSync.Index Then
             RefreshSyncState()
         End If
     End Sub
