@@ -178,7 +178,7 @@ Public Class HIT2ShearReinforcementFactory
         ' insulating width is set. Heights outside 160 to 350, or heights that are not a multiple
         ' of 10, throw for this reason. An InsulatingWidth of exactly 120 selects the SP angle;
         ' any other width selects the HP angle.
-        arbeitsWinkel = CType(IIf(dataElement.InsulatingWidth = 120,
+        arbeitsWinkel = CType(IIf(dataElement.InsulatingWidth = EInsulatingWidth.SP,
                                   _AnglesSPShearReinforcement(New HeightDiameterKey With {.Height = CInt(dataElement.Height), .Diameter = CInt(dataElement.ShearbarDiameter), .CSB_Type = shearCSBType}),
             _AnglesHPShearReinforcement(New HeightDiameterKey With {.Height = CInt(dataElement.Height), .Diameter = CInt(dataElement.ShearbarDiameter), .CSB_Type = shearCSBType})), Double)
 
