@@ -62,7 +62,7 @@ namespace HIT.Data
 
             // The related entities are loaded with the assignment so that interpolation can read
             // every section without further queries.
-            var retVal = this.GetTable<ResistanceAssignment>()
+            var assignments = this.GetTable<ResistanceAssignment>()
                 .LoadWith(a => a.Properties)
                 .LoadWith(a => a.SectionA)
                 .LoadWith(a => a.SectionB1)
@@ -74,7 +74,7 @@ namespace HIT.Data
                     && a.SectionB4.Vrd >= ved)
                 .ToList();
 
-            var retVal2 = retVal
+            var interpolatedResistances = assignments
                 .Where(a => a.Properties.MainType != "SZV")
                 .Select(a => new { a = a, interpolation = interpolationFactory.Interpolate(a, ved, med_plus, med_minus) })
                 .Where(a => a.interpolation != null)
@@ -82,9 +82,9 @@ namespace HIT.Data
                 .Select(a => this.ElementFactory.CreateFromAssignment(a.a, a.interpolation));
 
             return
-                retVal.Where(a => a.Properties.MainType == "SZV" && Math.Abs(med_minus) < 0.001 && Math.Abs(med_plus) < 0.001)
+                assignments.Where(a => a.Properties.MainType == "SZV" && Math.Abs(med_minus) < 0.001 && Math.Abs(med_plus) < 0.001)
                 .Select(a => this.ElementFactory.CreateFromAssignment(a, a.SectionB4))
-                .Union(retVal2)
+                .Union(interpolatedResistances)
                 .ToList();
         }
     }
