@@ -145,8 +145,7 @@ namespace HIT.Services
         private double getP1(IHit2Element hitElement, double insulationThickness)
         {
             // Only the constant term Q4 is read, so p1 does not vary with insulation thickness.
-            var p1_value = getPsiValue(hitElement, "P1", "Q4");
-            return p1_value;
+            return getPsiValue(hitElement, "P1", "Q4");
         }
 
         private double getP2(IHit2Element hitElement, double insulationThickness)
