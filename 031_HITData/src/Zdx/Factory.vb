@@ -50,8 +50,7 @@ Friend NotInheritable Class Factory
                 .h = parameter.h
                 .Length = parameter.l
                 .MainType = iElement.Height.Diameter.Properties.MainType
-                Dim _fallback = parameter.FallbackProvider.Invoke(iElement)
-                .Fallback = _fallback
+                .Fallback = parameter.FallbackProvider.Invoke(iElement)
 
                 .Is1_3VRdStatisfied = iElement.Is1_3VRdStatisfied
 
