@@ -349,8 +349,7 @@ Friend Class DBDesignCodeFundation
             ' An unknown type family is never matched.
             Return False
         End If
-        Dim _hitTypeRegEx As Text.RegularExpressions.Regex = New Text.RegularExpressions.Regex(_regEx)
-        Return _hitTypeRegEx.IsMatch(hitType)
+        Return New Text.RegularExpressions.Regex(_regEx).IsMatch(hitType)
     End Function
 
     ''' <summary>
