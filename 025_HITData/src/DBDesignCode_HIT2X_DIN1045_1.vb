@@ -1135,8 +1135,7 @@ Friend Class DBDesignCode_HIT2X_DIN1045_1
             Dim pos As Double = Convert.ToDouble(arr(5))
             Dim sel As ISelectableHitElement = Nothing
 
-            Dim he = GetService(Of IHitDataBase)().DataElementFactory().GetElement(hitType)
-            Dim dataElement As IHit2DataElement = CType(he, IHit2DataElement)
+            Dim dataElement As IHit2DataElement = CType(GetService(Of IHitDataBase)().DataElementFactory().GetElement(hitType), IHit2DataElement)
             l = dataElement.Length
 
             Select Case dataElement.MainType
