@@ -152,7 +152,7 @@ Public MustInherit Class HitElement
     ''' Explicit implementation of IHitElement's read-only member, so overrides of
     ''' IsElementOnTheHead are also seen through the interface.
     ''' </summary>
-    Private ReadOnly Property IsElementOnTheHead1 As Boolean _
+    Private ReadOnly Property IHitElement_IsElementOnTheHead As Boolean _
         Implements Contract.IHitElement.IsElementOnTheHead
 
         Get

@@ -81,7 +81,7 @@ Public Class TAElement
     ''' Explicit implementation of IHitElement's read-only member, so both interfaces report the
     ''' same value.
     ''' </summary>
-    Private ReadOnly Property IsElementOnTheHead1 As Boolean _
+    Private ReadOnly Property IHitElement_IsElementOnTheHead As Boolean _
         Implements Contract.IHitElement.IsElementOnTheHead
 
         Get
