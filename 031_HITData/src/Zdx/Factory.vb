@@ -245,10 +245,10 @@ Friend NotInheritable Class Factory
             ' Variants with CompoundShearBrackets above zero come first. Each group is sorted
             ' ascending by allowed positive shear, then diameter, then bar count. A negative count
             ' fits neither group and is dropped.
-            Dim List = (From n In SelElement.ElementList Where n.Data.CompoundShearBrackets = 0 Order By n.allow_Vplus, n.Data.ShearbarDiameter, n.Data.Shearbars).ToList
-            Dim List2 = (From n In SelElement.ElementList Where n.Data.CompoundShearBrackets > 0 Order By n.allow_Vplus, n.Data.ShearbarDiameter, n.Data.Shearbars).ToList
+            Dim withoutCompoundBrackets = (From n In SelElement.ElementList Where n.Data.CompoundShearBrackets = 0 Order By n.allow_Vplus, n.Data.ShearbarDiameter, n.Data.Shearbars).ToList
+            Dim withCompoundBrackets = (From n In SelElement.ElementList Where n.Data.CompoundShearBrackets > 0 Order By n.allow_Vplus, n.Data.ShearbarDiameter, n.Data.Shearbars).ToList
             SelElement.ElementList.Clear()
-            For Each Element As IHit2Element In List2.Union(List)
+            For Each Element As IHit2Element In withCompoundBrackets.Union(withoutCompoundBrackets)
                 SelElement.ElementList.Add(Element)
             Next
             SelElement.Element = SelElement.ElementList.Item(0)
