@@ -354,9 +354,9 @@ Namespace Mvx
                 If SelElement.Element.Type.Contains("-SK") Then
                     ' FirstOrDefault keeps list order, so the earliest element without "-SK" is
                     ' chosen.
-                    Dim SelectID As HIT.Contract.IHit2Element = SelElement.ElementList.Where(Function(n) Not n.Type.Contains("-SK")).FirstOrDefault
-                    If SelectID IsNot Nothing Then
-                        SelElement.Element = SelectID
+                    Dim elementWithoutSk As HIT.Contract.IHit2Element = SelElement.ElementList.Where(Function(n) Not n.Type.Contains("-SK")).FirstOrDefault
+                    If elementWithoutSk IsNot Nothing Then
+                        SelElement.Element = elementWithoutSk
                     Else
                         If parameter.BearingProperties IsNot Nothing AndAlso parameter.BearingProperties.HightOffsetType <> HeightOffsetType.None AndAlso Not ReferenceEquals(parameter.DataElementFactory, Nothing) Then
                             Dim Element As IHit2DataElement

@@ -216,9 +216,9 @@ Namespace Mvxl
                 SelElement.Element = SelElement.ElementList.Item(0)
                 If SelElement.Element.Type.Contains("-SK") Then
 
-                    Dim listWithoutSK = SelElement.ElementList.Where(Function(n) Not n.Type.Contains("-SK")).FirstOrDefault()
-                    If listWithoutSK IsNot Nothing Then
-                        SelElement.Element = listWithoutSK
+                    Dim elementWithoutSk = SelElement.ElementList.Where(Function(n) Not n.Type.Contains("-SK")).FirstOrDefault()
+                    If elementWithoutSk IsNot Nothing Then
+                        SelElement.Element = elementWithoutSk
                         Return
                     End If
 

@@ -255,9 +255,9 @@ Friend NotInheritable Class Factory
             ' A "-SK" variant is chosen only if every variant has the suffix; otherwise the first
             ' variant without it is taken. The list order stays as sorted.
             If SelElement.Element.Type.Contains("-SK") Then
-                Dim k = (From n In SelElement.ElementList Where Not n.Type.Contains("-SK")).FirstOrDefault
-                If Not IsNothing(k) Then
-                    SelElement.Element = k
+                Dim elementWithoutSk = (From n In SelElement.ElementList Where Not n.Type.Contains("-SK")).FirstOrDefault
+                If Not IsNothing(elementWithoutSk) Then
+                    SelElement.Element = elementWithoutSk
                 End If
             End If
 
