@@ -156,7 +156,7 @@ Public Class HIT2ShearReinforcementFactory
         Dim m As Integer = CInt(1000 / dataElement.Length)
         ' The bracket count is scaled to a per-metre value before the type is chosen. For example,
         ' 1 bracket on a 500 long element counts as 2 and selects CSB_2_3.
-        compoundShearBrackets = compoundShearBrackets * CInt(m)
+        compoundShearBrackets = compoundShearBrackets * m
 
         Dim arbeitsWinkel As Double
         Dim shearCSBType As CSBTYPE
