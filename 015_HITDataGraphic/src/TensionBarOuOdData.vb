@@ -182,9 +182,9 @@ Public Class TensionBarOuOdData
                 Not hitBearing.HeightOffsetParallelToX.OffsetType.Equals(HeightOffsetType.Undefined) OrElse
                 BearingPartsContainsOffset(hitBearing, True, offsetType, ofsWidth, bearingPart) Then
                 If bearingPart Is Nothing Then
-                    ofsWidth = Linear.Create(CDbl(hitBearing.HeightOffsetParallelToX.Width(Linear.m)))
+                    ofsWidth = Linear.Create(hitBearing.HeightOffsetParallelToX.Width(Linear.m))
                 Else
-                    ofsWidth = Linear.Create(CDbl(bearingPart.HeightOffsetWidth(Linear.m)))
+                    ofsWidth = Linear.Create(bearingPart.HeightOffsetWidth(Linear.m))
                 End If
 
 
@@ -199,9 +199,9 @@ Public Class TensionBarOuOdData
             Not hitBearingCase3.HeightOffsetParallelToY.OffsetType.Equals(HeightOffsetType.Undefined) OrElse
             BearingPartsContainsOffset(hitBearing, False, offsetType, ofsWidth, bearingPart) Then
                 If bearingPart Is Nothing Then
-                    ofsWidth = Linear.Create(CDbl(hitBearingCase3.HeightOffsetParallelToY.Width(Linear.m)))
+                    ofsWidth = Linear.Create(hitBearingCase3.HeightOffsetParallelToY.Width(Linear.m))
                 Else
-                    ofsWidth = Linear.Create(CDbl(bearingPart.HeightOffsetWidth(Linear.m)))
+                    ofsWidth = Linear.Create(bearingPart.HeightOffsetWidth(Linear.m))
                 End If
             End If
         End If
@@ -215,9 +215,9 @@ Public Class TensionBarOuOdData
                 Not hitBearingCase3.HeightOffsetParallelToY.OffsetType.Equals(HeightOffsetType.Undefined) OrElse
                 BearingPartsContainsOffset(hitBearing, False, offsetType, ofsWidth, bearingPart)) Then
                 If bearingPart Is Nothing Then
-                    ofsWidth = Linear.Create(CDbl(hitBearingCase3.HeightOffsetParallelToY.Width(Linear.m)))
+                    ofsWidth = Linear.Create(hitBearingCase3.HeightOffsetParallelToY.Width(Linear.m))
                 Else
-                    ofsWidth = Linear.Create(CDbl(bearingPart.HeightOffsetWidth(Linear.m)))
+                    ofsWidth = Linear.Create(bearingPart.HeightOffsetWidth(Linear.m))
                 End If
             End If
         End If
