@@ -35,9 +35,7 @@ Public Class MD5ChecksumProvider
 
         Dim md5CsP As MD5CryptoServiceProvider = New MD5CryptoServiceProvider()
 
-        Dim cs = Convert.ToBase64String(md5CsP.ComputeHash(dtBytes))
-
-        Return cs
+        Return Convert.ToBase64String(md5CsP.ComputeHash(dtBytes))
     End Function
 
 
