@@ -677,13 +677,13 @@ Friend Class DBDesignCode_HIT2X_DIN1045_1
     ''' </summary>
     Private Sub ElementFilter(ByRef element As ISelectableHitElement)
         If element IsNot Nothing AndAlso m_dataArgs IsNot Nothing AndAlso m_dataArgs.WishElementHIT2Typs IsNot Nothing AndAlso m_dataArgs.WishElementHIT2Typs.Count > 0 Then
-            Dim ALowElementList = element.ElementList.Where(Function(n) CheckWishElementHIT2Typs(n.Type)).ToList
-            If ALowElementList Is Nothing OrElse ALowElementList.Count = 0 Then
+            Dim AllowedElementList = element.ElementList.Where(Function(n) CheckWishElementHIT2Typs(n.Type)).ToList
+            If AllowedElementList Is Nothing OrElse AllowedElementList.Count = 0 Then
                 element = Nothing
             Else
                 element.ElementList.Clear()
-                element.ElementList.AddRange(ALowElementList)
-                If Not ALowElementList.Contains(element.Element) Then
+                element.ElementList.AddRange(AllowedElementList)
+                If Not AllowedElementList.Contains(element.Element) Then
                     element.Element = element.ElementList(0)
                 End If
             End If
