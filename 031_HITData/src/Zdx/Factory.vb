@@ -50,8 +50,7 @@ Friend NotInheritable Class Factory
                 .h = parameter.h
                 .Length = parameter.l
                 .MainType = iElement.Height.Diameter.Properties.MainType
-                Dim _fallback = parameter.FallbackProvider.Invoke(iElement)
-                .Fallback = _fallback
+                .Fallback = parameter.FallbackProvider.Invoke(iElement)
 
                 .Is1_3VRdStatisfied = iElement.Is1_3VRdStatisfied
 
@@ -246,19 +245,19 @@ Friend NotInheritable Class Factory
             ' Variants with CompoundShearBrackets above zero come first. Each group is sorted
             ' ascending by allowed positive shear, then diameter, then bar count. A negative count
             ' fits neither group and is dropped.
-            Dim List = (From n In SelElement.ElementList Where n.Data.CompoundShearBrackets = 0 Order By n.allow_Vplus, n.Data.ShearbarDiameter, n.Data.Shearbars).ToList
-            Dim List2 = (From n In SelElement.ElementList Where n.Data.CompoundShearBrackets > 0 Order By n.allow_Vplus, n.Data.ShearbarDiameter, n.Data.Shearbars).ToList
+            Dim withoutCompoundBrackets = (From n In SelElement.ElementList Where n.Data.CompoundShearBrackets = 0 Order By n.allow_Vplus, n.Data.ShearbarDiameter, n.Data.Shearbars).ToList
+            Dim withCompoundBrackets = (From n In SelElement.ElementList Where n.Data.CompoundShearBrackets > 0 Order By n.allow_Vplus, n.Data.ShearbarDiameter, n.Data.Shearbars).ToList
             SelElement.ElementList.Clear()
-            For Each Element As IHit2Element In List2.Union(List)
+            For Each Element As IHit2Element In withCompoundBrackets.Union(withoutCompoundBrackets)
                 SelElement.ElementList.Add(Element)
             Next
             SelElement.Element = SelElement.ElementList.Item(0)
             ' A "-SK" variant is chosen only if every variant has the suffix; otherwise the first
             ' variant without it is taken. The list order stays as sorted.
             If SelElement.Element.Type.Contains("-SK") Then
-                Dim k = (From n In SelElement.ElementList Where Not n.Type.Contains("-SK")).FirstOrDefault
-                If Not IsNothing(k) Then
-                    SelElement.Element = k
+                Dim elementWithoutSk = (From n In SelElement.ElementList Where Not n.Type.Contains("-SK")).FirstOrDefault
+                If Not IsNothing(elementWithoutSk) Then
+                    SelElement.Element = elementWithoutSk
                 End If
             End If
 
