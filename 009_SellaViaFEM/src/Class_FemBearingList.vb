@@ -82,8 +82,7 @@ Public Class FemBearingList
 
     Public Property LF() As Integer
         Get
-            Dim LoadCase As Integer = mLF
-            Return LoadCase
+            Return mLF
         End Get
         Set(ByVal value As Integer)
             mLF = value
@@ -91,8 +90,7 @@ Public Class FemBearingList
     End Property
     Public Property Combi() As Byte
         Get
-            Dim CombiCase As Byte = mCombi
-            Return CombiCase
+            Return mCombi
         End Get
         Set(ByVal value As Byte)
             mCombi = value
@@ -100,8 +98,7 @@ Public Class FemBearingList
     End Property
     Public Property Einheit() As eEinheit
         Get
-            Dim EinheitLocal As eEinheit = mEinheit
-            Return EinheitLocal
+            Return mEinheit
         End Get
         Set(ByVal value As eEinheit)
             mEinheit = value
@@ -109,8 +106,7 @@ Public Class FemBearingList
     End Property
     Public Property Kraft() As eKraft
         Get
-            Dim KraftLocal As eKraft = mKraft
-            Return KraftLocal
+            Return mKraft
         End Get
         Set(ByVal value As eKraft)
             mKraft = value
