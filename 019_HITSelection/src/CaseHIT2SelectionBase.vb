@@ -46,11 +46,11 @@ Public Class CaseHIT2SelectionBase
         m_HTStrategyIsSuccessful = True
 
         Dim vc = m_ServiceProvider.GetService(Of IViewController)()
-        Dim filp = DirectCast(vc.Model, HitPosition)
+        Dim pos = DirectCast(vc.Model, HitPosition)
 
-        If filp.SpecialElements.HTElements.HTElements = True Then
+        If pos.SpecialElements.HTElements.HTElements = True Then
 
-            Dim bearing = DirectCast(filp.Bearing.GetComponent(Of HitBearingBase), HitBearingBase)
+            Dim bearing = DirectCast(pos.Bearing.GetComponent(Of HitBearingBase), HitBearingBase)
             Dim geo = DirectCast(DirectCast(vc.Model, HitPosition).Geometry.GetComponent(Of Case2SlabGeometrie), Case2SlabGeometrie)
             ' The offset type and the width of the height offset parallel to X are combined with
             ' geo.nomC, with the lengths read in mm.
@@ -158,13 +158,13 @@ Public Class CaseHIT2SelectionBase
                 Next
             End If
         Else
-            Dim filp = DirectCast(ViewController.Model, HitPosition)
+            Dim pos = DirectCast(ViewController.Model, HitPosition)
 
-            Dim partCounts = filp.SpecialElements.HTElements.XHTElementsParts.Count '0, ggf. 1
+            Dim partCounts = pos.SpecialElements.HTElements.XHTElementsParts.Count '0, ggf. 1
             ' This is the half width of the reserved span in mm. A value of 5 gives a 10 mm wide
             ' section, and the 120 insulating width widens it to 15 mm.
             Dim partwidth = 5.0
-            If filp.GeneralStatements.InsulatingWidth = EInsulatingWidth.SP Then
+            If pos.GeneralStatements.InsulatingWidth = EInsulatingWidth.SP Then
                 partwidth = 7.5
             End If
             Dim margin = 0.0
@@ -172,7 +172,7 @@ Public Class CaseHIT2SelectionBase
             ' slab origin. Example: margins 100 and 250 with partwidth 5 give sections 95 to 105
             ' and 345 to 355.
             For i = 0 To partCounts - 1 Step 1
-                margin += filp.SpecialElements.HTElements.XHTElementsParts(i).Margin(mm)
+                margin += pos.SpecialElements.HTElements.XHTElementsParts(i).Margin(mm)
 
                 ' No element strategy is added and Start is not called, so this section only
                 ' reserves the span on the edge at y = L.
@@ -231,16 +231,16 @@ Public Class CaseHIT2SelectionBase
                 Next
             End If
         Else
-            Dim filp = DirectCast(ViewController.Model, HitPosition)
+            Dim pos = DirectCast(ViewController.Model, HitPosition)
 
-            Dim partCounts = filp.SpecialElements.HTElements.YHTElementsParts.Count '0, ggf. 1
+            Dim partCounts = pos.SpecialElements.HTElements.YHTElementsParts.Count '0, ggf. 1
             Dim partwidth = 5.0
-            If filp.GeneralStatements.InsulatingWidth = EInsulatingWidth.SP Then
+            If pos.GeneralStatements.InsulatingWidth = EInsulatingWidth.SP Then
                 partwidth = 7.5
             End If
             Dim margin = 0.0
             For i = 0 To partCounts - 1 Step 1
-                margin += filp.SpecialElements.HTElements.YHTElementsParts(i).Margin(mm)
+                margin += pos.SpecialElements.HTElements.YHTElementsParts(i).Margin(mm)
 
                 Dim HTLayingSection As New LayingSection(m_ServiceProvider, "y", New PointF(0.0F, CSng(margin - partwidth)), New PointF(0.0F, CSng(margin + partwidth)))
 
@@ -296,11 +296,11 @@ Public Class CaseHIT2SelectionBase
         ' branch instead of the margin fallback.
         m_TAStrategyIsSuccessful = True
         Dim vc = m_ServiceProvider.GetService(Of IViewController)()
-        Dim filp = DirectCast(vc.Model, HitPosition)
+        Dim pos = DirectCast(vc.Model, HitPosition)
 
-        If filp.SpecialElements.TransportAnchors.TransportAnchors = True Then
+        If pos.SpecialElements.TransportAnchors.TransportAnchors = True Then
 
-            Dim bearing = DirectCast(filp.Bearing.GetComponent(Of HitBearingBase), HitBearingBase)
+            Dim bearing = DirectCast(pos.Bearing.GetComponent(Of HitBearingBase), HitBearingBase)
             Dim geo = DirectCast(DirectCast(vc.Model, HitPosition).Geometry.GetComponent(Of Case2SlabGeometrie), Case2SlabGeometrie)
             Dim bearingProperties As IBearingProperties = New BearingProperties(bearing.HeightOffsetParallelToX.OffsetType, bearing.HeightOffsetParallelToX.Width(mm), geo.nomC(mm))
 
@@ -390,15 +390,15 @@ Public Class CaseHIT2SelectionBase
                 Next
             End If
         Else
-            Dim filp = DirectCast(ViewController.Model, HitPosition)
-            Dim partCounts = filp.SpecialElements.TransportAnchors.XTransportAnchorParts.Count '0, ggf. 1
+            Dim pos = DirectCast(ViewController.Model, HitPosition)
+            Dim partCounts = pos.SpecialElements.TransportAnchors.XTransportAnchorParts.Count '0, ggf. 1
             Dim margin = 0.0
             ' Margins add up as for HT parts, so each anchor position builds on the previous one.
             For i = 0 To partCounts - 1 Step 1
-                margin += filp.SpecialElements.TransportAnchors.XTransportAnchorParts(i).Margin(mm)
+                margin += pos.SpecialElements.TransportAnchors.XTransportAnchorParts(i).Margin(mm)
                 ' Unlike HT parts, the anchor span takes its width from the part itself. Example:
                 ' margin 100 and width 80 give a section from 60 to 140.
-                Dim partwidth = filp.SpecialElements.TransportAnchors.XTransportAnchorParts(i).Width(mm) / 2
+                Dim partwidth = pos.SpecialElements.TransportAnchors.XTransportAnchorParts(i).Width(mm) / 2
 
                 Dim TALayingSection As New LayingSection(m_ServiceProvider, "x", New PointF(CSng(margin - partwidth), CSng(geo.L(mm))), New PointF(CSng(margin + partwidth), CSng(geo.L(mm))))
 
@@ -452,12 +452,12 @@ Public Class CaseHIT2SelectionBase
                 Next
             End If
         Else
-            Dim filp = DirectCast(ViewController.Model, HitPosition)
-            Dim partCounts = filp.SpecialElements.TransportAnchors.YTransportAnchorParts.Count '0, ggf. 1
+            Dim pos = DirectCast(ViewController.Model, HitPosition)
+            Dim partCounts = pos.SpecialElements.TransportAnchors.YTransportAnchorParts.Count '0, ggf. 1
             Dim margin = 0.0
             For i = 0 To partCounts - 1 Step 1
-                margin += filp.SpecialElements.TransportAnchors.YTransportAnchorParts(i).Margin(mm)
-                Dim partWidth = filp.SpecialElements.TransportAnchors.YTransportAnchorParts(i).Width(mm) / 2
+                margin += pos.SpecialElements.TransportAnchors.YTransportAnchorParts(i).Margin(mm)
+                Dim partWidth = pos.SpecialElements.TransportAnchors.YTransportAnchorParts(i).Width(mm) / 2
 
                 Dim TALayingSection As New LayingSection(m_ServiceProvider, "y", New PointF(0.0F, CSng(margin - partWidth)), New PointF(0.0F, CSng(margin + partWidth)))
 
