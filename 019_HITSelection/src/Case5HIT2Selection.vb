@@ -21,7 +21,7 @@ Public Class Case5HIT2Selection
     ''' </summary>
     Private Const INFILL_MIN_LENGTH As Double = 40
 
-    Private ReadOnly aq As IServiceProvider = m_ServiceProvider ' set after MyBase.New
+    Private ReadOnly _serviceContainer As IServiceProvider = m_ServiceProvider ' set after MyBase.New
     Public Sub New(serviceContainer As IServiceProvider)
         MyBase.New(serviceContainer)
     End Sub
@@ -49,7 +49,7 @@ Public Class Case5HIT2Selection
         CreateTAElements()
         Me.m_LayingSelectionList = New System.Collections.Generic.List(Of ILayingSection)
 
-        Dim ctrl = ServiceContainerExtensions.GetService(Of IViewController)(Me.aq)
+        Dim ctrl = ServiceContainerExtensions.GetService(Of IViewController)(Me._serviceContainer)
         Pos = ctrl.Model
         Geo = Pos.Geometry.GetComponent(Of Case5SlabGeometrie)()
         ' Pos and Geo stay set in fields for the generate methods and InfillCornerLength.
@@ -86,7 +86,7 @@ Public Class Case5HIT2Selection
         ' parallel to x
         ' Stärke Elementhöhe darf nicht negativ sein
         If xEnd > 0 Then
-            ll = New LayingSection(aq, "x", New System.Drawing.PointF(BearingData.NotchStart(Measurement.Linear.mm), Geo.Lky(Measurement.Linear.mm)),
+            ll = New LayingSection(_serviceContainer, "x", New System.Drawing.PointF(BearingData.NotchStart(Measurement.Linear.mm), Geo.Lky(Measurement.Linear.mm)),
                                            New System.Drawing.PointF(xEnd, Geo.Lky(Measurement.Linear.mm)))
             el = New StartEndValue(ll.SubLayingSectionList(0).xStart, ll.SubLayingSectionList(0).xEnd)
             gfs = New GeoFEMSynchronization(el)
@@ -97,9 +97,9 @@ Public Class Case5HIT2Selection
             If UseXElements() Then
                 ' The strategy interval is relative to the section and runs from 0 to its
                 ' length, xEnd - NotchStart.
-                lss = New FemHIT2AbsMaxIntervalMVLayingSectionStrategy(aq, FemBearingList.GetInstance.Bearing(0), gfs, 0, xEnd - BearingData.NotchStart(Measurement.Linear.mm), reg)
+                lss = New FemHIT2AbsMaxIntervalMVLayingSectionStrategy(_serviceContainer, FemBearingList.GetInstance.Bearing(0), gfs, 0, xEnd - BearingData.NotchStart(Measurement.Linear.mm), reg)
             Else
-                lss = New FemHIT2AbsMaxIntervalMVPartialElementArrangementLayingSectionStrategy(aq, FemBearingList.GetInstance.Bearing(0), gfs, 0, xEnd - BearingData.NotchStart(Measurement.Linear.mm), reg, True, False, ll, True)
+                lss = New FemHIT2AbsMaxIntervalMVPartialElementArrangementLayingSectionStrategy(_serviceContainer, FemBearingList.GetInstance.Bearing(0), gfs, 0, xEnd - BearingData.NotchStart(Measurement.Linear.mm), reg, True, False, ll, True)
             End If
 
             lss.BearingProperties = New BearingProperties(BearingData.HeightOffsetParallelToX.OffsetType, BearingData.HeightOffsetParallelToX.Width(Measurement.Linear.mm), Geo.nomC(Measurement.Linear.mm))
@@ -113,7 +113,7 @@ Public Class Case5HIT2Selection
         yEnd = Geo.L(Measurement.Linear.mm) - Geo.Lky(Measurement.Linear.mm) - pl - eds - BearingData.NotchEnd(Measurement.Linear.mm) - InfillCornerLength
         If yEnd > 0 Then
 
-            ll = New LayingSection(aq, "y", New System.Drawing.PointF(Geo.B(Measurement.Linear.mm) - Geo.Lkx(Measurement.Linear.mm), Geo.Lky(Measurement.Linear.mm) + pl + eds + InfillCornerLength),
+            ll = New LayingSection(_serviceContainer, "y", New System.Drawing.PointF(Geo.B(Measurement.Linear.mm) - Geo.Lkx(Measurement.Linear.mm), Geo.Lky(Measurement.Linear.mm) + pl + eds + InfillCornerLength),
                                            New System.Drawing.PointF(Geo.B(Measurement.Linear.mm) - Geo.Lkx(Measurement.Linear.mm), Geo.Lky(Measurement.Linear.mm) + yEnd + pl + eds + InfillCornerLength))
             Dim fe As FiniteElemente = FiniteElemente.GetInstance
             lss = Nothing
@@ -128,9 +128,9 @@ Public Class Case5HIT2Selection
             reg.Add("^(EF?)*E\z")
 
             If UseXElements() Then
-                lss = New FemHIT2AbsMaxIntervalMVLayingSectionStrategy(aq, FemBearingList.GetInstance.Bearing(1), gfs, eds + InfillCornerLength, yEnd, reg)
+                lss = New FemHIT2AbsMaxIntervalMVLayingSectionStrategy(_serviceContainer, FemBearingList.GetInstance.Bearing(1), gfs, eds + InfillCornerLength, yEnd, reg)
             Else
-                lss = New FemHIT2AbsMaxIntervalMVPartialElementArrangementLayingSectionStrategy(aq, FemBearingList.GetInstance.Bearing(1), gfs, eds + InfillCornerLength, yEnd, reg, False, True, ll, False)
+                lss = New FemHIT2AbsMaxIntervalMVPartialElementArrangementLayingSectionStrategy(_serviceContainer, FemBearingList.GetInstance.Bearing(1), gfs, eds + InfillCornerLength, yEnd, reg, False, True, ll, False)
             End If
 
             lss.BearingProperties = New BearingProperties(BearingData.HeightOffsetParallelToY.OffsetType, BearingData.HeightOffsetParallelToY.Width(Measurement.Linear.mm), Geo.nomCy(Measurement.Linear.mm))
@@ -141,13 +141,13 @@ Public Class Case5HIT2Selection
         End If
 
         ' working Corners
-        ll = New LayingSection(aq, "x", New System.Drawing.PointF(xEnd, Geo.Lky(Measurement.Linear.mm)),
+        ll = New LayingSection(_serviceContainer, "x", New System.Drawing.PointF(xEnd, Geo.Lky(Measurement.Linear.mm)),
                                    New System.Drawing.PointF(Geo.B(Measurement.Linear.mm) - Geo.Lkx(Measurement.Linear.mm) - pl - InfillCornerLength, Geo.Lky(Measurement.Linear.mm)))
         ' The corner pieces are built whatever the xEnd and yEnd checks decided. The FEM range
         ' of the x corner reaches InfillCornerLength past the piece end, so results under the
         ' edge infill count toward it.
         gfs = New GeoFEMSynchronization(New StartEndValue(ll.SubLayingSectionList(0).xStart, ll.SubLayingSectionList(0).xEnd + InfillCornerLength))
-        lss = New FemHIT2CornerLayingSectionStrategy(aq, FemBearingList.GetInstance.Bearing(0), FemBearingList.GetInstance.Bearing(1), gfs, 35)
+        lss = New FemHIT2CornerLayingSectionStrategy(_serviceContainer, FemBearingList.GetInstance.Bearing(0), FemBearingList.GetInstance.Bearing(1), gfs, 35)
         ' The third value is a fixed 50 on both corner pieces, not Geo.nomC as on the bearing
         ' sections.
         lss.BearingProperties = New BearingProperties(BearingData.HeightOffsetParallelToX.OffsetType, BearingData.HeightOffsetParallelToX.Width(Measurement.Linear.mm), 50)
@@ -155,12 +155,12 @@ Public Class Case5HIT2Selection
         ll.Start()
         Me.m_LayingSelectionList.Add(ll)
         'bei CASE3 und CASE5
-        ll = New LayingSection(aq, "y", New System.Drawing.PointF(Geo.B(Measurement.Linear.mm) - Geo.Lkx(Measurement.Linear.mm), Geo.Lky(Measurement.Linear.mm) + pl + InfillCornerLength),
+        ll = New LayingSection(_serviceContainer, "y", New System.Drawing.PointF(Geo.B(Measurement.Linear.mm) - Geo.Lkx(Measurement.Linear.mm), Geo.Lky(Measurement.Linear.mm) + pl + InfillCornerLength),
                                    New System.Drawing.PointF(Geo.B(Measurement.Linear.mm) - Geo.Lkx(Measurement.Linear.mm), Geo.Lky(Measurement.Linear.mm) + pl + eds + InfillCornerLength))
         ' This mirrors the x corner, with the FEM range starting InfillCornerLength before the
         ' piece. The piece covers one edge element length and ends where the y bearing starts.
         gfs = New GeoFEMSynchronization(New StartEndValue(ll.SubLayingSectionList(0).xStart - InfillCornerLength, ll.SubLayingSectionList(0).xEnd))
-        lss = New FemHIT2CornerLayingSectionStrategy(aq, FemBearingList.GetInstance.Bearing(0), FemBearingList.GetInstance.Bearing(1), gfs, 50)
+        lss = New FemHIT2CornerLayingSectionStrategy(_serviceContainer, FemBearingList.GetInstance.Bearing(0), FemBearingList.GetInstance.Bearing(1), gfs, 50)
         lss.BearingProperties = New BearingProperties(BearingData.HeightOffsetParallelToY.OffsetType, BearingData.HeightOffsetParallelToY.Width(Measurement.Linear.mm), 50)
         ll.SubLayingSectionList(0).LayingStrategyList.Add(lss)
         ll.Start()
@@ -174,10 +174,10 @@ Public Class Case5HIT2Selection
         Pos.GeneralStatements.UseEdgeInfills AndAlso
         InfillFromBorder > INFILL_MIN_LENGTH Then
             ' working Corners
-            ll = New LayingSection(aq, "ECK", New System.Drawing.PointF(Geo.B(Measurement.Linear.mm) - Geo.Lkx(Measurement.Linear.mm) - InfillFromBorder, Geo.Lky(Measurement.Linear.mm)),
+            ll = New LayingSection(_serviceContainer, "ECK", New System.Drawing.PointF(Geo.B(Measurement.Linear.mm) - Geo.Lkx(Measurement.Linear.mm) - InfillFromBorder, Geo.Lky(Measurement.Linear.mm)),
                                             New System.Drawing.PointF(Geo.B(Measurement.Linear.mm) - Geo.Lkx(Measurement.Linear.mm), Geo.Lky(Measurement.Linear.mm)))
             ' infill lay-laying-section and strategy
-            Dim InFillestrategy As New InFillsCornerHIT2Strategy(aq, InfillFromBorder)
+            Dim InFillestrategy As New InFillsCornerHIT2Strategy(_serviceContainer, InfillFromBorder)
             ll.SubLayingSectionList(0).LayingStrategyList.Add(InFillestrategy)
             ll.Start()
             Me.m_LayingSelectionList.Add(ll)
@@ -223,7 +223,7 @@ Public Class Case5HIT2Selection
                 Dim Bearing As FemBearing = FemBearingList.GetInstance.Bearing(bearingIndex)
                 ' FEM node coordinates are scaled by 1000 to mm, and the section lies on y =
                 ' Lky.
-                Dim ls As New LayingSection(aq, "x", New System.Drawing.PointF(Bearing.StartNode.X * 1000.0, Geo.Lky(Measurement.Linear.mm)),
+                Dim ls As New LayingSection(_serviceContainer, "x", New System.Drawing.PointF(Bearing.StartNode.X * 1000.0, Geo.Lky(Measurement.Linear.mm)),
                                                New System.Drawing.PointF(Bearing.EndNode.X * 1000.0, Geo.Lky(Measurement.Linear.mm)))
                 Dim BearingStrategy As ILayingSectionStrategy = Nothing
 
@@ -232,9 +232,9 @@ Public Class Case5HIT2Selection
                 ' or shorter ones count as point supports. The length is scaled by 1000 like
                 ' the node coordinates.
                 If Bearing.l * 1000.0 > HitSelection.maxLengthOfPointSupport Then
-                    BearingStrategy = New FemHIT2AbsMaxMVLayingSectionStrategy(aq, Bearing, gfs)
+                    BearingStrategy = New FemHIT2AbsMaxMVLayingSectionStrategy(_serviceContainer, Bearing, gfs)
                 Else
-                    BearingStrategy = New FemHit2PointSupportStratgy(aq, Bearing, gfs)
+                    BearingStrategy = New FemHit2PointSupportStratgy(_serviceContainer, Bearing, gfs)
                 End If
                 BearingStrategy.BearingProperties = New BearingProperties(
                     BearingData.XBearingParts(BPartIndex).HeightOffsetType,
@@ -274,7 +274,7 @@ Public Class Case5HIT2Selection
 
                 Dim Bearing As FemBearing = FemBearingList.GetInstance.Bearing(bearingIndex)
 
-                Dim ls As New LayingSection(aq, "y", New System.Drawing.PointF(Geo.B(Measurement.Linear.mm) - Geo.Lkx(Measurement.Linear.mm), Bearing.StartNode.Y * 1000.0 - DeltaY),
+                Dim ls As New LayingSection(_serviceContainer, "y", New System.Drawing.PointF(Geo.B(Measurement.Linear.mm) - Geo.Lkx(Measurement.Linear.mm), Bearing.StartNode.Y * 1000.0 - DeltaY),
                                                New System.Drawing.PointF(Geo.B(Measurement.Linear.mm) - Geo.Lkx(Measurement.Linear.mm), Bearing.EndNode.Y * 1000.0 - DeltaY))
 
                 Dim BearingStrategy As ILayingSectionStrategy = Nothing
@@ -283,9 +283,9 @@ Public Class Case5HIT2Selection
                 Dim gfs As New GeoFEMSynchronization(New StartEndValue(ls.SubLayingSectionList(0).xStart, ls.SubLayingSectionList(0).xEnd), New System.Drawing.PointF(0, DeltaY))
 
                 If Bearing.l * 1000.0 > HitSelection.maxLengthOfPointSupport Then
-                    BearingStrategy = New FemHIT2AbsMaxMVLayingSectionStrategy(aq, Bearing, gfs)
+                    BearingStrategy = New FemHIT2AbsMaxMVLayingSectionStrategy(_serviceContainer, Bearing, gfs)
                 Else
-                    BearingStrategy = New FemHit2PointSupportStratgy(aq, Bearing, gfs)
+                    BearingStrategy = New FemHit2PointSupportStratgy(_serviceContainer, Bearing, gfs)
                 End If
                 BearingStrategy.BearingProperties = New BearingProperties(BearingData.YBearingParts(BPartIndex).HeightOffsetType,
                     BearingData.YBearingParts(BPartIndex).HeightOffsetWidth(Measurement.Linear.mm), BearingData.YBearingParts(BPartIndex).ConcreteCover(Measurement.Linear.mm))
@@ -336,9 +336,9 @@ Public Class Case5HIT2Selection
                 ' Both free lengths must be at least max(40, InfillCornerLength), which is 50
                 ' here. Example: corner x 2500, pl 80 and last x end 2300 give 120.
                 If potentialWith >= minEdgeLength AndAlso potentialHeigth >= minEdgeLength Then
-                    Dim ls = New LayingSection(aq, "ECK", CornerRect.Location + New SizeF(-CSng(InfillCornerLength + PlWidth), 0), CornerRect.Location + New SizeF(0, CSng(InfillCornerLength)))
+                    Dim ls = New LayingSection(_serviceContainer, "ECK", CornerRect.Location + New SizeF(-CSng(InfillCornerLength + PlWidth), 0), CornerRect.Location + New SizeF(0, CSng(InfillCornerLength)))
                     ' infill lay-laying-section and strategy
-                    Dim InFillestrategy As New InFillsCornerHIT2Strategy(aq, PlWidth + InfillCornerLength) With {.Angel = Degree.Create}
+                    Dim InFillestrategy As New InFillsCornerHIT2Strategy(_serviceContainer, PlWidth + InfillCornerLength) With {.Angel = Degree.Create}
                     ls.SubLayingSectionList(0).LayingStrategyList.Add(InFillestrategy)
                     ls.Start()
                     layingInfillSections.Add(ls)
@@ -376,11 +376,11 @@ Public Class Case5HIT2Selection
                 End If
                 ' Overlapping or touching neighbours give no infill.
                 If StartPoint.X < EndPoint.X Then
-                    Dim ls = New LayingSection(aq, "x", StartPoint, EndPoint)
+                    Dim ls = New LayingSection(_serviceContainer, "x", StartPoint, EndPoint)
                     ' Gaps of INFILL_MIN_LENGTH or less stay empty.
                     If ls.Length > INFILL_MIN_LENGTH Then
                         ' infill lay-laying-section and strategy
-                        Dim InFillestrategy As New InFillsHIT2Strategy(aq, ls.Length)
+                        Dim InFillestrategy As New InFillsHIT2Strategy(_serviceContainer, ls.Length)
                         ls.SubLayingSectionList(0).LayingStrategyList.Add(InFillestrategy)
                         ls.Start()
                         layingInfillSections.Add(ls)
@@ -402,10 +402,10 @@ Public Class Case5HIT2Selection
                     EndPoint = CornerRect.Location + New SizeF(0, CSng(Geo.L(Measurement.Linear.mm) - Geo.Lky(Measurement.Linear.mm)))
                 End If
                 If StartPoint.Y < EndPoint.Y Then
-                    Dim ls = New LayingSection(aq, "y", StartPoint, EndPoint)
+                    Dim ls = New LayingSection(_serviceContainer, "y", StartPoint, EndPoint)
                     If ls.Length > INFILL_MIN_LENGTH Then
                         ' infill lay-laying-section and strategy
-                        Dim InFillestrategy As New InFillsHIT2Strategy(aq, ls.Length)
+                        Dim InFillestrategy As New InFillsHIT2Strategy(_serviceContainer, ls.Length)
                         ls.SubLayingSectionList(0).LayingStrategyList.Add(InFillestrategy)
                         ls.Start()
                         layingInfillSections.Add(ls)
@@ -423,7 +423,7 @@ Public Class Case5HIT2Selection
     Private Function UseXElements() As Boolean
         ' X elements are off only when the plus service exists, is enabled and disables them.
         ' Without the service they are used.
-        Dim plus = ServiceContainerExtensions.GetService(Of HIT.Contract.IPlusService)(aq)
+        Dim plus = ServiceContainerExtensions.GetService(Of HIT.Contract.IPlusService)(_serviceContainer)
 
         If Not Object.ReferenceEquals(plus, Nothing) AndAlso plus.Enabled Then
             Return plus.XElementsEnabled
@@ -435,7 +435,7 @@ Public Class Case5HIT2Selection
     Protected Overrides Sub CreateTALayingSectionsX()
 
 
-        Dim ctrl = ServiceContainerExtensions.GetService(Of IViewController)(Me.aq)
+        Dim ctrl = ServiceContainerExtensions.GetService(Of IViewController)(Me._serviceContainer)
         Dim geometry = DirectCast(ctrl.Model, HitPosition).Geometry.GetComponentObject(Of Case5SlabGeometrie)()
 
         If Me.m_TAStrategyIsSuccessful Then
@@ -443,7 +443,7 @@ Public Class Case5HIT2Selection
             If Not m_TAElementsX Is Nothing Then
                 If Not m_TAElementsX.Count = 0 Then
                     For Each element As ISelectableHitElement In m_TAElementsX
-                        Dim ls = New LayingSection(Me.aq, "x", New System.Drawing.PointF(CSng(element.xStart), CSng(geometry.Lky(Measurement.Linear.mm))),
+                        Dim ls = New LayingSection(Me._serviceContainer, "x", New System.Drawing.PointF(CSng(element.xStart), CSng(geometry.Lky(Measurement.Linear.mm))),
                                                New System.Drawing.PointF(CSng(element.xEnd), CSng(geometry.Lky(Measurement.Linear.mm))))
 
 
@@ -494,7 +494,7 @@ Public Class Case5HIT2Selection
             For PartNo = 0 To NoOfParts - 1
                 XDistance += Pos.SpecialElements.TransportAnchors.XTransportAnchorParts(PartNo).Margin(Measurement.Linear.mm)
                 Dim PartW2 = Pos.SpecialElements.TransportAnchors.XTransportAnchorParts(PartNo).Width(Measurement.Linear.mm) / 2
-                Dim ls = New LayingSection(Me.aq, "x", New System.Drawing.PointF(CSng(XDistance - PartW2), CSng(geometry.Lky(Measurement.Linear.mm))),
+                Dim ls = New LayingSection(Me._serviceContainer, "x", New System.Drawing.PointF(CSng(XDistance - PartW2), CSng(geometry.Lky(Measurement.Linear.mm))),
                                                New System.Drawing.PointF(CSng(XDistance + PartW2), CSng(geometry.Lky(Measurement.Linear.mm))))
 
 
@@ -515,7 +515,7 @@ Public Class Case5HIT2Selection
 
     Protected Overrides Sub CreateTALayingSectionsY()
 
-        Dim ctrl = ServiceContainerExtensions.GetService(Of IViewController)(Me.aq)
+        Dim ctrl = ServiceContainerExtensions.GetService(Of IViewController)(Me._serviceContainer)
         Dim geometry = DirectCast(ctrl.Model, HitPosition).Geometry.GetComponentObject(Of Case5SlabGeometrie)()
 
         If Me.m_TAStrategyIsSuccessful Then
@@ -524,7 +524,7 @@ Public Class Case5HIT2Selection
                     For Each element As ISelectableHitElement In m_TAElementsY
                         ' The element's xStart and xEnd are used as y positions along the
                         ' support line x = B - Lkx.
-                        Dim ls = New LayingSection(Me.aq, "y", New System.Drawing.PointF(CSng(geometry.B(Measurement.Linear.mm) - geometry.Lkx(Measurement.Linear.mm)), CSng(element.xStart)),
+                        Dim ls = New LayingSection(Me._serviceContainer, "y", New System.Drawing.PointF(CSng(geometry.B(Measurement.Linear.mm) - geometry.Lkx(Measurement.Linear.mm)), CSng(element.xStart)),
                                                New System.Drawing.PointF(CSng(geometry.B(Measurement.Linear.mm) - geometry.Lkx(Measurement.Linear.mm)), CSng(element.xEnd)))
 
 
@@ -563,7 +563,7 @@ Public Class Case5HIT2Selection
             For PartNo = 0 To NoOfParts - 1
                 YDistance += Pos.SpecialElements.TransportAnchors.YTransportAnchorParts(PartNo).Margin(Measurement.Linear.mm)
                 Dim PartW2 = Pos.SpecialElements.TransportAnchors.YTransportAnchorParts(PartNo).Width(Measurement.Linear.mm) / 2
-                Dim ls = New LayingSection(Me.aq, "y", New System.Drawing.PointF(CSng(geometry.B(Measurement.Linear.mm) - geometry.Lkx(Measurement.Linear.mm)), CSng(YDistance - PartW2)),
+                Dim ls = New LayingSection(Me._serviceContainer, "y", New System.Drawing.PointF(CSng(geometry.B(Measurement.Linear.mm) - geometry.Lkx(Measurement.Linear.mm)), CSng(YDistance - PartW2)),
                                                New System.Drawing.PointF(CSng(geometry.B(Measurement.Linear.mm) - geometry.Lkx(Measurement.Linear.mm)), CSng(YDistance + PartW2)))
 
                 ' search for first matching y section with a start greater than end of the TA
