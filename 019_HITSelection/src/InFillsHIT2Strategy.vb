@@ -48,7 +48,7 @@ Public Class InFillsHIT2Strategy
         Dim hHit As Double = CType(m_Pos.Geometry.GetComponent(Of hHitGeometry), hHitGeometry).hHIT(Linear.mm)
 
         Dim firePolygon As String = String.Empty
-        Dim febauStatement As EFireProtection = m_Pos.GeneralStatements.FireProtection
+        Dim fireProtection As EFireProtection = m_Pos.GeneralStatements.FireProtection
         Dim startColumn As Case2SlabGeometrie
         Dim nh As Integer
         startColumn = CType(Me.m_Pos.Geometry.GetComponent(Of Case2SlabGeometrie), Case2SlabGeometrie)

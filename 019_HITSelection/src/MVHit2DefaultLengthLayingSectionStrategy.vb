@@ -52,7 +52,7 @@ Public Class MVHit2DefaultLengthLayingSectionStrategy
         Dim hHit As Double = CType(_Pos.Geometry.GetComponent(Of hHitGeometry), hHitGeometry).hHIT(Linear.mm)
 
         Dim firePolygon As String = String.Empty
-        Dim febauStatement As EFireProtection = _Pos.GeneralStatements.FireProtection
+        Dim fireProtection As EFireProtection = _Pos.GeneralStatements.FireProtection
         Dim startColumn As Case1Dot2SlabGeometrie
         Dim nh As Integer
         startColumn = CType(Me._Pos.Geometry.GetComponent(Of Case1Dot2SlabGeometrie), Case1Dot2SlabGeometrie)

@@ -42,7 +42,7 @@ Public Class MVHit2LayingSectionStrategyWithLength333
         Dim hHit As Double = CType(_Pos.Geometry.GetComponent(Of hHitGeometry), hHitGeometry).hHIT(Linear.mm)
 
         Dim firePolygon As String = String.Empty
-        Dim febauStatement As EFireProtection = _Pos.GeneralStatements.FireProtection
+        Dim fireProtection As EFireProtection = _Pos.GeneralStatements.FireProtection
         Dim startColumn As Case1Dot2SlabGeometrie
         Dim nh As Integer
         startColumn = CType(Me._Pos.Geometry.GetComponent(Of Case1Dot2SlabGeometrie), Case1Dot2SlabGeometrie)
@@ -120,7 +120,7 @@ Public Class MVHit2LayingSectionStrategy
         Dim hHit As Double = CType(m_Pos.Geometry.GetComponent(Of hHitGeometry), hHitGeometry).hHIT(Linear.mm)
 
         Dim firePolygon As String = String.Empty
-        Dim febauStatement As EFireProtection = m_Pos.GeneralStatements.FireProtection
+        Dim fireProtection As EFireProtection = m_Pos.GeneralStatements.FireProtection
         Dim startColumn As Case1Dot1SlabGeometrie
         Dim nh As Integer
         startColumn = CType(Me.m_Pos.Geometry.GetComponent(Of Case1Dot1SlabGeometrie), Case1Dot1SlabGeometrie)
