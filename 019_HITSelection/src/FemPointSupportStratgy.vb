@@ -87,12 +87,12 @@ Imports SellaVia.Math
             Dim minmaxM As MinMax = reactionStrategy.Result
 
             'Momentum abs(value)
-            Dim ml = minmaxV.Max
-            ' ml takes the shear extreme and mr the moment extreme with the larger magnitude,
+            Dim vExtreme = minmaxV.Max
+            ' vExtreme takes the shear extreme and mExtreme the moment extreme with the larger magnitude,
             ' keeping the sign. For example, Max 12 and Min -15 give -15.
-            Dim mr = minmaxM.Max
-            If Math.Abs(minmaxV.Min) > Math.Abs(ml) Then ml = minmaxV.Min
-            If Math.Abs(minmaxM.Min) > Math.Abs(mr) Then mr = minmaxM.Min
+            Dim mExtreme = minmaxM.Max
+            If Math.Abs(minmaxV.Min) > Math.Abs(vExtreme) Then vExtreme = minmaxV.Min
+            If Math.Abs(minmaxM.Min) > Math.Abs(mExtreme) Then mExtreme = minmaxM.Min
 
             Dim ganz_l = MathPlus.Round(Of Integer)(_GeoFemSync.Geo.length, -1)
 
@@ -100,7 +100,7 @@ Imports SellaVia.Math
 
                 Case 300, 400, 500
                     Dim oneHit As ISelectableHitElement = Nothing
-                    oneHit = data.GetSelectableElement(hitType, h, ganz_l, mr, ml, fireRes, 0, incTopCoverConstructive)
+                    oneHit = data.GetSelectableElement(hitType, h, ganz_l, mExtreme, vExtreme, fireRes, 0, incTopCoverConstructive)
                     If oneHit IsNot Nothing Then
                         Me._ElementList = New List(Of ISelectableHitElement)
                         Me._ElementList.Add(oneHit)
@@ -109,7 +109,7 @@ Imports SellaVia.Math
                 Case 600
                     Dim oneHit As ISelectableHitElement = Nothing
                     ' Two identical 300 pieces cover 600, and each carries half the load.
-                    oneHit = data.GetSelectableElement(hitType, h, 300, mr / 2, ml / 2, fireRes, 0, incTopCoverConstructive)
+                    oneHit = data.GetSelectableElement(hitType, h, 300, mExtreme / 2, vExtreme / 2, fireRes, 0, incTopCoverConstructive)
                     If oneHit IsNot Nothing Then
                         Me._ElementList = New List(Of ISelectableHitElement)
                         Me._ElementList.Add(oneHit)
@@ -119,14 +119,14 @@ Imports SellaVia.Math
                 Case 700
                     Dim oneHit As ISelectableHitElement = Nothing
                     ' 700 is split into a 300 piece and a 400 piece, and the load is shared by
-                    ' length: 3/7 and 4/7. For example, mr = 70 gives 30 and 40.
-                    oneHit = data.GetSelectableElement(hitType, h, 300, mr * 3 / 7, ml * 3 / 7, fireRes, 0, incTopCoverConstructive)
+                    ' length: 3/7 and 4/7. For example, mExtreme = 70 gives 30 and 40.
+                    oneHit = data.GetSelectableElement(hitType, h, 300, mExtreme * 3 / 7, vExtreme * 3 / 7, fireRes, 0, incTopCoverConstructive)
                     If oneHit IsNot Nothing Then
                         Me._ElementList = New List(Of ISelectableHitElement)
                         Me._ElementList.Add(oneHit)
                         Dim twoHit As ISelectableHitElement = Nothing
                         ' If the 400 piece is not found, the list keeps only the 300 piece.
-                        twoHit = data.GetSelectableElement(hitType, h, 400, mr * 4 / 7, ml * 4 / 7, fireRes, 0, incTopCoverConstructive)
+                        twoHit = data.GetSelectableElement(hitType, h, 400, mExtreme * 4 / 7, vExtreme * 4 / 7, fireRes, 0, incTopCoverConstructive)
                         If twoHit IsNot Nothing Then
                             Me._ElementList.Add(twoHit)
                         End If
@@ -134,7 +134,7 @@ Imports SellaVia.Math
 
                 Case 800
                     Dim oneHit As ISelectableHitElement = Nothing
-                    oneHit = data.GetSelectableElement(hitType, h, 400, mr / 2, ml / 2, fireRes, 0, incTopCoverConstructive)
+                    oneHit = data.GetSelectableElement(hitType, h, 400, mExtreme / 2, vExtreme / 2, fireRes, 0, incTopCoverConstructive)
                     If oneHit IsNot Nothing Then
                         Me._ElementList = New List(Of ISelectableHitElement)
                         Me._ElementList.Add(oneHit)
@@ -145,12 +145,12 @@ Imports SellaVia.Math
                     Dim oneHit As ISelectableHitElement = Nothing
                     ' 900 is split into a 400 piece and a 500 piece, carrying 4/9 and 5/9 of the
                     ' load.
-                    oneHit = data.GetSelectableElement(hitType, h, 400, mr * 4 / 9, ml * 4 / 9, fireRes, 0, incTopCoverConstructive)
+                    oneHit = data.GetSelectableElement(hitType, h, 400, mExtreme * 4 / 9, vExtreme * 4 / 9, fireRes, 0, incTopCoverConstructive)
                     If oneHit IsNot Nothing Then
                         Me._ElementList = New List(Of ISelectableHitElement)
                         Me._ElementList.Add(oneHit)
                         Dim twoHit As ISelectableHitElement = Nothing
-                        twoHit = data.GetSelectableElement(hitType, h, 500, mr * 5 / 9, ml * 5 / 9, fireRes, 0, incTopCoverConstructive)
+                        twoHit = data.GetSelectableElement(hitType, h, 500, mExtreme * 5 / 9, vExtreme * 5 / 9, fireRes, 0, incTopCoverConstructive)
                         If twoHit IsNot Nothing Then
                             Me._ElementList.Add(twoHit)
                         End If
@@ -262,15 +262,15 @@ Imports SellaVia.Math
                 ' For example, 5 and -3 give 2 against 8. The 0.001 tolerance ignores rounding.
                 MSignChanged = Math.Abs(Math.Abs(minmaxM.Max + minmaxM.Min) - (Math.Abs(minmaxM.Max) + Math.Abs(minmaxM.Min))) > 0.001
 
-                Dim ml = minmaxV.Max
-                Dim mr = minmaxM.Max
-                If Math.Abs(minmaxV.Min) > Math.Abs(ml) Then ml = minmaxV.Min
-                If Math.Abs(minmaxM.Min) > Math.Abs(mr) Then mr = minmaxM.Min
+                Dim vExtreme = minmaxV.Max
+                Dim mExtreme = minmaxM.Max
+                If Math.Abs(minmaxV.Min) > Math.Abs(vExtreme) Then vExtreme = minmaxV.Min
+                If Math.Abs(minmaxM.Min) > Math.Abs(mExtreme) Then mExtreme = minmaxM.Min
 
                 ' This is overwritten on every pass, so after the loop it holds the type for group
                 ' 0.
                 hitType = GetHitType(minmaxM, minmaxV)
-                CombiGroupMVList.Insert(0, New MaV(mr, ml, minmaxM, minmaxV))
+                CombiGroupMVList.Insert(0, New MaV(mExtreme, vExtreme, minmaxM, minmaxV))
             Next
         End Sub
 
