@@ -480,16 +480,16 @@ Public Class HitSelection : Implements IHitSelection
                                             direction As String
                                           ) As System.Collections.Generic.IList(Of System.Collections.Generic.IList(Of ICuttingElement)) Implements IHitSelection.GetHIT2CuttingVariants
 
-        Dim results As Project.HitPosition = CType(CType(ServiceContainerExtensions.GetService(Of IViewController)(Me.m_serviceContainer), IController).Model, Project.HitPosition)
+        Dim position As Project.HitPosition = CType(CType(ServiceContainerExtensions.GetService(Of IViewController)(Me.m_serviceContainer), IController).Model, Project.HitPosition)
         ' The usable-element settings are read from the current model on each call, so changes
         ' to them take effect without restarting.
         Return _cuttingStrategy.GetHIT2CuttingVariants(
                                                         areaLength,
-                                                        results.GeneralStatements.UsableElements.ElementsCuttingWasteOptimization,
-                                                        results.GeneralStatements.UsableElements.Elements100cm,
-                                                        results.GeneralStatements.UsableElements.Elements50cm,
-                                                        results.GeneralStatements.UsableElements.Elements25cm,
-                                                        results.GeneralStatements.UsableElements.ElementsInfills,
+                                                        position.GeneralStatements.UsableElements.ElementsCuttingWasteOptimization,
+                                                        position.GeneralStatements.UsableElements.Elements100cm,
+                                                        position.GeneralStatements.UsableElements.Elements50cm,
+                                                        position.GeneralStatements.UsableElements.Elements25cm,
+                                                        position.GeneralStatements.UsableElements.ElementsInfills,
                                                         direction
                                                       )
 
@@ -504,8 +504,8 @@ Public Class HitSelection : Implements IHitSelection
                        section.Direction.Trim().Equals("-y", StringComparison.CurrentCultureIgnoreCase)
             End Function
 
-        Dim results As Project.HitPosition = TryCast(CType(ServiceContainerExtensions.GetService(Of IViewController)(Me.m_serviceContainer), IController).Model, Project.HitPosition)
-        If results IsNot Nothing AndAlso results.Geometry.GeometryCase = "Case3" AndAlso isYAbschnitt.Invoke(layinSection) AndAlso m_isLayingSectionYUpdating = False Then
+        Dim position As Project.HitPosition = TryCast(CType(ServiceContainerExtensions.GetService(Of IViewController)(Me.m_serviceContainer), IController).Model, Project.HitPosition)
+        If position IsNot Nothing AndAlso position.Geometry.GeometryCase = "Case3" AndAlso isYAbschnitt.Invoke(layinSection) AndAlso m_isLayingSectionYUpdating = False Then
             m_isLayingSectionYUpdating = True
             'all layingSection for axis with Y direction(-Y,Y) have the same or mirror element
             '--> change all elements into the same, even different element will a warning
