@@ -257,18 +257,18 @@ Friend Class cIntersectionLayers
         Dim Index As Integer = 0         'Index in Liste1
         Dim Temp_Liste As New List(Of PointF)
         Dim Bool As Boolean = False
-        Dim buL = 0
+        Dim insideCount = 0
         ' Counts the facing points flagged inside. None inside means the base outline is taken
         ' whole; all inside means the facing outline is the result.
         For i As Integer = 0 To FaceSlabListe(0).Count - 1
             If FaceSlabListe(0)(i).IsInPoly = True Then
-                buL += 1
+                insideCount += 1
             End If
         Next
         '1.Abfrage
-        If (buL = 0 Or buL = FaceSlabListe(0).Count) Then
+        If (insideCount = 0 Or insideCount = FaceSlabListe(0).Count) Then
 
-            If buL = 0 Then
+            If insideCount = 0 Then
                 Liste = 1
             Else : Liste = 0
             End If
