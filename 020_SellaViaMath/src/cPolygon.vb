@@ -129,7 +129,7 @@ Friend Class cPolygon
         ' _Area is set only by Area(), so Area() must run first (the list constructor does this).
         ' Dividing the Y moment by the area gives the centroid's Y coordinate. A zero area gives a
         ' non-finite result.
-        Sy = CDbl(Trapezsumme / 6.0 / _Area)
+        Sy = Trapezsumme / 6.0 / _Area
 
     End Function
 
@@ -152,7 +152,7 @@ Friend Class cPolygon
 
         ' Same rule as Sy: dividing by _Area gives the centroid's X coordinate and needs a prior,
         ' nonzero Area().
-        Sx = CDbl(Trapezsumme / 6.0 / _Area)
+        Sx = Trapezsumme / 6.0 / _Area
 
     End Function
 
@@ -378,8 +378,8 @@ Friend Class PolygonHelper
     ''' <remarks></remarks>
     Public Shared Function Schneiden(l1p1 As PointF, l1p2 As PointF, l2p1 As PointF, l2p2 As PointF) As Boolean
 
-        Dim d1 As Double = CDbl(Direction(l2p1, l2p2, l1p1))
-        Dim d2 As Double = CDbl(Direction(l2p1, l2p2, l1p2))
+        Dim d1 As Double = Direction(l2p1, l2p2, l1p1)
+        Dim d2 As Double = Direction(l2p1, l2p2, l1p2)
 
         Dim d3 As Double = Direction(l1p1, l1p2, l2p1)
         Dim d4 As Double = Direction(l1p1, l1p2, l2p2)
