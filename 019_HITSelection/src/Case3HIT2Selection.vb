@@ -229,7 +229,7 @@ Public Class Case3HIT2Selection
             End If
 
             ' Starts where the laid left bearing ends, at Lk plus its laid length.
-            Dim ls2IFLeft As LayingSection = New LayingSection(_serviceContainer, "y", New PointF(0, CSng(CDbl(_Geo.Lk(mm) + ls.Length))), New PointF(0, CSng(cornerEndPoint.Y)))
+            Dim ls2IFLeft As LayingSection = New LayingSection(_serviceContainer, "y", New PointF(0, CSng(_Geo.Lk(mm) + ls.Length)), New PointF(0, CSng(cornerEndPoint.Y)))
             Dim InFillStrategyLeft As InFillsHIT2Strategy = New InFillsHIT2Strategy(_serviceContainer, ls2IFLeft.Length)
             ls2IFLeft.SubLayingSectionList(0).LayingStrategyList.Add(InFillStrategyLeft)
             ls2IFLeft.Start()
@@ -310,7 +310,7 @@ Public Class Case3HIT2Selection
             End If
             ' Uses the left section's length, so the right infill starts at the same height as
             ' the left one.
-            Dim ls2IFRight As LayingSection = New LayingSection(_serviceContainer, "y", New PointF(CSng(_Geo.B(mm) + NoCsbLength), CSng(CDbl(_Geo.Lk(mm) + ls.Length))), cornerStartPoint)
+            Dim ls2IFRight As LayingSection = New LayingSection(_serviceContainer, "y", New PointF(CSng(_Geo.B(mm) + NoCsbLength), CSng(_Geo.Lk(mm) + ls.Length)), cornerStartPoint)
             Dim InFillStrategyRight As InFillsHIT2Strategy = New InFillsHIT2Strategy(_serviceContainer, ls2IFRight.Length)
             ls2IFRight.SubLayingSectionList(0).LayingStrategyList.Add(InFillStrategyRight)
             ls2IFRight.Start()
@@ -563,7 +563,7 @@ Public Class Case3HIT2Selection
         ' The outer outline: B plus the offset on both sides, and L plus the offset at the
         ' top.
         Dim outerSize As New SizeF(CSng(_Geo.B(mm) + 2 * NoCsbLength), _Geo.L(mm) + NoCsbLength)
-        Dim slabLoggiaRectangle As New RectangleF(New PointF(-NoCsbLength, CDbl(_Geo.L(mm) + NoCsbLength)), outerSize)
+        Dim slabLoggiaRectangle As New RectangleF(New PointF(-NoCsbLength, _Geo.L(mm) + NoCsbLength), outerSize)
 
         ' firstCorner is the outer left corner at the x line and secondCorner the outer right
         ' one.
