@@ -73,7 +73,7 @@ Public Class FemHIT2AbsMaxMVLayingSectionStrategy
         Dim HIT As Double = CType(CType(CType(ctrl, IController).Model, Project.HitPosition).Geometry.GetComponent(Of Project.hHitGeometry)(), Project.hHitGeometry).
             hHIT(Linear.mm)
         Dim BKL As String = String.Empty
-        Dim Bsf As Integer = CType(CType(CType(CType(CType(ctrl, IController).Model, Project.HitPosition).GeneralStatements, Project.GeneralStatements).FireProtection, Project.FireProtectionType), Integer)
+        Dim Bsf As Integer = CType(CType(CType(ctrl, IController).Model, Project.HitPosition).GeneralStatements.FireProtection, Integer)
         Dim case2 As Project.Case2SlabGeometrie = CType(CType(CType(ctrl, IController).Model, Project.HitPosition).Geometry.GetComponent(Of Project.Case2SlabGeometrie)(), Project.Case2SlabGeometrie)
         Dim Nose As Project.NoseGeometry = CType(CType(CType(ctrl, IController).Model, Project.HitPosition).Geometry.GetComponent(Of Project.NoseGeometry)(), Project.NoseGeometry)
         If Nose IsNot Nothing Then
