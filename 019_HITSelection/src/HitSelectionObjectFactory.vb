@@ -16,10 +16,10 @@ Public Class HitSelectionObjectFactory
         If xmlNode IsNot Nothing Then
             Dim t As Xml.XmlNode = xmlNode.SelectSingleNode("Type")
             If t IsNot Nothing Then
-                Dim [steType] = SellaVia.XML.GetAttributes(Of String)(t, "value", "")
+                Dim elementType = SellaVia.XML.GetAttributes(Of String)(t, "value", "")
                 ' The "-HP"/"-SP" check runs before the MainType check, so such a type is
                 ' summarised as Hit2 even when MainType is "TA".
-                If [steType].Contains("-HP") Or [steType].Contains("-SP") Then
+                If elementType.Contains("-HP") Or elementType.Contains("-SP") Then
                     Return New Hit2SumElements(xmlNode)
                 End If
 
