@@ -132,7 +132,6 @@ Private Sub ValidatingAll()
   IDList.Add(60002)
 
 
-  'Delete#773
   IDList.Add(50006)
   IDList.Add(50007)
 
@@ -253,7 +252,7 @@ Private Sub Validating()
         Check_Bearing_Conflict(i)
       Case 20380
         Check_Bearing_NotchStart(i)
-      Case 20390 ' Bearing Notch(Kerbe) hat keine Unterlager, Dies wird durch#813 geloescht, da außerhalb der Auflagerbreite
+      Case 20390 ' Bearing Notch(Kerbe) hat keine Unterlager, Dies wird geloescht, da außerhalb der Auflagerbreite
         Check_Bearing_NotchEnd(i)
 #End Region
 #Region "20350"
@@ -503,7 +502,7 @@ End Sub
 
 
 ''' <summary>
-''' ID:201-?? h-Value  checked for Case1_2 #474
+''' ID:201-?? h-Value  checked for Case1_2
 ''' </summary>
 ''' <remarks></remarks>
 Private Sub Check_hHitGeometryh_nom_c()
@@ -804,7 +803,7 @@ Private Sub Check_SlabGeometrie_Lk(ByVal i As Integer)
     Dim Lk As Double = g.Lk(Linear.mm)
     ValidatingRange(Of Double)(Lk, CurrentSlabLinearUnit, IDList(i), NameOf(g.Lk), My.Resources.SlabCantilever)
 
-    'cantilever <= 2/3 of length #443x
+    'cantilever <= 2/3 of length
     Dim messageID As Integer
     Dim newMessage As IValidatingMessage
     messageID = 20191
