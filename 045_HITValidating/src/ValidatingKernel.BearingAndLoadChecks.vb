@@ -271,81 +271,81 @@ Partial Friend Class ValidatingKernel
 #End Region
 
     Private Sub Check_LoadsMomentAndShearforce_q(ByVal i As Integer)
-        Dim l5 As LoadsMomentAndShearforce = locPosition.Loads.GetComponent(Of LoadsMomentAndShearforce)()
-        If Not l5 Is Nothing Then
-            Me.ValidatingRange(Of Double)(l5.q(Lineload.kN_m), Me.CurrentLineloadUnit, Me.IDList(i), "q", My.Resources.ValueOfAtcShearforce)
+        Dim loads As LoadsMomentAndShearforce = locPosition.Loads.GetComponent(Of LoadsMomentAndShearforce)()
+        If Not loads Is Nothing Then
+            Me.ValidatingRange(Of Double)(loads.q(Lineload.kN_m), Me.CurrentLineloadUnit, Me.IDList(i), "q", My.Resources.ValueOfAtcShearforce)
         End If
     End Sub
     Private Sub Check_LoadsMomentAndShearforce_m(ByVal i As Integer)
-        Dim l5 As LoadsMomentAndShearforce = locPosition.Loads.GetComponent(Of LoadsMomentAndShearforce)()
-        If Not l5 Is Nothing Then
-            Me.ValidatingRange(Of Double)(l5.m(LineMoment.kNm_m), Me.CurrentLineMomentUnit, Me.IDList(i), "m", My.Resources.ValueOfAtcMoment)
+        Dim loads As LoadsMomentAndShearforce = locPosition.Loads.GetComponent(Of LoadsMomentAndShearforce)()
+        If Not loads Is Nothing Then
+            Me.ValidatingRange(Of Double)(loads.m(LineMoment.kNm_m), Me.CurrentLineMomentUnit, Me.IDList(i), "m", My.Resources.ValueOfAtcMoment)
         End If
     End Sub
     Private Sub Check_Loads_gSlab(ByVal i As Integer)
-        Dim l7 As LoadsCase4To6 = locPosition.Loads.GetComponent(Of LoadsCase4To6)()
-        If Not l7 Is Nothing Then
-            Me.ValidatingRange(Of Double)(l7.gSlab(Distributedload.kN_m2), Me.CurrentDistributedloadUnit, Me.IDList(i), "gk_slab", My.Resources.ValueOfDeadLoadOfSlab)
+        Dim loads As LoadsCase4To6 = locPosition.Loads.GetComponent(Of LoadsCase4To6)()
+        If Not loads Is Nothing Then
+            Me.ValidatingRange(Of Double)(loads.gSlab(Distributedload.kN_m2), Me.CurrentDistributedloadUnit, Me.IDList(i), "gk_slab", My.Resources.ValueOfDeadLoadOfSlab)
         End If
     End Sub
     Private Sub Check_Loads_p(ByVal i As Integer)
-        Dim l7 As LoadsCase4To6 = locPosition.Loads.GetComponent(Of LoadsCase4To6)()
-        If Not l7 Is Nothing Then
-            Me.ValidatingRange(Of Double)(l7.p(Distributedload.kN_m2), Me.CurrentDistributedloadUnit, Me.IDList(i), "qk_slab", My.Resources.ValueOfLiveLoadOfSlab)
+        Dim loads As LoadsCase4To6 = locPosition.Loads.GetComponent(Of LoadsCase4To6)()
+        If Not loads Is Nothing Then
+            Me.ValidatingRange(Of Double)(loads.p(Distributedload.kN_m2), Me.CurrentDistributedloadUnit, Me.IDList(i), "qk_slab", My.Resources.ValueOfLiveLoadOfSlab)
         End If
     End Sub
     Private Sub Check_Loads_g_Bal(ByVal i As Integer)
-        Dim l7 As LoadsCase4To6 = locPosition.Loads.GetComponent(Of LoadsCase4To6)()
-        If Not l7 Is Nothing Then
-            Me.ValidatingRange(Of Double)(l7.gBal(Lineload.kN_m), Me.CurrentLineloadUnit, Me.IDList(i), "gk_Bal", My.Resources.WeightOfBalustrade)
+        Dim loads As LoadsCase4To6 = locPosition.Loads.GetComponent(Of LoadsCase4To6)()
+        If Not loads Is Nothing Then
+            Me.ValidatingRange(Of Double)(loads.gBal(Lineload.kN_m), Me.CurrentLineloadUnit, Me.IDList(i), "gk_Bal", My.Resources.WeightOfBalustrade)
         End If
     End Sub
     Private Sub Check_Loads_mR(ByVal i As Integer)
-        Dim l7 As LoadsCase4To6 = locPosition.Loads.GetComponent(Of LoadsCase4To6)()
-        If Not l7 Is Nothing Then
-            Me.ValidatingRange(Of Double)(l7.mR(LineMoment.kNm_m), Me.CurrentLineMomentUnit, Me.IDList(i), "mk", My.Resources.ValueOfEdgeMoment)
+        Dim loads As LoadsCase4To6 = locPosition.Loads.GetComponent(Of LoadsCase4To6)()
+        If Not loads Is Nothing Then
+            Me.ValidatingRange(Of Double)(loads.mR(LineMoment.kNm_m), Me.CurrentLineMomentUnit, Me.IDList(i), "mk", My.Resources.ValueOfEdgeMoment)
         End If
     End Sub
     Private Sub Check_Loads_gCover(ByVal i As Integer)
-        Dim l7 As LoadsCase4To6 = locPosition.Loads.GetComponent(Of LoadsCase4To6)()
-        If Not l7 Is Nothing Then
-            Me.ValidatingRange(Of Double)(l7.gCover(Distributedload.kN_m2), Me.CurrentDistributedloadUnit, Me.IDList(i), "gk_cover", My.Resources.WeightOfCovering)
+        Dim loads As LoadsCase4To6 = locPosition.Loads.GetComponent(Of LoadsCase4To6)()
+        If Not loads Is Nothing Then
+            Me.ValidatingRange(Of Double)(loads.gCover(Distributedload.kN_m2), Me.CurrentDistributedloadUnit, Me.IDList(i), "gk_cover", My.Resources.WeightOfCovering)
         End If
     End Sub
     Private Sub Check_Loads_s0(ByVal i As Integer)
-        Dim l7 As SnowLoad = locPosition.Loads.GetComponent(Of SnowLoad)()
-        If Not l7 Is Nothing Then
-            Me.ValidatingRange(Of Double)(l7.s0(Distributedload.kN_m2), Me.CurrentDistributedloadUnit, Me.IDList(i), "s0", My.Resources.ValueOfSnowLoad)
+        Dim snowLoad As SnowLoad = locPosition.Loads.GetComponent(Of SnowLoad)()
+        If Not snowLoad Is Nothing Then
+            Me.ValidatingRange(Of Double)(snowLoad.s0(Distributedload.kN_m2), Me.CurrentDistributedloadUnit, Me.IDList(i), "s0", My.Resources.ValueOfSnowLoad)
         End If
     End Sub
 
     Private Sub Check_LoadTrain_q(ByVal i As Integer)
-        Dim l5 As LoadTrain = locPosition.Loads.GetComponent(Of LoadTrain)()
-        If Not l5 Is Nothing Then
-            Me.ValidatingRange(Of Double)(l5.q(Lineload.kN_m), Me.CurrentLineloadUnit, Me.IDList(i), "q_LoadTrain", My.Resources.ValueOfLoadArrangement)
+        Dim loadTrain As LoadTrain = locPosition.Loads.GetComponent(Of LoadTrain)()
+        If Not loadTrain Is Nothing Then
+            Me.ValidatingRange(Of Double)(loadTrain.q(Lineload.kN_m), Me.CurrentLineloadUnit, Me.IDList(i), "q_LoadTrain", My.Resources.ValueOfLoadArrangement)
         End If
     End Sub
     Private Sub Check_LoadTrain_a(ByVal i As Integer)
-        Dim l5 As LoadTrain = locPosition.Loads.GetComponent(Of LoadTrain)()
-        If Not l5 Is Nothing Then
-            Me.ValidatingRange(Of Double)(l5.a(Linear.mm), Me.CurrentSlabLinearUnit, Me.IDList(i), "a_LoadTrain", My.Resources.ValueOfLoadArrangementEdgeDistance)
+        Dim loadTrain As LoadTrain = locPosition.Loads.GetComponent(Of LoadTrain)()
+        If Not loadTrain Is Nothing Then
+            Me.ValidatingRange(Of Double)(loadTrain.a(Linear.mm), Me.CurrentSlabLinearUnit, Me.IDList(i), "a_LoadTrain", My.Resources.ValueOfLoadArrangementEdgeDistance)
         End If
     End Sub
     Private Sub Check_LoadTrain_l(ByVal i As Integer)
-        Dim l5 As LoadTrain = locPosition.Loads.GetComponent(Of LoadTrain)()
-        If Not l5 Is Nothing Then
-            Me.ValidatingRange(Of Double)(l5.l(Linear.mm), Me.CurrentSlabLinearUnit, Me.IDList(i), "l_LoadTrain", My.Resources.ValueOfLoadArrangementLength)
+        Dim loadTrain As LoadTrain = locPosition.Loads.GetComponent(Of LoadTrain)()
+        If Not loadTrain Is Nothing Then
+            Me.ValidatingRange(Of Double)(loadTrain.l(Linear.mm), Me.CurrentSlabLinearUnit, Me.IDList(i), "l_LoadTrain", My.Resources.ValueOfLoadArrangementLength)
         End If
     End Sub
     Private Sub Check_LoadTrain_OutSide(ByVal i As Integer)
-        Dim l5 As LoadTrain = locPosition.Loads.GetComponent(Of LoadTrain)()
-        If Not l5 Is Nothing Then
+        Dim loadTrain As LoadTrain = locPosition.Loads.GetComponent(Of LoadTrain)()
+        If Not loadTrain Is Nothing Then
             Dim id As Integer = Me.IDList(i)
             Dim mcheck As IValidatingMessage = Nothing
-            Dim measure_1 As New PointF(0, l5.a(Linear.mm))
+            Dim measure_1 As New PointF(0, loadTrain.a(Linear.mm))
             Dim measure_2 As New PointF()
             ' The train runs along x at distance a, from (0, a) to (l, a).
-            measure_2 = New PointF(measure_1.X + l5.l(Linear.mm), measure_1.Y)
+            measure_2 = New PointF(measure_1.X + loadTrain.l(Linear.mm), measure_1.Y)
             Dim p1Outside As Boolean = PointWithinSlab.Check(measure_1.X, measure_1.Y)
             Dim p2Outside As Boolean = PointWithinSlab.Check(measure_2.X, measure_2.Y)
             ' The error is raised unless both ends pass Check. The token index is 0 when the
@@ -371,8 +371,8 @@ Partial Friend Class ValidatingKernel
                         ' from (B - a, 0) to (B - a, l). A failure here replaces the message
                         ' of the first placement, and a pass keeps it, so one failing
                         ' placement is enough for the error.
-                        measure_1 = New PointF(geo.B(Linear.mm) - l5.a(Linear.mm), 0)
-                        measure_2 = New PointF(measure_1.X, measure_1.Y + l5.l(Linear.mm))
+                        measure_1 = New PointF(geo.B(Linear.mm) - loadTrain.a(Linear.mm), 0)
+                        measure_2 = New PointF(measure_1.X, measure_1.Y + loadTrain.l(Linear.mm))
                         p1Outside = PointWithinSlab.Check(measure_1.X, measure_1.Y)
                         p2Outside = PointWithinSlab.Check(measure_2.X, measure_2.Y)
                         If Not (p1Outside And p2Outside) Then
@@ -392,71 +392,71 @@ Partial Friend Class ValidatingKernel
         End If
     End Sub
     Private Sub Check_AddLineLoad_x(ByVal i As Integer)
-        Dim l7 As LoadsCase4To6 = locPosition.Loads.GetComponent(Of LoadsCase4To6)()
-        If Not l7 Is Nothing Then
-            For j = 0 To l7.ExtraLineLoadList.Count - 1
+        Dim loads As LoadsCase4To6 = locPosition.Loads.GetComponent(Of LoadsCase4To6)()
+        If Not loads Is Nothing Then
+            For j = 0 To loads.ExtraLineLoadList.Count - 1
                 ' Checking stops at the first load out of range, leaving the message that
                 ' ValidatingRange built with index j. The id is cleared only when every load
                 ' passes or the list is empty.
-                If Not Me.ValidatingRange(Of Double)(l7.ExtraLineLoadList(j).x(Linear.mm), Me.CurrentSlabLinearUnit, Me.IDList(i), "x_AddLineLoad", My.Resources.TheXValueOfTheAdditionalLineLoad, j) Then Exit Sub
+                If Not Me.ValidatingRange(Of Double)(loads.ExtraLineLoadList(j).x(Linear.mm), Me.CurrentSlabLinearUnit, Me.IDList(i), "x_AddLineLoad", My.Resources.TheXValueOfTheAdditionalLineLoad, j) Then Exit Sub
             Next
             Me.RefreshMessageList(Nothing, Me.IDList(i))
         End If
     End Sub
     Private Sub Check_AddLineLoad_y(ByVal i As Integer)
-        Dim l7 As LoadsCase4To6 = locPosition.Loads.GetComponent(Of LoadsCase4To6)()
-        If Not l7 Is Nothing Then
-            For j = 0 To l7.ExtraLineLoadList.Count - 1
+        Dim loads As LoadsCase4To6 = locPosition.Loads.GetComponent(Of LoadsCase4To6)()
+        If Not loads Is Nothing Then
+            For j = 0 To loads.ExtraLineLoadList.Count - 1
                 ' As for x: stop at the first failing load, and clear only when all pass.
-                If Not Me.ValidatingRange(Of Double)(l7.ExtraLineLoadList(j).y(Linear.mm), Me.CurrentSlabLinearUnit, Me.IDList(i), "y_AddLineLoad", My.Resources.TheYValueOfTheAdditionalLineLoad, j) Then Exit Sub
+                If Not Me.ValidatingRange(Of Double)(loads.ExtraLineLoadList(j).y(Linear.mm), Me.CurrentSlabLinearUnit, Me.IDList(i), "y_AddLineLoad", My.Resources.TheYValueOfTheAdditionalLineLoad, j) Then Exit Sub
 
             Next
             Me.RefreshMessageList(Nothing, Me.IDList(i))
         End If
     End Sub
     Private Sub Check_AddLineLoad_l(ByVal i As Integer)
-        Dim l7 As LoadsCase4To6 = locPosition.Loads.GetComponent(Of LoadsCase4To6)()
-        If Not l7 Is Nothing Then
-            For j = 0 To l7.ExtraLineLoadList.Count - 1
-                If Not Me.ValidatingRange(Of Double)(l7.ExtraLineLoadList(j).l(Linear.mm), Me.CurrentSlabLinearUnit, Me.IDList(i), "l_AddLineLoad", My.Resources.TheLengthOfTheAdditionalLineLoad, j) Then Exit Sub
+        Dim loads As LoadsCase4To6 = locPosition.Loads.GetComponent(Of LoadsCase4To6)()
+        If Not loads Is Nothing Then
+            For j = 0 To loads.ExtraLineLoadList.Count - 1
+                If Not Me.ValidatingRange(Of Double)(loads.ExtraLineLoadList(j).l(Linear.mm), Me.CurrentSlabLinearUnit, Me.IDList(i), "l_AddLineLoad", My.Resources.TheLengthOfTheAdditionalLineLoad, j) Then Exit Sub
             Next
             Me.RefreshMessageList(Nothing, Me.IDList(i))
         End If
     End Sub
     Private Sub Check_AddLineLoad_q(ByVal i As Integer)
-        Dim l7 As LoadsCase4To6 = locPosition.Loads.GetComponent(Of LoadsCase4To6)()
-        If Not l7 Is Nothing Then
-            For j = 0 To l7.ExtraLineLoadList.Count - 1
-                If Not Me.ValidatingRange(Of Double)(l7.ExtraLineLoadList(j).g(Lineload.kN_m), Me.CurrentLineloadUnit, Me.IDList(i), "q_AddLineLoad", My.Resources.ValueOfTheAdditionalLineDeadLoad, j) Then Exit Sub
+        Dim loads As LoadsCase4To6 = locPosition.Loads.GetComponent(Of LoadsCase4To6)()
+        If Not loads Is Nothing Then
+            For j = 0 To loads.ExtraLineLoadList.Count - 1
+                If Not Me.ValidatingRange(Of Double)(loads.ExtraLineLoadList(j).g(Lineload.kN_m), Me.CurrentLineloadUnit, Me.IDList(i), "q_AddLineLoad", My.Resources.ValueOfTheAdditionalLineDeadLoad, j) Then Exit Sub
             Next
             Me.RefreshMessageList(Nothing, Me.IDList(i))
         End If
     End Sub
     Private Sub Check_AddLineLoad_p(ByVal i As Integer)
-        Dim l7 As LoadsCase4To6 = locPosition.Loads.GetComponent(Of LoadsCase4To6)()
-        If Not l7 Is Nothing Then
-            For j = 0 To l7.ExtraLineLoadList.Count - 1
-                If Not Me.ValidatingRange(Of Double)(l7.ExtraLineLoadList(j).p(Lineload.kN_m), Me.CurrentLineloadUnit, Me.IDList(i), "q_AddLineLoad", My.Resources.ValueOfTheAdditionalLineLiveLoad, j) Then Exit Sub
+        Dim loads As LoadsCase4To6 = locPosition.Loads.GetComponent(Of LoadsCase4To6)()
+        If Not loads Is Nothing Then
+            For j = 0 To loads.ExtraLineLoadList.Count - 1
+                If Not Me.ValidatingRange(Of Double)(loads.ExtraLineLoadList(j).p(Lineload.kN_m), Me.CurrentLineloadUnit, Me.IDList(i), "q_AddLineLoad", My.Resources.ValueOfTheAdditionalLineLiveLoad, j) Then Exit Sub
             Next
             Me.RefreshMessageList(Nothing, Me.IDList(i))
         End If
     End Sub
     Private Sub Check_AddLineLoad_OutSide(ByVal i As Integer)
-        Dim l7 As LoadsCase4To6 = locPosition.Loads.GetComponent(Of LoadsCase4To6)()
-        If Not l7 Is Nothing Then
+        Dim loads As LoadsCase4To6 = locPosition.Loads.GetComponent(Of LoadsCase4To6)()
+        If Not loads Is Nothing Then
             Dim id As Integer = Me.IDList(i)
             Dim mcheck As IValidatingMessage = Nothing
 
-            For j = 0 To l7.ExtraLineLoadList.Count - 1
+            For j = 0 To loads.ExtraLineLoadList.Count - 1
 
-                Dim measure_1 As New PointF(l7.ExtraLineLoadList(j).x(Linear.mm), l7.ExtraLineLoadList(j).y(Linear.mm))
+                Dim measure_1 As New PointF(loads.ExtraLineLoadList(j).x(Linear.mm), loads.ExtraLineLoadList(j).y(Linear.mm))
                 Dim measure_2 As New PointF()
                 ' Any other direction leaves the end point at the origin.
-                Select Case l7.ExtraLineLoadList(j).Direction
+                Select Case loads.ExtraLineLoadList(j).Direction
                     Case ExtraLineLoad.DirectionType.x
-                        measure_2 = New PointF(measure_1.X + l7.ExtraLineLoadList(j).l(Linear.mm), measure_1.Y)
+                        measure_2 = New PointF(measure_1.X + loads.ExtraLineLoadList(j).l(Linear.mm), measure_1.Y)
                     Case ExtraLineLoad.DirectionType.y
-                        measure_2 = New PointF(measure_1.X, measure_1.Y + l7.ExtraLineLoadList(j).l(Linear.mm))
+                        measure_2 = New PointF(measure_1.X, measure_1.Y + loads.ExtraLineLoadList(j).l(Linear.mm))
                 End Select
                 Dim p1Outside As Boolean = PointWithinSlab.Check(measure_1.X, measure_1.Y)
                 Dim p2Outside As Boolean = PointWithinSlab.Check(measure_2.X, measure_2.Y)
