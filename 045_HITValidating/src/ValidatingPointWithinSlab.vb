@@ -30,10 +30,10 @@ Public Class ValidatingPointWithinSlab
         Dim locViewContr As IViewController = m_serviceContainer.GetService(Of IViewController)()
 
         If Not locViewContr Is Nothing Then
-            Dim locielModel As HitPosition = locViewContr.Model
+            Dim locModel As HitPosition = locViewContr.Model
 
-            If Not locielModel Is Nothing Then
-                Geo = locielModel.Geometry
+            If Not locModel Is Nothing Then
+                Geo = locModel.Geometry
             End If
         End If
     End Sub
