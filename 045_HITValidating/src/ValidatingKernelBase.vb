@@ -107,10 +107,10 @@ Friend MustInherit Class ValidatingKernelBase
         ' Messages are keyed by the id as a string, and only the first entry with a matching
         ' ID is considered.
         Dim locNr As Integer = -1
-        Dim locLoc As String = id.ToString()
+        Dim locID As String = id.ToString()
 
         For i = 0 To _MessageList.Count - 1
-            If (_MessageList(i)).ID.Equals(locLoc) Then
+            If (_MessageList(i)).ID.Equals(locID) Then
                 locNr = i
                 Exit For
             End If
