@@ -24,7 +24,7 @@ Public Class Case2GenNLHIT2 : Inherits Case2GenDIN
     Public Overrides Sub LoadGen()
         MyBase.LoadGen()
 
-        Dim Factor As LoadsCase2To3 = Pos.Loads.GetComponent(Of LoadsCase2To3)
+        Dim LoadsCase2to3 As LoadsCase2To3 = Pos.Loads.GetComponent(Of LoadsCase2To3)
         Dim TrainLoad As HIT.Project.LoadTrain = Pos.Loads.GetComponent(Of HIT.Project.LoadTrain)
 
         Dim L = Pos.Geometry.GetComponentObject(Of Case2SlabGeometrie)
@@ -63,7 +63,7 @@ Public Class Case2GenNLHIT2 : Inherits Case2GenDIN
     ''' </summary>
     Public Overrides Sub CombiGen()
         Dim psifactor As PartialSafetyFactor_NLHIT2 = Pos.Loads.GetComponent(Of PartialSafetyFactor_NLHIT2)
-        Dim Factor As LoadsCase2To3 = Pos.Loads.GetComponent(Of LoadsCase2To3)
+        Dim LoadsCase2to3 As LoadsCase2To3 = Pos.Loads.GetComponent(Of LoadsCase2To3)
         Dim combinationrule As SellaVia.Calculation.LoadCombination
         Dim combinations = FemBearingList.GetInstance()
         Dim st$ = String.Empty

@@ -26,8 +26,8 @@ Public Class Case2GenSWEEC2
 
         MyBase.LoadGen()
 
-        Dim FT As LoadsCase2To3 = Pos.Loads.GetComponent(Of LoadsCase2To3)
-        Dim gridinfo As SnowLoad = Pos.Loads.GetComponent(Of SnowLoad)
+        Dim LoadsCase2to3 As LoadsCase2To3 = Pos.Loads.GetComponent(Of LoadsCase2To3)
+        Dim snowLoad As SnowLoad = Pos.Loads.GetComponent(Of SnowLoad)
 
         ' Must run before maxLF is read, so the snow case number comes after the cases the
         ' base LoadGen created and does not reuse one of them.
@@ -40,7 +40,7 @@ Public Class Case2GenSWEEC2
 
         ' The area load is MueSnow * s0 in kN/m2. For example, MueSnow 0.8 and s0 2.0 give 1.6
         ' kN/m2. Psi in CombiGen is evaluated from the raw s0, not from this product.
-        SetAreaLoad(lf, PartialFacors.MueSnow * gridinfo.s0(Distributedload.kN_m2), "Schneelast", "p")
+        SetAreaLoad(lf, PartialFacors.MueSnow * snowLoad.s0(Distributedload.kN_m2), "Schneelast", "p")
 
     End Sub
 
@@ -53,8 +53,8 @@ Public Class Case2GenSWEEC2
     ''' </summary>
     Public Overrides Sub CombiGen()
         Dim partials As PartialSafetyFactor_SWE = Pos.Loads.GetComponent(Of PartialSafetyFactor_SWE)
-        Dim kombimember7 As LoadsCase2To3 = Pos.Loads.GetComponent(Of LoadsCase2To3)
-        Dim gridinfo As SnowLoad = Pos.Loads.GetComponent(Of SnowLoad)
+        Dim LoadsCase2to3 As LoadsCase2To3 = Pos.Loads.GetComponent(Of LoadsCase2To3)
+        Dim snowLoad As SnowLoad = Pos.Loads.GetComponent(Of SnowLoad)
 
         Dim kombinationRule As SellaVia.Calculation.LoadCombination
         Dim FB As FemBearingList = FemBearingList.GetInstance
@@ -64,7 +64,7 @@ Public Class Case2GenSWEEC2
         ' Values inside NullTolerance count as no moment. With a moment the accepted case
         ' counts are 4 or 5, and without one they are 3 or 4. Any other maxLF adds no rule at
         ' all.
-        If Math.Abs(kombimember7.mR(LineMoment.kNm_m)) > NullTolerance Then
+        If Math.Abs(LoadsCase2to3.mR(LineMoment.kNm_m)) > NullTolerance Then
 
             If Me.FEM.maxLF = 4 Then
                 LC = New FentaVan.Calculation.LoadCombination
@@ -76,7 +76,7 @@ Public Class Case2GenSWEEC2
                 ' Psi depends on the snow value s0, so the snow combination factor changes
                 ' with the site snow load. Example: with p = 1.5 and Psi = 0.6 the snow term
                 ' is 0.9.
-                LC.SubLoadCaseTerms.Add(LC.CreateNewLoadCaseTerm(4, ELoadCaseType.Variable, partials.p * partials.Psi(gridinfo.s0(Distributedload.kN_m2))))
+                LC.SubLoadCaseTerms.Add(LC.CreateNewLoadCaseTerm(4, ELoadCaseType.Variable, partials.p * partials.Psi(snowLoad.s0(Distributedload.kN_m2))))
                 ' The rule text is built from the same factors as the terms above, with "?"
                 ' between terms. When a factor changes, change both. Here {0}=g, {1}=p,
                 ' {2}=0.7 and {3}=Psi. For example, p = 1.5 gives 1.5*0.7*L2 for a term of
@@ -85,7 +85,7 @@ Public Class Case2GenSWEEC2
                                                                               partials.g.ToString(nf), _
                                                                               partials.p.ToString(nf), _
                                                                               0.7.ToString(nf), _
-                                                                              partials.Psi(gridinfo.s0(Distributedload.kN_m2)).ToString(nf)), LC)
+                                                                              partials.Psi(snowLoad.s0(Distributedload.kN_m2)).ToString(nf)), LC)
                 FB.CombinationRules.Add(kombinationRule)
 
                 LC = New FentaVan.Calculation.LoadCombination
@@ -94,14 +94,14 @@ Public Class Case2GenSWEEC2
                 LC.SubLoadCaseTerms.Add(LC.CreateNewLoadCaseTerm(1, ELoadCaseType.Normal, 0.89 * partials.g))
                 LC.SubLoadCaseTerms.Add(LC.CreateNewLoadCaseTerm(2, ELoadCaseType.Variable, partials.p))
                 LC.SubLoadCaseTerms.Add(LC.CreateNewLoadCaseTerm(3, ELoadCaseType.Variable, partials.p))
-                LC.SubLoadCaseTerms.Add(LC.CreateNewLoadCaseTerm(4, ELoadCaseType.Variable, partials.p * partials.Psi(gridinfo.s0(Distributedload.kN_m2))))
+                LC.SubLoadCaseTerms.Add(LC.CreateNewLoadCaseTerm(4, ELoadCaseType.Variable, partials.p * partials.Psi(snowLoad.s0(Distributedload.kN_m2))))
                 ' The placeholder order differs from the first rule: {2} is 0.89 and {3} is
                 ' Psi.
                 kombinationRule = New LoadCombinationObjectTree(String.Format("{2}*{0}*L1?{1}*L2?{1}*L3?{1}*{3}*L4", _
                                                                               partials.g.ToString(nf), _
                                                                               partials.p.ToString(nf), _
                                                                               0.89.ToString(nf), _
-                                                                              partials.Psi(gridinfo.s0(Distributedload.kN_m2)).ToString(nf)), LC)
+                                                                              partials.Psi(snowLoad.s0(Distributedload.kN_m2)).ToString(nf)), LC)
                 FB.CombinationRules.Add(kombinationRule)
 
                 LC = New FentaVan.Calculation.LoadCombination
@@ -137,12 +137,12 @@ Public Class Case2GenSWEEC2
                 LC.SubLoadCaseTerms.Add(LC.CreateNewLoadCaseTerm(2, ELoadCaseType.Variable, partials.p * 0.7))
                 LC.SubLoadCaseTerms.Add(LC.CreateNewLoadCaseTerm(3, ELoadCaseType.Variable, partials.p * 0.7))
                 LC.SubLoadCaseTerms.Add(LC.CreateNewLoadCaseTerm(4, ELoadCaseType.Variable, partials.p * 0.7))
-                LC.SubLoadCaseTerms.Add(LC.CreateNewLoadCaseTerm(5, ELoadCaseType.Variable, partials.p * partials.Psi(gridinfo.s0(Distributedload.kN_m2))))
+                LC.SubLoadCaseTerms.Add(LC.CreateNewLoadCaseTerm(5, ELoadCaseType.Variable, partials.p * partials.Psi(snowLoad.s0(Distributedload.kN_m2))))
                 kombinationRule = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*{2}*L2?{1}*{2}*L3?{1}*{2}*L4?{1}*{3}*L5", _
                                                                               partials.g.ToString(nf), _
                                                                               partials.p.ToString(nf), _
                                                                               0.7.ToString(nf), _
-                                                                              partials.Psi(gridinfo.s0(Distributedload.kN_m2)).ToString(nf)), LC)
+                                                                              partials.Psi(snowLoad.s0(Distributedload.kN_m2)).ToString(nf)), LC)
                 FB.CombinationRules.Add(kombinationRule)
 
                 LC = New FentaVan.Calculation.LoadCombination
@@ -150,12 +150,12 @@ Public Class Case2GenSWEEC2
                 LC.SubLoadCaseTerms.Add(LC.CreateNewLoadCaseTerm(2, ELoadCaseType.Variable, partials.p))
                 LC.SubLoadCaseTerms.Add(LC.CreateNewLoadCaseTerm(3, ELoadCaseType.Variable, partials.p))
                 LC.SubLoadCaseTerms.Add(LC.CreateNewLoadCaseTerm(4, ELoadCaseType.Variable, partials.p))
-                LC.SubLoadCaseTerms.Add(LC.CreateNewLoadCaseTerm(5, ELoadCaseType.Variable, partials.p * partials.Psi(gridinfo.s0(Distributedload.kN_m2))))
+                LC.SubLoadCaseTerms.Add(LC.CreateNewLoadCaseTerm(5, ELoadCaseType.Variable, partials.p * partials.Psi(snowLoad.s0(Distributedload.kN_m2))))
                 kombinationRule = New LoadCombinationObjectTree(String.Format("{2}*{0}*L1?{1}*L2?{1}*L3?{1}*L4?{1}*{3}*L5", _
                                                                               partials.g.ToString(nf), _
                                                                               partials.p.ToString(nf), _
                                                                               0.89.ToString(nf), _
-                                                                              partials.Psi(gridinfo.s0(Distributedload.kN_m2)).ToString(nf)), LC)
+                                                                              partials.Psi(snowLoad.s0(Distributedload.kN_m2)).ToString(nf)), LC)
                 FB.CombinationRules.Add(kombinationRule)
 
                 LC = New FentaVan.Calculation.LoadCombination
@@ -192,23 +192,23 @@ Public Class Case2GenSWEEC2
                 LC = New FentaVan.Calculation.LoadCombination
                 LC.SubLoadCaseTerms.Add(LC.CreateNewLoadCaseTerm(1, ELoadCaseType.Normal, partials.g))
                 LC.SubLoadCaseTerms.Add(LC.CreateNewLoadCaseTerm(2, ELoadCaseType.Variable, partials.p * 0.7))
-                LC.SubLoadCaseTerms.Add(LC.CreateNewLoadCaseTerm(3, ELoadCaseType.Variable, partials.p * partials.Psi(gridinfo.s0(Distributedload.kN_m2))))
+                LC.SubLoadCaseTerms.Add(LC.CreateNewLoadCaseTerm(3, ELoadCaseType.Variable, partials.p * partials.Psi(snowLoad.s0(Distributedload.kN_m2))))
                 kombinationRule = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*{2}*L2?{1}*{3}*L3", _
                                                                               partials.g.ToString(nf), _
                                                                               partials.p.ToString(nf), _
                                                                               0.7.ToString(nf), _
-                                                                              partials.Psi(gridinfo.s0(Distributedload.kN_m2)).ToString(nf)), LC)
+                                                                              partials.Psi(snowLoad.s0(Distributedload.kN_m2)).ToString(nf)), LC)
                 FB.CombinationRules.Add(kombinationRule)
 
                 LC = New FentaVan.Calculation.LoadCombination
                 LC.SubLoadCaseTerms.Add(LC.CreateNewLoadCaseTerm(1, ELoadCaseType.Normal, 0.89 * partials.g))
                 LC.SubLoadCaseTerms.Add(LC.CreateNewLoadCaseTerm(2, ELoadCaseType.Variable, partials.p))
-                LC.SubLoadCaseTerms.Add(LC.CreateNewLoadCaseTerm(3, ELoadCaseType.Variable, partials.p * partials.Psi(gridinfo.s0(Distributedload.kN_m2))))
+                LC.SubLoadCaseTerms.Add(LC.CreateNewLoadCaseTerm(3, ELoadCaseType.Variable, partials.p * partials.Psi(snowLoad.s0(Distributedload.kN_m2))))
                 kombinationRule = New LoadCombinationObjectTree(String.Format("{2}*{0}*L1?{1}*L2?{1}*{3}*L3", _
                                                                               partials.g.ToString(nf), _
                                                                               partials.p.ToString(nf), _
                                                                               0.89.ToString(nf), _
-                                                                              partials.Psi(gridinfo.s0(Distributedload.kN_m2)).ToString(nf)), LC)
+                                                                              partials.Psi(snowLoad.s0(Distributedload.kN_m2)).ToString(nf)), LC)
                 FB.CombinationRules.Add(kombinationRule)
 
                 LC = New FentaVan.Calculation.LoadCombination
@@ -236,24 +236,24 @@ Public Class Case2GenSWEEC2
                 LC.SubLoadCaseTerms.Add(LC.CreateNewLoadCaseTerm(1, ELoadCaseType.Normal, partials.g))
                 LC.SubLoadCaseTerms.Add(LC.CreateNewLoadCaseTerm(2, ELoadCaseType.Variable, partials.p * 0.7))
                 LC.SubLoadCaseTerms.Add(LC.CreateNewLoadCaseTerm(3, ELoadCaseType.Variable, partials.p * 0.7))
-                LC.SubLoadCaseTerms.Add(LC.CreateNewLoadCaseTerm(4, ELoadCaseType.Variable, partials.p * partials.Psi(gridinfo.s0(Distributedload.kN_m2))))
+                LC.SubLoadCaseTerms.Add(LC.CreateNewLoadCaseTerm(4, ELoadCaseType.Variable, partials.p * partials.Psi(snowLoad.s0(Distributedload.kN_m2))))
                 kombinationRule = New LoadCombinationObjectTree(String.Format("{0}*L1?{1}*{2}*L2?{1}*{2}*L3?{1}*{3}*L4", _
                                                                               partials.g.ToString(nf), _
                                                                               partials.p.ToString(nf), _
                                                                               0.7.ToString(nf), _
-                                                                              partials.Psi(gridinfo.s0(Distributedload.kN_m2)).ToString(nf)), LC)
+                                                                              partials.Psi(snowLoad.s0(Distributedload.kN_m2)).ToString(nf)), LC)
                 FB.CombinationRules.Add(kombinationRule)
 
                 LC = New FentaVan.Calculation.LoadCombination
                 LC.SubLoadCaseTerms.Add(LC.CreateNewLoadCaseTerm(1, ELoadCaseType.Normal, 0.89 * partials.g))
                 LC.SubLoadCaseTerms.Add(LC.CreateNewLoadCaseTerm(2, ELoadCaseType.Variable, partials.p))
                 LC.SubLoadCaseTerms.Add(LC.CreateNewLoadCaseTerm(3, ELoadCaseType.Variable, partials.p))
-                LC.SubLoadCaseTerms.Add(LC.CreateNewLoadCaseTerm(4, ELoadCaseType.Variable, partials.p * partials.Psi(gridinfo.s0(Distributedload.kN_m2))))
+                LC.SubLoadCaseTerms.Add(LC.CreateNewLoadCaseTerm(4, ELoadCaseType.Variable, partials.p * partials.Psi(snowLoad.s0(Distributedload.kN_m2))))
                 kombinationRule = New LoadCombinationObjectTree(String.Format("{2}*{0}*L1?{1}*L2?{1}*L3?{1}*{3}*L4", _
                                                                               partials.g.ToString(nf), _
                                                                               partials.p.ToString(nf), _
                                                                               0.89.ToString(nf), _
-                                                                              partials.Psi(gridinfo.s0(Distributedload.kN_m2)).ToString(nf)), LC)
+                                                                              partials.Psi(snowLoad.s0(Distributedload.kN_m2)).ToString(nf)), LC)
                 FB.CombinationRules.Add(kombinationRule)
 
                 LC = New FentaVan.Calculation.LoadCombination

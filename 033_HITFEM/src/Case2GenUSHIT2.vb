@@ -22,8 +22,8 @@ Public Class Case2GenUSHIT2
 
         MyBase.LoadGen()
 
-        Dim FT As LoadsCase2To3 = Pos.Loads.GetComponent(Of LoadsCase2To3)
-        Dim gridinfo As SnowLoad = Pos.Loads.GetComponent(Of SnowLoad)
+        Dim LoadsCase2to3 As LoadsCase2To3 = Pos.Loads.GetComponent(Of LoadsCase2To3)
+        Dim snowLoad As SnowLoad = Pos.Loads.GetComponent(Of SnowLoad)
 
         FEM.SetMaxLoadCaseNumber()
 
@@ -31,21 +31,21 @@ Public Class Case2GenUSHIT2
 
         ' Unlike the Swedish generator, s0 goes in unscaled. The snow factor is applied only
         ' through partials.Snow in CombiGen.
-        SetAreaLoad(lf, gridinfo.s0(Distributedload.kN_m2), "Schneelast", "p")
+        SetAreaLoad(lf, snowLoad.s0(Distributedload.kN_m2), "Schneelast", "p")
 
         '-----------------------------------------------------------------------------------------
         'z-Zusatzlinienlasten
         '-----------------------------------------------------------------------------------------
-        For i As Integer = 0 To FT.ExtraLineLoadList.Count - 1
+        For i As Integer = 0 To LoadsCase2to3.ExtraLineLoadList.Count - 1
             ' Only line loads with a snow component outside NullTolerance are placed. They all
             ' go into case lf, so they always combine together with the snow area load.
-            If Abs(FT.ExtraLineLoadList(i).Snow(Lineload.kN_m)) > NullTolerance Then
+            If Abs(LoadsCase2to3.ExtraLineLoadList(i).Snow(Lineload.kN_m)) > NullTolerance Then
 
-                SetFreeLineLoad(lf, FT.ExtraLineLoadList(i).Direction.ToString,
-                                FT.ExtraLineLoadList(i).x(Linear.m),
-                                FT.ExtraLineLoadList(i).y(Linear.m),
-                                FT.ExtraLineLoadList(i).l(Linear.m),
-                                FT.ExtraLineLoadList(i).Snow(Lineload.kN_m),
+                SetFreeLineLoad(lf, LoadsCase2to3.ExtraLineLoadList(i).Direction.ToString,
+                                LoadsCase2to3.ExtraLineLoadList(i).x(Linear.m),
+                                LoadsCase2to3.ExtraLineLoadList(i).y(Linear.m),
+                                LoadsCase2to3.ExtraLineLoadList(i).l(Linear.m),
+                                LoadsCase2to3.ExtraLineLoadList(i).Snow(Lineload.kN_m),
                                 False, "zusätzliche Linienlast", "exlsnow")
             End If
         Next
@@ -58,7 +58,7 @@ Public Class Case2GenUSHIT2
     ''' </summary>
     Public Overrides Sub CombiGen()
         Dim partials As PartialSafetyFactor_US = Pos.Loads.GetComponent(Of PartialSafetyFactor_US)
-        Dim kombimember7 As LoadsCase2To3 = Pos.Loads.GetComponent(Of LoadsCase2To3)
+        Dim LoadsCase2to3 As LoadsCase2To3 = Pos.Loads.GetComponent(Of LoadsCase2To3)
 
         Dim kombinationRule As SellaVia.Calculation.LoadCombination
         Dim FB As FemBearingList = FemBearingList.GetInstance

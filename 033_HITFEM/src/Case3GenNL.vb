@@ -22,7 +22,7 @@ Public Class Case3GenNL
     ''' </summary>
     Public Overrides Sub LoadGen()
         MyBase.LoadGen()
-        Dim geoC2 = CType(Pos.Loads.GetComponent(Of LoadsCase2To3), LoadsCase2To3)
+        Dim lcs2 = CType(Pos.Loads.GetComponent(Of LoadsCase2To3), LoadsCase2To3)
 
         Dim LT = CType(Pos.Loads.GetComponent(Of LoadTrain), LoadTrain)
 
