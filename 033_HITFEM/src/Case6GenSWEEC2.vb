@@ -24,12 +24,12 @@ Public Class Case6GenSWEEC2
     ''' </summary>
     Public Overrides Sub LoadGen()
         MyBase.LoadGen()
-        Dim cGi As Integer
+        Dim LCSnow As Integer
         Dim MainSnowLast As SnowLoad = Pos.Loads.GetComponent(Of SnowLoad)
         ' maxLF is refreshed only after the base cases exist. The two snow strips take maxLF +
         ' 1 and maxLF + 2, so if the base leaves 5 cases, snow becomes cases 6 and 7.
         FEM.SetMaxLoadCaseNumber()
-        cGi = FEM.maxLF + 1
+        LCSnow = FEM.maxLF + 1
         Dim pSf As PartialSafetyFactor_SWE = Pos.Loads.GetComponent(Of PartialSafetyFactor_SWE)
 
         ' Nodes are numbered along Y first, nKy per line, so node nK - nKy + 1 starts the last
@@ -46,14 +46,14 @@ Public Class Case6GenSWEEC2
         If skylightHeight1 > 0.1 Then
             ' Both strips carry the same intensity, MueSnow times s0 in kN/m2, and span the
             ' full width L1. They stay two separate load cases split at the given height.
-            FemModeling.SetPartAreaLoad(cGi, pSf.MueSnow * MainSnowLast.s0(Distributedload.kN_m2), X0, 0, X0 + L1, skylightHeight1, "Schneelast", "p")
-            FemModeling.SetPartAreaLoad(cGi + 1, pSf.MueSnow * MainSnowLast.s0(Distributedload.kN_m2), X0, skylightHeight1, X0 + L1, L2, "Schneelast", "p")
+            FemModeling.SetPartAreaLoad(LCSnow, pSf.MueSnow * MainSnowLast.s0(Distributedload.kN_m2), X0, 0, X0 + L1, skylightHeight1, "Schneelast", "p")
+            FemModeling.SetPartAreaLoad(LCSnow + 1, pSf.MueSnow * MainSnowLast.s0(Distributedload.kN_m2), X0, skylightHeight1, X0 + L1, L2, "Schneelast", "p")
         Else
             ' Halves round away from zero, so nKy = 9 picks node 5 and nKy = 11
             ' picks node 6.
             Dim mid As Double = FEM.Knoten(Convert.ToInt32(Math.Round(FEM.nKy / 2, MidpointRounding.AwayFromZero))).Y
-            FemModeling.SetPartAreaLoad(cGi, pSf.MueSnow * MainSnowLast.s0(Distributedload.kN_m2), X0, 0, X0 + L1, mid, "Schneelast", "p")
-            FemModeling.SetPartAreaLoad(cGi + 1, pSf.MueSnow * MainSnowLast.s0(Distributedload.kN_m2), X0, mid, X0 + L1, L2, "Schneelast", "p")
+            FemModeling.SetPartAreaLoad(LCSnow, pSf.MueSnow * MainSnowLast.s0(Distributedload.kN_m2), X0, 0, X0 + L1, mid, "Schneelast", "p")
+            FemModeling.SetPartAreaLoad(LCSnow + 1, pSf.MueSnow * MainSnowLast.s0(Distributedload.kN_m2), X0, mid, X0 + L1, L2, "Schneelast", "p")
         End If
     End Sub
 
