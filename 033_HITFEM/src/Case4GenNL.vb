@@ -47,7 +47,7 @@ Public Class Case4GenNL
         '快捷调用多个分项系数
         Dim psf As PartialSafetyFactor_NL = Pos.Loads.GetComponent(Of PartialSafetyFactor_NL)()
         Dim comb As ILoadCombination
-        Dim CombParser As FemBearingList = FemBearingList.GetInstance()
+        Dim BearingList As FemBearingList = FemBearingList.GetInstance()
 
         ' This assumes maxLF still counts the six train cases appended by LoadGen, so maxLF -
         ' 5 is the first of them and cases 2 to maxLF - 6 are the base variable loads.
@@ -79,7 +79,7 @@ Public Class Case4GenNL
         ' Insert order matters. The five Inserts end up at indices 0 to 4, and the three Adds
         ' end up after any rules already in the list. The groups built at the end depend on
         ' this.
-        CombParser.CombinationRules.Insert(0, New LoadCombinationObjectTree(String.Format(combiformula, psf.g.ToString(nf), psf.p.ToString(nf)), comb))
+        BearingList.CombinationRules.Insert(0, New LoadCombinationObjectTree(String.Format(combiformula, psf.g.ToString(nf), psf.p.ToString(nf)), comb))
 
         '承载能力极限状态(CO1)准永久组合
         comb = New FentaVan.Calculation.LoadCombination()
@@ -87,7 +87,7 @@ Public Class Case4GenNL
         For i As Integer = 2 To Me.FEM.maxLF - 6
             comb.SubLoadCaseTerms.Add(comb.CreateNewLoadCaseTerm(i, ELoadCaseType.Temporary, psf.p))
         Next
-        CombParser.CombinationRules.Insert(1, New LoadCombinationObjectTree(String.Format(combiformula, 1.0.ToString(nf), psf.p.ToString(nf)), comb))
+        BearingList.CombinationRules.Insert(1, New LoadCombinationObjectTree(String.Format(combiformula, 1.0.ToString(nf), psf.p.ToString(nf)), comb))
 
         '承载能力极限状态(CO1)偶然组合
         comb = New FentaVan.Calculation.LoadCombination()
@@ -95,17 +95,17 @@ Public Class Case4GenNL
         For i As Integer = 2 To Me.FEM.maxLF - 6
             comb.SubLoadCaseTerms.Add(comb.CreateNewLoadCaseTerm(i, ELoadCaseType.Temporary, 1.0))
         Next
-        CombParser.CombinationRules.Add(New LoadCombinationObjectTree(String.Format(combiformula, 1.0.ToString(nf), 1.0.ToString(nf)), comb))
+        BearingList.CombinationRules.Add(New LoadCombinationObjectTree(String.Format(combiformula, 1.0.ToString(nf), 1.0.ToString(nf)), comb))
 
         '座浆层单元计算(CO2)
         comb = New FentaVan.Calculation.LoadCombination()
         comb.SubLoadCaseTerms.Add(comb.CreateNewLoadCaseTerm(1, ELoadCaseType.Permanent, psf.gg))
-        CombParser.CombinationRules.Insert(2, New LoadCombinationObjectTree(String.Format("{0}*L1", psf.gg.ToString(nf)), comb))
+        BearingList.CombinationRules.Insert(2, New LoadCombinationObjectTree(String.Format("{0}*L1", psf.gg.ToString(nf)), comb))
 
         '座浆层单元计算(CO2)
         comb = New FentaVan.Calculation.LoadCombination()
         comb.SubLoadCaseTerms.Add(comb.CreateNewLoadCaseTerm(1, ELoadCaseType.Permanent, 1.0))
-        CombParser.CombinationRules.Add(New LoadCombinationObjectTree(String.Format("{0}*L1", 1.0.ToString(nf)), comb))
+        BearingList.CombinationRules.Add(New LoadCombinationObjectTree(String.Format("{0}*L1", 1.0.ToString(nf)), comb))
 
         '短期(准永久)组合CO3
         comb = New FentaVan.Calculation.LoadCombination()
@@ -118,7 +118,7 @@ Public Class Case4GenNL
         comb.SubLoadCaseTerms.Add(comb.CreateNewLoadCaseTerm(loadcaseIndex + 3, ELoadCaseType.Fatigue, psf.p))
         comb.SubLoadCaseTerms.Add(comb.CreateNewLoadCaseTerm(loadcaseIndex + 4, ELoadCaseType.Fatigue, psf.p))
         comb.SubLoadCaseTerms.Add(comb.CreateNewLoadCaseTerm(loadcaseIndex + 5, ELoadCaseType.Fatigue, psf.p))
-        CombParser.CombinationRules.Insert(3, New LoadCombinationObjectTree(String.Format("{0}*L1+{1}*(L{2}|L{3}|L{4}|L{5}|L{6}|L{7})", psf.g.ToString(nf), psf.p.ToString(nf), (loadcaseIndex).ToString(), (loadcaseIndex + 1).ToString(), (loadcaseIndex + 2).ToString(), (loadcaseIndex + 3).ToString(), (loadcaseIndex + 4).ToString(), (loadcaseIndex + 5).ToString()), comb))
+        BearingList.CombinationRules.Insert(3, New LoadCombinationObjectTree(String.Format("{0}*L1+{1}*(L{2}|L{3}|L{4}|L{5}|L{6}|L{7})", psf.g.ToString(nf), psf.p.ToString(nf), (loadcaseIndex).ToString(), (loadcaseIndex + 1).ToString(), (loadcaseIndex + 2).ToString(), (loadcaseIndex + 3).ToString(), (loadcaseIndex + 4).ToString(), (loadcaseIndex + 5).ToString()), comb))
 
         comb = New FentaVan.Calculation.LoadCombination()
         comb.SubLoadCaseTerms.Add(comb.CreateNewLoadCaseTerm(1, ELoadCaseType.Permanent, 1.0))
@@ -128,7 +128,7 @@ Public Class Case4GenNL
         comb.SubLoadCaseTerms.Add(comb.CreateNewLoadCaseTerm(loadcaseIndex + 3, ELoadCaseType.Fatigue, psf.p))
         comb.SubLoadCaseTerms.Add(comb.CreateNewLoadCaseTerm(loadcaseIndex + 4, ELoadCaseType.Fatigue, psf.p))
         comb.SubLoadCaseTerms.Add(comb.CreateNewLoadCaseTerm(loadcaseIndex + 5, ELoadCaseType.Fatigue, psf.p))
-        CombParser.CombinationRules.Insert(4, New LoadCombinationObjectTree(String.Format("{0}*L1+{1}*(L{2}|L{3}|L{4}|L{5}|L{6}|L{7})", 1.0.ToString(nf), psf.p.ToString(nf), (loadcaseIndex).ToString(), (loadcaseIndex + 1).ToString(), (loadcaseIndex + 2).ToString(), (loadcaseIndex + 3).ToString(), (loadcaseIndex + 4).ToString(), (loadcaseIndex + 5).ToString()), comb))
+        BearingList.CombinationRules.Insert(4, New LoadCombinationObjectTree(String.Format("{0}*L1+{1}*(L{2}|L{3}|L{4}|L{5}|L{6}|L{7})", 1.0.ToString(nf), psf.p.ToString(nf), (loadcaseIndex).ToString(), (loadcaseIndex + 1).ToString(), (loadcaseIndex + 2).ToString(), (loadcaseIndex + 3).ToString(), (loadcaseIndex + 4).ToString(), (loadcaseIndex + 5).ToString()), comb))
 
         'From组合CO5
         comb = New FentaVan.Calculation.LoadCombination()
@@ -139,7 +139,7 @@ Public Class Case4GenNL
         comb.SubLoadCaseTerms.Add(comb.CreateNewLoadCaseTerm(loadcaseIndex + 3, ELoadCaseType.Fatigue, 1.0))
         comb.SubLoadCaseTerms.Add(comb.CreateNewLoadCaseTerm(loadcaseIndex + 4, ELoadCaseType.Fatigue, 1.0))
         comb.SubLoadCaseTerms.Add(comb.CreateNewLoadCaseTerm(loadcaseIndex + 5, ELoadCaseType.Fatigue, 1.0))
-        CombParser.CombinationRules.Add(New LoadCombinationObjectTree(String.Format("{0}*L1+{1}*(L{2}|L{3}|L{4}|L{5}|L{6}|L{7})", 1.0.ToString(nf), 1.0.ToString(nf), (loadcaseIndex).ToString(), (loadcaseIndex + 1).ToString(), (loadcaseIndex + 2).ToString(), (loadcaseIndex + 3).ToString(), (loadcaseIndex + 4).ToString(), (loadcaseIndex + 5).ToString()), comb))
+        BearingList.CombinationRules.Add(New LoadCombinationObjectTree(String.Format("{0}*L1+{1}*(L{2}|L{3}|L{4}|L{5}|L{6}|L{7})", 1.0.ToString(nf), 1.0.ToString(nf), (loadcaseIndex).ToString(), (loadcaseIndex + 1).ToString(), (loadcaseIndex + 2).ToString(), (loadcaseIndex + 3).ToString(), (loadcaseIndex + 4).ToString(), (loadcaseIndex + 5).ToString()), comb))
 
         Dim CouplingGroup As List(Of Integer)
         Dim CoupledNodeGroup As List(Of Integer)
@@ -153,8 +153,8 @@ Public Class Case4GenNL
                 CoupledNodeGroup.Add(LC + 5)
             End If
         Next
-        CombParser.CombinationGroups.Add(CouplingGroup)
-        CombParser.CombinationGroups.Add(CoupledNodeGroup)
+        BearingList.CombinationGroups.Add(CouplingGroup)
+        BearingList.CombinationGroups.Add(CoupledNodeGroup)
     End Sub
 
 End Class

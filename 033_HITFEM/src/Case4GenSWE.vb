@@ -76,7 +76,7 @@ Public Class Case4GenSWE
         Dim lc As SellaVia.Calculation.LoadCombination
         ' Combination rules are appended to the shared instance. Nothing here removes rules that
         ' were added earlier.
-        Dim HDCList = FemBearingList.GetInstance
+        Dim BearingList = FemBearingList.GetInstance
 
 
         ' Math.Abs makes the sign of mR irrelevant. Values within NullTolerance count as zero, and
@@ -103,7 +103,7 @@ Public Class Case4GenSWE
                 ' built above. Adding or renumbering a case means changing both. The two
                 ' load-train cases are joined with "|" and share one factor.
                 lc = New LoadCombinationObjectTree($"{factors.g.ToString(nf)}*L1?{factors.p.ToString(nf)}*L2?{factors.p.ToString(nf)}*L3?{factors.p.ToString(nf)}*L4?{factors.Psi(sK.s0(Distributedload.kN_m2)).ToString(nf)}*L5+{factors.p.ToString(nf)}*(L6|L7)", LastKombi)
-                HDCList.CombinationRules.Add(lc)
+                BearingList.CombinationRules.Add(lc)
                 '888 Ständige Last = Ständige Ungünstig
                 LastKombi = New FentaVan.Calculation.LoadCombination
                 ' Identical to 901 except that the permanent case enters with 1.0 instead of g.
@@ -116,7 +116,7 @@ Public Class Case4GenSWE
                 LastKombi.SubLoadCaseTerms.Add(LastKombi.CreateNewLoadCaseTerm(7, ELoadCaseType.TransientEX, factors.p))
 
                 lc = New LoadCombinationObjectTree($"{1.0.ToString(nf)}*L1?{factors.p.ToString(nf)}*L2?{factors.p.ToString(nf)}*L3?{factors.p.ToString(nf)}*L4?{factors.Psi(sK.s0(Distributedload.kN_m2)).ToString(nf)}*L5+{factors.p.ToString(nf)}*(L6|L7)", LastKombi)
-                HDCList.CombinationRules.Add(lc)
+                BearingList.CombinationRules.Add(lc)
                 '902 Ständige Last = Ständige + veränderliche Last statt			
                 '    QgründJ1J3J4J5 With 50% Traglast Lastzug wechselseitig	
                 LastKombi = New FentaVan.Calculation.LoadCombination
@@ -133,7 +133,7 @@ Public Class Case4GenSWE
                 ' The 0.5 values are formatted with nf like the factors, so the string and the
                 ' terms stay in step.
                 lc = New LoadCombinationObjectTree($"{factors.g.ToString(nf)}*L1?{0.5.ToString(nf)}*L2?{0.5.ToString(nf)}*L3?{0.5.ToString(nf)}*L4?{factors.p.ToString(nf)}*L5+{0.5.ToString(nf)}*(L6|L7)", LastKombi)
-                HDCList.CombinationRules.Add(lc)
+                BearingList.CombinationRules.Add(lc)
                 '943 Ständige Last = Ständige Ungünstig
                 '    QgründJ1J3J4J5 With 50% Traglast Lastzug	
                 LastKombi = New FentaVan.Calculation.LoadCombination
@@ -146,7 +146,7 @@ Public Class Case4GenSWE
                 LastKombi.SubLoadCaseTerms.Add(LastKombi.CreateNewLoadCaseTerm(6, ELoadCaseType.TransientEX, 0.5))
                 LastKombi.SubLoadCaseTerms.Add(LastKombi.CreateNewLoadCaseTerm(7, ELoadCaseType.TransientEX, 0.5))
                 lc = New LoadCombinationObjectTree($"{1.0.ToString(nf)}*L1?{0.5.ToString(nf)}*L2?{0.5.ToString(nf)}*L3?{0.5.ToString(nf)}*L4?{factors.p.ToString(nf)}*L5+{0.5.ToString(nf)}*(L6|L7)", LastKombi)
-                HDCList.CombinationRules.Add(lc)
+                BearingList.CombinationRules.Add(lc)
             ElseIf Me.FEM.maxLF = 8 Then
                 '901 Ständige Last = ständige + veränderliche Last
                 LastKombi = New FentaVan.Calculation.LoadCombination
@@ -164,7 +164,7 @@ Public Class Case4GenSWE
                 ' Same layout as the 7-case string, with one more optional term and every later
                 ' index shifted by one.
                 lc = New LoadCombinationObjectTree($"{factors.g.ToString(nf)}*L1?{factors.p.ToString(nf)}*L2?{factors.p.ToString(nf)}*L3?{factors.p.ToString(nf)}*L4?{factors.p.ToString(nf)}*L5?{factors.Psi(sK.s0(Distributedload.kN_m2)).ToString(nf)}*L6+{factors.p.ToString(nf)}*(L7|L8)", LastKombi)
-                HDCList.CombinationRules.Add(lc)
+                BearingList.CombinationRules.Add(lc)
                 '888 Ständige Last = Ständige Ungünstig
                 LastKombi = New FentaVan.Calculation.LoadCombination
                 LastKombi.SubLoadCaseTerms.Add(LastKombi.CreateNewLoadCaseTerm(1, ELoadCaseType.PermanentEG, 1.0))
@@ -177,7 +177,7 @@ Public Class Case4GenSWE
                 LastKombi.SubLoadCaseTerms.Add(LastKombi.CreateNewLoadCaseTerm(8, ELoadCaseType.TransientEX, factors.p))
 
                 lc = New LoadCombinationObjectTree($"{1.0.ToString(nf)}*L1?{factors.p.ToString(nf)}*L2?{factors.p.ToString(nf)}*L3?{factors.p.ToString(nf)}*L4?{factors.p.ToString(nf)}*L5?{factors.Psi(sK.s0(Distributedload.kN_m2)).ToString(nf)}*L6+{factors.p.ToString(nf)}*(L7|L8)", LastKombi)
-                HDCList.CombinationRules.Add(lc)
+                BearingList.CombinationRules.Add(lc)
                 '902 Ständige Last = Ständige + veränderliche Last statt			
                 '    QgründJ1J3J4J5 With 50% Traglast Lastzug	
                 LastKombi = New FentaVan.Calculation.LoadCombination
@@ -192,7 +192,7 @@ Public Class Case4GenSWE
                 LastKombi.SubLoadCaseTerms.Add(LastKombi.CreateNewLoadCaseTerm(8, ELoadCaseType.TransientEX, 0.5))
 
                 lc = New LoadCombinationObjectTree($"{factors.g.ToString(nf)}*L1?{0.5.ToString(nf)}*L2?{0.5.ToString(nf)}*L3?{0.5.ToString(nf)}*L4?{0.5.ToString(nf)}*L5?{factors.p.ToString(nf)}*L6+{0.5.ToString(nf)}*(L7|L8)", LastKombi)
-                HDCList.CombinationRules.Add(lc)
+                BearingList.CombinationRules.Add(lc)
                 '943 Ständige Last = Ständige Ungünstig
                 '    QgründJ1J3J4J5 With 50% Traglast Lastzug	
                 LastKombi = New FentaVan.Calculation.LoadCombination
@@ -206,7 +206,7 @@ Public Class Case4GenSWE
                 LastKombi.SubLoadCaseTerms.Add(LastKombi.CreateNewLoadCaseTerm(8, ELoadCaseType.TransientEX, 0.5))
 
                 lc = New LoadCombinationObjectTree($"{1.0.ToString(nf)}*L1?{0.5.ToString(nf)}*L2?{0.5.ToString(nf)}*L3?{0.5.ToString(nf)}*L4?{0.5.ToString(nf)}*L5?{factors.p.ToString(nf)}*L6+{0.5.ToString(nf)}*(L7|L8)", LastKombi)
-                HDCList.CombinationRules.Add(lc)
+                BearingList.CombinationRules.Add(lc)
             End If
         Else
             ' Without a moment, 6 cases means only two variable cases. Snow is then case 4 and the
@@ -223,7 +223,7 @@ Public Class Case4GenSWE
                 LastKombi.SubLoadCaseTerms.Add(LastKombi.CreateNewLoadCaseTerm(6, ELoadCaseType.TransientEX, factors.p))
 
                 lc = New LoadCombinationObjectTree($"{factors.g.ToString(nf)}*L1?{factors.p.ToString(nf)}*L2?{factors.p.ToString(nf)}*L3?{factors.Psi(sK.s0(Distributedload.kN_m2)).ToString(nf)}*L4+{factors.p.ToString(nf)}*(L5|L6)", LastKombi)
-                HDCList.CombinationRules.Add(lc)
+                BearingList.CombinationRules.Add(lc)
                 '888 Ständige Last = Ständige Ungünstig
                 LastKombi = New FentaVan.Calculation.LoadCombination
                 LastKombi.SubLoadCaseTerms.Add(LastKombi.CreateNewLoadCaseTerm(1, ELoadCaseType.PermanentEG, 1.0))
@@ -234,7 +234,7 @@ Public Class Case4GenSWE
                 LastKombi.SubLoadCaseTerms.Add(LastKombi.CreateNewLoadCaseTerm(6, ELoadCaseType.TransientEX, factors.p))
 
                 lc = New LoadCombinationObjectTree($"{1.0.ToString(nf)}*L1?{factors.p.ToString(nf)}*L2?{factors.p.ToString(nf)}*L3?{factors.Psi(sK.s0(Distributedload.kN_m2)).ToString(nf)}*L4+{factors.p.ToString(nf)}*(L5|L6)", LastKombi)
-                HDCList.CombinationRules.Add(lc)
+                BearingList.CombinationRules.Add(lc)
                 '902 Ständige Last = Ständige + veränderliche Last statt			
                 '    QgründJ1J3J4J5 With 50% Traglast Lastzug	
                 LastKombi = New FentaVan.Calculation.LoadCombination
@@ -247,7 +247,7 @@ Public Class Case4GenSWE
                 LastKombi.SubLoadCaseTerms.Add(LastKombi.CreateNewLoadCaseTerm(6, ELoadCaseType.TransientEX, 0.5))
 
                 lc = New LoadCombinationObjectTree($"{factors.g.ToString(nf)}*L1?{0.5.ToString(nf)}*L2?{0.5.ToString(nf)}*L3?{factors.p.ToString(nf)}*L4+{0.5.ToString(nf)}*(L5|L6)", LastKombi)
-                HDCList.CombinationRules.Add(lc)
+                BearingList.CombinationRules.Add(lc)
                 '943 Ständige Last = Ständige Ungünstig
                 '    QgründJ1J3J4J5 With 50% Traglast Lastzug	
                 LastKombi = New FentaVan.Calculation.LoadCombination
@@ -259,7 +259,7 @@ Public Class Case4GenSWE
                 LastKombi.SubLoadCaseTerms.Add(LastKombi.CreateNewLoadCaseTerm(6, ELoadCaseType.TransientEX, 0.5))
 
                 lc = New LoadCombinationObjectTree($"{1.0.ToString(nf)}*L1?{0.5.ToString(nf)}*L2?{0.5.ToString(nf)}*L3?{factors.p.ToString(nf)}*L4+{0.5.ToString(nf)}*(L5|L6)", LastKombi)
-                HDCList.CombinationRules.Add(lc)
+                BearingList.CombinationRules.Add(lc)
             Else
                 '901 Ständige Last = ständige + veränderliche Last
                 LastKombi = New FentaVan.Calculation.LoadCombination
@@ -276,7 +276,7 @@ Public Class Case4GenSWE
                 ' This string matches the 7-case string of the moment branch, so both branches
                 ' give the same rule for a 7-case model.
                 lc = New LoadCombinationObjectTree($"{factors.g.ToString(nf)}*L1?{factors.p.ToString(nf)}*L2?{factors.p.ToString(nf)}*L3?{factors.p.ToString(nf)}*L4?{factors.Psi(sK.s0(Distributedload.kN_m2)).ToString(nf)}*L5+{factors.p.ToString(nf)}*(L6|L7)", LastKombi)
-                HDCList.CombinationRules.Add(lc)
+                BearingList.CombinationRules.Add(lc)
                 '888 Ständige Last = Ständige Ungünstig
                 LastKombi = New FentaVan.Calculation.LoadCombination
                 LastKombi.SubLoadCaseTerms.Add(LastKombi.CreateNewLoadCaseTerm(1, ELoadCaseType.PermanentEG, 1.0))
@@ -288,7 +288,7 @@ Public Class Case4GenSWE
                 LastKombi.SubLoadCaseTerms.Add(LastKombi.CreateNewLoadCaseTerm(7, ELoadCaseType.TransientEX, factors.p))
 
                 lc = New LoadCombinationObjectTree($"{1.0.ToString(nf)}*L1?{factors.p.ToString(nf)}*L2?{factors.p.ToString(nf)}*L3?{factors.p.ToString(nf)}*L4?{factors.Psi(sK.s0(Distributedload.kN_m2)).ToString(nf)}*L5+{factors.p.ToString(nf)}*(L6|L7)", LastKombi)
-                HDCList.CombinationRules.Add(lc)
+                BearingList.CombinationRules.Add(lc)
                 '902 Ständige Last = Ständige + veränderliche Last statt			
                 '    QgründJ1J3J4J5 With 50% Traglast Lastzug	
                 LastKombi = New FentaVan.Calculation.LoadCombination
@@ -303,7 +303,7 @@ Public Class Case4GenSWE
                 LastKombi.SubLoadCaseTerms.Add(LastKombi.CreateNewLoadCaseTerm(7, ELoadCaseType.TransientEX, 0.5))
 
                 lc = New LoadCombinationObjectTree($"{factors.g.ToString(nf)}*L1?{0.5.ToString(nf)}*L2?{0.5.ToString(nf)}*L3?{0.5.ToString(nf)}*L4?{factors.p.ToString(nf)}*L5+{0.5.ToString(nf)}*(L6|L7)", LastKombi)
-                HDCList.CombinationRules.Add(lc)
+                BearingList.CombinationRules.Add(lc)
                 '943 Ständige Last = Ständige Ungünstig
                 '    QgründJ1J3J4J5 With 50% Traglast Lastzug	
                 LastKombi = New FentaVan.Calculation.LoadCombination
@@ -318,7 +318,7 @@ Public Class Case4GenSWE
                 LastKombi.SubLoadCaseTerms.Add(LastKombi.CreateNewLoadCaseTerm(7, ELoadCaseType.TransientEX, 0.5))
 
                 lc = New LoadCombinationObjectTree($"{1.0.ToString(nf)}*L1?{0.5.ToString(nf)}*L2?{0.5.ToString(nf)}*L3?{0.5.ToString(nf)}*L4?{factors.p.ToString(nf)}*L5+{0.5.ToString(nf)}*(L6|L7)", LastKombi)
-                HDCList.CombinationRules.Add(lc)
+                BearingList.CombinationRules.Add(lc)
             End If
         End If
 
