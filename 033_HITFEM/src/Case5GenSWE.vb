@@ -43,7 +43,7 @@ Public Class Case5GenSWE
         'Set load case number
         Dim i As Integer
         'Set load case number
-        Dim PolydossierLoad As LoadTrain = Me.Pos.Loads.GetComponent(Of LoadTrain)
+        Dim loadTrain As LoadTrain = Me.Pos.Loads.GetComponent(Of LoadTrain)
         ' Must run after MyBase.LoadGen so that maxlf counts the cases the base class has just
         ' created. Read before that call, i would reuse a number the base already assigned.
         FEM.SetMaxLoadCaseNumber()
@@ -68,7 +68,7 @@ Public Class Case5GenSWE
         ' The X-direction line is case i + 1. It starts at the X of node 1, uses the offset a and
         ' intensity q from the LoadTrain component, and runs for lengthST. Both line loads share
         ' the same False flag and the labels "Lastzug" and "LT".
-        SetFreeLineLoad(i + 1, "X", Me.FEM.Knoten(1).X, PolydossierLoad.a(Linear.m), lengthST, PolydossierLoad.q(Lineload.kN_m), False, "Lastzug", "LT")
+        SetFreeLineLoad(i + 1, "X", Me.FEM.Knoten(1).X, loadTrain.a(Linear.m), lengthST, loadTrain.q(Lineload.kN_m), False, "Lastzug", "LT")
         Dim slabarea As Case2SlabGeometrie = Me.Pos.Geometry.GetComponent(Of Case2SlabGeometrie)()
         ' lengthST2 is the Y extent from the reference node to the last node. With the numbers
         ' above it is Y(30) - Y(26), so Y(26) = 0 and Y(30) = 8 give 8.
@@ -76,7 +76,7 @@ Public Class Case5GenSWE
         ' The Y-direction line is case i + 2. Its position is lengthST - a, measured back from the
         ' X span: with lengthST 12 and a 2 it sits at 10. It starts at the Y of the reference
         ' node, runs lengthST2 and carries the same q as the X line.
-        SetFreeLineLoad(i + 2, "Y", lengthST - PolydossierLoad.a(Linear.m), Me.FEM.Knoten(Me.FEM.nK - Me.FEM.nKy + 1).Y, lengthST2, PolydossierLoad.q(Lineload.kN_m), False, "Lastzug", "LT")
+        SetFreeLineLoad(i + 2, "Y", lengthST - loadTrain.a(Linear.m), Me.FEM.Knoten(Me.FEM.nK - Me.FEM.nKy + 1).Y, lengthST2, loadTrain.q(Lineload.kN_m), False, "Lastzug", "LT")
 
     End Sub
 
