@@ -40,20 +40,20 @@ Public Class Case6GenSWE : Inherits Case6GenDIN
         ' Node nKy is the top of the first column, so this is the full height the snow is
         ' spread over, measured from node 1.
         Dim H_SnowLoad As Double = Me.FEM.Knoten(Me.FEM.nKy).Y - Me.FEM.Knoten(1).Y
-        Dim H_Felsloch As Double = 0
+        Dim H_ZweiteZone As Double = 0
         Dim X_Anfang_SnowLoad As Double = Me.FEM.Knoten(1).X
-        ' A value of 0 or less for FEFirstNodeBearingLeft leaves H_Felsloch at 0, which sends
+        ' A value of 0 or less for FEFirstNodeBearingLeft leaves H_ZweiteZone at 0, which sends
         ' the snow to the mid-height split.
         If FEFirstNodeBearingLeft > 0 Then
-            H_Felsloch = Me.FEM.Knoten(FEFirstNodeBearingLeft).Y - Me.FEM.Knoten(1).Y
+            H_ZweiteZone = Me.FEM.Knoten(FEFirstNodeBearingLeft).Y - Me.FEM.Knoten(1).Y
         End If
         ' Heights up to 0.1 in model coordinates fall through to the mid-height split. Above
         ' that, the snow is divided at the height of the first left bearing node.
-        If H_Felsloch > 0.1 Then
+        If H_ZweiteZone > 0.1 Then
             ' Both zones carry the same intensity MueSnow * s0. Putting them in separate load
             ' cases lets the combinations address each zone as its own term.
-            FemModeling.SetPartAreaLoad(LCSnow, PSF_SWE.MueSnow * SL.s0(Distributedload.kN_m2), X_Anfang_SnowLoad, 0.0#, X_Anfang_SnowLoad + BreiteFreieFlaeche, H_Felsloch, "Schneelast", "p")
-            FemModeling.SetPartAreaLoad(LCSnow + 1, PSF_SWE.MueSnow * SL.s0(Distributedload.kN_m2), X_Anfang_SnowLoad, H_Felsloch, X_Anfang_SnowLoad + BreiteFreieFlaeche, H_SnowLoad, "Schneelast", "p")
+            FemModeling.SetPartAreaLoad(LCSnow, PSF_SWE.MueSnow * SL.s0(Distributedload.kN_m2), X_Anfang_SnowLoad, 0.0#, X_Anfang_SnowLoad + BreiteFreieFlaeche, H_ZweiteZone, "Schneelast", "p")
+            FemModeling.SetPartAreaLoad(LCSnow + 1, PSF_SWE.MueSnow * SL.s0(Distributedload.kN_m2), X_Anfang_SnowLoad, H_ZweiteZone, X_Anfang_SnowLoad + BreiteFreieFlaeche, H_SnowLoad, "Schneelast", "p")
         Else
             ' The split node is found by rounding nKy / 2 with halves away from zero.
             ' nKy = 7 gives node 4, and nKy = 5 gives node 3.

@@ -37,17 +37,17 @@ Public Class Case6GenSWEEC2
         Dim L1 As Double = FEM.Knoten(FEM.nK - FEM.nKy + 1).X - FEM.Knoten(1).X
         ' Node nKy ends the first line, so L2 is the Y extent of the slab.
         Dim L2 As Double = FEM.Knoten(FEM.nKy).Y - FEM.Knoten(1).Y
-        Dim skylightHeight1 As Double = 0
+        Dim ZweiteZone As Double = 0
         Dim X0 As Double = FEM.Knoten(1).X
-        ' A value of 0 means there is no left bearing node. skylightHeight1 then stays 0 and
+        ' A value of 0 means there is no left bearing node. ZweiteZone then stays 0 and
         ' the split falls back to the middle node.
-        If FEFirstNodeBearingLeft > 0 Then skylightHeight1 = FEM.Knoten(FEFirstNodeBearingLeft).Y - FEM.Knoten(1).Y
+        If FEFirstNodeBearingLeft > 0 Then ZweiteZone = FEM.Knoten(FEFirstNodeBearingLeft).Y - FEM.Knoten(1).Y
         ' Heights of 0.1 or less in model length units are not used as a strip boundary.
-        If skylightHeight1 > 0.1 Then
+        If ZweiteZone > 0.1 Then
             ' Both strips carry the same intensity, MueSnow times s0 in kN/m2, and span the
             ' full width L1. They stay two separate load cases split at the given height.
-            FemModeling.SetPartAreaLoad(LCSnow, pSf.MueSnow * MainSnowLast.s0(Distributedload.kN_m2), X0, 0, X0 + L1, skylightHeight1, "Schneelast", "p")
-            FemModeling.SetPartAreaLoad(LCSnow + 1, pSf.MueSnow * MainSnowLast.s0(Distributedload.kN_m2), X0, skylightHeight1, X0 + L1, L2, "Schneelast", "p")
+            FemModeling.SetPartAreaLoad(LCSnow, pSf.MueSnow * MainSnowLast.s0(Distributedload.kN_m2), X0, 0, X0 + L1, ZweiteZone, "Schneelast", "p")
+            FemModeling.SetPartAreaLoad(LCSnow + 1, pSf.MueSnow * MainSnowLast.s0(Distributedload.kN_m2), X0, ZweiteZone, X0 + L1, L2, "Schneelast", "p")
         Else
             ' Halves round away from zero, so nKy = 9 picks node 5 and nKy = 11
             ' picks node 6.
