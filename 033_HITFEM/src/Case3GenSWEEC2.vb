@@ -89,7 +89,7 @@ Imports HIT.Project
     Public Overrides Sub CombiGen()
 
         Dim PSFSWE As PartialSafetyFactor_SWE = Pos.Loads.GetComponent(Of PartialSafetyFactor_SWE)
-        Dim SerCase As LoadsCase2To3 = Pos.Loads.GetComponent(Of LoadsCase2To3)
+        Dim LoadsCase2to3 As LoadsCase2To3 = Pos.Loads.GetComponent(Of LoadsCase2To3)
         Dim SnLoad As SnowLoad = Pos.Loads.GetComponent(Of SnowLoad)
 
         Dim CombiB As SellaVia.Calculation.LoadCombination
@@ -98,7 +98,7 @@ Imports HIT.Project
 
         ' A nonzero line moment means one more load case is expected ahead of the snow parts. That
         ' is why this branch checks maxLF 6 and 7, while the other branch checks 5 and 6.
-        If System.Math.Abs(SerCase.mR(LineMoment.kNm_m)) > NullTolerance Then
+        If System.Math.Abs(LoadsCase2to3.mR(LineMoment.kNm_m)) > NullTolerance Then
             If FEM.maxLF = 6 Then
                 'Case 1
                 Combination = New FentaVan.Calculation.LoadCombination

@@ -8,7 +8,7 @@ Public Class Case5GenNLHIT2
     End Sub
     Public Overrides Sub LoadGen()
         MyBase.LoadGen()
-        Dim ParLoading As LoadTrain = Pos.Loads.GetComponent(Of LoadTrain)()
+        Dim loadTrain As LoadTrain = Pos.Loads.GetComponent(Of LoadTrain)()
         ' Called after MyBase.LoadGen, so the count includes the cases the base created.
         FEM.SetMaxLoadCaseNumber()
         ' The ten line loads below take the numbers maxLF to maxLF + 9. CombiGen treats the last
@@ -22,30 +22,30 @@ Public Class Case5GenNLHIT2
         lBriefTafel = (FEM.Knoten(FEM.nKy1).Y - FEM.Knoten(1).Y)
         ' The lane width is capped at the deck width. The first load sits flush with the far edge
         ' and the second starts at y = 0.
-        Dim lBriefFahrbahn As Double = Math.Min(lBriefTafel, ParLoading.l(SellaVia.Measurement.Linear.m))
-        Call FemModeling.SetFreeLineLoad(maxLF, "Y", ParLoading.a(SellaVia.Measurement.Linear.m), lBriefTafel - lBriefFahrbahn, lBriefFahrbahn, ParLoading.q(SellaVia.Measurement.Lineload.kN_m), False, "Lastzug", "LT")
-        Call FemModeling.SetFreeLineLoad(maxLF + 1, "Y", ParLoading.a(SellaVia.Measurement.Linear.m), 0, lBriefFahrbahn, ParLoading.q(SellaVia.Measurement.Lineload.kN_m), False, "Lastzug", "LT")
+        Dim lBriefFahrbahn As Double = Math.Min(lBriefTafel, loadTrain.l(SellaVia.Measurement.Linear.m))
+        Call FemModeling.SetFreeLineLoad(maxLF, "Y", loadTrain.a(SellaVia.Measurement.Linear.m), lBriefTafel - lBriefFahrbahn, lBriefFahrbahn, loadTrain.q(SellaVia.Measurement.Lineload.kN_m), False, "Lastzug", "LT")
+        Call FemModeling.SetFreeLineLoad(maxLF + 1, "Y", loadTrain.a(SellaVia.Measurement.Linear.m), 0, lBriefFahrbahn, loadTrain.q(SellaVia.Measurement.Lineload.kN_m), False, "Lastzug", "LT")
         ' X distance from node 1 to node nK - nKy + 1.
         lLongTafel = FEM.Knoten((FEM.nK - FEM.nKy + 1)).X - FEM.Knoten(1).X
         'Fahrbahn bei x und y = 0+1 Zeitig belasten
-        Call FemModeling.SetFreeLineLoad(maxLF + 2, "X", FEM.Knoten(1).X, ParLoading.a(SellaVia.Measurement.Linear.m), ParLoading.l(SellaVia.Measurement.Linear.m), ParLoading.q(SellaVia.Measurement.Lineload.kN_m), False, "Lastzug", "LT")
+        Call FemModeling.SetFreeLineLoad(maxLF + 2, "X", FEM.Knoten(1).X, loadTrain.a(SellaVia.Measurement.Linear.m), loadTrain.l(SellaVia.Measurement.Linear.m), loadTrain.q(SellaVia.Measurement.Lineload.kN_m), False, "Lastzug", "LT")
         ' Centres the load-train length l along the deck, so l = 4 m on a 10 m deck starts at 3 m.
-        Call FemModeling.SetFreeLineLoad(maxLF + 3, "X", (lLongTafel - ParLoading.l(SellaVia.Measurement.Linear.m)) / 2, ParLoading.a(SellaVia.Measurement.Linear.m), ParLoading.l(SellaVia.Measurement.Linear.m), ParLoading.q(SellaVia.Measurement.Lineload.kN_m), False, "Lastzug", "LT")
-        Call FemModeling.SetFreeLineLoad(maxLF + 4, "X", lLongTafel - ParLoading.l(SellaVia.Measurement.Linear.m), ParLoading.a(SellaVia.Measurement.Linear.m), ParLoading.l(SellaVia.Measurement.Linear.m), ParLoading.q(SellaVia.Measurement.Lineload.kN_m), False, "Lastzug", "LT")
+        Call FemModeling.SetFreeLineLoad(maxLF + 3, "X", (lLongTafel - loadTrain.l(SellaVia.Measurement.Linear.m)) / 2, loadTrain.a(SellaVia.Measurement.Linear.m), loadTrain.l(SellaVia.Measurement.Linear.m), loadTrain.q(SellaVia.Measurement.Lineload.kN_m), False, "Lastzug", "LT")
+        Call FemModeling.SetFreeLineLoad(maxLF + 4, "X", lLongTafel - loadTrain.l(SellaVia.Measurement.Linear.m), loadTrain.a(SellaVia.Measurement.Linear.m), loadTrain.l(SellaVia.Measurement.Linear.m), loadTrain.q(SellaVia.Measurement.Lineload.kN_m), False, "Lastzug", "LT")
 
         ' The width is taken again between node nK - nKy + 1 and node nK, and the three loads at x
         ' = lLongTafel - a are placed within it.
         lBriefTafel = (FEM.Knoten(FEM.nK).Y - FEM.Knoten((FEM.nK - FEM.nKy + 1)).Y)
-        Call FemModeling.SetFreeLineLoad(maxLF + 5, "Y", lLongTafel - ParLoading.a(SellaVia.Measurement.Linear.m), FEM.Knoten(FEM.nK - FEM.nKy + 1).Y, ParLoading.l(SellaVia.Measurement.Linear.m), ParLoading.q(SellaVia.Measurement.Lineload.kN_m), False, "Lastzug", "LT")
+        Call FemModeling.SetFreeLineLoad(maxLF + 5, "Y", lLongTafel - loadTrain.a(SellaVia.Measurement.Linear.m), FEM.Knoten(FEM.nK - FEM.nKy + 1).Y, loadTrain.l(SellaVia.Measurement.Linear.m), loadTrain.q(SellaVia.Measurement.Lineload.kN_m), False, "Lastzug", "LT")
         ' The same centring is applied across this width, starting at (lBriefTafel - l) / 2.
-        Call FemModeling.SetFreeLineLoad(maxLF + 6, "Y", lLongTafel - ParLoading.a(SellaVia.Measurement.Linear.m), (lBriefTafel - ParLoading.l(SellaVia.Measurement.Linear.m)) / 2, ParLoading.l(SellaVia.Measurement.Linear.m), ParLoading.q(SellaVia.Measurement.Lineload.kN_m), False, "Lastzug", "LT")
-        Call FemModeling.SetFreeLineLoad(maxLF + 7, "Y", lLongTafel - ParLoading.a(SellaVia.Measurement.Linear.m), lBriefTafel - ParLoading.l(SellaVia.Measurement.Linear.m), ParLoading.l(SellaVia.Measurement.Linear.m), ParLoading.q(SellaVia.Measurement.Lineload.kN_m), False, "Lastzug", "LT")
+        Call FemModeling.SetFreeLineLoad(maxLF + 6, "Y", lLongTafel - loadTrain.a(SellaVia.Measurement.Linear.m), (lBriefTafel - loadTrain.l(SellaVia.Measurement.Linear.m)) / 2, loadTrain.l(SellaVia.Measurement.Linear.m), loadTrain.q(SellaVia.Measurement.Lineload.kN_m), False, "Lastzug", "LT")
+        Call FemModeling.SetFreeLineLoad(maxLF + 7, "Y", lLongTafel - loadTrain.a(SellaVia.Measurement.Linear.m), lBriefTafel - loadTrain.l(SellaVia.Measurement.Linear.m), loadTrain.l(SellaVia.Measurement.Linear.m), loadTrain.q(SellaVia.Measurement.Lineload.kN_m), False, "Lastzug", "LT")
 
         ' The length is what remains beyond node (nKx1 - 1) * nKy1 + 1, capped at l. The next load
         ' ends at lLongTafel, and the one after starts at that node.
-        Dim lLongFahrbahn As Double = Math.Min(lLongTafel - (FEM.Knoten((FEM.nKx1 - 1) * FEM.nKy1 + 1).X - FEM.Knoten(1).X), ParLoading.l(SellaVia.Measurement.Linear.m))
-        Call FemModeling.SetFreeLineLoad(maxLF + 8, "X", lLongTafel - lLongFahrbahn, lBriefTafel - ParLoading.a(SellaVia.Measurement.Linear.m), lLongFahrbahn, ParLoading.q(SellaVia.Measurement.Lineload.kN_m), False, "Lastzug", "LT")
-        Call FemModeling.SetFreeLineLoad(maxLF + 9, "X", (FEM.Knoten((FEM.nKx1 - 1) * FEM.nKy1 + 1).X - FEM.Knoten(1).X), lBriefTafel - ParLoading.a(SellaVia.Measurement.Linear.m), lLongFahrbahn, ParLoading.q(SellaVia.Measurement.Lineload.kN_m), False, "Lastzug", "LT")
+        Dim lLongFahrbahn As Double = Math.Min(lLongTafel - (FEM.Knoten((FEM.nKx1 - 1) * FEM.nKy1 + 1).X - FEM.Knoten(1).X), loadTrain.l(SellaVia.Measurement.Linear.m))
+        Call FemModeling.SetFreeLineLoad(maxLF + 8, "X", lLongTafel - lLongFahrbahn, lBriefTafel - loadTrain.a(SellaVia.Measurement.Linear.m), lLongFahrbahn, loadTrain.q(SellaVia.Measurement.Lineload.kN_m), False, "Lastzug", "LT")
+        Call FemModeling.SetFreeLineLoad(maxLF + 9, "X", (FEM.Knoten((FEM.nKx1 - 1) * FEM.nKy1 + 1).X - FEM.Knoten(1).X), lBriefTafel - loadTrain.a(SellaVia.Measurement.Linear.m), lLongFahrbahn, loadTrain.q(SellaVia.Measurement.Lineload.kN_m), False, "Lastzug", "LT")
     End Sub
 
     ''' <summary>
