@@ -322,7 +322,7 @@ Public MustInherit Class Case6Gen
 
         Loads = CType(Pos.Loads.GetComponent(Of LoadsCase4To6)(), LoadsCase4To6)
 
-        Dim CG_EcodeCASE5 As hHitGeometry = CType(Pos.Geometry.GetComponent(Of hHitGeometry)(), hHitGeometry)
+        Dim hitgeom As hHitGeometry = CType(Pos.Geometry.GetComponent(Of hHitGeometry)(), hHitGeometry)
 
 
         'Eigengewicht aufbringen
@@ -331,7 +331,7 @@ Public MustInherit Class Case6Gen
         If Loads.gSlabAuto = True Then
             ' Self weight is depth times 25 kN/m³, e.g. h = 0.2 m gives 5.0 kN/m². It
             ' overwrites any gSlab entered.
-            Loads.gSlab(Distributedload.kN_m2) = CG_EcodeCASE5.h(Linear.m) * 25.0
+            Loads.gSlab(Distributedload.kN_m2) = hitgeom.h(Linear.m) * 25.0
         End If
 
 
