@@ -24,7 +24,7 @@ Public Class Case6GenSWE : Inherits Case6GenDIN
         MyBase.LoadGen()
         Dim LCSnow As Integer
         Dim SL As SnowLoad = Pos.Loads.GetComponent(Of SnowLoad)
-        Dim LTChecker As LoadTrain = Pos.Loads.GetComponent(Of LoadTrain)
+        Dim loadTrain As LoadTrain = Pos.Loads.GetComponent(Of LoadTrain)
         Me.FEM.SetMaxLoadCaseNumber()
         ' New load cases are numbered after the highest existing one, so the cases created by
         ' the base class keep their numbers. LCSnow and LCSnow + 1 take the two snow zones and
@@ -65,7 +65,7 @@ Public Class Case6GenSWE : Inherits Case6GenDIN
         ' The vehicle line load runs along X from the left mesh edge over the full width, at
         ' position a in m with intensity q in kN/m. It goes into LCSnow + 2, after both snow
         ' cases.
-        FemModeling.SetFreeLineLoad(LCSnow + 2, "X", X_Anfang_SnowLoad, LTChecker.a(Linear.m), BreiteFreieFlaeche, LTChecker.q(Lineload.kN_m), False, "Lastzug", "LT")
+        FemModeling.SetFreeLineLoad(LCSnow + 2, "X", X_Anfang_SnowLoad, loadTrain.a(Linear.m), BreiteFreieFlaeche, loadTrain.q(Lineload.kN_m), False, "Lastzug", "LT")
     End Sub
 
     ''' <summary>
