@@ -142,9 +142,9 @@ Public Class ExpansionJointValidation_X
             Dim case5SlabGeo = CType(m_position.Geometry.GetComponent(Of Case5SlabGeometrie)(), Case5SlabGeometrie)
 
             ' The 80 or 120 comes from the insulating width, and only S120 selects 120.
-            Dim Exw As Double = 80.0
+            Dim Exw As Double = EInsulatingWidth.HP
             If m_position.GeneralStatements.InsulatingWidth = EInsulatingWidth.SP Then
-                Exw = 120.0
+                Exw = EInsulatingWidth.SP
             End If
             ' Worked example: B 6000, Lkx 1000, min 200 and insulating width S120 give 6000 -
             ' 1000 - 200 - 120 = 4680.
