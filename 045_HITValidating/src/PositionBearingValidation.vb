@@ -234,7 +234,7 @@ Public Class PositionBearingValidation
             Next
 
             If EstimateError Then
-                msg = New ValidatingMessage(errorId1.ToString, Status.Warning, GetMessage1())
+                msg = New ValidatingMessage(errorId1.ToString, Status.Warning, GetModifiedLoadTransferText())
             End If
 
         End If
@@ -242,7 +242,7 @@ Public Class PositionBearingValidation
         Return msg
     End Function
 
-    Protected Function GetMessage1() As String
+    Protected Function GetModifiedLoadTransferText() As String
         Select Case m_Position.GeneralStatements.DesignCode
             Case "NL HIT2"
                 ' The NL text is chosen only for the exact code "NL HIT2".
