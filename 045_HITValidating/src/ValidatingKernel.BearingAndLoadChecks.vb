@@ -346,15 +346,15 @@ Partial Friend Class ValidatingKernel
             Dim measure_2 As New PointF()
             ' The train runs along x at distance a, from (0, a) to (l, a).
             measure_2 = New PointF(measure_1.X + loadTrain.l(Linear.mm), measure_1.Y)
-            Dim p1Outside As Boolean = PointWithinSlab.Check(measure_1.X, measure_1.Y)
-            Dim p2Outside As Boolean = PointWithinSlab.Check(measure_2.X, measure_2.Y)
+            Dim p1Inside As Boolean = PointWithinSlab.Check(measure_1.X, measure_1.Y)
+            Dim p2Inside As Boolean = PointWithinSlab.Check(measure_2.X, measure_2.Y)
             ' The error is raised unless both ends pass Check. The token index is 0 when the
             ' start fails and 1 when only the end fails.
-            If Not (p1Outside And p2Outside) Then
+            If Not (p1Inside And p2Inside) Then
                 mcheck = New ValidatingMessage(id.ToString, Me.GetStatus(Status.Error),
                                                String.Format(My.Resources.LoadTrainIsCompletelyOrPartiallyLocatedOutsideOfTheSlab))
                 Dim i0 As Integer = 0
-                If p1Outside Then
+                If p1Inside Then
                     i0 = 1
                 End If
                 mcheck.Token = New ValidatingMessageIndexToken(Me.propertyName, i0)
@@ -373,13 +373,13 @@ Partial Friend Class ValidatingKernel
                         ' placement is enough for the error.
                         measure_1 = New PointF(geo.B(Linear.mm) - loadTrain.a(Linear.mm), 0)
                         measure_2 = New PointF(measure_1.X, measure_1.Y + loadTrain.l(Linear.mm))
-                        p1Outside = PointWithinSlab.Check(measure_1.X, measure_1.Y)
-                        p2Outside = PointWithinSlab.Check(measure_2.X, measure_2.Y)
-                        If Not (p1Outside And p2Outside) Then
+                        p1Inside = PointWithinSlab.Check(measure_1.X, measure_1.Y)
+                        p2Inside = PointWithinSlab.Check(measure_2.X, measure_2.Y)
+                        If Not (p1Inside And p2Inside) Then
                             mcheck = New ValidatingMessage(id.ToString, Me.GetStatus(Status.Error),
                                                            String.Format(My.Resources.LoadTrainIsCompletelyOrPartiallyLocatedOutsideOfTheSlab))
                             Dim i0 As Integer = 0
-                            If p1Outside Then
+                            If p1Inside Then
                                 i0 = 1
                             End If
                             mcheck.Token = New ValidatingMessageIndexToken(Me.propertyName, i0)
@@ -458,11 +458,11 @@ Partial Friend Class ValidatingKernel
                     Case ExtraLineLoad.DirectionType.y
                         measure_2 = New PointF(measure_1.X, measure_1.Y + loads.ExtraLineLoadList(j).l(Linear.mm))
                 End Select
-                Dim p1Outside As Boolean = PointWithinSlab.Check(measure_1.X, measure_1.Y)
-                Dim p2Outside As Boolean = PointWithinSlab.Check(measure_2.X, measure_2.Y)
+                Dim p1Inside As Boolean = PointWithinSlab.Check(measure_1.X, measure_1.Y)
+                Dim p2Inside As Boolean = PointWithinSlab.Check(measure_2.X, measure_2.Y)
                 ' Only the first load with a failing end point is reported, and its index goes
                 ' into the token.
-                If Not (p1Outside And p2Outside) Then
+                If Not (p1Inside And p2Inside) Then
                     mcheck = New ValidatingMessage(id.ToString, Me.GetStatus(Status.Error), String.Format(My.Resources.OneOrMoreLineLoadsAreCompletelyOrPartiallyLocatedOutsideOfTheSlab))
                     mcheck.Token = New ValidatingMessageIndexToken(Me.propertyName, j)
                     Me.RefreshMessageList(Nothing, id)
