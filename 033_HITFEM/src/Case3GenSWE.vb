@@ -82,7 +82,7 @@ Public Class Case3GenSWE
             FemModeling.SetPartAreaLoad(lastLF + 1, sw.MueSnow * snowloads.s0(Distributedload.kN_m2), XAnf, posY, XAnf + fLaenge, fHoehe, "Schneelast", "p")
         End If
 
-        Dim couplingPoint As Case2SlabGeometrie = Me.Pos.Geometry.GetComponent(Of Case2SlabGeometrie)()
+        Dim slabGeo As Case2SlabGeometrie = Me.Pos.Geometry.GetComponent(Of Case2SlabGeometrie)()
 
         ' Always the last case, lastLF + 2. It runs in X from XAnf over the full length
         ' fLaenge. Position a is in m and intensity q in kN/m, both taken from LoadTrain.

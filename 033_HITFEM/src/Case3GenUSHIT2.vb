@@ -33,7 +33,7 @@ Public Class Case3GenUSHIT2
         ' number is read, or the snow cases would take numbers already in use.
         MyBase.LoadGen()
         Dim Loads As LoadsCase2To3 = Me.Pos.Loads.GetComponent(Of LoadsCase2To3)()
-        Dim GeoCase3 As SnowLoad = Me.Pos.Loads.GetComponent(Of SnowLoad)()
+        Dim snowLoad As SnowLoad = Me.Pos.Loads.GetComponent(Of SnowLoad)()
         Dim LoadCaseStart As Integer
         Me.FEM.SetMaxLoadCaseNumber()
         LoadCaseStart = Me.FEM.maxLF + 1
@@ -50,14 +50,14 @@ Public Class Case3GenUSHIT2
         ' The split is used only when that node lies more than 0.1 m above node 1; otherwise
         ' the split falls at node nKy/2.
         If Nachbar_ly > 0.1 Then
-            FemModeling.SetPartAreaLoad(LoadCaseStart, GeoCase3.s0(Distributedload.kN_m2), x0, 0.0, x0 + bx, Nachbar_ly, "Schneelast", "p")
-            FemModeling.SetPartAreaLoad(LoadCaseStart + 1, GeoCase3.s0(Distributedload.kN_m2), x0, Nachbar_ly, x0 + bx, ly, "Schneelast", "p")
+            FemModeling.SetPartAreaLoad(LoadCaseStart, snowLoad.s0(Distributedload.kN_m2), x0, 0.0, x0 + bx, Nachbar_ly, "Schneelast", "p")
+            FemModeling.SetPartAreaLoad(LoadCaseStart + 1, snowLoad.s0(Distributedload.kN_m2), x0, Nachbar_ly, x0 + bx, ly, "Schneelast", "p")
         Else
             ' Halves round away from zero: nKy = 5 gives node 3, nKy = 7 gives node
             ' 4. The node's own Y is used as the split.
             Dim Nachbar_Ly_d2 As Double = Me.FEM.Knoten(Convert.ToInt32(Math.Round(Me.FEM.nKy / 2, MidpointRounding.AwayFromZero))).Y
-            FemModeling.SetPartAreaLoad(LoadCaseStart, GeoCase3.s0(Distributedload.kN_m2), x0, 0.0, x0 + bx, Nachbar_Ly_d2, "Schneelast", "p")
-            FemModeling.SetPartAreaLoad(LoadCaseStart + 1, GeoCase3.s0(Distributedload.kN_m2), x0, Nachbar_Ly_d2, x0 + bx, ly, "Schneelast", "p")
+            FemModeling.SetPartAreaLoad(LoadCaseStart, snowLoad.s0(Distributedload.kN_m2), x0, 0.0, x0 + bx, Nachbar_Ly_d2, "Schneelast", "p")
+            FemModeling.SetPartAreaLoad(LoadCaseStart + 1, snowLoad.s0(Distributedload.kN_m2), x0, Nachbar_Ly_d2, x0 + bx, ly, "Schneelast", "p")
         End If
 
         ' Only line loads with a non-zero snow part are added, and all go into the first snow
