@@ -46,7 +46,7 @@ Public Class Case6GenNL
 
 
     Public Overrides Sub CombiGen()
-        Dim _EtaMonitor As PartialSafetyFactor_NL = Pos.Loads.GetComponent(Of PartialSafetyFactor_NL)()
+        Dim psf As PartialSafetyFactor_NL = Pos.Loads.GetComponent(Of PartialSafetyFactor_NL)()
         'LC1 Eigengewicht g
         'LC2 Eigengewicht g
         'LC3-last G(eta) LCM,it LCM=19 in example
@@ -73,15 +73,15 @@ Public Class Case6GenNL
         LCMRule += ")"
 
         _Combi = New FentaVan.Calculation.LoadCombination()
-        ' If _EtaMonitor is Nothing, DirectCast returns Nothing and the .g access throws.
-        _Combi.SubLoadCaseTerms.Add(_Combi.CreateNewLoadCaseTerm(1, ELoadCaseType.PermanentLoadG, DirectCast(_EtaMonitor, PartialSafetyFactor_gp).g))
-        _Combi.SubLoadCaseTerms.Add(_Combi.CreateNewLoadCaseTerm(2, ELoadCaseType.PermanentLoadG, DirectCast(_EtaMonitor, PartialSafetyFactor_gp).g))
+        ' If psf is Nothing, DirectCast returns Nothing and the .g access throws.
+        _Combi.SubLoadCaseTerms.Add(_Combi.CreateNewLoadCaseTerm(1, ELoadCaseType.PermanentLoadG, DirectCast(psf, PartialSafetyFactor_gp).g))
+        _Combi.SubLoadCaseTerms.Add(_Combi.CreateNewLoadCaseTerm(2, ELoadCaseType.PermanentLoadG, DirectCast(psf, PartialSafetyFactor_gp).g))
         ' Same case range as the rule text loop, so the terms and the text name the same
         ' cases.
         For iLC = 3 To FEM.maxLF - 3
-            _Combi.SubLoadCaseTerms.Add(_Combi.CreateNewLoadCaseTerm(iLC, ELoadCaseType.IntrinsicTransientLoadQ, DirectCast(_EtaMonitor, PartialSafetyFactor_gp).p))
+            _Combi.SubLoadCaseTerms.Add(_Combi.CreateNewLoadCaseTerm(iLC, ELoadCaseType.IntrinsicTransientLoadQ, DirectCast(psf, PartialSafetyFactor_gp).p))
         Next
-        _LoadCombination = New LoadCombinationObjectTree(String.Format(LCMRule, DirectCast(_EtaMonitor, PartialSafetyFactor_gp).g.ToString(nf), DirectCast(_EtaMonitor, PartialSafetyFactor_gp).p.ToString(nf)), _Combi)
+        _LoadCombination = New LoadCombinationObjectTree(String.Format(LCMRule, DirectCast(psf, PartialSafetyFactor_gp).g.ToString(nf), DirectCast(psf, PartialSafetyFactor_gp).p.ToString(nf)), _Combi)
         ' Starting from an empty list, the Insert and Add order leaves the six factored rules
         ' at indices 0 to 5 and the three rules with all factors 1.0 at 6 to 8. The groups at
         ' the end rely on these indices, so changing any Insert index or swapping an Insert
@@ -101,18 +101,18 @@ Public Class Case6GenNL
         _Combi.SubLoadCaseTerms.Add(_Combi.CreateNewLoadCaseTerm(1, ELoadCaseType.PermanentLoadG, 1))
         _Combi.SubLoadCaseTerms.Add(_Combi.CreateNewLoadCaseTerm(2, ELoadCaseType.PermanentLoadG, 1))
         For iLC = 3 To FEM.maxLF - 3
-            _Combi.SubLoadCaseTerms.Add(_Combi.CreateNewLoadCaseTerm(iLC, ELoadCaseType.IntrinsicTransientLoadQ, DirectCast(_EtaMonitor, PartialSafetyFactor_gp).p))
+            _Combi.SubLoadCaseTerms.Add(_Combi.CreateNewLoadCaseTerm(iLC, ELoadCaseType.IntrinsicTransientLoadQ, DirectCast(psf, PartialSafetyFactor_gp).p))
         Next
-        _LoadCombination = New LoadCombinationObjectTree(String.Format(LCMRule, (1.0).ToString(nf), DirectCast(_EtaMonitor, PartialSafetyFactor_gp).p.ToString(nf)), _Combi)
+        _LoadCombination = New LoadCombinationObjectTree(String.Format(LCMRule, (1.0).ToString(nf), DirectCast(psf, PartialSafetyFactor_gp).p.ToString(nf)), _Combi)
         _BearingList.CombinationRules.Insert(1, _LoadCombination)
 
 
         'LC2 in 2 single areas (g*gg)g
         _Combi = New FentaVan.Calculation.LoadCombination
-        _Combi.SubLoadCaseTerms.Add(_Combi.CreateNewLoadCaseTerm(1, ELoadCaseType.PermanentLoadG, _EtaMonitor.gg))
-        _Combi.SubLoadCaseTerms.Add(_Combi.CreateNewLoadCaseTerm(2, ELoadCaseType.PermanentLoadG, _EtaMonitor.gg))
+        _Combi.SubLoadCaseTerms.Add(_Combi.CreateNewLoadCaseTerm(1, ELoadCaseType.PermanentLoadG, psf.gg))
+        _Combi.SubLoadCaseTerms.Add(_Combi.CreateNewLoadCaseTerm(2, ELoadCaseType.PermanentLoadG, psf.gg))
 
-        _LoadCombination = New LoadCombinationObjectTree(String.Format("{0}*(L1+L2)", _EtaMonitor.gg.ToString(nf)), _Combi)
+        _LoadCombination = New LoadCombinationObjectTree(String.Format("{0}*(L1+L2)", psf.gg.ToString(nf)), _Combi)
         _BearingList.CombinationRules.Insert(2, _LoadCombination)
 
         'Add singleArea 
@@ -126,27 +126,27 @@ Public Class Case6GenNL
 
         'LC3-last in One Area G +_Eta.p
         _Combi = New FentaVan.Calculation.LoadCombination
-        _Combi.SubLoadCaseTerms.Add(_Combi.CreateNewLoadCaseTerm(1, ELoadCaseType.PermanentLoadG, _EtaMonitor.gg))
+        _Combi.SubLoadCaseTerms.Add(_Combi.CreateNewLoadCaseTerm(1, ELoadCaseType.PermanentLoadG, psf.gg))
         _Combi.SubLoadCaseTerms.Add(_Combi.CreateNewLoadCaseTerm(2, ELoadCaseType.PermanentLoadG, 1))
         ' Only L1 takes gg here and L2 stays at 1.0, so the two dead-load cases are scaled
         ' differently in this rule.
-        _LoadCombination = New LoadCombinationObjectTree(String.Format("{0}*L1+L2", _EtaMonitor.gg.ToString(nf)), _Combi)
+        _LoadCombination = New LoadCombinationObjectTree(String.Format("{0}*L1+L2", psf.gg.ToString(nf)), _Combi)
         _BearingList.CombinationRules.Insert(3, _LoadCombination)
 
 
         'LC3-last in One Area G +_Eta.p
         _Combi = New FentaVan.Calculation.LoadCombination
-        _Combi.SubLoadCaseTerms.Add(_Combi.CreateNewLoadCaseTerm(1, ELoadCaseType.PermanentLoadG, DirectCast(_EtaMonitor, PartialSafetyFactor_gp).g))
-        _Combi.SubLoadCaseTerms.Add(_Combi.CreateNewLoadCaseTerm(2, ELoadCaseType.PermanentLoadG, DirectCast(_EtaMonitor, PartialSafetyFactor_gp).g))
+        _Combi.SubLoadCaseTerms.Add(_Combi.CreateNewLoadCaseTerm(1, ELoadCaseType.PermanentLoadG, DirectCast(psf, PartialSafetyFactor_gp).g))
+        _Combi.SubLoadCaseTerms.Add(_Combi.CreateNewLoadCaseTerm(2, ELoadCaseType.PermanentLoadG, DirectCast(psf, PartialSafetyFactor_gp).g))
         ' With LCM = maxLF-2, the six terms cover maxLF-2 up to maxLF+3.
-        _Combi.SubLoadCaseTerms.Add(_Combi.CreateNewLoadCaseTerm(LCM, ELoadCaseType.HorizontalLoad, DirectCast(_EtaMonitor, PartialSafetyFactor_gp).p))
-        _Combi.SubLoadCaseTerms.Add(_Combi.CreateNewLoadCaseTerm(LCM + 1, ELoadCaseType.HorizontalLoad, DirectCast(_EtaMonitor, PartialSafetyFactor_gp).p))
-        _Combi.SubLoadCaseTerms.Add(_Combi.CreateNewLoadCaseTerm(LCM + 2, ELoadCaseType.HorizontalLoad, DirectCast(_EtaMonitor, PartialSafetyFactor_gp).p))
+        _Combi.SubLoadCaseTerms.Add(_Combi.CreateNewLoadCaseTerm(LCM, ELoadCaseType.HorizontalLoad, DirectCast(psf, PartialSafetyFactor_gp).p))
+        _Combi.SubLoadCaseTerms.Add(_Combi.CreateNewLoadCaseTerm(LCM + 1, ELoadCaseType.HorizontalLoad, DirectCast(psf, PartialSafetyFactor_gp).p))
+        _Combi.SubLoadCaseTerms.Add(_Combi.CreateNewLoadCaseTerm(LCM + 2, ELoadCaseType.HorizontalLoad, DirectCast(psf, PartialSafetyFactor_gp).p))
         'Now the last 3 load cases
-        _Combi.SubLoadCaseTerms.Add(_Combi.CreateNewLoadCaseTerm(LCM + 3, ELoadCaseType.HorizontalLoad, DirectCast(_EtaMonitor, PartialSafetyFactor_gp).p))
-        _Combi.SubLoadCaseTerms.Add(_Combi.CreateNewLoadCaseTerm(LCM + 4, ELoadCaseType.HorizontalLoad, DirectCast(_EtaMonitor, PartialSafetyFactor_gp).p))
-        _Combi.SubLoadCaseTerms.Add(_Combi.CreateNewLoadCaseTerm(LCM + 5, ELoadCaseType.HorizontalLoad, DirectCast(_EtaMonitor, PartialSafetyFactor_gp).p))
-        _LoadCombination = New LoadCombinationObjectTree(String.Format("{0}*(L1+L2)+{1}*(L{2}|L{3}|L{4})", DirectCast(_EtaMonitor, PartialSafetyFactor_gp).g.ToString(nf), DirectCast(_EtaMonitor, PartialSafetyFactor_gp).p.ToString(nf), LCM.ToString(), (LCM + 1).ToString, (LCM + 2).ToString), _Combi)
+        _Combi.SubLoadCaseTerms.Add(_Combi.CreateNewLoadCaseTerm(LCM + 3, ELoadCaseType.HorizontalLoad, DirectCast(psf, PartialSafetyFactor_gp).p))
+        _Combi.SubLoadCaseTerms.Add(_Combi.CreateNewLoadCaseTerm(LCM + 4, ELoadCaseType.HorizontalLoad, DirectCast(psf, PartialSafetyFactor_gp).p))
+        _Combi.SubLoadCaseTerms.Add(_Combi.CreateNewLoadCaseTerm(LCM + 5, ELoadCaseType.HorizontalLoad, DirectCast(psf, PartialSafetyFactor_gp).p))
+        _LoadCombination = New LoadCombinationObjectTree(String.Format("{0}*(L1+L2)+{1}*(L{2}|L{3}|L{4})", DirectCast(psf, PartialSafetyFactor_gp).g.ToString(nf), DirectCast(psf, PartialSafetyFactor_gp).p.ToString(nf), LCM.ToString(), (LCM + 1).ToString, (LCM + 2).ToString), _Combi)
         _BearingList.CombinationRules.Insert(4, _LoadCombination)
 
 
@@ -171,15 +171,15 @@ Public Class Case6GenNL
         _Combi.SubLoadCaseTerms.Add(_Combi.CreateNewLoadCaseTerm(1, ELoadCaseType.PermanentLoadG, 1))
         _Combi.SubLoadCaseTerms.Add(_Combi.CreateNewLoadCaseTerm(2, ELoadCaseType.PermanentLoadG, 1))
 
-        _Combi.SubLoadCaseTerms.Add(_Combi.CreateNewLoadCaseTerm(LCM, ELoadCaseType.HorizontalLoad, DirectCast(_EtaMonitor, PartialSafetyFactor_gp).p))
-        _Combi.SubLoadCaseTerms.Add(_Combi.CreateNewLoadCaseTerm(LCM + 1, ELoadCaseType.HorizontalLoad, DirectCast(_EtaMonitor, PartialSafetyFactor_gp).p))
-        _Combi.SubLoadCaseTerms.Add(_Combi.CreateNewLoadCaseTerm(LCM + 2, ELoadCaseType.HorizontalLoad, DirectCast(_EtaMonitor, PartialSafetyFactor_gp).p))
+        _Combi.SubLoadCaseTerms.Add(_Combi.CreateNewLoadCaseTerm(LCM, ELoadCaseType.HorizontalLoad, DirectCast(psf, PartialSafetyFactor_gp).p))
+        _Combi.SubLoadCaseTerms.Add(_Combi.CreateNewLoadCaseTerm(LCM + 1, ELoadCaseType.HorizontalLoad, DirectCast(psf, PartialSafetyFactor_gp).p))
+        _Combi.SubLoadCaseTerms.Add(_Combi.CreateNewLoadCaseTerm(LCM + 2, ELoadCaseType.HorizontalLoad, DirectCast(psf, PartialSafetyFactor_gp).p))
         'Now the last 3 load cases
-        _Combi.SubLoadCaseTerms.Add(_Combi.CreateNewLoadCaseTerm(LCM + 3, ELoadCaseType.HorizontalLoad, DirectCast(_EtaMonitor, PartialSafetyFactor_gp).p))
-        _Combi.SubLoadCaseTerms.Add(_Combi.CreateNewLoadCaseTerm(LCM + 4, ELoadCaseType.HorizontalLoad, DirectCast(_EtaMonitor, PartialSafetyFactor_gp).p))
-        _Combi.SubLoadCaseTerms.Add(_Combi.CreateNewLoadCaseTerm(LCM + 5, ELoadCaseType.HorizontalLoad, DirectCast(_EtaMonitor, PartialSafetyFactor_gp).p))
+        _Combi.SubLoadCaseTerms.Add(_Combi.CreateNewLoadCaseTerm(LCM + 3, ELoadCaseType.HorizontalLoad, DirectCast(psf, PartialSafetyFactor_gp).p))
+        _Combi.SubLoadCaseTerms.Add(_Combi.CreateNewLoadCaseTerm(LCM + 4, ELoadCaseType.HorizontalLoad, DirectCast(psf, PartialSafetyFactor_gp).p))
+        _Combi.SubLoadCaseTerms.Add(_Combi.CreateNewLoadCaseTerm(LCM + 5, ELoadCaseType.HorizontalLoad, DirectCast(psf, PartialSafetyFactor_gp).p))
 
-        _LoadCombination = New LoadCombinationObjectTree(String.Format("{0}*(L1+L2)+{1}*(L{2}|L{3}|L{4})", (1.0).ToString(nf), DirectCast(_EtaMonitor, PartialSafetyFactor_gp).p.ToString(nf), LCM.ToString(), (LCM + 1).ToString, (LCM + 2).ToString), _Combi)
+        _LoadCombination = New LoadCombinationObjectTree(String.Format("{0}*(L1+L2)+{1}*(L{2}|L{3}|L{4})", (1.0).ToString(nf), DirectCast(psf, PartialSafetyFactor_gp).p.ToString(nf), LCM.ToString(), (LCM + 1).ToString, (LCM + 2).ToString), _Combi)
         _BearingList.CombinationRules.Insert(5, _LoadCombination)
 
         'Group
