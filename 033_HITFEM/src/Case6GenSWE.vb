@@ -24,7 +24,7 @@ Public Class Case6GenSWE : Inherits Case6GenDIN
         MyBase.LoadGen()
         Dim LCSnow As Integer
         Dim SL As SnowLoad = Pos.Loads.GetComponent(Of SnowLoad)
-        Dim LTChecker As LoadTrain = Pos.Loads.GetComponent(Of LoadTrain)
+        Dim loadTrain As LoadTrain = Pos.Loads.GetComponent(Of LoadTrain)
         Me.FEM.SetMaxLoadCaseNumber()
         ' New load cases are numbered after the highest existing one, so the cases created by
         ' the base class keep their numbers. LCSnow and LCSnow + 1 take the two snow zones and
@@ -40,20 +40,20 @@ Public Class Case6GenSWE : Inherits Case6GenDIN
         ' Node nKy is the top of the first column, so this is the full height the snow is
         ' spread over, measured from node 1.
         Dim H_SnowLoad As Double = Me.FEM.Knoten(Me.FEM.nKy).Y - Me.FEM.Knoten(1).Y
-        Dim H_Felsloch As Double = 0
+        Dim H_ZweiteZone As Double = 0
         Dim X_Anfang_SnowLoad As Double = Me.FEM.Knoten(1).X
-        ' A value of 0 or less for FEFirstNodeBearingLeft leaves H_Felsloch at 0, which sends
+        ' A value of 0 or less for FEFirstNodeBearingLeft leaves H_ZweiteZone at 0, which sends
         ' the snow to the mid-height split.
         If FEFirstNodeBearingLeft > 0 Then
-            H_Felsloch = Me.FEM.Knoten(FEFirstNodeBearingLeft).Y - Me.FEM.Knoten(1).Y
+            H_ZweiteZone = Me.FEM.Knoten(FEFirstNodeBearingLeft).Y - Me.FEM.Knoten(1).Y
         End If
         ' Heights up to 0.1 in model coordinates fall through to the mid-height split. Above
         ' that, the snow is divided at the height of the first left bearing node.
-        If H_Felsloch > 0.1 Then
+        If H_ZweiteZone > 0.1 Then
             ' Both zones carry the same intensity MueSnow * s0. Putting them in separate load
             ' cases lets the combinations address each zone as its own term.
-            FemModeling.SetPartAreaLoad(LCSnow, PSF_SWE.MueSnow * SL.s0(Distributedload.kN_m2), X_Anfang_SnowLoad, 0.0#, X_Anfang_SnowLoad + BreiteFreieFlaeche, H_Felsloch, "Schneelast", "p")
-            FemModeling.SetPartAreaLoad(LCSnow + 1, PSF_SWE.MueSnow * SL.s0(Distributedload.kN_m2), X_Anfang_SnowLoad, H_Felsloch, X_Anfang_SnowLoad + BreiteFreieFlaeche, H_SnowLoad, "Schneelast", "p")
+            FemModeling.SetPartAreaLoad(LCSnow, PSF_SWE.MueSnow * SL.s0(Distributedload.kN_m2), X_Anfang_SnowLoad, 0.0#, X_Anfang_SnowLoad + BreiteFreieFlaeche, H_ZweiteZone, "Schneelast", "p")
+            FemModeling.SetPartAreaLoad(LCSnow + 1, PSF_SWE.MueSnow * SL.s0(Distributedload.kN_m2), X_Anfang_SnowLoad, H_ZweiteZone, X_Anfang_SnowLoad + BreiteFreieFlaeche, H_SnowLoad, "Schneelast", "p")
         Else
             ' The split node is found by rounding nKy / 2 with halves away from zero.
             ' nKy = 7 gives node 4, and nKy = 5 gives node 3.
@@ -65,7 +65,7 @@ Public Class Case6GenSWE : Inherits Case6GenDIN
         ' The vehicle line load runs along X from the left mesh edge over the full width, at
         ' position a in m with intensity q in kN/m. It goes into LCSnow + 2, after both snow
         ' cases.
-        FemModeling.SetFreeLineLoad(LCSnow + 2, "X", X_Anfang_SnowLoad, LTChecker.a(Linear.m), BreiteFreieFlaeche, LTChecker.q(Lineload.kN_m), False, "Lastzug", "LT")
+        FemModeling.SetFreeLineLoad(LCSnow + 2, "X", X_Anfang_SnowLoad, loadTrain.a(Linear.m), BreiteFreieFlaeche, loadTrain.q(Lineload.kN_m), False, "Lastzug", "LT")
     End Sub
 
     ''' <summary>
