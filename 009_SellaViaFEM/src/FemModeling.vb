@@ -219,6 +219,14 @@ Public Class FemModeling
 				FemLoad.mtx = mtx
 				FemLoad.mty = mty
 				FemLoad.NoteStep = 1
+			Case eLineLoadSide.Top
+				' Top edge: y = ly, the last node of each column, nodes nKy..nK.
+				FemLoad.K1L = FEM.nKy
+				FemLoad.K2L = FEM.nK
+				FemLoad.PL = p
+				FemLoad.mtx = mtx
+				FemLoad.mty = mty
+				FemLoad.NoteStep = FEM.nKy
 			Case eLineLoadSide.Bottom
 				' Bottom edge: y = 0, stepping one column (nKy nodes) at a time.
 				FemLoad.K1L = 1

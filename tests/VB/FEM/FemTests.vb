@@ -87,6 +87,33 @@ Namespace FEM
         End Sub
 
         ''' <summary>
+        ''' A 5 kN/m line load along the top edge (y = 2 m) of the slab of SolveSlab: it must reach the top
+        ''' nodes, so the middle of the top edge sags more than the middle of the bottom edge.
+        ''' </summary>
+        <Fact>
+        Public Sub LineLoadOnTheTopEdgeLoadsTheTopNodes()
+            Dim modeling As FemModeling = FemModeling.GetInstance()
+            Dim fem As FiniteElemente = FiniteElemente.GetInstance()
+            modeling.Clear()
+            modeling.SetNewRectangleSlab(4.0, 2.0)
+            fem.SetNewMaterial(20)
+            Dim left As New FemBearing With {.TYP = FemBearing.eTypeLager.VEinSpYRi}
+            Dim right As New FemBearing With {.TYP = FemBearing.eTypeLager.VEinSpYRi}
+            For k As Integer = 1 To fem.nKy
+                left.Add(k)
+                right.Add(fem.nK - fem.nKy + k)
+            Next
+            FemBearingList.GetInstance().Bearing.Add(left)
+            FemBearingList.GetInstance().Bearing.Add(right)
+            modeling.SetLineLoad(1, 5.0, 0, 0, FemModeling.eLineLoadSide.Top, False, "Geländer", "gGel")
+            modeling.Calculation()
+            Assert.Equal(20.0, fem.ConditionOfEquilibrium(0).Action, 6)
+            Assert.Equal(20.0, fem.ConditionOfEquilibrium(0).Reaction, 6)
+            Dim topMiddle As Integer = (fem.nKx \ 2 + 1) * fem.nKy
+            Assert.True(System.Math.Abs(fem.fz(1, topMiddle)) > System.Math.Abs(fem.fz(1, topMiddle - fem.nKy + 1)))
+        End Sub
+
+        ''' <summary>
         ''' One rule as a formula (evaluated by the formula parser) and the same rule as load case
         ''' terms must give the same envelope: L1 always, L2 where unfavourable, the worse of L3
         ''' and L4 or neither.
