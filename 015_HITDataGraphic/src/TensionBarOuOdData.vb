@@ -157,8 +157,8 @@ Public Class TensionBarOuOdData
 
 
     ''' <summary>
-    ''' The sources are tried in order: the type text, the X surface, the Y surface, then Y again
-    ''' only for case 3 bearings. The first non-zero width wins. If none gives a width, 0 is
+    ''' The sources are tried in order: the type text, the X surface, the Y surface, then Y again;
+    ''' Y only for case 3 bearings. The first non-zero width wins. If none gives a width, 0 is
     ''' returned and the lengths above become negative.
     ''' </summary>
     Private Function GetHeightOffsetWidth() As Linear
@@ -193,11 +193,11 @@ Public Class TensionBarOuOdData
         '  2.Aufstandsfläche
         If ofsWidth.Value(Linear.mm) = 0 Then
             ' The call with False casts the bearing to HitBearingCase3 inside
-            ' BearingPartsContainsOffset.
+            ' BearingPartsContainsOffset, so it is made only for case 3 bearings.
             If hitBearing.Piece = BearingPieceType.OnePiece AndAlso
             Not hitBearingCase3 Is Nothing AndAlso
             Not hitBearingCase3.HeightOffsetParallelToY.OffsetType.Equals(HeightOffsetType.Undefined) OrElse
-            BearingPartsContainsOffset(hitBearing, False, offsetType, ofsWidth, bearingPart) Then
+            Not hitBearingCase3 Is Nothing AndAlso BearingPartsContainsOffset(hitBearing, False, offsetType, ofsWidth, bearingPart) Then
                 If bearingPart Is Nothing Then
                     ofsWidth = Linear.Create(hitBearingCase3.HeightOffsetParallelToY.Width(Linear.m))
                 Else

@@ -75,6 +75,20 @@ Public Class GraphicDataBaseTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' A case 2 bearing made of parts, none with a height offset, and a type text without a width:
+    ''' no offset width is found, so the OD bar outside the joint is 0 - 30 - 4 - 4 - 20 mm.
+    ''' </summary>
+    <Fact>
+    Public Sub OdBarOfAMultipieceCase2BearingWithoutOffsetIsBuilt()
+        Dim position = DirectCast(ApplicationServices.getSingletonService(Of IViewController)().Model, HIT.Project.HitPosition)
+        position.Bearing.GetComponentObject(Of HIT.Project.HitBearingCase2)().Piece = HIT.Project.BearingPieceType.Multipiece
+
+        Dim data As New TensionBarOuOdData(12, 500, "OD", 30, 30, ApplicationServices.GetInstance(), "HIT-HP MVX")
+
+        Assert.Equal(-58.0, data.calculatedSstOutsideLength, 6)
+    End Sub
+
     Friend Shared Function Descendants(picture As SellaVia.ViewGraphic.vp_PartPicture) As IEnumerable(Of Object)
         Return picture.Collection.SelectMany(Function(p) If(TypeOf p Is SellaVia.ViewGraphic.vp_PartPicture, {CObj(p)}.Concat(Descendants(DirectCast(p, SellaVia.ViewGraphic.vp_PartPicture))), {CObj(p)}))
     End Function
