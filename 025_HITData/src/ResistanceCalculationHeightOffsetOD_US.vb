@@ -24,7 +24,7 @@ Public Class ResistanceCalculationHeightOffsetOD_US
         m_Beta = 0
         ' Negative counts are treated as zero.
         nCSB = System.Math.Max(nCSB, 0)
-        If Not RegularExpressions.Regex.Match(concrete, "\d*").Success Then
+        If Not RegularExpressions.Regex.Match(concrete, "^\s*\d+\s*$").Success Then
             m_Beta = 9999
             Exit Sub
         End If
@@ -93,7 +93,7 @@ Public Class ResistanceCalculationHeightOffsetOD_US
         m_FcRd = 0
         m_Beta = 0
         nCSB = System.Math.Max(nCSB, 0)
-        If Not RegularExpressions.Regex.Match(concrete, "\d*").Success Then
+        If Not RegularExpressions.Regex.Match(concrete, "^\s*\d+\s*$").Success Then
             m_Beta = 9999
             Exit Sub
         End If
@@ -169,7 +169,7 @@ Public Class ResistanceCalculationHeightOffsetOD_US
     ''' FcEd equals FcRd, the other where required steel equals provided steel.
     ''' </summary>
     Private Function CalculationZV_VRd(concrete As String, hpsp As Contract.EInsulatingWidth, b As Double, h As Double, nSB As Integer, nCSB As Integer, dsSB As Double, alpha_SB As Double, vEd_kN_m As Double) As Double
-        If Not RegularExpressions.Regex.Match(concrete, "\d*").Success Then
+        If Not RegularExpressions.Regex.Match(concrete, "^\s*\d+\s*$").Success Then
             Return 0
         End If
 

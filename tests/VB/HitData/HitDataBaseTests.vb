@@ -216,4 +216,15 @@ Public Class HitDataBaseTests
         again.DataBase = m_dataBase
         Assert.Equal(first, WaitForCheckSum(again))
     End Sub
+
+    <Fact>
+    Public Sub UsResistanceOfAConcreteThatIsNoPsiNumberIsBeta9999()
+        ' The US code reads the concrete as a strength in psi; a strength class such as C25/30 is none.
+        Dim calc As New ResistanceCalculationHeightOffsetOD_US()
+
+        calc.CalculationMV("C25/30", EInsulatingWidth.HP, 1000, 170, 8, 4, 12, 20, 30)
+        Assert.Equal(9999, calc.Beta)
+        calc.CalculationZVX("C25/30", EInsulatingWidth.HP, 1000, 200, 4, 4, 8, 45, 30)
+        Assert.Equal(9999, calc.Beta)
+    End Sub
 End Class
