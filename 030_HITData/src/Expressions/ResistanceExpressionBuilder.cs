@@ -78,15 +78,16 @@ namespace HIT.Data.Expressions
         public Expression<Func<Models.Resistance.Resistance, bool>> Resistance(double m1, double m2, double v1, double v2)
         {
             // Evaluates as ((MVX or MVXL) and Mvx) or ((MD, ZDX, ZVX, DDL, DVL) and MinMax) or
-            // Greater. The last term has no main type check. A row of any type, including the
-            // groups above, is therefore also accepted if it passes ResistanceGreater.
+            // (any other type and Greater), so each row is checked by the rule of its own group
+            // only, as in the overload with a main type.
             return 
                 IsMainType("MVX", "MVXL")
                 .AndAlso(ResistanceMvx(m1, m2, v1, v2))
                 .OrElse(
                 IsMainType("MD", "ZDX", "ZVX", "DDL", "DVL")
                     .AndAlso(ResistanceMinMax(Math.Min(m1, m2), Math.Max(m1, m2), Math.Min(v1, v2), Math.Max(v1, v2))))
-                .OrElse(ResistanceGreater(m1, m2, v1, v2));
+                .OrElse(ResistanceGreater(m1, m2, v1, v2)
+                    .AndAlso(r => !new[] { "MVX", "MVXL", "MD", "ZDX", "ZVX", "DDL", "DVL" }.Contains(r.Height.Diameter.Properties.MainType.Name)));
         }
 
         /// <summary>

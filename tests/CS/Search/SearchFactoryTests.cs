@@ -29,6 +29,17 @@ namespace HIT.Tests.Search
         }
 
         [Fact]
+        public void HitSearchByLoadsOffersNoMvxThatFailsItsOwnRule()
+        {
+            var search = SearchFactory.CreateHitSearch(ConnectionString);
+
+            // MVX at 150 mm carries at most 48.7 kNm/m (data/Catalogue.sql): none carries a hogging moment of 100.
+            var found = search.GetResistances("C25/30", 150, 1000, -100, -100, 0, 0, "MVX");
+
+            Assert.Empty(found);
+        }
+
+        [Fact]
         public void ScSectionBSearchInterpolatesBetweenSectionsAAndB4()
         {
             var search = SearchFactory.CreateScSearch(ConnectionString);
