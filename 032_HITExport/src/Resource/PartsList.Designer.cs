@@ -93,7 +93,7 @@ namespace HIT.Export.Resource {
         }
         
         /// <summary>
-        ///   Looks up a localized string similar to Teileliste - {0} .
+        ///   Looks up a localized string similar to Teileliste.
         /// </summary>
         internal static string SheetHeader {
             get {
