@@ -185,12 +185,10 @@ namespace HIT.Graphics3D
             indices.Add(index + 1);
             indices.Add(index + 2);
 
-            // Four texture coordinates are added for three vertices, so textures grows faster than
-            // vertices and drifts out of step with them on every call.
+            // One texture coordinate per vertex, so textures stays in step with vertices.
             textures.Add(new System.Windows.Point(0, 1));
             textures.Add(new System.Windows.Point(1, 1));
             textures.Add(new System.Windows.Point(1, 0));
-            textures.Add(new System.Windows.Point(0, 0));
         }
         /// <summary>
         /// 建立矩形
