@@ -234,10 +234,12 @@ Partial Friend Class ValidatingKernel
         Dim hitSelection = m_serviceContainer.GetService(Of IHitSelection)()
         Dim isHit2 As Boolean = False
 
-        For Each sumElement In hitSelection.PosElementList
-            ' A single HIT2 sum element in the position list is enough for the hint.
-            If TypeOf (sumElement) Is IHit2SumElements Then isHit2 = True
-        Next
+        If hitSelection IsNot Nothing Then
+            For Each sumElement In hitSelection.PosElementList
+                ' A single HIT2 sum element in the position list is enough for the hint.
+                If TypeOf (sumElement) Is IHit2SumElements Then isHit2 = True
+            Next
+        End If
 
         If isHit2 Then
             message = New ValidatingMessage(id.ToString, Status.InputNecessary_, String.Format(My.Resources.HIT2NotAvailableHINT))
@@ -399,7 +401,7 @@ Partial Friend Class ValidatingKernel
             Dim hitSelection = m_serviceContainer.GetService(Of IHitSelection)()
             ' The count is only checked for a Svtr_Piece bearing with infills between bearings
             ' and edge infills both switched on.
-            If hitSelection.LayingSelectionList IsNot Nothing AndAlso hitBearing.Piece = BearingPieceType.Multipiece AndAlso locPosition.GeneralStatements.ArrangeInfillsBetweenBearings AndAlso locPosition.GeneralStatements.UseEdgeInfills Then
+            If hitSelection IsNot Nothing AndAlso hitSelection.LayingSelectionList IsNot Nothing AndAlso hitBearing.Piece = BearingPieceType.Multipiece AndAlso locPosition.GeneralStatements.ArrangeInfillsBetweenBearings AndAlso locPosition.GeneralStatements.UseEdgeInfills Then
                 Dim edgeInfiillNumber = hitSelection.LayingSelectionList.Sum(Function(section) section.ElementList.Where(Function(element) TypeOf element.Element Is IHit2CornerElement).Count)
                 ' The error appears when fewer IHit2CornerElement entries are laid than the
                 ' case needs. For example, Case 3 with one corner element fails.
