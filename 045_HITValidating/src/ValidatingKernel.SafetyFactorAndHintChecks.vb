@@ -491,10 +491,10 @@ Partial Friend Class ValidatingKernel
                 If hitBearingGeneric IsNot Nothing Then
 
 
-                    ' For Array_Of_Parts the single offset parallel to x is tested. Otherwise
-                    ' each x bearing part is tested, and any upward or downward offset gives
-                    ' the info.
-                    If hitBearingGeneric.Piece = BearingPieceType.Multipiece Then
+                    ' For a one-piece bearing the single offset parallel to x is tested.
+                    ' Otherwise each x bearing part is tested, and any upward or downward offset
+                    ' gives the info.
+                    If hitBearingGeneric.Piece = BearingPieceType.OnePiece Then
 
                         If hitBearingGeneric.HeightOffsetParallelToX.OffsetType = HeightOffsetType.Downwards OrElse hitBearingGeneric.HeightOffsetParallelToX.OffsetType = HeightOffsetType.Upwards Then
 
@@ -513,7 +513,7 @@ Partial Friend Class ValidatingKernel
 
                     ' In cases 3 to 5 the x direction is checked first and y only if x has no
                     ' offset. Both give the same info text.
-                    If hitBearingCase3.Piece = BearingPieceType.Multipiece Then
+                    If hitBearingCase3.Piece = BearingPieceType.OnePiece Then
 
                         If hitBearingCase3.HeightOffsetParallelToX.OffsetType = HeightOffsetType.Downwards OrElse hitBearingCase3.HeightOffsetParallelToX.OffsetType = HeightOffsetType.Upwards Then
 

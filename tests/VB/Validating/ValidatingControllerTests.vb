@@ -129,4 +129,15 @@ Public Class ValidatingControllerTests
         shortPart.l(Linear.mm) = 260
         Assert.Null(Message("20370"))
     End Sub
+
+    <Fact>
+    Public Sub UpwardOffsetOfAOnePieceBearingGivesTheOUODHint()
+        Dim bearing = m_position.Bearing.GetComponentObject(Of HitBearingCase2)()
+        Assert.Equal(BearingPieceType.OnePiece, bearing.Piece)
+
+        bearing.HeightOffsetParallelToX.OffsetType = HeightOffsetType.Upwards
+        Assert.NotNull(Message("120006"))
+        bearing.HeightOffsetParallelToX.OffsetType = HeightOffsetType.DontHeightOffset
+        Assert.Null(Message("120006"))
+    End Sub
 End Class
