@@ -234,10 +234,12 @@ Partial Friend Class ValidatingKernel
         Dim hitSelection = m_serviceContainer.GetService(Of IHitSelection)()
         Dim isHit2 As Boolean = False
 
-        For Each sumElement In hitSelection.PosElementList
-            ' A single HIT2 sum element in the position list is enough for the hint.
-            If TypeOf (sumElement) Is IHit2SumElements Then isHit2 = True
-        Next
+        If hitSelection IsNot Nothing Then
+            For Each sumElement In hitSelection.PosElementList
+                ' A single HIT2 sum element in the position list is enough for the hint.
+                If TypeOf (sumElement) Is IHit2SumElements Then isHit2 = True
+            Next
+        End If
 
         If isHit2 Then
             message = New ValidatingMessage(id.ToString, Status.InputNecessary_, String.Format(My.Resources.HIT2NotAvailableHINT))
@@ -399,7 +401,7 @@ Partial Friend Class ValidatingKernel
             Dim hitSelection = m_serviceContainer.GetService(Of IHitSelection)()
             ' The count is only checked for a Svtr_Piece bearing with infills between bearings
             ' and edge infills both switched on.
-            If hitSelection.LayingSelectionList IsNot Nothing AndAlso hitBearing.Piece = BearingPieceType.Multipiece AndAlso locPosition.GeneralStatements.ArrangeInfillsBetweenBearings AndAlso locPosition.GeneralStatements.UseEdgeInfills Then
+            If hitSelection IsNot Nothing AndAlso hitSelection.LayingSelectionList IsNot Nothing AndAlso hitBearing.Piece = BearingPieceType.Multipiece AndAlso locPosition.GeneralStatements.ArrangeInfillsBetweenBearings AndAlso locPosition.GeneralStatements.UseEdgeInfills Then
                 Dim edgeInfiillNumber = hitSelection.LayingSelectionList.Sum(Function(section) section.ElementList.Where(Function(element) TypeOf element.Element Is IHit2CornerElement).Count)
                 ' The error appears when fewer IHit2CornerElement entries are laid than the
                 ' case needs. For example, Case 3 with one corner element fails.
@@ -489,10 +491,10 @@ Partial Friend Class ValidatingKernel
                 If hitBearingGeneric IsNot Nothing Then
 
 
-                    ' For Array_Of_Parts the single offset parallel to x is tested. Otherwise
-                    ' each x bearing part is tested, and any upward or downward offset gives
-                    ' the info.
-                    If hitBearingGeneric.Piece = BearingPieceType.Multipiece Then
+                    ' For a one-piece bearing the single offset parallel to x is tested.
+                    ' Otherwise each x bearing part is tested, and any upward or downward offset
+                    ' gives the info.
+                    If hitBearingGeneric.Piece = BearingPieceType.OnePiece Then
 
                         If hitBearingGeneric.HeightOffsetParallelToX.OffsetType = HeightOffsetType.Downwards OrElse hitBearingGeneric.HeightOffsetParallelToX.OffsetType = HeightOffsetType.Upwards Then
 
@@ -511,7 +513,7 @@ Partial Friend Class ValidatingKernel
 
                     ' In cases 3 to 5 the x direction is checked first and y only if x has no
                     ' offset. Both give the same info text.
-                    If hitBearingCase3.Piece = BearingPieceType.Multipiece Then
+                    If hitBearingCase3.Piece = BearingPieceType.OnePiece Then
 
                         If hitBearingCase3.HeightOffsetParallelToX.OffsetType = HeightOffsetType.Downwards OrElse hitBearingCase3.HeightOffsetParallelToX.OffsetType = HeightOffsetType.Upwards Then
 
