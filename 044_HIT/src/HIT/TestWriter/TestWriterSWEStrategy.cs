@@ -101,8 +101,8 @@ namespace HIT.TestWriter
             // C# booleans print as "True"/"False", so ToLower is needed to produce a valid
             // literal.
             sb.AppendLine("sf.DefaultValues = " + pf.DefaultValues.ToString().ToLower() + ";");
-            // Numbers are concatenated with the current culture; under a comma-decimal culture the
-            // emitted literal would not parse as intended.
+            // GetTest has switched the thread to the invariant culture, so the emitted code uses a
+            // decimal point.
             sb.AppendLine("sf.g = " + pf.g + ";");
             sb.AppendLine("sf.MueSnow = " + pf.MueSnow + ";");
             sb.AppendLine("sf.p = " + pf.p + ";");
