@@ -267,6 +267,7 @@ Public Class HIT2CuttingOptimizationStrategy
             ' A remainder up to 1 counts as an exact fit, with no infills.
             If X <= 1 Then
                 listVarI = GetElementBaseList(n100, n50, n25, direction)
+                If IsFilterCheckOK(listVarI, filters) = False Then listVarI = Nothing
 
                 InsertSpecialElements(listVarI, direction)
                 listVarI = GetMinLoadFactorList(direction)

@@ -120,6 +120,22 @@ Public Class SelectionTests
     End Sub
 
     <Fact>
+    Public Sub AnExactFitThatTheFiltersRejectIsNoLayout()
+        ' 2750 closes with 1000, 1000, 500 and 250 and no infill; the filter asks for an infill.
+        Dim validating As New Mock(Of IValidatingController)()
+        validating.Setup(Function(v) v.ValidateCuttingVariant(It.IsAny(Of IList(Of ICuttingElement))())).Returns(True)
+        Dim viewController As New Mock(Of IViewController)()
+        viewController.As(Of IController)().SetupGet(Function(c) c.Model).Returns(Position(EElementsCuttingWasteOptimization.Endless))
+        Dim container As New ServiceContainer()
+        container.AddService(GetType(IViewController), viewController.Object)
+        container.AddService(GetType(IValidatingController), validating.Object)
+
+        Dim cut = New HIT2CuttingOptimizationStrategy(container).GetElementList(2750, EElementsCuttingWasteOptimization.Endless, True, True, True, True, "x", {"F"})
+
+        Assert.Null(cut)
+    End Sub
+
+    <Fact>
     Public Sub ALoadBeyondTheCompressionZoneFailsTheCheck()
         ' 500 kNm/m, or 1000 kN/m of shear, is more than the compression bars can take.
         Dim calc As New ResistanceCalculation()
