@@ -110,8 +110,8 @@ Friend Class cIntersectionLayers
             aLine0PointF = LayerFacingSlab(aLIndex)
             aLine1PointF = LayerFacingSlab((aLIndex + 1) Mod LayerFacingSlab.Count)
             Dim isInPoly As Boolean = locPoly.IsPointInsidePolygon(aLine0PointF.X, aLine0PointF.Y)
-            ' A vertex on the base outline counts as inside, because the test against truncated
-            ' coordinates may reject it.
+            ' A vertex on the base outline counts as inside, because the angle test may reject
+            ' it.
             If isInPoly = False Then isInPoly = IsPointOnOuterPath(aLine0PointF, locPath)
             FaceSlabListe.Add(New cItem With {.IsInPoly = isInPoly, .Punkt = aLine0PointF})
             intersectDic.Clear()
@@ -368,15 +368,14 @@ Friend Class cIntersectionLayers
         If (System.Math.Abs(P0.X - P1.X) <= 0.01 AndAlso System.Math.Abs(P0.Y - P1.Y) <= 0.01) Then Return True Else Return False
     End Function
     ''' <summary>
-    ''' Coordinates are truncated toward zero to integers, so inside tests run against a shifted
-    ''' polygon: (2.7, -1.9) becomes (2, -1).
+    ''' The inside tests run against the outline's own coordinates, fractions included.
     ''' </summary>
     Private Shared Function GetPolyObjFromSlabLayer(ByVal Slab As List(Of PointF)) As cPolygon
 
         Dim locPolygon As New cPolygon
         locPolygon.Clear()
         For i As Integer = 0 To Slab.Count - 1
-            locPolygon.AddItem(Point.Truncate(Slab(i)))
+            locPolygon.AddItem(Slab(i))
         Next
         Return locPolygon
 

@@ -26,6 +26,14 @@ Public Class GeoTests
     End Sub
 
     <Fact>
+    Public Sub PolygonIntersectionArea_KeepsFractionalCoordinates()
+        ' The layer from x = 10.2 overlaps the 10.8 wide slab by 0.6 over its height of 6.
+        Dim slab As New List(Of Drawing.PointF) From {New Drawing.PointF(0, 0), New Drawing.PointF(10.8F, 0), New Drawing.PointF(10.8F, 10), New Drawing.PointF(0, 10)}
+        Dim layer As New List(Of Drawing.PointF) From {New Drawing.PointF(10.2F, 2), New Drawing.PointF(20, 2), New Drawing.PointF(20, 8), New Drawing.PointF(10.2F, 8)}
+        Assert.Equal(3.6, PolygonIntersection.GetPolygonIntersectionArea(slab, layer), 3)
+    End Sub
+
+    <Fact>
     Public Sub EquationSolver2D_SolvesARegularSystemAndFlagsSingularOnes()
         ' x + 2y = 5, 3x - y = 1  ->  x = 1, y = 2
         Dim s As New EquationSolver2D(1, 2, 5, 3, -1, 1)
