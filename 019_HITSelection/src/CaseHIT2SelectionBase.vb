@@ -185,7 +185,9 @@ Public Class CaseHIT2SelectionBase
                         Exit For
                     End If
                 Next
-
+                If m_LayingSelectionList.Contains(HTLayingSection) = False Then
+                    m_LayingSelectionList.Add(HTLayingSection)
+                End If
             Next
 
         End If
@@ -251,7 +253,9 @@ Public Class CaseHIT2SelectionBase
                         Exit For
                     End If
                 Next
-
+                If m_LayingSelectionList.Contains(HTLayingSection) = False Then
+                    m_LayingSelectionList.Add(HTLayingSection)
+                End If
             Next
 
         End If

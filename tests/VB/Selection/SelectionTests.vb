@@ -5,6 +5,7 @@ Imports HIT.Project
 Imports HIT.Selection
 Imports Moq
 Imports SellaVia.Common
+Imports SellaVia.Measurement
 Imports SellaVia.Services
 
 ''' <summary>019: the saved results rebuilt from a position's XML, and the cutting variants a selection offers.</summary>
@@ -159,5 +160,46 @@ Public Class SelectionTests
         half.CalculationZVX("C25/30", "C25/30", EInsulatingWidth.SP, 500, 10, 2, 12, 45, 100)
 
         Assert.InRange(half.VRd, metre.VRd - 0.5, metre.VRd + 0.5)
+    End Sub
+
+    ''' <summary>The HT steps of a geometry case's selection, in the order its multi-piece bearing runs them.</summary>
+    Private Class SpecialElementSections
+        Inherits CaseHIT2SelectionBase
+
+        Public Sub New(container As IServiceProvider)
+            MyBase.New(container)
+        End Sub
+
+        Public Function Build() As List(Of ILayingSection)
+            CreateHTElements()
+            CreateHTLayingSections()
+            Return m_LayingSelectionList
+        End Function
+    End Class
+
+    <Fact>
+    Public Sub AFailedHTPlacementStillReservesASpanAtEachPartMargin()
+        ' The catalogue has no HT element for the load, and no other section is listed yet: the x
+        ' part at 400 mm and the y part at 300 mm each keep a 10 mm span about their margin.
+        Dim position = ProjectFileTests.NewPosition("S1")
+        position.Geometry.GeometryCase = "Case3"
+        position.Bearing.GetComponentObject(Of HitBearingCase3)().Piece = BearingPieceType.Multipiece
+        Dim ht = position.SpecialElements.HTElements
+        ht.HTElements = True
+        ht.XHTElementsParts.Add(New HTElementPart())
+        ht.XHTElementsParts(0).Margin(Linear.mm) = 400
+        ht.YHTElementsParts.Add(New HTElementPart())
+        ht.YHTElementsParts(0).Margin(Linear.mm) = 300
+        Dim viewController As New Mock(Of IViewController)()
+        viewController.As(Of IController)().SetupGet(Function(c) c.Model).Returns(position)
+        Dim container As New ServiceContainer()
+        container.AddService(GetType(IViewController), viewController.Object)
+        container.AddService(GetType(IHitDataBase), New Mock(Of IHitDataBase)().Object)
+
+        Dim sections = New SpecialElementSections(container).Build()
+
+        Assert.Equal({"x", "y"}, sections.Select(Function(s) s.Direction))
+        Assert.Equal({395.0F, 405.0F}, {sections(0).StartPoint.X, sections(0).EndPoint.X})
+        Assert.Equal({295.0F, 305.0F}, {sections(1).StartPoint.Y, sections(1).EndPoint.Y})
     End Sub
 End Class
