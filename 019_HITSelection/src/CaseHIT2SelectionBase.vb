@@ -413,7 +413,9 @@ Public Class CaseHIT2SelectionBase
                         Exit For
                     End If
                 Next
-
+                If m_LayingSelectionList.Contains(TALayingSection) = False Then
+                    m_LayingSelectionList.Add(TALayingSection)
+                End If
             Next
 
         End If
@@ -474,7 +476,9 @@ Public Class CaseHIT2SelectionBase
                         Exit For
                     End If
                 Next
-
+                If m_LayingSelectionList.Contains(TALayingSection) = False Then
+                    m_LayingSelectionList.Add(TALayingSection)
+                End If
             Next
 
         End If

@@ -162,7 +162,7 @@ Public Class SelectionTests
         Assert.InRange(half.VRd, metre.VRd - 0.5, metre.VRd + 0.5)
     End Sub
 
-    ''' <summary>The HT steps of a geometry case's selection, in the order its multi-piece bearing runs them.</summary>
+    ''' <summary>The HT and anchor steps of a geometry case's selection, in the order its multi-piece bearing runs them.</summary>
     Private Class SpecialElementSections
         Inherits CaseHIT2SelectionBase
 
@@ -172,15 +172,18 @@ Public Class SelectionTests
 
         Public Function Build() As List(Of ILayingSection)
             CreateHTElements()
+            CreateTAElements()
             CreateHTLayingSections()
+            CreateTALayingSections()
             Return m_LayingSelectionList
         End Function
     End Class
 
     <Fact>
-    Public Sub AFailedHTPlacementStillReservesASpanAtEachPartMargin()
-        ' The catalogue has no HT element for the load, and no other section is listed yet: the x
-        ' part at 400 mm and the y part at 300 mm each keep a 10 mm span about their margin.
+    Public Sub AFailedPlacementStillReservesASpanAtEachPartMargin()
+        ' The catalogue has no HT element and no anchor, and no bearing section is listed: the HT
+        ' parts at 400 mm (x) and 300 mm (y) each keep a 10 mm span about their margin, and the
+        ' anchors at 1000 mm (x) and 600 mm (y) one of their 250 mm width.
         Dim position = ProjectFileTests.NewPosition("S1")
         position.Geometry.GeometryCase = "Case3"
         position.Bearing.GetComponentObject(Of HitBearingCase3)().Piece = BearingPieceType.Multipiece
@@ -190,6 +193,12 @@ Public Class SelectionTests
         ht.XHTElementsParts(0).Margin(Linear.mm) = 400
         ht.YHTElementsParts.Add(New HTElementPart())
         ht.YHTElementsParts(0).Margin(Linear.mm) = 300
+        Dim anchors = position.SpecialElements.TransportAnchors
+        anchors.TransportAnchors = True
+        anchors.XTransportAnchorParts.Add(New TransportAnchorPart())
+        anchors.XTransportAnchorParts(0).Margin(Linear.mm) = 1000
+        anchors.YTransportAnchorParts.Add(New TransportAnchorPart())
+        anchors.YTransportAnchorParts(0).Margin(Linear.mm) = 600
         Dim viewController As New Mock(Of IViewController)()
         viewController.As(Of IController)().SetupGet(Function(c) c.Model).Returns(position)
         Dim container As New ServiceContainer()
@@ -198,8 +207,10 @@ Public Class SelectionTests
 
         Dim sections = New SpecialElementSections(container).Build()
 
-        Assert.Equal({"x", "y"}, sections.Select(Function(s) s.Direction))
+        Assert.Equal({"x", "y", "x", "y"}, sections.Select(Function(s) s.Direction))
         Assert.Equal({395.0F, 405.0F}, {sections(0).StartPoint.X, sections(0).EndPoint.X})
         Assert.Equal({295.0F, 305.0F}, {sections(1).StartPoint.Y, sections(1).EndPoint.Y})
+        Assert.Equal({875.0F, 1125.0F}, {sections(2).StartPoint.X, sections(2).EndPoint.X})
+        Assert.Equal({475.0F, 725.0F}, {sections(3).StartPoint.Y, sections(3).EndPoint.Y})
     End Sub
 End Class
