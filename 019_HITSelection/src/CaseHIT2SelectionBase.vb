@@ -185,7 +185,9 @@ Public Class CaseHIT2SelectionBase
                         Exit For
                     End If
                 Next
-
+                If m_LayingSelectionList.Contains(HTLayingSection) = False Then
+                    m_LayingSelectionList.Add(HTLayingSection)
+                End If
             Next
 
         End If
@@ -251,7 +253,9 @@ Public Class CaseHIT2SelectionBase
                         Exit For
                     End If
                 Next
-
+                If m_LayingSelectionList.Contains(HTLayingSection) = False Then
+                    m_LayingSelectionList.Add(HTLayingSection)
+                End If
             Next
 
         End If
@@ -409,7 +413,9 @@ Public Class CaseHIT2SelectionBase
                         Exit For
                     End If
                 Next
-
+                If m_LayingSelectionList.Contains(TALayingSection) = False Then
+                    m_LayingSelectionList.Add(TALayingSection)
+                End If
             Next
 
         End If
@@ -470,7 +476,9 @@ Public Class CaseHIT2SelectionBase
                         Exit For
                     End If
                 Next
-
+                If m_LayingSelectionList.Contains(TALayingSection) = False Then
+                    m_LayingSelectionList.Add(TALayingSection)
+                End If
             Next
 
         End If

@@ -5,6 +5,7 @@ Imports HIT.Project
 Imports HIT.Selection
 Imports Moq
 Imports SellaVia.Common
+Imports SellaVia.Measurement
 Imports SellaVia.Services
 
 ''' <summary>019: the saved results rebuilt from a position's XML, and the cutting variants a selection offers.</summary>
@@ -120,6 +121,22 @@ Public Class SelectionTests
     End Sub
 
     <Fact>
+    Public Sub AnExactFitThatTheFiltersRejectIsNoLayout()
+        ' 2750 closes with 1000, 1000, 500 and 250 and no infill; the filter asks for an infill.
+        Dim validating As New Mock(Of IValidatingController)()
+        validating.Setup(Function(v) v.ValidateCuttingVariant(It.IsAny(Of IList(Of ICuttingElement))())).Returns(True)
+        Dim viewController As New Mock(Of IViewController)()
+        viewController.As(Of IController)().SetupGet(Function(c) c.Model).Returns(Position(EElementsCuttingWasteOptimization.Endless))
+        Dim container As New ServiceContainer()
+        container.AddService(GetType(IViewController), viewController.Object)
+        container.AddService(GetType(IValidatingController), validating.Object)
+
+        Dim cut = New HIT2CuttingOptimizationStrategy(container).GetElementList(2750, EElementsCuttingWasteOptimization.Endless, True, True, True, True, "x", {"F"})
+
+        Assert.Null(cut)
+    End Sub
+
+    <Fact>
     Public Sub ALoadBeyondTheCompressionZoneFailsTheCheck()
         ' 500 kNm/m, or 1000 kN/m of shear, is more than the compression bars can take.
         Dim calc As New ResistanceCalculation()
@@ -143,5 +160,57 @@ Public Class SelectionTests
         half.CalculationZVX("C25/30", "C25/30", EInsulatingWidth.SP, 500, 10, 2, 12, 45, 100)
 
         Assert.InRange(half.VRd, metre.VRd - 0.5, metre.VRd + 0.5)
+    End Sub
+
+    ''' <summary>The HT and anchor steps of a geometry case's selection, in the order its multi-piece bearing runs them.</summary>
+    Private Class SpecialElementSections
+        Inherits CaseHIT2SelectionBase
+
+        Public Sub New(container As IServiceProvider)
+            MyBase.New(container)
+        End Sub
+
+        Public Function Build() As List(Of ILayingSection)
+            CreateHTElements()
+            CreateTAElements()
+            CreateHTLayingSections()
+            CreateTALayingSections()
+            Return m_LayingSelectionList
+        End Function
+    End Class
+
+    <Fact>
+    Public Sub AFailedPlacementStillReservesASpanAtEachPartMargin()
+        ' The catalogue has no HT element and no anchor, and no bearing section is listed: the HT
+        ' parts at 400 mm (x) and 300 mm (y) each keep a 10 mm span about their margin, and the
+        ' anchors at 1000 mm (x) and 600 mm (y) one of their 250 mm width.
+        Dim position = ProjectFileTests.NewPosition("S1")
+        position.Geometry.GeometryCase = "Case3"
+        position.Bearing.GetComponentObject(Of HitBearingCase3)().Piece = BearingPieceType.Multipiece
+        Dim ht = position.SpecialElements.HTElements
+        ht.HTElements = True
+        ht.XHTElementsParts.Add(New HTElementPart())
+        ht.XHTElementsParts(0).Margin(Linear.mm) = 400
+        ht.YHTElementsParts.Add(New HTElementPart())
+        ht.YHTElementsParts(0).Margin(Linear.mm) = 300
+        Dim anchors = position.SpecialElements.TransportAnchors
+        anchors.TransportAnchors = True
+        anchors.XTransportAnchorParts.Add(New TransportAnchorPart())
+        anchors.XTransportAnchorParts(0).Margin(Linear.mm) = 1000
+        anchors.YTransportAnchorParts.Add(New TransportAnchorPart())
+        anchors.YTransportAnchorParts(0).Margin(Linear.mm) = 600
+        Dim viewController As New Mock(Of IViewController)()
+        viewController.As(Of IController)().SetupGet(Function(c) c.Model).Returns(position)
+        Dim container As New ServiceContainer()
+        container.AddService(GetType(IViewController), viewController.Object)
+        container.AddService(GetType(IHitDataBase), New Mock(Of IHitDataBase)().Object)
+
+        Dim sections = New SpecialElementSections(container).Build()
+
+        Assert.Equal({"x", "y", "x", "y"}, sections.Select(Function(s) s.Direction))
+        Assert.Equal({395.0F, 405.0F}, {sections(0).StartPoint.X, sections(0).EndPoint.X})
+        Assert.Equal({295.0F, 305.0F}, {sections(1).StartPoint.Y, sections(1).EndPoint.Y})
+        Assert.Equal({875.0F, 1125.0F}, {sections(2).StartPoint.X, sections(2).EndPoint.X})
+        Assert.Equal({475.0F, 725.0F}, {sections(3).StartPoint.Y, sections(3).EndPoint.Y})
     End Sub
 End Class
