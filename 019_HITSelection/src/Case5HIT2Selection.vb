@@ -503,11 +503,13 @@ Public Class Case5HIT2Selection
                 Dim lastItem = m_LayingSelectionList.Where(Function(n) n.Direction.Equals("x")) _
                                     .FirstOrDefault(Function(n) ls.EndPoint.X <= n.StartPoint.X)
 
-                ' On this path an anchor with no later x section is not added at all, unlike
-                ' the element path above.
+                ' As on the element path above, an anchor with no later x section is appended.
                 If lastItem IsNot Nothing Then
                     Dim lastI = m_LayingSelectionList.IndexOf(lastItem)
                     m_LayingSelectionList.Insert(lastI, ls)
+                End If
+                If Not m_LayingSelectionList.Contains(ls) Then
+                    m_LayingSelectionList.Add(ls)
                 End If
             Next
         End If
@@ -571,10 +573,13 @@ Public Class Case5HIT2Selection
                 Dim lastItem = m_LayingSelectionList.Where(Function(n) n.Direction.Equals("y")) _
                .FirstOrDefault(Function(n) ls.EndPoint.Y <= n.StartPoint.Y)
 
-                ' As on the x side, an anchor with no later y section is not added.
+                ' As on the x side, an anchor with no later y section is appended.
                 If lastItem IsNot Nothing Then
                     Dim lastI = m_LayingSelectionList.IndexOf(lastItem)
                     m_LayingSelectionList.Insert(lastI, ls)
+                End If
+                If Not m_LayingSelectionList.Contains(ls) Then
+                    m_LayingSelectionList.Add(ls)
                 End If
             Next
         End If

@@ -213,4 +213,45 @@ Public Class SelectionTests
         Assert.Equal({875.0F, 1125.0F}, {sections(2).StartPoint.X, sections(2).EndPoint.X})
         Assert.Equal({475.0F, 725.0F}, {sections(3).StartPoint.Y, sections(3).EndPoint.Y})
     End Sub
+
+    ''' <summary>Case 5's own anchor steps.</summary>
+    Private Class Case5AnchorSections
+        Inherits Case5HIT2Selection
+
+        Public Sub New(container As IServiceProvider)
+            MyBase.New(container)
+        End Sub
+
+        Public Function Build() As List(Of ILayingSection)
+            CreateTAElements()
+            CreateTALayingSections()
+            Return m_LayingSelectionList
+        End Function
+    End Class
+
+    <Fact>
+    Public Sub AFailedAnchorPlacementStillReservesItsSpanInCase5()
+        ' No anchor in the catalogue and no bearing section listed: the anchors at 1000 mm (x) and
+        ' 600 mm (y) each keep a span of their 250 mm width.
+        Dim position = ProjectFileTests.NewPosition("S1")
+        position.Geometry.GeometryCase = "Case5"
+        position.Bearing.GetComponentObject(Of HitBearingCase5)().Piece = BearingPieceType.Multipiece
+        Dim anchors = position.SpecialElements.TransportAnchors
+        anchors.TransportAnchors = True
+        anchors.XTransportAnchorParts.Add(New TransportAnchorPart())
+        anchors.XTransportAnchorParts(0).Margin(Linear.mm) = 1000
+        anchors.YTransportAnchorParts.Add(New TransportAnchorPart())
+        anchors.YTransportAnchorParts(0).Margin(Linear.mm) = 600
+        Dim viewController As New Mock(Of IViewController)()
+        viewController.As(Of IController)().SetupGet(Function(c) c.Model).Returns(position)
+        Dim container As New ServiceContainer()
+        container.AddService(GetType(IViewController), viewController.Object)
+        container.AddService(GetType(IHitDataBase), New Mock(Of IHitDataBase)().Object)
+
+        Dim sections = New Case5AnchorSections(container).Build()
+
+        Assert.Equal({"x", "y"}, sections.Select(Function(s) s.Direction))
+        Assert.Equal({875.0F, 1125.0F}, {sections(0).StartPoint.X, sections(0).EndPoint.X})
+        Assert.Equal({475.0F, 725.0F}, {sections(1).StartPoint.Y, sections(1).EndPoint.Y})
+    End Sub
 End Class
