@@ -29,14 +29,14 @@ Namespace Graphic
         End Sub
 
         ''' <summary>034's graphic of the position as the graphic service builds it, drawing the selection.</summary>
-        Private Shared Function NewGraphic(position As HitPosition, selection As IHitSelection) As GeoGraphic
+        Private Shared Function NewGraphic(position As HitPosition, selection As IHitSelection, Optional calculation As ICalculation = Nothing) As GeoGraphic
             Dim names As New Mock(Of ITVName)()
             names.Setup(Function(n) n.getName(It.IsAny(Of String)())).Returns(Function(n As String) n)
             names.Setup(Function(n) n.getIndex(It.IsAny(Of String)())).Returns(String.Empty)
             Dim container = New GraphicService().GetNewGraphicContainer()
             container.AddService(GetType(IViewController), New ViewController() With {.Model = position, .Enabled = True})
             container.AddService(GetType(IHitSelection), selection)
-            container.AddService(GetType(ICalculation), New Mock(Of ICalculation)().Object)
+            container.AddService(GetType(ICalculation), If(calculation, New Mock(Of ICalculation)().Object))
             container.AddService(GetType(IMessageSender), New Mock(Of IMessageSender)().Object)
             container.AddService(GetType(ITVName), names.Object)
             Dim graphic = DirectCast(container.GetService(GetType(GeoGraphic)), GeoGraphic)
@@ -89,6 +89,32 @@ Namespace Graphic
                 MoveTo(box, New Point(box.Width - 2, box.Height - 2))
                 Assert.Equal(normal, pixel())
             End Using
+        End Sub
+
+        ''' <summary>Two calculations in a row, with no clearing between, as a user who calculates again sees them.</summary>
+        <Fact>
+        Public Sub ASecondCalculationDrawsEachElementOfTheSelectionOnce()
+            Dim element As New Mock(Of IHit2Element)()
+            element.SetupGet(Function(e) e.Type).Returns("HIT-MVX 08")
+            element.SetupGet(Function(e) e.MainType).Returns("BX")
+            Dim selectable As New Mock(Of ISelectableHitElement(Of IHit2Element))()
+            selectable.SetupGet(Function(s) s.Element).Returns(element.Object)
+            selectable.As(Of ISelectableHitElement)().SetupGet(Function(s) s.Element).Returns(element.Object)
+            selectable.SetupGet(Function(s) s.xEnd).Returns(1000.0)
+            Dim section As New Mock(Of ILayingSection)()
+            section.SetupGet(Function(l) l.StartPoint).Returns(New PointF(0, 2000))
+            section.SetupGet(Function(l) l.EndPoint).Returns(New PointF(3000, 2000))
+            section.SetupGet(Function(l) l.Direction).Returns("x")
+            section.SetupGet(Function(l) l.ElementList).Returns(New List(Of ISelectableHitElement) From {selectable.Object})
+            Dim selection As New Mock(Of IHitSelection)()
+            selection.SetupGet(Function(s) s.LayingSelectionList).Returns(New List(Of ILayingSection) From {section.Object})
+            selection.SetupGet(Function(s) s.PosElementList).Returns(New List(Of IHitSumElements))
+            Dim calculation As New Mock(Of ICalculation)()
+            Dim graphic = NewGraphic(ProjectFileTests.NewPosition("H3"), selection.Object, calculation.Object)
+
+            calculation.Raise(Sub(c) AddHandler c.Calculated, Nothing, EventArgs.Empty)
+            calculation.Raise(Sub(c) AddHandler c.Calculated, Nothing, EventArgs.Empty)
+            Assert.Single(GraphicDataBaseTests.Descendants(graphic.Picture).OfType(Of RectangleElement)())
         End Sub
 
         ''' <summary>The plan rebuilt for another geometry case, and the pointer where the old plan lay.</summary>
