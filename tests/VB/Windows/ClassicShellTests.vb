@@ -275,4 +275,36 @@ Public Class ClassicShellTests
                                                                                End Function)))
     End Sub
 
+    ''' <summary>
+    ''' Case 3 with a two-piece bearing: Delete, answered Yes, in the X and then the Y table while a row is current but no
+    ''' cell is selected leaves the view controller enabled.
+    ''' </summary>
+    <Fact>
+    Public Sub DeleteWithNoCellSelectedLeavesTheViewControllerEnabled()
+        Assert.Equal("True True", InShell(Sub() Run(Function(main)
+            SelectCase("Case3")
+            Dim tabs = DirectCast(Find(main, "TabControl1"), TabControl)
+            tabs.SelectedIndex = tabs.TabCount - 1
+            ' The special elements have tables and buttons of the same names.
+            Dim onPage = Function(name As String) tabs.SelectedTab.Controls.Find(name, True).Single()
+            DirectCast(onPage("BearingPieceTypeComboBox"), ComboBox).SelectedIndex = 1
+            ' The user's Yes to each question to delete.
+            Dim answer As New System.Windows.Forms.Timer() With {.Interval = 100}
+            AddHandler answer.Tick, Sub() Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name = "MessageBoxForm").ToList().ForEach(Sub(f) f.DialogResult = DialogResult.Yes)
+            answer.Start()
+            Dim controller = HIT.Services.ApplicationServices.getSingletonService(Of IViewController)()
+            Dim seen As New List(Of String)
+            For Each side In {"X", "Y"}
+                DirectCast(onPage(side & "AddButton"), Button).PerformClick()
+                Dim grid = DirectCast(onPage(side & "BearingDataGridView"), DataGridView)
+                grid.CurrentCell = grid(1, 0)
+                grid.ClearSelection()
+                DirectCast(onPage(side & "DelButton"), Button).PerformClick()
+                seen.Add(controller.Enabled.ToString())
+            Next
+            answer.Dispose()
+            Return String.Join(" ", seen)
+        End Function)))
+    End Sub
+
 End Class
