@@ -307,4 +307,19 @@ Public Class ClassicShellTests
         End Function)))
     End Sub
 
+    ''' <summary>
+    ''' In member balcony mode, where that system sets the design code, a position with a concrete but no slab concrete
+    ''' gets the code's first slab concrete when its code is set.
+    ''' </summary>
+    <Fact>
+    Public Sub ACodeSetInMemberBalconyModeGivesAPositionWithoutSlabConcreteOne()
+        Assert.Equal("C20/25", InShell(Sub() Run(Function(main)
+            ProgramProperties.ProgramMode = EProgramMode.MemberBalconySystem
+            Position.GeneralStatements.ConcreteSlab = Nothing
+            HIT.Services.ApplicationServices.getSingletonService(Of IDesignCodeService)().SetCodeAsString("SIA 262 HIT2")
+            Position.GeneralStatements.DesignCode = "SIA 262 HIT2"
+            Return Position.GeneralStatements.ConcreteSlab?.Name
+        End Function)))
+    End Sub
+
 End Class
