@@ -179,6 +179,22 @@ Public Class SelectionTests
         End Function
     End Class
 
+    ''' <summary>The position with anchors at 1000 mm (x) and 600 mm (y), in a container whose catalogue has none.</summary>
+    Private Shared Function WithAnchors(position As HitPosition) As ServiceContainer
+        Dim anchors = position.SpecialElements.TransportAnchors
+        anchors.TransportAnchors = True
+        anchors.XTransportAnchorParts.Add(New TransportAnchorPart())
+        anchors.XTransportAnchorParts(0).Margin(Linear.mm) = 1000
+        anchors.YTransportAnchorParts.Add(New TransportAnchorPart())
+        anchors.YTransportAnchorParts(0).Margin(Linear.mm) = 600
+        Dim viewController As New Mock(Of IViewController)()
+        viewController.As(Of IController)().SetupGet(Function(c) c.Model).Returns(position)
+        Dim container As New ServiceContainer()
+        container.AddService(GetType(IViewController), viewController.Object)
+        container.AddService(GetType(IHitDataBase), New Mock(Of IHitDataBase)().Object)
+        Return container
+    End Function
+
     <Fact>
     Public Sub AFailedPlacementStillReservesASpanAtEachPartMargin()
         ' The catalogue has no HT element and no anchor, and no bearing section is listed: the HT
@@ -193,17 +209,7 @@ Public Class SelectionTests
         ht.XHTElementsParts(0).Margin(Linear.mm) = 400
         ht.YHTElementsParts.Add(New HTElementPart())
         ht.YHTElementsParts(0).Margin(Linear.mm) = 300
-        Dim anchors = position.SpecialElements.TransportAnchors
-        anchors.TransportAnchors = True
-        anchors.XTransportAnchorParts.Add(New TransportAnchorPart())
-        anchors.XTransportAnchorParts(0).Margin(Linear.mm) = 1000
-        anchors.YTransportAnchorParts.Add(New TransportAnchorPart())
-        anchors.YTransportAnchorParts(0).Margin(Linear.mm) = 600
-        Dim viewController As New Mock(Of IViewController)()
-        viewController.As(Of IController)().SetupGet(Function(c) c.Model).Returns(position)
-        Dim container As New ServiceContainer()
-        container.AddService(GetType(IViewController), viewController.Object)
-        container.AddService(GetType(IHitDataBase), New Mock(Of IHitDataBase)().Object)
+        Dim container = WithAnchors(position)
 
         Dim sections = New SpecialElementSections(container).Build()
 
@@ -236,17 +242,7 @@ Public Class SelectionTests
         Dim position = ProjectFileTests.NewPosition("S1")
         position.Geometry.GeometryCase = "Case5"
         position.Bearing.GetComponentObject(Of HitBearingCase5)().Piece = BearingPieceType.Multipiece
-        Dim anchors = position.SpecialElements.TransportAnchors
-        anchors.TransportAnchors = True
-        anchors.XTransportAnchorParts.Add(New TransportAnchorPart())
-        anchors.XTransportAnchorParts(0).Margin(Linear.mm) = 1000
-        anchors.YTransportAnchorParts.Add(New TransportAnchorPart())
-        anchors.YTransportAnchorParts(0).Margin(Linear.mm) = 600
-        Dim viewController As New Mock(Of IViewController)()
-        viewController.As(Of IController)().SetupGet(Function(c) c.Model).Returns(position)
-        Dim container As New ServiceContainer()
-        container.AddService(GetType(IViewController), viewController.Object)
-        container.AddService(GetType(IHitDataBase), New Mock(Of IHitDataBase)().Object)
+        Dim container = WithAnchors(position)
 
         Dim sections = New Case5AnchorSections(container).Build()
 
