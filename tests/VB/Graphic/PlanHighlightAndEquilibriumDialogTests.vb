@@ -44,9 +44,8 @@ Namespace Graphic
             Return graphic
         End Function
 
-        <Fact>
-        Public Sub ThePointerOnAnElementDarkensItOnceAndLeavingRestoresIt()
-            ' One laying section along the slab's bearing edge with one 1 m element, as the selection hands it over.
+        ''' <summary>One laying section along the slab's bearing edge with one 1 m element, as the selection hands it over.</summary>
+        Private Shared Function OneElementSelection() As Mock(Of IHitSelection)
             Dim element As New Mock(Of IHit2Element)()
             element.SetupGet(Function(e) e.Type).Returns("HIT-MVX 08")
             element.SetupGet(Function(e) e.MainType).Returns("BX")
@@ -57,10 +56,17 @@ Namespace Graphic
             Dim section As New Mock(Of ILayingSection)()
             section.SetupGet(Function(l) l.StartPoint).Returns(New PointF(0, 2000))
             section.SetupGet(Function(l) l.EndPoint).Returns(New PointF(3000, 2000))
+            section.SetupGet(Function(l) l.Direction).Returns("x")
             section.SetupGet(Function(l) l.ElementList).Returns(New List(Of ISelectableHitElement) From {selectable.Object})
             Dim selection As New Mock(Of IHitSelection)()
             selection.SetupGet(Function(s) s.LayingSelectionList).Returns(New List(Of ILayingSection) From {section.Object})
             selection.SetupGet(Function(s) s.PosElementList).Returns(New List(Of IHitSumElements))
+            Return selection
+        End Function
+
+        <Fact>
+        Public Sub ThePointerOnAnElementDarkensItOnceAndLeavingRestoresIt()
+            Dim selection = OneElementSelection()
             Dim graphic = NewGraphic(ProjectFileTests.NewPosition("H1"), selection.Object)
             selection.Raise(Sub(s) AddHandler s.ElementChanged, Nothing, New ElementChangedEventArg(0, 0))
             Dim rectangle = GraphicDataBaseTests.Descendants(graphic.Picture).OfType(Of RectangleElement)().Single()
@@ -94,21 +100,7 @@ Namespace Graphic
         ''' <summary>Two calculations in a row, with no clearing between, as a user who calculates again sees them.</summary>
         <Fact>
         Public Sub ASecondCalculationDrawsEachElementOfTheSelectionOnce()
-            Dim element As New Mock(Of IHit2Element)()
-            element.SetupGet(Function(e) e.Type).Returns("HIT-MVX 08")
-            element.SetupGet(Function(e) e.MainType).Returns("BX")
-            Dim selectable As New Mock(Of ISelectableHitElement(Of IHit2Element))()
-            selectable.SetupGet(Function(s) s.Element).Returns(element.Object)
-            selectable.As(Of ISelectableHitElement)().SetupGet(Function(s) s.Element).Returns(element.Object)
-            selectable.SetupGet(Function(s) s.xEnd).Returns(1000.0)
-            Dim section As New Mock(Of ILayingSection)()
-            section.SetupGet(Function(l) l.StartPoint).Returns(New PointF(0, 2000))
-            section.SetupGet(Function(l) l.EndPoint).Returns(New PointF(3000, 2000))
-            section.SetupGet(Function(l) l.Direction).Returns("x")
-            section.SetupGet(Function(l) l.ElementList).Returns(New List(Of ISelectableHitElement) From {selectable.Object})
-            Dim selection As New Mock(Of IHitSelection)()
-            selection.SetupGet(Function(s) s.LayingSelectionList).Returns(New List(Of ILayingSection) From {section.Object})
-            selection.SetupGet(Function(s) s.PosElementList).Returns(New List(Of IHitSumElements))
+            Dim selection = OneElementSelection()
             Dim calculation As New Mock(Of ICalculation)()
             Dim graphic = NewGraphic(ProjectFileTests.NewPosition("H3"), selection.Object, calculation.Object)
 
