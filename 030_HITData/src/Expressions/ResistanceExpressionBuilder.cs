@@ -80,14 +80,16 @@ namespace HIT.Data.Expressions
             // Evaluates as ((MVX or MVXL) and Mvx) or ((MD, ZDX, ZVX, DDL, DVL) and MinMax) or
             // (any other type and Greater), so each row is checked by the rule of its own group
             // only, as in the overload with a main type.
+            var mvxTypes = new[] { "MVX", "MVXL" };
+            var minMaxTypes = new[] { "MD", "ZDX", "ZVX", "DDL", "DVL" };
             return 
-                IsMainType("MVX", "MVXL")
+                IsMainType(mvxTypes)
                 .AndAlso(ResistanceMvx(m1, m2, v1, v2))
                 .OrElse(
-                IsMainType("MD", "ZDX", "ZVX", "DDL", "DVL")
+                IsMainType(minMaxTypes)
                     .AndAlso(ResistanceMinMax(Math.Min(m1, m2), Math.Max(m1, m2), Math.Min(v1, v2), Math.Max(v1, v2))))
                 .OrElse(ResistanceGreater(m1, m2, v1, v2)
-                    .AndAlso(r => !new[] { "MVX", "MVXL", "MD", "ZDX", "ZVX", "DDL", "DVL" }.Contains(r.Height.Diameter.Properties.MainType.Name)));
+                    .AndAlso(r => !mvxTypes.Contains(r.Height.Diameter.Properties.MainType.Name) && !minMaxTypes.Contains(r.Height.Diameter.Properties.MainType.Name)));
         }
 
         /// <summary>
