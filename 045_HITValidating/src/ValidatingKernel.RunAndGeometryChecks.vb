@@ -401,7 +401,7 @@ Private Sub Validating()
       Case 120003
         Check_HeightOffsetYSupportTypeFixed(i)
       Case 120004
-        Check_HeightOffsetBearingPartSupportTypeFixed(i)
+        Check_HeightOffsetYBearingPartSupportTypeFixed(i)
 #End Region
 #Region "60000"
       Case 60003

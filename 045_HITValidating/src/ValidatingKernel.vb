@@ -212,9 +212,7 @@ Partial Friend Class ValidatingKernel
     Protected Sub Check_HeightOffsetBearingPartMaxWidth(i As Integer)
         'NO.10
         Dim width As Double = 0.0
-        ' The X parts are fetched through HitBearingCase3, so this X check runs only for bearings
-        ' that have that component.
-        Dim htb As HitBearingCase3 = locPosition.Bearing.GetComponent(Of HitBearingCase3)()
+        Dim htb As HitBearingBase = locPosition.Bearing.GetComponent(Of HitBearingBase)()
         If htb IsNot Nothing Then
             Dim istrings As New List(Of Integer)
             If (htb.Piece.Equals(BearingPieceType.Multipiece)) Then

@@ -140,4 +140,22 @@ Public Class ValidatingControllerTests
         bearing.HeightOffsetParallelToX.OffsetType = HeightOffsetType.DontHeightOffset
         Assert.Null(Message("120006"))
     End Sub
+    <Fact>
+    Public Sub OffsetPartsOfATwoPieceBearingAreCheckedForWidthAndSupport()
+        Dim bearing = m_position.Bearing.GetComponentObject(Of HitBearingCase2)()
+        bearing.Piece = BearingPieceType.Multipiece
+        Dim xPart As New BearingPart With {.ClassType = BearingClassType.C1}
+        bearing.XBearingParts.Add(xPart)
+        xPart.HeightOffsetType = HeightOffsetType.Upwards
+        xPart.HeightOffsetWidth(Linear.mm) = 600
+        Assert.NotNull(Message("90006"))
+
+        m_position.Geometry.GeometryCase = "Case3"
+        Dim case3 = m_position.Bearing.GetComponentObject(Of HitBearingCase3)()
+        case3.Piece = BearingPieceType.Multipiece
+        Dim yPart As New BearingPart With {.ClassType = BearingClassType.C1, .HeightOffsetType = HeightOffsetType.Upwards}
+        case3.YBearingParts.Add(yPart)
+        yPart.Support = SupportType.Unsupported
+        Assert.NotNull(Message("120004"))
+    End Sub
 End Class
