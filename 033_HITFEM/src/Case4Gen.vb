@@ -189,12 +189,14 @@ Public MustInherit Class Case4Gen
                 End If
                 ' The range is widened by DistanceTolerance on both sides so nodes lying
                 ' exactly on the ends are caught. The end adds tx plus the insulation width,
-                ' or half the insulation width for a middle support.
+                ' or half the insulation width for a middle support; with the offset model it
+                ' is the slab end of NetGen, B minus the notch.
                 vonx = LastX - DistanceTolerance
                 Dim vertical_slab_end_x = Geo.B(Linear.m) + Geo.tx(Linear.m) + IsoWidth.Value(Linear.m) - bearing.NotchEnd(Linear.m)
                 If bearing.OnePieceSupport = SupportType.Fixed Then
                     vertical_slab_end_x = Geo.B(Linear.m) + IsoWidth.Value(Linear.m) / 2 - bearing.NotchEnd(Linear.m)
                 End If
+                If ProgramProperties.FEM_with_Offset.UseOffset Then vertical_slab_end_x = Geo.B(Linear.m) - bearing.NotchEnd(Linear.m)
                 bisx = LastX + vertical_slab_end_x + DistanceTolerance
                 For n As Integer = 1 To Me.FEM.nKx
                     Knot = Me.FEM.Knoten(Me.FEM.nKy * n)

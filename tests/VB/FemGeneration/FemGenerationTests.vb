@@ -81,6 +81,31 @@ Namespace FEM
         End Sub
 
         ''' <summary>
+        ''' Case 4 in one piece with the offset model and a 0.3 m end notch: the slab ends at 2.7 m and
+        ''' the notch nodes (2.85 m) get no bearing.
+        ''' </summary>
+        <Fact>
+        Public Sub Case4WithOffset_TheEndNotchGetsNoBearing()
+            Dim generatorType As Type = Generators().Single(Function(x) x.Value.GeometryCase = "Case4" AndAlso CodesOf(x.Value).Contains("DIN 1045-1 HIT2")).Key
+            Dim position As HitPosition = ProjectFileTests.NewPosition("FEM")
+            position.Geometry.GeometryCase = "Case4"
+            position.Bearing.GetComponentObject(Of HitBearingCase4)().NotchEnd(Linear.m) = 0.3
+            Dim services As New System.ComponentModel.Design.ServiceContainer()
+            services.AddService(GetType(IViewController), New ViewController() With {.Model = position})
+            Dim generator = DirectCast(Activator.CreateInstance(generatorType, services), IFemGeneration)
+            HIT.Contract.ProgramProperties.FEM_with_Offset.UseOffset = True
+            Try
+                generator.Init()
+                generator.NetGen()
+                generator.BearGen()
+            Finally
+                HIT.Contract.ProgramProperties.FEM_with_Offset.UseOffset = False
+            End Try
+            Dim xBearing As FemBearing = FemBearingList.GetInstance().Bearing(0)
+            Assert.Equal(2.7, xBearing.EndNode.X, 6)
+        End Sub
+
+        ''' <summary>
         ''' A caller picks the generator by geometry case and design code: each code the program
         ''' offers has one generator for each of the cases 2 to 6, and no pair is claimed twice.
         ''' </summary>
