@@ -1359,7 +1359,9 @@ Public Class FemBearing
             End If
 
             ' Min takes the smaller end ordinate of the minimum trapezoid. Max below takes the
-            ' larger end ordinate of the maximum trapezoid.
+            ' larger end ordinate of the maximum trapezoid. From the second combination on they
+            ' widen the extremes of the combinations before, so all combinations count.
+            Dim before() As MinMax = {mExT_q_Vz, mExT_q_M, mExT_q_Mx, mExT_q_My}
             If mExTVz(KombiNr, 0).q1 < mExTVz(KombiNr, 0).q2 Then
                 mExT_q_Vz.Min = mExTVz(KombiNr, 0).q1
             Else
@@ -1406,6 +1408,17 @@ Public Class FemBearing
                 mExT_q_My.Max = mExTMy(KombiNr, 1).q1
             Else
                 mExT_q_My.Max = mExTMy(KombiNr, 1).q2
+            End If
+
+            If KombiNr > 0 Then
+                mExT_q_Vz.Min = System.Math.Min(mExT_q_Vz.Min, before(0).Min)
+                mExT_q_Vz.Max = System.Math.Max(mExT_q_Vz.Max, before(0).Max)
+                mExT_q_M.Min = System.Math.Min(mExT_q_M.Min, before(1).Min)
+                mExT_q_M.Max = System.Math.Max(mExT_q_M.Max, before(1).Max)
+                mExT_q_Mx.Min = System.Math.Min(mExT_q_Mx.Min, before(2).Min)
+                mExT_q_Mx.Max = System.Math.Max(mExT_q_Mx.Max, before(2).Max)
+                mExT_q_My.Min = System.Math.Min(mExT_q_My.Min, before(3).Min)
+                mExT_q_My.Max = System.Math.Max(mExT_q_My.Max, before(3).Max)
             End If
 
         Next KombiNr

@@ -27,9 +27,9 @@ Namespace FEM
         ''' <summary>
         ''' A 4 m x 2 m slab on spring bearings along its two short edges. Load case 1 is 10 kN/m²
         ''' down on the whole slab, load case 2 is 5 kN/m² up on the left half. Rule 1 combines
-        ''' them as "1.35*L1?1.5*L2" with L1 permanent and L2 variable.
+        ''' them as "1.35*L1?1.5*L2" with L1 permanent and L2 variable; a given formula is rule 2.
         ''' </summary>
-        Friend Shared Sub SolveSlab()
+        Friend Shared Sub SolveSlab(Optional rule2 As String = Nothing)
             Dim modeling As FemModeling = FemModeling.GetInstance()
             Dim fem As FiniteElemente = FiniteElemente.GetInstance()
             modeling.Clear()
@@ -50,6 +50,7 @@ Namespace FEM
             combination.SubLoadCaseTerms.Add(combination.CreateNewLoadCaseTerm(1, ELoadCaseType.Permanent, 1.35))
             combination.SubLoadCaseTerms.Add(combination.CreateNewLoadCaseTerm(2, ELoadCaseType.Variable, 1.5))
             bearings.CombinationRules.Add(New SellaVia.Calculation.LoadCombinationObjectTree("1.35*L1?1.5*L2", combination))
+            If rule2 IsNot Nothing Then bearings.CombinationRules.Add(New SellaVia.Calculation.LoadCombination() With {.Formular = rule2})
             modeling.Calculation()
         End Sub
 
@@ -84,6 +85,16 @@ Namespace FEM
                 If variable <> 0 Then raised += 1
             Next
             Assert.True(raised > 0)
+        End Sub
+
+        ''' <summary>Rule 2 ("1*L1") lies inside rule 1's range: the extreme trapezoid ordinates stay those of rule 1.</summary>
+        <Fact>
+        Public Sub ExtremeTrapezoidsAreTheEnvelopeOfAllCombinations()
+            SolveSlab("1*L1")
+            Dim left As FemBearing = FemBearingList.GetInstance().Bearing(0)
+            Dim rule1Min = left.ExTVz(0, 0), rule1Max = left.ExTVz(1, 0)
+            Assert.Equal(System.Math.Min(rule1Min.q1, rule1Min.q2), left.ExT_q_Vz.Min, 9)
+            Assert.Equal(System.Math.Max(rule1Max.q1, rule1Max.q2), left.ExT_q_Vz.Max, 9)
         End Sub
 
         ''' <summary>
