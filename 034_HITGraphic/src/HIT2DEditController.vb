@@ -374,11 +374,11 @@ Public Class HIT2DEditController
     ''' Each dimension of Pedestal and Pad Foundation with unit in inch is required as a multiple of 250 mm.
     ''' </remarks>
     Private Function RoundingRule_MultipleOf250mm(ByVal value As Double) As Double
-        ' This checks the slab linear unit, not _CurrentUnit. When that unit is inch the value is
-        ' taken as inches; for any other unit it is returned unchanged.
+        ' This checks the slab linear unit, not _CurrentUnit. When that unit is inch the value,
+        ' entered in _CurrentUnit, is snapped; for any other slab unit it is returned unchanged.
         If _locAppMeasureUnit.SlabLinearUnit.Name = Linear.Inch.Name Then
-            ' convert inch-value to mm
-            Dim mm = Linear.Convert(value, Linear.Inch, Linear.mm)
+            ' convert the entered value to mm
+            Dim mm = Linear.Convert(value, _CurrentUnit, Linear.mm)
 
             ' Only values within about 1 inch (25.4 mm) of a 250 mm multiple are snapped. Example:
             ' 40 in = 1016 mm, remainder 16, becomes 1000 mm (about 39.37 in); 39 in = 990.6 mm,
@@ -387,10 +387,10 @@ Public Class HIT2DEditController
             ' +/- 1 inch Toleranz
             If remainder >= 224.599 Then
                 mm = (Math.Floor(mm / 250) + 1) * 250
-                value = Linear.Convert(mm, Linear.mm, Linear.Inch)
+                value = Linear.Convert(mm, Linear.mm, _CurrentUnit)
             ElseIf remainder <= 25.401 Then
                 mm = (Math.Floor(mm / 250)) * 250
-                value = Linear.Convert(mm, Linear.mm, Linear.Inch)
+                value = Linear.Convert(mm, Linear.mm, _CurrentUnit)
             End If
 
         End If

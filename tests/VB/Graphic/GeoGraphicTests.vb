@@ -230,6 +230,25 @@ Namespace Graphic
         End Sub
 
         <Fact>
+        Public Sub BearingWidthEnteredInFeetSnapsToAMultipleOf250mm()
+            Dim position = ProjectFileTests.NewPosition("G10")
+            Dim part As New BearingPart()
+            position.Bearing.GetComponent(Of HitBearingBase)().XBearingParts.Add(part)
+            Dim container = NewContainer(position)
+            ' The slab unit is inch; the graphic's own unit, chosen in its status bar, is feet.
+            Dim units As New Mock(Of IHitMeasurementService)()
+            units.SetupGet(Function(u) u.SlabLinearUnit).Returns(Linear.Inch)
+            container.AddService(GetType(IHitMeasurementService), units.Object)
+            DirectCast(container.GetService(GetType(Hit2DMeasurementController)), Hit2DMeasurementController).LinearUnit = Linear.Feet
+            Dim edit = DirectCast(container.GetService(GetType(HIT2DEditController)), HIT2DEditController)
+            DirectCast(container.GetService(GetType(IViewController)), IViewController).Refresh()
+            edit.Init("Bearing_B", part.GetHashCode())
+            ' 3.3 ft = 1005.84 mm, within an inch of 1000 mm (stored rounded in feet).
+            Assert.True(edit.SetValue((3.3).ToString()))
+            Assert.Equal(1000, part.l(Linear.mm), 0)
+        End Sub
+
+        <Fact>
         Public Sub GraphicContainerHoldsOneGraphicAndItsWindow()
             Dim position = ProjectFileTests.NewPosition("G3")
             Dim container = NewContainer(position)
