@@ -205,7 +205,8 @@ Public Class NumEdit
        Private Sub NumEdit_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Click
 
            _Error = ErrorCode.Success
-           _PreText = Text
+           ' A click that places the caret in text the user has edited keeps the baseline.
+           If Not Modified Then _PreText = Text
 
        End Sub
 
@@ -358,7 +359,7 @@ Public Class NumEdit
 
                    SendKeys.Send("{TAB}")
 
-               ' Restores the text from the last Enter or Click.
+               ' Restores the text stored on Enter or on a Click before any edit.
                Case System.Windows.Forms.Keys.Escape
 
                    Text = _PreText

@@ -60,6 +60,13 @@ Public Class FormulaParserTests
             OnValidating(e)
             Return Not e.Cancel
         End Function
+        ''' <summary>The user's edit: entering the box, typing, then a click inside it to place the caret.</summary>
+        Public Sub TypeThenClick(typed As String)
+            OnEnter(EventArgs.Empty)
+            Text = typed
+            Modified = True
+            OnClick(EventArgs.Empty)
+        End Sub
     End Class
 
     <Fact>
@@ -78,6 +85,17 @@ Public Class FormulaParserTests
         Finally
             Thread.CurrentThread.CurrentCulture = culture
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub NumEdit_AClickInsideAfterTypingKeepsTheTextOnEntryAsBaseline()
+        Using box As New TestNumEdit With {.RangeOfValue = NumEdit.RangeValue.Num_Integer, .Text = "5"}
+            Dim changed = False
+            AddHandler box.AfterChanged, Sub() changed = True
+            box.TypeThenClick("7")
+            Assert.True(box.Validate())
+            Assert.True(changed)
+        End Using
     End Sub
 
     ''' <summary>A whole-number NumEditNL whose key handling the test can run as typing would.</summary>
