@@ -307,9 +307,9 @@ Partial Public Class frmInput
         Dim senderCheckBox = CType(sender, CheckBox)
         Dim uncheckedCount = 0
 
-        ' Click is raised after AutoCheck has already flipped Checked, so the sender's state read
-        ' here is the new one. The revert below raises CheckedChanged again, which writes the
-        ' model.
+        ' AutoCheck is off, so Checked is still the old state here. The toggle below is skipped
+        ' only when it would uncheck the last checked size; it raises CheckedChanged, which
+        ' writes the model.
         If Not senderCheckBox.Checked Then uncheckedCount += 1
         If senderCheckBox IsNot Me.Elements100cmCheckBox AndAlso Me.Elements100cmCheckBox.Checked Then uncheckedCount += 1
         If senderCheckBox IsNot Me.Elements50cmCheckBox AndAlso Me.Elements50cmCheckBox.Checked Then uncheckedCount += 1
