@@ -236,11 +236,11 @@ Public Class HIT2CuttingOptimizationStrategy
             If X > 1 Then n100 += 1
 
             listVarI = GetElementBaseList(n100, 0, 0, direction)
+            If IsFilterCheckOK(listVarI, filters) = False Then listVarI = Nothing
 
             InsertSpecialElements(listVarI, direction)
 
             listVarI = GetMinLoadFactorList(direction)
-            If IsFilterCheckOK(listVarI, filters) = False Then listVarI = Nothing
             Return listVarI
 
         End If

@@ -120,20 +120,40 @@ Public Class SelectionTests
         Assert.Equal({1000.0, 1000.0, 1000.0}, cut.Select(Function(c) c.Length))
     End Sub
 
-    <Fact>
-    Public Sub AnExactFitThatTheFiltersRejectIsNoLayout()
-        ' 2750 closes with 1000, 1000, 500 and 250 and no infill; the filter asks for an infill.
+    ''' <summary>A cutting strategy whose validation allows every layout.</summary>
+    Private Shared Function ValidatedStrategy(cutting As EElementsCuttingWasteOptimization) As HIT2CuttingOptimizationStrategy
         Dim validating As New Mock(Of IValidatingController)()
         validating.Setup(Function(v) v.ValidateCuttingVariant(It.IsAny(Of IList(Of ICuttingElement))())).Returns(True)
         Dim viewController As New Mock(Of IViewController)()
-        viewController.As(Of IController)().SetupGet(Function(c) c.Model).Returns(Position(EElementsCuttingWasteOptimization.Endless))
+        viewController.As(Of IController)().SetupGet(Function(c) c.Model).Returns(Position(cutting))
         Dim container As New ServiceContainer()
         container.AddService(GetType(IViewController), viewController.Object)
         container.AddService(GetType(IValidatingController), validating.Object)
+        Return New HIT2CuttingOptimizationStrategy(container)
+    End Function
 
-        Dim cut = New HIT2CuttingOptimizationStrategy(container).GetElementList(2750, EElementsCuttingWasteOptimization.Endless, True, True, True, True, "x", {"F"})
+    <Fact>
+    Public Sub AnExactFitThatTheFiltersRejectIsNoLayout()
+        ' 2750 closes with 1000, 1000, 500 and 250 and no infill; the filter asks for an infill.
+        Dim cut = ValidatedStrategy(EElementsCuttingWasteOptimization.Endless).GetElementList(2750, EElementsCuttingWasteOptimization.Endless, True, True, True, True, "x", {"F"})
 
         Assert.Null(cut)
+    End Sub
+
+    <Fact>
+    Public Sub CustomFitFiltersItsElementsWithoutTheHTPiece()
+        ' An HT at 1000 to 1200 of 2200 leaves two 1000s; the filter is the one a section with HT gets.
+        Dim ht As New Mock(Of ISelectableHitElement)()
+        ht.SetupGet(Function(e) e.xStart).Returns(1000)
+        ht.SetupGet(Function(e) e.xEnd).Returns(1200)
+        Dim strategy = ValidatedStrategy(EElementsCuttingWasteOptimization.CustomFit)
+        strategy.HTElements = New List(Of ISelectableHitElement) From {ht.Object}
+        strategy.Geo = New StartEndValue(0, 2200)
+
+        Dim cut = strategy.GetElementList(2200, EElementsCuttingWasteOptimization.CustomFit, True, True, True, True, "x", {"^(F?E?)*\z"})
+
+        Assert.Equal({1000.0, 200.0, 1000.0}, cut.Select(Function(c) c.Length))
+        Assert.IsType(Of CutOptHT)(cut(1))
     End Sub
 
     <Fact>
