@@ -169,8 +169,8 @@ Public Class Hit2SumElements
                 End If
             Else
                 Dim value = SellaVia.XML.GetAttributes(Of Object)(xmlNode.SelectSingleNode(propertyInfos(i).Name), "value", propertyInfos(i).GetValue(Me))
-                ' Read-only properties are skipped, so Med_Ratio, Ved_Ratio and
-                ' LimitMedVedRatio keep their field defaults (0, 0 and 0.15). Count comes from
+                ' Read-only properties are skipped here; Med_Ratio, Ved_Ratio and
+                ' LimitMedVedRatio are read into their fields after the loop. Count comes from
                 ' XML or stays 0.
                 If propertyInfos(i).CanWrite Then
                     ' Convert.ChangeType cannot produce an enum, so enum properties are parsed
@@ -183,6 +183,9 @@ Public Class Hit2SumElements
                 End If
             End If
         Next
+        Me._Med_Ratio = SellaVia.XML.GetAttributes(xmlNode.SelectSingleNode("Med_Ratio"), "value", Me._Med_Ratio)
+        Me._Ved_Ratio = SellaVia.XML.GetAttributes(xmlNode.SelectSingleNode("Ved_Ratio"), "value", Me._Ved_Ratio)
+        Me._LimitMedVedRatio = SellaVia.XML.GetAttributes(xmlNode.SelectSingleNode("LimitMedVedRatio"), "value", Me._LimitMedVedRatio)
     End Sub
     ''' <summary>
     ''' Orders by utiliz_M, then utiliz_V, then Type. The result is negated so that higher
@@ -410,7 +413,7 @@ Public Class Hit2SumElements
     Private _Med_Ratio As Double
     Private _Ved_Ratio As Double
     ''' <summary>
-    ''' Default limit for the moment-to-shear check. It has no setter, so only the copy
+    ''' Default limit for the moment-to-shear check. It has no setter, so only the
     ''' constructors change it.
     ''' </summary>
     Private _LimitMedVedRatio As Double = 0.15

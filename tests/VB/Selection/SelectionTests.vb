@@ -79,6 +79,18 @@ Public Class SelectionTests
         Assert.Null(positions(2))
     End Sub
 
+    <Fact>
+    Public Sub SavedMomentAndShearRatiosAreRestored()
+        ' M/V = 10/100 is under the 0.15 limit, so the reloaded element still fails the check.
+        Dim results As New Results()
+        results.PosElementList.Add(New Hit2SumElements(Node("<Position><Type value=""HIT-HP MVX-0807-20-100""/><MainType value=""MVX""/><Med_Ratio value=""-10""/><Ved_Ratio value=""100""/></Position>")))
+
+        Dim sum = DirectCast(New HitSelectionObjectFactory().CreatePosElementList(SavedPosition(results))(0), Hit2SumElements)
+
+        Assert.Equal({-10.0, 100.0, 0.15}, {sum.Med_Ratio, sum.Ved_Ratio, sum.LimitMedVedRatio})
+        Assert.False(sum.IsMedVedRatioSuccess)
+    End Sub
+
     Private Shared Function Position(cutting As EElementsCuttingWasteOptimization) As HitPosition
         Dim p As New HitPosition()
         p.GeneralStatements.UsableElements.ElementsCuttingWasteOptimization = cutting
