@@ -331,7 +331,7 @@ Public Class Case5HIT2Selection
                 ' Last, Min and First need at least one x and one y bearing section, because
                 ' an empty list throws InvalidOperationException.
                 Dim potentialWith = CornerRect.Location.X - PlWidth - Xsections.Last.EndPoint.X
-                Dim potentialHeigth = Ysections.Min(Function(section) section.EndPoint.Y) - CornerRect.Location.Y
+                Dim potentialHeigth = Ysections.Min(Function(section) section.StartPoint.Y) - CornerRect.Location.Y
                 Dim minEdgeLength = CSng(System.Math.Max(INFILL_MIN_LENGTH, InfillCornerLength))
                 ' Both free lengths must be at least max(40, InfillCornerLength), which is 50
                 ' here. Example: corner x 2500, pl 80 and last x end 2300 give 120.
