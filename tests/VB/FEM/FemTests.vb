@@ -24,14 +24,10 @@ Namespace FEM
             Thread.CurrentThread.CurrentCulture = _culture
         End Sub
 
-        ''' <summary>
-        ''' A 4 m x 2 m slab on spring bearings along its two short edges. Load case 1 is 10 kN/m²
-        ''' down on the whole slab, load case 2 is 5 kN/m² up on the left half. Rule 1 combines
-        ''' them as "1.35*L1?1.5*L2" with L1 permanent and L2 variable; a given formula is rule 2.
-        ''' </summary>
-        Friend Shared Sub SolveSlab(Optional rule2 As String = Nothing)
-            Dim modeling As FemModeling = FemModeling.GetInstance()
+        ''' <summary>The 4 m x 2 m slab, unloaded, on spring bearings along its two short edges.</summary>
+        Private Shared Function SlabOnItsShortEdges() As FemBearingList
             Dim fem As FiniteElemente = FiniteElemente.GetInstance()
+            Dim modeling As FemModeling = FemModeling.GetInstance()
             modeling.Clear()
             modeling.SetNewRectangleSlab(4.0, 2.0)
             fem.SetNewMaterial(20)
@@ -44,6 +40,17 @@ Namespace FEM
             Next
             bearings.Bearing.Add(left)
             bearings.Bearing.Add(right)
+            Return bearings
+        End Function
+
+        ''' <summary>
+        ''' A 4 m x 2 m slab on spring bearings along its two short edges. Load case 1 is 10 kN/m²
+        ''' down on the whole slab, load case 2 is 5 kN/m² up on the left half. Rule 1 combines
+        ''' them as "1.35*L1?1.5*L2" with L1 permanent and L2 variable; a given formula is rule 2.
+        ''' </summary>
+        Friend Shared Sub SolveSlab(Optional rule2 As String = Nothing)
+            Dim modeling As FemModeling = FemModeling.GetInstance()
+            Dim bearings As FemBearingList = SlabOnItsShortEdges()
             modeling.SetAreaLoad(1, 10.0, "Eigengewicht", "g")
             modeling.SetPartAreaLoad(2, -5.0, 0.0, 0.0, 2.0, 2.0, "Sog", "s")
             Dim combination As ILoadCombination = New FentaVan.Calculation.LoadCombination()
@@ -98,24 +105,14 @@ Namespace FEM
         End Sub
 
         ''' <summary>
-        ''' A 5 kN/m line load along the top edge (y = 2 m) of the slab of SolveSlab: it must reach the top
+        ''' A 5 kN/m line load along the top edge (y = 2 m) of SlabOnItsShortEdges: it must reach the top
         ''' nodes, so the middle of the top edge sags more than the middle of the bottom edge.
         ''' </summary>
         <Fact>
         Public Sub LineLoadOnTheTopEdgeLoadsTheTopNodes()
+            SlabOnItsShortEdges()
             Dim modeling As FemModeling = FemModeling.GetInstance()
             Dim fem As FiniteElemente = FiniteElemente.GetInstance()
-            modeling.Clear()
-            modeling.SetNewRectangleSlab(4.0, 2.0)
-            fem.SetNewMaterial(20)
-            Dim left As New FemBearing With {.TYP = FemBearing.eTypeLager.VEinSpYRi}
-            Dim right As New FemBearing With {.TYP = FemBearing.eTypeLager.VEinSpYRi}
-            For k As Integer = 1 To fem.nKy
-                left.Add(k)
-                right.Add(fem.nK - fem.nKy + k)
-            Next
-            FemBearingList.GetInstance().Bearing.Add(left)
-            FemBearingList.GetInstance().Bearing.Add(right)
             modeling.SetLineLoad(1, 5.0, 0, 0, FemModeling.eLineLoadSide.Top, False, "Geländer", "gGel")
             modeling.Calculation()
             Assert.Equal(20.0, fem.ConditionOfEquilibrium(0).Action, 6)
